@@ -1,0 +1,94 @@
+using System.ComponentModel;
+using System.Windows.Forms;
+
+namespace Garviria.Base
+{
+	/// <summary>
+	/// Summary description for ReindexProgress.
+	/// </summary>
+	public partial class ReindexProgress : System.Windows.Forms.Form
+    {
+        #region private
+
+        // delegates to let us work with GUI methods
+        public delegate void ReportItemOperationProgressDelegate(double percentComplete);
+        public delegate void InvokeCloseDelegate();
+
+        // controls
+        private System.Windows.Forms.ProgressBar fProgressBar;
+
+        // other
+        private System.ComponentModel.Container components = null;
+
+        #endregion
+
+        #region ctor/dtor
+
+        public ReindexProgress()
+		{
+			//
+			// Required for Windows Form Designer support
+			//
+			InitializeComponent();
+		}
+
+		/// <summary>
+		/// Clean up any resources being used.
+		/// </summary>
+		protected override void Dispose( bool disposing )
+		{
+			if( disposing ) 
+            {
+				if( components != null )
+					components.Dispose();
+			}
+
+			base.Dispose( disposing );
+		}
+
+        #endregion
+
+        #region public/internal
+
+        /// <summary>
+        /// Routed through the marshaling path, so this can be called from any thread.
+        /// </summary>
+        public void UpdateProgress(int newPercentComplete)
+        {
+            this.ReportItemOperationProgress(newPercentComplete);
+        }
+
+        public void ReportItemOperationProgress(double percentComplete)
+        {
+            if (this.InvokeRequired)
+            {
+                object[] args = new object[1];
+                args[0] = percentComplete;
+                // Invoke blocks the worker until this method reruns on the window's thread, where
+                // the else branch applies.
+                this.Invoke(new ReportItemOperationProgressDelegate(this.ReportItemOperationProgress), args);
+            }
+            else
+            {
+                // The cast truncates, so 99.9 shows as 99; a value outside the bar's
+                // Minimum..Maximum range throws.
+                this.fProgressBar.Value = (int)percentComplete;
+            }
+        }
+
+        public void InvokeClose()
+        {
+            if (this.InvokeRequired)
+            {
+                // Reruns on the window's thread so Close happens there; the caller waits for it.
+                this.Invoke(new InvokeCloseDelegate(this.InvokeClose));
+            }
+            else
+            {
+                this.Close();
+            }
+        }
+
+        #endregion
+    }
+}

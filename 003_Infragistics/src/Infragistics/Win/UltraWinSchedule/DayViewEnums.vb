@@ -1,0 +1,3 @@
+Namespace Infragistics.Win.UltraWinSchedule
+
+End Namespace

@@ -1,0 +1,9 @@
+namespace Garviria.Html
+{
+    /// <summary>
+    /// Empty type with no members.
+    /// </summary>
+    public class Emf
+    {
+    }
+}

@@ -1,0 +1,33 @@
+internal partial class ModuleUsageTracker {
+    private static int usageCount;
+    public static void Acquire() {
+        System.Threading.Monitor.Enter((object)typeof(ModuleUsageTracker));
+        int previousCount = usageCount;
+        usageCount = usageCount + 1;
+        // Only the first Acquire, from a count of zero, calls Module.gd.
+        if (previousCount == 0) {
+            Module.gd();
+        }
+        System.Threading.Monitor.Exit((object)typeof(ModuleUsageTracker));
+    }
+    public static void Release() {
+        System.Threading.Monitor.Enter((object)typeof(ModuleUsageTracker));
+        usageCount = usageCount - 1;
+        // Module.ge runs only when the count drops back to zero, so each Acquire needs exactly one
+        // matching Release.
+        if (usageCount == 0) {
+            Module.ge();
+        }
+        System.Threading.Monitor.Exit((object)typeof(ModuleUsageTracker));
+    }
+    public ModuleUsageTracker() {
+        Acquire();
+    }
+    public void Close() {
+        System.GC.SuppressFinalize((object)this);
+        Finalize();
+    }
+    static ModuleUsageTracker() {
+        usageCount = 0;
+    }
+}

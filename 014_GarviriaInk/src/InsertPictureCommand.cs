@@ -1,0 +1,12 @@
+using Microsoft.Ink;
+
+namespace Garviria.Ink
+{
+	public class InsertPictureCommand : Command
+	{
+		public InsertPictureCommand()
+		{
+
+		}
+	}
+}
