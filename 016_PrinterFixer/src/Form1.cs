@@ -650,6 +650,7 @@ namespace PrinterFixer
 
 			// always cleanup the registry to remove unnecessary returns
 			printerUtil.CleanupPrinterRegistry();
+			textBox1.Text += printerUtil.logText;
 
             // Disable the fix button
             buttonFix.Enabled = false;
@@ -676,6 +677,7 @@ namespace PrinterFixer
 			fValidGarviriaCapturePort=printerUtil.CheckGarviriaCapturePort();
 			fKeepPrintedDocuments = printerUtil.CheckKeepPrintedDocuments();
 			fIsRegCleanupNeeded = printerUtil.IsRegCleanupNeeded();
+			textBox1.Text += printerUtil.logText;
 			this.Cursor = currentCursor;
 		}
 

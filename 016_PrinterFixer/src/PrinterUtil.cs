@@ -398,8 +398,7 @@ namespace PrinterFixer
             catch ( Exception ex )
             {
                 String error = "The registry key for \"Garviria Capture Port\" could not be created." + Environment.NewLine;
-                // "/t" is literal text, not a tab escape, so it appears as-is in the log.
-                error += "/t" + ex.Message;
+                error += "\t" + ex.Message;
                 logText += error + Environment.NewLine;
                 return false;
             }
@@ -556,8 +555,7 @@ namespace PrinterFixer
                 catch ( Exception ex )
                 {
                     String error = "The " + printerKey + " registry key for \"SpoolDirectory\" could not be created." + Environment.NewLine;
-                    // "/t" is literal text here as well, not a tab escape.
-                    error += "/t" + ex.Message;
+                    error += "\t" + ex.Message;
                     logText += error + Environment.NewLine;
                     return false;
                 }

@@ -1,0 +1,78 @@
+using System;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+using Microsoft.Win32;
+using Xunit;
+
+public class PrinterFixerTests
+{
+	static readonly string Work = Path.Combine(Path.GetTempPath(), "printerfixer-" + Guid.NewGuid().ToString("N"));
+
+	static PrinterFixerTests()
+	{
+		// Mono keeps its registry in files: point it at a fresh folder, and put the stand-ins for
+		// net.exe and rundll32.exe on the PATH, as the README's start command does.
+		Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"));
+		Environment.SetEnvironmentVariable("PRINTER_STUB_DIR", Path.Combine(Work, "stub"));
+		string root = AppDomain.CurrentDomain.BaseDirectory;
+		while (!File.Exists(Path.Combine(root, "Garviria.sln")))
+			root = Path.GetDirectoryName(root);
+		Environment.SetEnvironmentVariable("PATH", Path.Combine(root, "stubs", "WindowsTools") + ":" + Environment.GetEnvironmentVariable("PATH"));
+	}
+
+	static void Click(Form form, string handler)
+	{
+		form.GetType().GetMethod(handler, BindingFlags.NonPublic | BindingFlags.Instance).Invoke(form, new object[] { null, EventArgs.Empty });
+	}
+
+	static T Get<T>(Form form, string field)
+	{
+		return (T)form.GetType().GetField(field, BindingFlags.NonPublic | BindingFlags.Instance).GetValue(form);
+	}
+
+	[Fact]
+	public void DiagnoseFixCopyAndExit()
+	{
+		using (var apps = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Garviria Labs\GoBinder\Applications"))
+			apps.SetValue("GoBinder 2006", "");
+		using (var printer = Registry.LocalMachine.CreateSubKey(@"SYSTEM\CurrentControlSet\Control\Print\Printers\Garviria GoBinder"))
+		{
+			printer.SetValue("Attributes", 0x240);
+			printer.SetValue("Printer Driver", "Other");
+		}
+		Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Microsoft\Windows NT\CurrentVersion\Ports").Close();
+
+		var form = new PrinterFixer.Form1();
+		form.Show();
+		var log = Get<TextBox>(form, "textBox1");
+		Assert.Contains("GoBinder 2006 is installed.", log.Text);
+
+		Click(form, "buttonDiagnose_Click");
+		// PrinterUtil's own log reaches the form's log box.
+		Assert.Contains("HKLM\\...\\Garviria GoBinder\\Printer Driver = \"Other\"", log.Text);
+		Assert.Contains("The Garviria Capture Port does NOT exist.", log.Text);
+		Assert.Equal("Error", Get<Label>(form, "labelPrintDriverKey").Text);
+		Assert.Equal("Warning", Get<Label>(form, "labelKeepPrintedDocuments").Text);
+		Assert.True(Get<Button>(form, "buttonFix").Enabled);
+
+		// Mono's printing layer throws for any printer that is not a CUPS queue (and a CUPS queue
+		// can't have a space in its name), so the printer install step is left out of the fix here.
+		form.GetType().GetField("fValidPrinter").SetValue(form, true);
+		Click(form, "buttonFix_Click");
+		Assert.Contains("Set the registry value for the Garviria Capture Port", log.Text);
+		Assert.Contains("Set the registry value for Garviria GoBinder \"Printer Driver\".", log.Text);
+		Assert.Equal("Fixed", Get<Label>(form, "labelCapturePort").Text);
+		Assert.False(Get<Button>(form, "buttonFix").Enabled);
+		using (var ports = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Windows NT\CurrentVersion\Ports"))
+			Assert.NotNull(ports.GetValue("Garviria Capture Port"));
+		// The net.exe stand-in restarted the spooler.
+		Assert.Equal("running", File.ReadAllText(Path.Combine(Work, "stub", "spooler")).Trim());
+
+		Click(form, "buttonCopyLog_Click");
+		Assert.Equal(log.Text, Clipboard.GetText());
+
+		Click(form, "buttonExit_Click");
+		Assert.True(form.IsDisposed);
+	}
+}

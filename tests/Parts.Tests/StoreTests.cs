@@ -1,0 +1,138 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Globalization;
+using System.IO;
+using System.Reflection;
+using System.Threading;
+using Garviria.Gadget;
+using Garviria.Spitfile;
+using Xunit;
+
+public class StoreTests
+{
+	static StoreTests()
+	{
+		// Spitfile keeps its stores under the user's application data: give the tests their own.
+		Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "spitfile-" + Guid.NewGuid().ToString("N")));
+	}
+
+	static Hashtable Record(string name, params string[] tags)
+	{
+		var note = new Hashtable();
+		note["attributes"] = new Hashtable { { "Kind", "note" } };
+		note["Name"] = name;
+		note["Tag"] = new ArrayList(tags);
+		note["Place"] = new Hashtable { { "City", "Oslo" } };
+		return new Hashtable { { "Note", note } };
+	}
+
+	static void WaitFor(ManualResetEvent signal)
+	{
+		Assert.True(signal.WaitOne(15000), "no change event");
+	}
+
+	[Fact]
+	public void OutpatientResourcesHoldEveryImage()
+	{
+		Type resources = Type.GetType("outpatient.Properties.Resources, outpatient", true);
+		var images = resources.GetProperties(BindingFlags.Static | BindingFlags.NonPublic);
+		Assert.Equal(38, Array.FindAll(images, p => p.PropertyType == typeof(Bitmap)).Length);
+		foreach (PropertyInfo image in images)
+			if (image.PropertyType == typeof(Bitmap))
+				Assert.NotNull(image.GetValue(null));
+	}
+
+	[Fact]
+	public void RecordsWrittenByOneStoreReachAnotherWithEvents()
+	{
+		string id = "store-" + Guid.NewGuid().ToString("N");
+		using (var writer = new Database(id))
+		using (var reader = new Database(id))
+		{
+			var created = new ManualResetEvent(false);
+			var deleted = new ManualResetEvent(false);
+			DatabaseFileChangedEventArgs seen = null;
+			reader.Created += (s, e) => { seen = e; created.Set(); };
+			reader.Deleted += (s, e) => deleted.Set();
+
+			writer["Shopping.xml"] = Record("Shopping", "food", "weekly");
+			WaitFor(created);
+			Assert.False(seen.InternalChange);
+
+			var note = (IDictionary)reader["shopping.xml"]["Note"];
+			Assert.Equal("Shopping", note["Name"]);
+			Assert.Equal(new object[] { "food", "weekly" }, ((ArrayList)note["Tag"]).ToArray());
+			Assert.Equal("Oslo", ((IDictionary)note["Place"])["City"]);
+			Assert.Equal("note", ((IDictionary)note["attributes"])["Kind"]);
+
+			writer["Shopping.xml"] = null;
+			WaitFor(deleted);
+			Assert.Null(reader["shopping.xml"]);
+		}
+	}
+
+	[Fact]
+	public void AnInterruptedReplaceIsFinishedBeforeTheNextRead()
+	{
+		string id = "swap-" + Guid.NewGuid().ToString("N");
+		string folder;
+		using (var store = new Database(id))
+		{
+			store["Plan.xml"] = Record("old");
+			folder = Path.GetDirectoryName(Directory.GetFiles(Environment.GetEnvironmentVariable("XDG_CONFIG_HOME"), "Plan.xml", SearchOption.AllDirectories)[0]);
+		}
+		// A crash between writing the new copy and swapping it in leaves the .new file and the
+		// .swap marker behind.
+		File.Copy(Path.Combine(folder, "Plan.xml"), Path.Combine(folder, "Plan.xml.new"));
+		File.WriteAllText(Path.Combine(folder, "Plan.xml.new"), File.ReadAllText(Path.Combine(folder, "Plan.xml")).Replace(">old<", ">new<"));
+		File.WriteAllText(Path.Combine(folder, "Plan.xml.swap"), "");
+
+		using (var store = new Database(id))
+			Assert.Equal("new", ((IDictionary)store["plan.xml"]["Note"])["Name"]);
+		Assert.False(File.Exists(Path.Combine(folder, "Plan.xml.swap")));
+		Assert.False(File.Exists(Path.Combine(folder, "Plan.xml.new")));
+	}
+
+	static ISyncItem Task(string text, string priority, DateTime due, string status = null, DateTime? completed = null)
+	{
+		ISyncItem task = new SyncItem();
+		task.SetValue(text);
+		task.SetProp("PriorityLevel", priority);
+		task.SetProp("EndUtcDateTimeNullable", due.ToString(CultureInfo.InvariantCulture));
+		if (status != null)
+			task.SetProp("CompletionStatus", status);
+		if (completed != null)
+			task.SetProp("CompletedUtcDateTimeNullable", completed.Value.ToString(CultureInfo.InvariantCulture));
+		return task;
+	}
+
+	[Fact]
+	public void GadgetListsTodaysTasksInPriorityOrderAndCompletesOne()
+	{
+		var tasks = new SyncDatabase();
+		DateTime today = DateTime.Today;
+		tasks.SaveItem(Task("later", "High", today.AddDays(1)));
+		tasks.SaveItem(Task("done yesterday", "High", today.AddDays(-2), "Completed", today.AddDays(-1)));
+		tasks.SaveItem(Task("low", "Low", today));
+		tasks.SaveItem(Task("high", "High", today.AddDays(-1)));
+		ISyncItem normal = Task("normal", "Normal", today);
+		tasks.SaveItem(normal);
+
+		Assert.Equal(3, tasks.Count());
+		Assert.Equal("high", tasks.GetItemByIndex(0).GetValue());
+		Assert.Equal("normal", tasks.GetItemByIndex(1).GetValue());
+		Assert.Equal("low", tasks.GetItemByIndex(2).GetValue());
+
+		normal.SetProp("CompletionStatus", "Completed");
+		normal.Complete();
+		tasks.SaveItem(normal);
+		// A task completed today stays on today's list, after the open ones.
+		Assert.Equal(2, tasks.IndexOf(normal.Id));
+
+		// A second gadget opening the same store sees the saved state.
+		var other = new SyncDatabase();
+		Assert.Equal(3, other.Count());
+		Assert.Equal("Completed", other.GetItemById(normal.Id).GetProp("CompletionStatus"));
+	}
+}
