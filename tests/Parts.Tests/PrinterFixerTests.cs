@@ -7,18 +7,11 @@ using Xunit;
 
 public class PrinterFixerTests
 {
-	static readonly string Work = Path.Combine(Path.GetTempPath(), "printerfixer-" + Guid.NewGuid().ToString("N"));
+	static readonly string Work = Isolation.Work;
 
-	static PrinterFixerTests()
+	public PrinterFixerTests()
 	{
-		// Mono keeps its registry in files: point it at a fresh folder, and put the stand-ins for
-		// net.exe and rundll32.exe on the PATH, as the README's start command does.
-		Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"));
-		Environment.SetEnvironmentVariable("PRINTER_STUB_DIR", Path.Combine(Work, "stub"));
-		string root = AppDomain.CurrentDomain.BaseDirectory;
-		while (!File.Exists(Path.Combine(root, "Garviria.sln")))
-			root = Path.GetDirectoryName(root);
-		Environment.SetEnvironmentVariable("PATH", Path.Combine(root, "stubs", "WindowsTools") + ":" + Environment.GetEnvironmentVariable("PATH"));
+		Isolation.Ensure();
 	}
 
 	static void Click(Form form, string handler)

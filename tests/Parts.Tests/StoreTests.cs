@@ -11,10 +11,9 @@ using Xunit;
 
 public class StoreTests
 {
-	static StoreTests()
+	public StoreTests()
 	{
-		// Spitfile keeps its stores under the user's application data: give the tests their own.
-		Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Path.GetTempPath(), "spitfile-" + Guid.NewGuid().ToString("N")));
+		Isolation.Ensure();
 	}
 
 	static Hashtable Record(string name, params string[] tags)
