@@ -49,10 +49,13 @@ public class StoreTests
 		using (var writer = new Database(id))
 		using (var reader = new Database(id))
 		{
+			// A new file arrives by a rename from its side file, which the watcher may report as an
+			// update of that name rather than a creation: either brings the record in.
 			var created = new ManualResetEvent(false);
 			var deleted = new ManualResetEvent(false);
 			DatabaseFileChangedEventArgs seen = null;
 			reader.Created += (s, e) => { seen = e; created.Set(); };
+			reader.Updated += (s, e) => { seen = e; created.Set(); };
 			reader.Deleted += (s, e) => deleted.Set();
 
 			writer["Shopping.xml"] = Record("Shopping", "food", "weekly");
