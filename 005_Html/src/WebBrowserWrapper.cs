@@ -80,7 +80,7 @@ partial class WebBrowserWrapper : IWebBrowser
     /// Exposes the stored native pointer as an IntPtr; the pointer is zero only when null was
     /// passed in.
     /// </summary>
-    public virtual unsafe IntPtr NativePointer
+    public virtual unsafe IntPtr WebBrowserHandle
     {
         get
         {

@@ -263,6 +263,10 @@ namespace Garviria.Html
         CommandStatus QueryCommandStatus(Command cmd);
 
         string GetSource();
+
+        IntPtr WebBrowserHandle { get; }
+
+        WebBrowserCollection Frames { get; }
     }
 
     /// <summary>

@@ -21,7 +21,7 @@ namespace Garviria.Html
 		private const uint CmdUndo = 15;
 		private const uint CmdRedo = 16;
 
-		private static IxdedorInf133 s_moduleHelper;
+		private static ModuleUsageTracker s_moduleHelper;
 
 		private System.ComponentModel.Container components;
 		private unsafe CControlSite* m_pCtrlSite;
@@ -36,7 +36,7 @@ namespace Garviria.Html
 
 		static WebBrowser()
 		{
-			s_moduleHelper = new IxdedorInf133();
+			s_moduleHelper = new ModuleUsageTracker();
 		}
 
 		/// <summary>
@@ -1001,7 +1001,7 @@ namespace Garviria.Html
 		//
 
 		private unsafe IWebBrowser GetWebBrowserForRawPointer(
-			IWebBrowser browser, global::IWebBrowser *lookFor)
+			IWebBrowser browser, IWebBrowser2 *lookFor)
 		{
 			// Depth-first search: this browser is checked first, then each frame's subtree in
 			// index order. The first match wins, and null means no frame at any depth holds the

@@ -1,0 +1,108 @@
+using System;
+using System.Runtime.InteropServices;
+using System.Windows.Forms;
+using Garviria.Html;
+using WebBrowserHost;
+
+/// <summary>
+/// The site that holds the browser object inside the control. Only the fields the managed files
+/// read are kept.
+/// </summary>
+internal unsafe struct CControlSite
+{
+	public IWebBrowser2* browser;
+	public uint dwDownloadOptions;
+	public byte uiActive;
+	public byte userMode;
+}
+
+/// <summary>
+/// The site functions that the managed files call, in managed form. The native half that held them
+/// (Module.cs) is not built.
+/// </summary>
+internal static partial class Module
+{
+	/// <summary>
+	/// Start of the module's shared state: the browser object is created per site, so there is
+	/// nothing shared to start.
+	/// </summary>
+	public static void gd()
+	{
+	}
+
+	public static void ge()
+	{
+	}
+
+	public static unsafe IWebBrowser2* gf(CControlSite* site)
+	{
+		return site->browser;
+	}
+
+	/// <summary>
+	/// The control lost the focus: the browser's UI is no longer active. A control whose site is
+	/// gone (while it is disposed) has nothing to tell.
+	/// </summary>
+	public static unsafe void gg(CControlSite* site)
+	{
+		if (site != null)
+		{
+			site->uiActive = 0;
+		}
+	}
+
+	/// <summary>
+	/// The control got the focus: the browser's UI becomes active and its window takes the focus.
+	/// </summary>
+	public static unsafe void gh(CControlSite* site)
+	{
+		if (site != null)
+		{
+			site->uiActive = 1;
+			HostedBrowser.FromPointer(site->browser).Focus();
+		}
+	}
+
+	/// <summary>
+	/// Creates the browser object in the control's window and the site that holds it. The control
+	/// receives the browser's events and host calls.
+	/// </summary>
+	public static unsafe CControlSite* CreateSite(Garviria.Html.WebBrowser control)
+	{
+		HostedBrowser browser = new HostedBrowser(control, null);
+		browser.Dock = DockStyle.Fill;
+		control.Controls.Add(browser);
+
+		CControlSite* site = (CControlSite*) Marshal.AllocHGlobal(sizeof(CControlSite)).ToPointer();
+		site->browser = browser.Pointer;
+		site->dwDownloadOptions = 0;
+		site->uiActive = 0;
+		site->userMode = 1;
+		return site;
+	}
+
+	public static unsafe void DestroySite(CControlSite* site)
+	{
+		HostedBrowser.FromPointer(site->browser).Dispose();
+		Marshal.FreeHGlobal(new IntPtr(site));
+	}
+}
+
+internal partial class ModuleUsageTracker
+{
+	/// <summary>
+	/// The tracker's finalizer, run by Close: gives back the use taken when it was made.
+	/// </summary>
+	void Finalize()
+	{
+		Release();
+	}
+}
+
+internal partial class ModuleReference
+{
+	void Finalize()
+	{
+		Release();
+	}
+}
