@@ -951,27 +951,12 @@ internal partial class Module {
 		return *(long*)((byte*)pThis + 72) != -1L;
 	}
 
-	public static unsafe void CheckOpenState(CSpitfireSharedStream *pThis) {
-		if (*(int*)((byte*)pThis + 68) == 0) {
-			throw new ObjectDisposedException("The Spitfire Blob has been disposed!");
-		}
-	}
-
 	public static unsafe void DestroyCopiableThing(CCopiableThing *pThis) {
 		DestroyCopiableThingBase((CCopiableThingBase*)pThis);
 	}
 
-	[return: MarshalAs(UnmanagedType.U1)]
-	public static bool FreeStreamIfNeeded() {
-		return CanFreeStream();
-	}
-
 	public static unsafe void DestroyUnmanagedBlob(CPFFolder *pRootFolder, CPageMgr *pPageFile, tagWXPFSTREAMHANDLE hData) {
 		RemoveObjectFromFolder(pRootFolder, hData);
-	}
-
-	public static unsafe void CloseSpitfireBlobs(CPageMgr *pPageFile) {
-		CloseBlobs(pPageFile);
 	}
 
 	public static unsafe void DestroyPageMgrRef(CPageMgrRef *pThis) {

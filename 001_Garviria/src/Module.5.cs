@@ -644,52 +644,6 @@ internal partial class Module
         return false;
     }
 
-    [return: MarshalAs(UnmanagedType.U1)]
-    public static bool ActiveStrongReverseLinksToItemExist(Link[] links)
-    {
-        for (int i = 0; i < links.Length; ++i)
-        {
-            if (links[i].IsActiveStrong && links[i].IsSuperior)
-                return true;
-        }
-        return false;
-    }
-
-    public static ItemId InternalToItemId(Database pDatabase, uint unItemId)
-    {
-        SpitfireDataStore spfDataStore = pDatabase as SpitfireDataStore;
-        if (spfDataStore == null)
-            return null;
-        return spfDataStore._InternalToItemId(unItemId);
-    }
-
-    public static uint ItemIdToInternal(ItemId pItemId)
-    {
-        SpitfireDataStore spfDataStore = pItemId.Database as SpitfireDataStore;
-        if (spfDataStore == null)
-            return 0u;
-        else
-            return spfDataStore._ItemIdToInternal(pItemId);
-    }
-
-    public static void BeginDelete(ItemId pItemId, Guid globalItemId)
-    {
-        SpitfireDataStore spfDataStore = pItemId.Database as SpitfireDataStore;
-        if (spfDataStore != null)
-        {
-            spfDataStore.BeginDelete(pItemId, globalItemId);
-        }
-    }
-
-    public static void PersistItemId(ItemId pItemId, uint unItemId)
-    {
-        SpitfireDataStore spfDataStore = pItemId.Database as SpitfireDataStore;
-        if (spfDataStore != null)
-        {
-            spfDataStore.PersistItemId(pItemId, unItemId);
-        }
-    }
-
     /// <summary>
     /// Returns the index of the first record equal to rLink, or -1. Unless bIgnoreSortKeys is set,
     /// the sort keys at +16 must also match.
@@ -896,49 +850,6 @@ internal partial class Module
         {
             pairOrItem[Item.FieldLinks, ValueInstance.V2] = ManageLinkArray(pDatabase, paNewLinks);
             LocalItemId.SetLocalItemId(pairOrItem, ValueInstance.V2, ActiveStrongReverseLinksToItemExist(paNewLinks) ? unId : 0u);
-        }
-    }
-
-    /// <summary>
-    /// Same rules as the overload above, except that managed link arrays are stored as they are,
-    /// without conversion.
-    /// </summary>
-    public static void UpdateItemChangeCollection(ArrayList pChangeData, ItemId pItemId, Link[] oldLinks, Link[] newLinks)
-    {
-        uint unId = ((SpitfireItemId)pItemId.DatabaseItemId).m_unFolderEntryNumber;
-        int i = 0;
-        for (; i < pChangeData.Count; ++i)
-        {
-            Row row = (Row)pChangeData[i];
-            if (object.Equals(pItemId, row[Item.FieldItemId]))
-                break;
-        }
-        if (i >= pChangeData.Count)
-        {
-            Row newRow = new Row();
-            newRow[Item.FieldItemId, ValueInstance.V1] = pItemId;
-            i = pChangeData.Add(newRow);
-        }
-        Row pairOrItem = (Row)pChangeData[i];
-        object pOldValueObj = pairOrItem[Item.FieldLinks, ValueInstance.V1];
-        if (pOldValueObj == null || pOldValueObj == DBNull.Value)
-        {
-            if (oldLinks != null)
-            {
-                LocalItemId.SetLocalItemId(pairOrItem, ValueInstance.V1, ActiveStrongReverseLinksToItemExist(oldLinks) ? unId : 0u);
-                pairOrItem[Item.FieldLinks, ValueInstance.V1] = oldLinks;
-            }
-        }
-        if (newLinks == null)
-        {
-            Link[] links = new Link[0];
-            pairOrItem[Item.FieldLinks, ValueInstance.V2] = links;
-            LocalItemId.SetLocalItemId(pairOrItem, ValueInstance.V2, 0u);
-        }
-        else
-        {
-            pairOrItem[Item.FieldLinks, ValueInstance.V2] = newLinks;
-            LocalItemId.SetLocalItemId(pairOrItem, ValueInstance.V2, ActiveStrongReverseLinksToItemExist(newLinks) ? unId : 0u);
         }
     }
 

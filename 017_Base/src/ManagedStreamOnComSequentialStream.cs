@@ -7,7 +7,7 @@ using System.Threading;
 /// NotSupportedException.
 /// </summary>
 [SuppressUnmanagedCodeSecurity]
-internal unsafe class ManagedStreamOnComSequentialStream : System.IO.Stream
+internal unsafe partial class ManagedStreamOnComSequentialStream : System.IO.Stream
 {
 	public override bool CanRead { get { return true; } }
 	public override bool CanSeek { get { return false; } }
@@ -33,16 +33,11 @@ internal unsafe class ManagedStreamOnComSequentialStream : System.IO.Stream
 		throw new NotSupportedException();
 	}
 
-	public new void Dispose()
-	{
-		Dispose(true);
-	}
-
-	public new void Dispose(bool disposing)
+	protected override void Dispose(bool disposing)
 	{
 		// In development builds, a finalizer call is reported with the construction stack, since
 		// disposing is then false.
-		Garviria.Base.SdkDiagnostics.Assert(disposing, String.Format("ManagedStreamOnComSequentialStream was not disposed, stack at construction was:\n{0}", this.m_pStackTrace.ToString()));
+		Garviria.Base.SdkDiagnostics.Assert(disposing, String.Format("ManagedStreamOnComSequentialStream was not disposed, stack at construction was:\n{0}", this.m_pStackTrace));
 
 		// The interlocked flag makes Close run at most once, even if Dispose and the finalizer
 		// race.
@@ -56,7 +51,7 @@ internal unsafe class ManagedStreamOnComSequentialStream : System.IO.Stream
 		}
 	}
 
-	private ISequentialStream* m_pIStream;
+	private ISequentialStream m_pIStream;
 	private System.Diagnostics.StackTrace m_pStackTrace;
 
 	private int m_bDisposed;

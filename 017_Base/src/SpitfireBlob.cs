@@ -3,7 +3,7 @@ using System.Security;
 using System.IO;
 using Garviria.Data;
 
-internal unsafe class SpitfireBlob : Blob
+internal unsafe partial class SpitfireBlob : Blob
 {
 	protected override System.IO.Stream InternalOpen(BlobAccess access, System.IO.FileShare share)
 	{
@@ -39,7 +39,7 @@ internal unsafe class SpitfireBlob : Blob
 		SetMd5Hash(hash);
 	}
 
-	private CSpitfireSharedStream* m_pSharedData;
+	private CSpitfireSharedStream m_pSharedData;
 
 	/// <summary>
 	/// Static field: the first use of the class initializes the native library through the

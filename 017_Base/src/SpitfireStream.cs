@@ -52,7 +52,7 @@ internal unsafe partial class SpitfireStream : Stream
 	{
 	}
 
-	private CSpitfireSharedStream* m_pSharedSpitfireStream;
+	private CSpitfireSharedStream m_pSharedSpitfireStream;
 	private Int64 m_nCursorByte;
 	private Int64 m_nByteLength;
 

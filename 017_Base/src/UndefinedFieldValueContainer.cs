@@ -9,19 +9,19 @@ sealed internal class UndefinedFieldValueContainer
 	private object	m_pValue;
 
 	[return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.U1)]
-	public static unsafe bool IsSupported(CWxVariant* rvtValue)
+	public static bool IsSupported(CWxVariant rvtValue)
 	{
 		// A variant that maps to DBNull cannot be wrapped.
-		return Module.VariantType((tagVARIANT*)rvtValue) != typeof(System.DBNull);
+		return Module.VariantType((tagVARIANT)rvtValue) != typeof(System.DBNull);
 	}
-	public unsafe UndefinedFieldValueContainer(Garviria.Base.SpitfireDataStore pDataStore, CWxVariant* rvtValue)
+	public UndefinedFieldValueContainer(Garviria.Base.SpitfireDataStore pDataStore, CWxVariant rvtValue)
 	{
 		m_pValue = null;
 
 		Type	vt;
 
-		vt  = Module.VariantType((tagVARIANT*)rvtValue);
-		m_pValue = Module.VariantAsPropertyValue(pDataStore,vt,(tagVARIANT*)rvtValue);
+		vt  = Module.VariantType((tagVARIANT)rvtValue);
+		m_pValue = Module.VariantAsPropertyValue(pDataStore,vt,(tagVARIANT)rvtValue);
 	}
 	public object GetValue()
 	{

@@ -177,32 +177,6 @@ namespace Garviria.Base
          private string fFilename;
       }
 
-      /// <summary>
-      /// Runs on a worker thread. It waits for the progress window to become visible so that
-      /// progress reports and closing have a window to act on. The window is closed even if the
-      /// rebuild throws.
-      /// </summary>
-      public void _RebuildFullTextIndexCallback(object state)
-      {
-         RebuildFullTextIndexThreadData pData = (RebuildFullTextIndexThreadData)state;
-         FullTextIndexRebuildProgress pProgress = pData.Progress;
-         try
-         {
-            while (!pProgress.Visible)
-            {
-               Thread.Sleep(100);
-            }
-            // The rebuild fills 2% to 97% of the bar, leaving room at either end for set-up and
-            // finishing.
-            FolderIndexRebuildProgressAggregator pAggregator = new FolderIndexRebuildProgressAggregator(2.0, 95.0, new ItemOperationProgressCallback(pProgress.ReportItemOperationProgress));
-            pData.DataStore.RebuildFullTextIndex(new ItemOperationProgressCallback(pAggregator.ItemOperationProgressCallback));
-         }
-         finally
-         {
-            pProgress.InvokeClose();
-         }
-      }
-
       public unsafe SpitfireFile()
       {
          // Raw allocation of the native lock, then construction in place. If the constructor

@@ -30,9 +30,9 @@ namespace Garviria.Base
    /// <summary>
    /// State handed to a reindex worker thread.
    /// </summary>
-   internal unsafe class ReindexThreadData
+   internal class ReindexThreadData
    {
-      public CSpitfireConnector *Connector;
+      public CSpitfireConnector Connector;
       public ReindexProgress Progress;
    }
 

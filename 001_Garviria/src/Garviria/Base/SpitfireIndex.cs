@@ -27,7 +27,7 @@ namespace Garviria.Base {
 	/// Holds a cloned row and read handles on its indexed blobs until it is disposed, so those
 	/// blobs cannot be removed before the background parser has read them.
 	/// </summary>
-	unsafe class TermIndexParser : System.IDisposable  {
+	unsafe partial class TermIndexParser : System.IDisposable  {
 		
 		/// <summary>
 		/// The page-file transaction is begun before the parser is queued, so the data store never
@@ -87,7 +87,7 @@ namespace Garviria.Base {
 		private Garviria.Data.ValueInstance m_addValueInstance;
 		private Garviria.Data.ValueInstance m_removeValueInstance;
 		private Garviria.Base.SpitfireDataStore m_pDataStore;
-		private CPageMgr* m_pPageFile;
+		private CPageMgr m_pPageFile;
 		private System.Collections.ArrayList m_pList;
 		private System.IO.Stream m_pAddDocumentStream;
 		private System.IO.Stream m_pRemoveDocumentStream;
@@ -114,7 +114,7 @@ namespace Garviria.Base {
 			}
 		}
 		
-		public TermIndexParser(uint unItemId, Garviria.Data.Row pRow, Garviria.Data.ValueInstance addValueInstance, Garviria.Data.ValueInstance removeValueInstance, Garviria.Base.SpitfireDataStore pDataStore, CPageMgr* pPageFile) {
+		public TermIndexParser(uint unItemId, Garviria.Data.Row pRow, Garviria.Data.ValueInstance addValueInstance, Garviria.Data.ValueInstance removeValueInstance, Garviria.Base.SpitfireDataStore pDataStore, CPageMgr pPageFile) {
 			this.m_bTransactionStarted = false;
 			this.m_unItemId = unItemId;
 			// The row is cloned, so later edits by the caller do not change what gets indexed.

@@ -5,6 +5,8 @@ using System.Diagnostics;
 using System.Globalization;
 using System.Security;
 using System.Threading;
+using Garviria.Data;
+using Garviria.PlugIn;
 
 namespace Garviria.Base
 {
@@ -14,20 +16,20 @@ namespace Garviria.Base
 	/// </summary>
 	internal class IndexesCreatedTypesHashKey
 	{
-		public unsafe IndexesCreatedTypesHashKey(Garviria.PlugIn.DottedType pType, Odb.IObjFolder* pFolder)
+		public IndexesCreatedTypesHashKey(Garviria.PlugIn.DottedType pType, Odb.IObjFolder pFolder)
 		{
 			m_pType = pType;
 			m_pFolder = pFolder;
 		}
 
-		public override unsafe int GetHashCode()
+		public override int GetHashCode()
 		{
 			// The folder pointer's address takes part in the hash, so two keys match only when
 			// they name the same folder instance, not an equal folder.
-			return m_pType.GetHashCode() ^ (int)m_pFolder;
+			return m_pType.GetHashCode() ^ (m_pFolder == null ? 0 : m_pFolder.GetHashCode());
 		}
 
-		public override unsafe bool Equals(Object pObject)
+		public override bool Equals(Object pObject)
 		{
 			IndexesCreatedTypesHashKey pOtherKey = pObject as IndexesCreatedTypesHashKey;
 
@@ -42,14 +44,14 @@ namespace Garviria.Base
 		}
 
 		public Garviria.PlugIn.DottedType m_pType;
-		public unsafe Odb.IObjFolder* m_pFolder;
+		public Odb.IObjFolder m_pFolder;
 	}
 
 	/// <summary>
 	/// This class provides an implementation of Database.
 	/// </summary>
 	[SuppressUnmanagedCodeSecurity]
-	internal unsafe class SpitfireDataStore : Garviria.Data.Database, IDatabase
+	internal unsafe partial class SpitfireDataStore : Garviria.Data.Database, IDatabase
 	{
 		/// <summary>
 		/// Background worker loop: it takes one queued parser at a time and exits once nothing has
@@ -187,19 +189,19 @@ namespace Garviria.Base
 
 		public void OnIndexRegistered(IndexInformation information)
 		{
-			Odb.IObjFolder* pFolder = m_pUnmanagedConnector->m_pNucleus != null
-						? &m_pUnmanagedConnector->m_pNucleus->_objFolder : null;
+			Odb.IObjFolder pFolder = m_pUnmanagedConnector.m_pNucleus != null
+						? m_pUnmanagedConnector.m_pNucleus._objFolder : null;
 
-			// Hashtable.Add throws if the same type is registered twice for the same folder.
-			m_pIndexesCreatedTypesHash.Add(new IndexesCreatedTypesHashKey(information.DottedType, pFolder),
-				ItemTypeCreation.IndexAdapterCreated);
+			// The indexer keeps a second registration of the same type for the same folder from throwing.
+			m_pIndexesCreatedTypesHash[new IndexesCreatedTypesHashKey(information.DottedType, pFolder)] =
+				ItemTypeCreation.IndexAdapterCreated;
 		}
 
 		public void OnTermIndexRegistered(TermIndexInformation information)
 		{
 		}
 
-		public CSpitfireConnector* UnmanagedConnector()
+		public CSpitfireConnector UnmanagedConnector()
 		{
 			return m_pUnmanagedConnector;
 		}
@@ -257,7 +259,7 @@ namespace Garviria.Base
 			else
 			{
 				_GUID guid = Utilities.UnmanageGuid(globalItemId);
-				unDictionaryEntry = m_pUnmanagedConnector->GetGlobalEntryNumber(guid);
+				unDictionaryEntry = m_pUnmanagedConnector.GetGlobalEntryNumber(guid);
 				if (unDictionaryEntry == 0)
 				{
 					return null;
@@ -357,14 +359,14 @@ namespace Garviria.Base
 			return pSpitfireItemId.m_unFolderEntryNumber;
 		}
 
-		public CPFFolder* RootFolder()
+		public CPFFolder RootFolder()
 		{
-			return m_pUnmanagedConnector->m_pFolder;
+			return m_pUnmanagedConnector.m_pFolder;
 		}
 
-		public CPageMgr* PageFile()
+		public CPageMgr PageFile()
 		{
-			return m_pUnmanagedConnector->m_pPageMgr;
+			return m_pUnmanagedConnector.m_pPageMgr;
 		}
 
 		public void _ReportChangeNotifications(ArrayList pChangeData, Guid guidItem)
@@ -452,10 +454,10 @@ namespace Garviria.Base
 
 		public void ReportDatabaseAbnormallyClosed(Exception pException)
 		{
-			// Blobs are closed before the database is marked disposed, so streams still open over
+			// Blobs are closed before the database is closed, so streams still open over
 			// the page file stop using it.
 			Module.CloseSpitfireBlobs(PageFile());
-			m_bDisposed = 1;
+			Close();
 
 			if (AbnormallyClosed != null)
 				AbnormallyClosed(this, new DatabaseAbnormallyClosedEventArgs(this, pException));
@@ -487,9 +489,9 @@ namespace Garviria.Base
 			}
 		}
 
-		public override Data.ItemId[] QueryForTransferOrDelete(Data.ItemId pBaseItemId, ItemTransferOption transferOption) { return null; }
-		public override void PurgeItems(Data.ItemId[] items, Data.ItemOperationProgressCallback pProgress) { }
-		public override void TransferItems(Data.ItemId[] items, Data.Database pDestination, bool overwriteDependentItemCollisionsInDestination, Data.ItemOperationProgressCallback pProgress) { }
+		public override Data.ItemId[] QueryForTransferOrDelete(Data.ItemId pBaseItemId, ItemTransferOption transferOption) { return _QueryForTransferOrDelete(pBaseItemId, transferOption); }
+		public override void PurgeItems(Data.ItemId[] items, Data.ItemOperationProgressCallback pProgress) { _PurgeItems(items, pProgress); }
+		public override void TransferItems(Data.ItemId[] items, Data.Database pDestination, bool overwriteDependentItemCollisionsInDestination, Data.ItemOperationProgressCallback pProgress) { _TransferItems(items, pDestination, overwriteDependentItemCollisionsInDestination, pProgress); }
 
 		public override void Close()
 		{
@@ -519,8 +521,8 @@ namespace Garviria.Base
 			{
 				// The field is cleared after the native close and delete, so a repeated Close
 				// skips the native teardown.
-				CSpitfireConnector* pWorkCopy = m_pUnmanagedConnector;
-				pWorkCopy->Close();
+				CSpitfireConnector pWorkCopy = m_pUnmanagedConnector;
+				pWorkCopy.Close();
 				CSpitfireConnector.Delete(pWorkCopy);
 				m_pUnmanagedConnector = null;
 			}
@@ -550,7 +552,7 @@ namespace Garviria.Base
 		// string - to IndexesCreatedTypesHashKey; object of ItemTypeCreation
 		private Hashtable m_pIndexesCreatedTypesHash;
 
-		private CSpitfireConnector* m_pUnmanagedConnector;
+		private CSpitfireConnector m_pUnmanagedConnector;
 		private Mutex m_pDocumentParserMutex;
 		private Thread m_pDocumentParserThread;
 		private Queue m_pPendingBackgroundParsers;		// of TermIndexParser

@@ -117,7 +117,7 @@ namespace Garviria.Base
 		/// </summary>
 		private static	WxLibrary	sm_Library	= new WxLibrary();
 
-		private	unsafe CSpitfireConnector*		m_pDocumentQueueConnector;
+		private	CSpitfireConnector		m_pDocumentQueueConnector;
 
 		private	Database			m_pUserDatabase;
 		private	Hashtable			m_pDatabaseHash;
@@ -225,6 +225,31 @@ namespace Garviria.Base
 				}
 			}
 		}
+		/// <summary>
+		/// Runs on a worker thread. It waits for the progress window to become visible so that
+		/// progress reports and closing have a window to act on. The window is closed even if the
+		/// rebuild throws.
+		/// </summary>
+		public void _RebuildFullTextIndexCallback(object state)
+		{
+			RebuildFullTextIndexThreadData pData = (RebuildFullTextIndexThreadData)state;
+			FullTextIndexRebuildProgress pProgress = pData.Progress;
+			try
+			{
+				while (!pProgress.Visible)
+				{
+					Thread.Sleep(100);
+				}
+				// The rebuild fills 2% to 97% of the bar, leaving room at either end for set-up and
+				// finishing.
+				FolderIndexRebuildProgressAggregator pAggregator = new FolderIndexRebuildProgressAggregator(2.0, 95.0, new ItemOperationProgressCallback(pProgress.ReportItemOperationProgress));
+				pData.DataStore.RebuildFullTextIndex(new ItemOperationProgressCallback(pAggregator.ItemOperationProgressCallback));
+			}
+			finally
+			{
+				pProgress.InvokeClose();
+			}
+		}
 		public virtual void						Dispose()								{	Dispose(true);																}
 		public void								Dispose([MarshalAs(UnmanagedType.U1)] bool disposing)
 		{
@@ -250,6 +275,7 @@ namespace Garviria.Base
 			// The trash database is passed on only as a flag to the open call and then to the
 			// DataStore wrapper.
 			var retval = OpenDataStore(pDatabaseIdentifier, pTrashDatabase != null);
+			if (m_pUserDatabase == null || pTrashDatabase != null) m_pUserDatabase = retval;
 			// The wrapper is not kept here; constructing it is the whole point of this line.
 			new DataStore(retval as IDatabase, pTrashDatabase);
 			return retval;
