@@ -65,7 +65,7 @@ namespace Garviria.Mapi
 	/// <summary>
 	/// An attribute used to bind an object's property to a specific MAPI named-property.
 	/// </summary>
-	internal class MapiNamedPropertyAttribute : Attribute
+	internal partial class MapiNamedPropertyAttribute : Attribute
 	{
 #region /* Private Members */
 		private Guid fNamespace;

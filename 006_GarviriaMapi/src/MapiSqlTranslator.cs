@@ -2,7 +2,7 @@ using Garviria.Data;
 
 namespace Garviria.Mapi
 {
-	internal class MapiSqlTranslator
+	internal partial class MapiSqlTranslator
 	{
 		private unsafe CMhBuffer *m_rBuffer;
 		private FieldMap m_pFieldMap;

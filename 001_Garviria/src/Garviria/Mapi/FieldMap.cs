@@ -15,12 +15,12 @@ namespace Garviria.Mapi
 
         uint m_ulUnicodeFlag;
 
-        unsafe public FieldMap(_SPropTagArray* pSPropTagArray, IMAPIProp* pIMAPIProp, uint ulUnicodeFlag)
+        unsafe public FieldMap(_SPropTagArray* pSPropTagArray, IMAPIProp pIMAPIProp, uint ulUnicodeFlag)
         {
             Construct(pSPropTagArray, pIMAPIProp, ulUnicodeFlag);
         }
 
-        unsafe public FieldMap(Garviria.Data.ColumnMap pColumnMap, IMAPIProp* pIMAPIProp, uint ulUnicodeFlag)
+        unsafe public FieldMap(Garviria.Data.ColumnMap pColumnMap, IMAPIProp pIMAPIProp, uint ulUnicodeFlag)
         {
             Construct(pColumnMap, pIMAPIProp, ulUnicodeFlag);
         }
@@ -122,7 +122,7 @@ namespace Garviria.Mapi
                     }
 
                     // Each SPropValue takes 16 bytes, which assumes 32-bit struct layout.
-                    pProps = (_SPropValue*)((byte*)pProps + 16);
+                    pProps = (_SPropValue*)((byte*)pProps + sizeof(_SPropValue));
                     cValues--;
                 }
                 while (0 < cValues);

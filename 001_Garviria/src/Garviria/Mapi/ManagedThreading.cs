@@ -5,15 +5,12 @@ namespace Garviria.Mapi {
 	using System.Runtime.CompilerServices;
 	using System.Runtime.InteropServices;
 	using System.Runtime.Remoting.Contexts;
-	using System.Runtime.Remoting.Messaging;
 	using System.Runtime.Remoting.Metadata;
 	using System.Security;
 	using System.Security.Permissions;
 	using System.Text;
 	using System.Threading;
 	using System.Xml.Serialization;
-	using Garviria.OleIdata.Globals;
-	using Garviria.OleIdata;
 	using Garviria.Data;
 
 	internal partial class MapiThread {
@@ -244,7 +241,7 @@ namespace Garviria.Mapi {
 		private static WxLibrary sm_Library = new WxLibrary();
 
 		internal MapiThread m_pThread;
-		internal unsafe IUnknown * m_pIUnknown = null;	
+		internal unsafe IUnknown m_pIUnknown = null;	
 
 		internal uint	m_ulUnicodeFlag;
 
@@ -266,9 +263,9 @@ namespace Garviria.Mapi {
 	}
 
 	public partial class MapiProp: MapiObject {
-		internal unsafe IMAPIProp * m_pIMAPIProp {
+		internal unsafe IMAPIProp m_pIMAPIProp {
 			get {
-				return (IMAPIProp *) m_pIUnknown;
+				return (IMAPIProp) m_pIUnknown;
 			}
 		}
 
@@ -281,7 +278,7 @@ namespace Garviria.Mapi {
 		internal uint m_ulStoreSupportMask;
 	}
 
-	public sealed class Attachment: MapiProp {
+	public sealed partial class Attachment: MapiProp {
 		public int AttachNum {
 			get {
 				return m_nAttachNum;
@@ -293,26 +290,26 @@ namespace Garviria.Mapi {
 		private delegate Message OpenAttachedMessageDelegate(AccessFlags accessFlags);
 	}
 
-	public sealed class MapiTable: MapiObject {
-		internal unsafe IMAPITable * m_pIMAPITable {
+	public sealed partial class MapiTable: MapiObject {
+		internal unsafe IMAPITable m_pIMAPITable {
 			get {
-				return (IMAPITable *) m_pIUnknown;
+				return (IMAPITable) m_pIUnknown;
 			}
 		}
 
-		unsafe IMAPIProp * m_pIMAPIPropOwner;
+		unsafe IMAPIProp m_pIMAPIPropOwner;
 
 		private delegate RowCollection QueryDelegate(SqlQuery query, object [ ] arguments);
 	}
 
-	public sealed class Message: MapiProp {
-		internal unsafe IMessage * m_pIMessage {
+	public sealed partial class Message: MapiProp {
+		internal unsafe IMessage m_pIMessage {
 			get {
-				return (IMessage *) m_pIUnknown;
+				return (IMessage) m_pIUnknown;
 			}
 		}
 
-		internal unsafe Message(IMessage * pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, bool bAttachedMessage): base((IMAPIProp *) pIMessage, ulUnicodeFlag, ulStoreSupportMask) {
+		internal unsafe Message(IMessage pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, bool bAttachedMessage): base((IMAPIProp) pIMessage, ulUnicodeFlag, ulStoreSupportMask) {
 		}
 
 		private delegate int AttachmentNumberFromRecordKeyDelegate(byte [ ] entryId);

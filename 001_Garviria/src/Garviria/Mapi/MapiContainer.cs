@@ -5,17 +5,17 @@ namespace Garviria.Mapi
 {
     public partial class MapiContainer : MapiProp
     {
-        unsafe internal IMAPIContainer* m_pIMAPIContainer
+        unsafe internal IMAPIContainer m_pIMAPIContainer
         {
             get
             {
-                return (IMAPIContainer*)m_pIUnknown;
+                return (IMAPIContainer)m_pIUnknown;
             }
         }
 
-        unsafe internal MapiContainer(IMAPIContainer* pIMAPIContainer, uint ulUnicodeFlag, uint ulStoreSupportMask)
+        unsafe internal MapiContainer(IMAPIContainer pIMAPIContainer, uint ulUnicodeFlag, uint ulStoreSupportMask)
             :
-            base((IMAPIProp*)pIMAPIContainer, ulUnicodeFlag, ulStoreSupportMask)
+            base((IMAPIProp)pIMAPIContainer, ulUnicodeFlag, ulStoreSupportMask)
         {
         }
 

@@ -5,7 +5,6 @@ using System.Globalization;
 using Garviria;
 using Garviria.Data;
 using Garviria.PlugIn;
-using Garviria.Base;
 
 
 namespace Garviria.Mapi
@@ -15,7 +14,7 @@ namespace Garviria.Mapi
 	/// to exactly one FieldId, kept in two static tables, so repeated lookups return the same
 	/// field.
 	/// </summary>
-	public class MapiFields
+	public partial class MapiFields
 	{
 		#region Library
 
@@ -202,7 +201,7 @@ namespace Garviria.Mapi
 		public static String PropIdStringFromFieldId(FieldId fieldId)
 		{
 			MapiPropertyAttribute staticProperty =
-				fieldId.Attributes[typeof(MapiPropertyAttribute)] as MapiPropertyAttribute;
+				FieldMap.FindAttribute(fieldId, typeof(MapiPropertyAttribute)) as MapiPropertyAttribute;
 
 			if (staticProperty != null)
 			{
@@ -210,7 +209,7 @@ namespace Garviria.Mapi
 			}
 
 			MapiNamedPropertyAttribute namedProperty =
-				fieldId.Attributes[typeof(MapiNamedPropertyAttribute)] as MapiNamedPropertyAttribute;
+				FieldMap.FindAttribute(fieldId, typeof(MapiNamedPropertyAttribute)) as MapiNamedPropertyAttribute;
 
 			if (namedProperty != null)
 			{
@@ -525,7 +524,7 @@ namespace Garviria.Mapi
 				return fieldId;
 			}
 
-			fieldId = Base.Internal.RegisterField(dottedType, name, type, 
+			fieldId = Internal.RegisterField(dottedType, name, type, 
 					PropTypeToDefaultValue(namedProperty.PropType), 
 					new Attribute[] { namedProperty } );
 

@@ -12,17 +12,17 @@ namespace Garviria.Mapi
         /// </summary>
         private const uint MAPI_ASSOCIATED = 0x00000040;
 
-        unsafe internal IMAPIFolder* m_pIMAPIFolder
+        unsafe internal IMAPIFolder m_pIMAPIFolder
         {
             get
             {
-                return (IMAPIFolder*)m_pIUnknown;
+                return (IMAPIFolder)m_pIUnknown;
             }
         }
 
-        unsafe internal MapiFolder(IMAPIFolder* pIMAPIFolder, uint ulUnicodeFlag, uint ulStoreSupportMask)
+        unsafe internal MapiFolder(IMAPIFolder pIMAPIFolder, uint ulUnicodeFlag, uint ulStoreSupportMask)
             :
-            base((IMAPIContainer*)pIMAPIFolder, ulUnicodeFlag, ulStoreSupportMask)
+            base((IMAPIContainer)pIMAPIFolder, ulUnicodeFlag, ulStoreSupportMask)
         {
         }
 

@@ -7,11 +7,11 @@ namespace Garviria.Mapi
     {
         uint m_ulUnicodeFlag_GetMsgStoresTable;
 
-        unsafe internal IMAPISession* m_pIMAPISession
+        unsafe internal IMAPISession m_pIMAPISession
         {
             get
             {
-                return (IMAPISession*)m_pIUnknown;
+                return (IMAPISession)m_pIUnknown;
             }
         }
 

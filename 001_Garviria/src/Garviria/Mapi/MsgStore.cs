@@ -54,11 +54,11 @@ namespace Garviria.Mapi
         byte[] m_idTasks;
         byte[] m_idDrafts;
 
-        unsafe internal IMsgStore* m_pIMsgStore
+        unsafe internal IMsgStore m_pIMsgStore
         {
             get
             {
-                return (IMsgStore*)m_pIUnknown;
+                return (IMsgStore)m_pIUnknown;
             }
         }
 
@@ -118,6 +118,19 @@ namespace Garviria.Mapi
                     }
 
                     return m_idOutbox;
+                }
+
+                if (folderNames[0].Equals(MsgStore.cFolderSent))
+                {
+                    if (m_idSent != null)
+                    {
+                        if (m_idSent[0] != (byte)0)
+                        {
+                            m_idSent = MakePermanentEntryId(m_idSent);
+                        }
+                    }
+
+                    return m_idSent;
                 }
 
                 if (folderNames[0].Equals(MsgStore.cFolderWastebasket))

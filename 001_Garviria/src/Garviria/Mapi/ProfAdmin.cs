@@ -5,17 +5,17 @@ namespace Garviria.Mapi
 {
     public sealed partial class ProfAdmin : MapiObject
     {
-        unsafe internal IProfAdmin* m_pIProfAdmin
+        unsafe internal IProfAdmin m_pIProfAdmin
         {
             get
             {
-                return (IProfAdmin*)m_pIUnknown;
+                return (IProfAdmin)m_pIUnknown;
             }
         }
 
-        unsafe internal ProfAdmin(IProfAdmin* pIProfAdmin, uint ulUnicodeFlag)
+        unsafe internal ProfAdmin(IProfAdmin pIProfAdmin, uint ulUnicodeFlag)
             :
-            base((IUnknown*)pIProfAdmin, ulUnicodeFlag)
+            base((IUnknown)pIProfAdmin, ulUnicodeFlag)
         {
         }
 
