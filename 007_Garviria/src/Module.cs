@@ -105,10 +105,12 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int CmConvertStringToCreatorID(sbyte* p0, uint* p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncUnRegisterConduit(uint p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncRegisterConduit(uint* p0);
@@ -138,10 +140,12 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern sbyte* strncpy(sbyte* p0, sbyte* p1, uint p2);
 
+	[DllImport("UserData.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int UmGetUserPermSyncPreferences(uint p0, uint p1, int* p2);
 
+	[DllImport("HSLog20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int LogAddEntry(sbyte* p0, int p1, int p2);
@@ -158,6 +162,7 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern uint WaitForSingleObject(void* p0, uint p1);
 
+	[DllImport("UserData.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int UmGetIDFromName(sbyte* p0, uint* p1);
@@ -170,30 +175,37 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern void NativeStub3();
 
+	[DllImport("libc", EntryPoint = "free")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern void delete(void* p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncGetDBRecordCount(byte p0, ushort* p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncReadOpenDbInfo(SyncReadOpenDbInfoParams* p0, SyncDatabaseInfoType* p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncReadRecordByIndex(CRawRecordInfo* p0);
 
+	[DllImport("libc", EntryPoint = "malloc")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern void* @new(uint p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncOpenDB(sbyte* p0, int p1, byte* p2, byte p3);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncCreateDB(CDbCreateDB* p0);
@@ -202,14 +214,17 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncDeleteDB(sbyte* p0, int p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncCloseDBEx(byte p0, byte p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncResetSyncFlags(byte p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncPurgeDeletedRecs(byte p0);
@@ -222,18 +237,22 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern void* memcpy(void* p0, void* p1, uint p2);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncDeleteRec(CRawRecordInfo* p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncWriteRec(CRawRecordInfo* p0);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncWriteDBAppInfoBlock(byte p0, CDbGenInfo* p1);
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncReadDBAppInfoBlock(byte p0, CDbGenInfo* p1);
@@ -242,6 +261,7 @@ static partial class Module
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern void NativeStub4();
 
+	[DllImport("Sync20.dll")]
 	[MethodImpl(MethodImplOptions.Unmanaged | MethodImplOptions.PreserveSig)]
 	[SuppressUnmanagedCodeSecurity]
 	public static unsafe extern int SyncYieldCycles(ushort p0);
@@ -478,7 +498,7 @@ static partial class Module
 		// "C:\a b.gbd" is sent as "\"C:\a b.gbd\"". A path containing spaces then stays one
 		// argument.
 		text = string.Format("\"{0}\"", pDatabasePath);
-		ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((int)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, text));
+		ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, text));
 	}
 
 	/// <summary>
@@ -490,8 +510,8 @@ static partial class Module
 	{
 		ExportedFunctionInitialization.Initialize();
 		int __ret;
-		if (((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((int)t + 4)) != null)
-		  && ServiceConnectionRoot_GetValue((ServiceConnectionRoot*)((int)t + 4)).Connected))
+		if (((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null)
+		  && ServiceConnectionRoot_GetValue((ServiceConnectionRoot*)((byte*)t + 4)).Connected))
 		{
 			__ret = 1;
 		}
@@ -515,17 +535,17 @@ static partial class Module
 		ExportedFunctionInitialization.Initialize();
 		// The assert fires when there is no connection object at all. A connection object that
 		// exists but is not connected passes and is handled by the reconnect below.
-		Trace.Assert((0 != ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((int)t + 4)) != null)? 1 : 0)));
+		Trace.Assert((0 != ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null)? 1 : 0)));
 		if (!GoBinderWrapper_IsConnected(t))
 		{
-			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((int)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, StringRoot_GetValue((StringRoot*)t)));
+			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, StringRoot_GetValue((StringRoot*)t)));
 		}
-		if ((GoBinderRoot_GetValue((GoBinderRoot*)((int)t + 8)) == null))
+		if ((GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8)) == null))
 		{
-			GoBinderRoot_Assign((GoBinderRoot*)((int)t + 8), ((IGoBinder)(ServiceConnectionRoot_Access((ServiceConnectionRoot*)((int)t + 4)).ServiceInterface)));
+			GoBinderRoot_Assign((GoBinderRoot*)((byte*)t + 8), ((IGoBinder)(ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)).ServiceInterface)));
 		}
 		IGoBinder __ret;
-		__ret = GoBinderRoot_GetValue((GoBinderRoot*)((int)t + 8));
+		__ret = GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8));
 		return __ret;
 	}
 
@@ -537,15 +557,15 @@ static partial class Module
 	/// </summary>
 	public static unsafe void GoBinderWrapper_Close(GoBinderWrapper* t)
 	{
-		if ((GoBinderRoot_GetValue((GoBinderRoot*)((int)t + 8)) != null))
+		if ((GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8)) != null))
 		{
-			GoBinderRoot_Access((GoBinderRoot*)((int)t + 8)).Disconnect();
-			GoBinderRoot_Assign((GoBinderRoot*)((int)t + 8), ((IGoBinder)(null)));
+			GoBinderRoot_Access((GoBinderRoot*)((byte*)t + 8)).Disconnect();
+			GoBinderRoot_Assign((GoBinderRoot*)((byte*)t + 8), ((IGoBinder)(null)));
 		}
-		if ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((int)t + 4)) != null))
+		if ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null))
 		{
-			ServiceConnectionRoot_Access((ServiceConnectionRoot*)((int)t + 4)).Dispose();
-			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((int)t + 4), ((ClientSideServiceConnection)(null)));
+			ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)).Dispose();
+			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), ((ClientSideServiceConnection)(null)));
 		}
 	}
 

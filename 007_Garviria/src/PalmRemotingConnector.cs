@@ -2,7 +2,7 @@
 /// Remoting proxy for the handheld; device calls check the cancel and interrupt flags first so a
 /// stopped sync surfaces as an exception.
 /// </summary>
-internal class PalmRemotingConnector : System.MarshalByRefObject, Garviria.SpPalm.IHandheld {
+internal partial class PalmRemotingConnector : System.MarshalByRefObject, Garviria.SpPalm.IHandheld {
     private Garviria.SpPalm.IHandheldDatabase m_pLastOpenedDatabase;
     private unsafe UnmanagedPalm* m_pUnmanaged;
     private bool m_bInterrupted;

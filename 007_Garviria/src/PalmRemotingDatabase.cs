@@ -4,7 +4,7 @@ using System;
 /// Remoting wrapper over one database connection; each delegate mirrors a method so the call can be
 /// marshalled onto the Palm thread.
 /// </summary>
-internal class PalmRemotingDatabase : MarshalByRefObject, Garviria.SpPalm.IHandheldDatabase
+internal partial class PalmRemotingDatabase : MarshalByRefObject, Garviria.SpPalm.IHandheldDatabase
 {
     private delegate int AddRecordDelegate(string humanReadableName, Garviria.SpPalm.DatabaseRecord data);
     private delegate void ArchiveRecordDelegate(int idRecord, string humanReadableName);

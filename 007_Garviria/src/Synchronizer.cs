@@ -2,7 +2,7 @@
 /// Drives one sync session; any failure is kept in m_pException and reported through Failed and
 /// Exception.
 /// </summary>
-internal class Synchronizer : System.IDisposable {
+internal partial class Synchronizer : System.IDisposable {
     private bool m_bDisposed;
     private PalmRemotingConnector m_pConnector;
     private uint m_dwUserId;

@@ -1,7 +1,7 @@
 using System.Runtime.InteropServices;
 using System.Security;
 
-internal class Module
+internal static partial class Module
 {
     /// <summary>
     /// Every import below binds to the internal native library with the Cdecl convention, so each
@@ -46,7 +46,7 @@ internal class Module
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="HsGetSyncStatus"), SuppressUnmanagedCodeSecurity]
      extern public static unsafe int HsGetSyncStatus(System.UInt32 * @arg0);
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="JmSynchronize"), SuppressUnmanagedCodeSecurity]
-     extern public static int JmSynchronize([In] int @arg0,[In] System.UInt32 @arg1);
+     extern public static int jga([In] int @arg0,[In] System.UInt32 @arg1);
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="HsRefreshConduitInfo"), SuppressUnmanagedCodeSecurity]
      extern public static int HsRefreshConduitInfo();
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="GlobalLock"), SuppressUnmanagedCodeSecurity]
@@ -408,10 +408,9 @@ internal partial class WxLibrary
 	// undefined behavior, probably termination!
 	public void __dtor ()
 	{
-		// Suppresses the finalizer before calling Finalize directly, so cleanup runs once and at a
-		// known time instead of in collection order.
+		// Suppresses the finalizer, so cleanup runs once and at a known time instead of in
+		// collection order. The class has no finalizer of its own (C# cannot call Finalize).
 		System.GC.SuppressFinalize (this);
-		Finalize ();
 	}
 
 	/// <summary>
@@ -425,7 +424,7 @@ internal partial class WxLibrary
 		// Pre-decrement: the native shutdown runs only when the count returns to zero.
 		if (--sm_inits == 0)
 			// Only terminate the last wrapper.
-			Module.CrtDllTerminate();
+			Module.__crt_dll_terminate();
 
 		System.Threading.Monitor.Exit (typeof (WxLibrary));
 	}

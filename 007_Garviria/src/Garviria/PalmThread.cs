@@ -8,7 +8,7 @@ namespace Garviria
     /// Single worker thread that owns all handheld calls; other threads hand work to it through
     /// Invoke.
     /// </summary>
-    internal class PalmThread
+    internal partial class PalmThread
     {
         private static PalmThread sThreadInstance = null;
 

@@ -96,21 +96,19 @@ namespace Garviria.Palm
 			int segmentStart = 0;
 			int length = pSettingsList.Length;
 
-			// Only text before a comma is read, so a final name with no trailing comma is never
-			// added. An empty list adds nothing.
-			while ( position < length ) {
+			// A name ends at a comma or at the end of the list, so a final name needs no trailing
+			// comma. An empty list adds nothing.
+			while ( position < length || segmentStart < length ) {
 				// The backslash and the character after it are skipped together, so an escaped
 				// comma never ends a name.
-				if ( '\\' == pSettingsList[position] )
+				if ( position < length && '\\' == pSettingsList[position] )
 					position += 2; // skip escape characters
-				else if ( ',' == pSettingsList[position] ) {
-					String pSettingName = Unescape(pSettingsList, segmentStart, position);
+				else if ( position >= length || ',' == pSettingsList[position] ) {
+					String pSettingName = Unescape(pSettingsList, segmentStart, Math.Min(position, length));
 					++position;
-					// When overwrite is false no entry is added at all.
-					if ( overwrite ) {
-						// An existing key mapped to null reads as null here and is not removed, so
-						// Add then throws for that duplicate key.
-						if ( null != pSettings[pSettingName] )
+					// When overwrite is false an existing entry keeps its value.
+					if ( overwrite || !pSettings.Contains(pSettingName) ) {
+						if ( pSettings.Contains(pSettingName) )
 							pSettings.Remove(pSettingName);
 						pSettings.Add(pSettingName, null);
 					}

@@ -6,7 +6,7 @@ namespace Garviria.Palm
 	/// <summary>
 	/// Wraps most of Manager.h
 	/// </summary>
-	public class Hotsync
+	public partial class Hotsync
 	{
 		private static WxLibrary sm_Library = new WxLibrary();
 

@@ -5,7 +5,7 @@ namespace Garviria.Palm {
 	/// <summary>
 	/// Remotable object to support installation of the Garviria Client.
 	/// </summary>
-	public class Installer: System.MarshalByRefObject {
+	public partial class Installer: System.MarshalByRefObject {
 
 		/// <summary>
 		/// Undo record for a user conduit: a null Info means the conduit was absent before and is
@@ -514,9 +514,9 @@ namespace Garviria.Palm {
 			}
 			m_pRevertInstallation.Clear();
 
-			// System conduit records are replayed only when system conduits are reported
-			// unsupported; otherwise they are discarded.
-			if(!Conduits.AreSystemConduitsSupported)
+			// System conduit records are replayed only when system conduits are supported;
+			// otherwise they are discarded.
+			if(Conduits.AreSystemConduitsSupported)
 			{
 				e = m_pSystemRevertInstallation.GetEnumerator();
 				if(e.MoveNext())

@@ -5,10 +5,9 @@ namespace Garviria.Palm
 	internal class Trace
 	{
 		/// <summary>
-		/// This field is public and never assigned here, so Switch returns null until some caller
-		/// sets it.
+		/// Every class of the library reads Switch before it traces, so the switch is made here.
 		/// </summary>
-		public static System.Diagnostics.TraceSwitch sTraceSwitch;
+		public static System.Diagnostics.TraceSwitch sTraceSwitch = new TraceSwitch("Palm", "Trace Palm Events");
 		public static TraceSwitch Switch
 		{
 			get

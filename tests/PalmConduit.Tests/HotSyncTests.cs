@@ -1,0 +1,174 @@
+using System;
+using System.Collections;
+using System.Diagnostics;
+using System.IO;
+using System.Linq;
+using System.Text;
+using Garviria.PlugIn;
+using Garviria.SpPalm;
+using Xunit;
+
+// The binder's service is offered once for the test process, and each test sets what it does.
+[assembly: CollectionBehavior(DisableTestParallelization = true)]
+
+/// <summary>
+/// The binder's side of a HotSync, served from the test process as the running binder serves it:
+/// it reads and writes the handheld through IHandheld, as each test says.
+/// </summary>
+public class TestBinder : MarshalByRefObject, IGoBinder
+{
+	public static readonly TestBinder Instance = new TestBinder();
+	public static Action<IHandheld> Work;
+	public static IDictionary Settings;
+	public static Exception Failure;
+	public static bool Disconnected;
+
+	static TestBinder()
+	{
+		IpcServiceManager.RegisterService(PalmIpc.Value, Instance);
+	}
+
+	public void Synchronize(IHandheld handheld, IDictionary settings)
+	{
+		Settings = new Hashtable(settings);
+		try {
+			Work(handheld);
+		} catch (Exception e) {
+			Failure = e;
+			throw;
+		}
+	}
+
+	public void Disconnect()
+	{
+		Disconnected = true;
+	}
+
+	public override object InitializeLifetimeService()
+	{
+		return null;
+	}
+}
+
+/// <summary>
+/// A HotSync run by the stand-in HotSync manager (a process) with the conduit, against a handheld
+/// folder holding a memo database, with the binder's service in this process.
+/// </summary>
+public class HotSyncTests : IDisposable
+{
+	readonly string work = Path.Combine(Path.GetTempPath(), "palm-conduit-" + Guid.NewGuid().ToString("N"));
+	readonly string handheld;
+
+	static string Hex(string text)
+	{
+		return string.Concat(Encoding.ASCII.GetBytes(text).Select(b => b.ToString("x2")));
+	}
+
+	public HotSyncTests()
+	{
+		handheld = Path.Combine(work, "handheld");
+		Directory.CreateDirectory(handheld);
+		File.WriteAllText(Path.Combine(work, "state"), "user\t7\tAlice\nconduit\tGarv\t1\t2\tGarviria.PalmConduit.dll\tGarviria\tGarviria\tNotes.gbd\tGarvDB\nperm\t7\tGarv\t0\nstring\t7\tGarviriaSystem\tSettingList\tViewer,\nstring\t7\tGarviriaClient\tViewer\tnotes\n");
+		File.WriteAllText(Path.Combine(handheld, "user"), "Alice\n");
+		File.WriteAllText(Path.Combine(handheld, "MemoDB.db"), "name\tMemoDB\ncreator\tmemo\ntype\tDATA\nversion\t1\nnextid\t4\n"
+			+ "record\t1\t64\t0\t" + Hex("Buy milk") + "\nrecord\t2\t0\t1\t" + Hex("Call Bob") + "\nrecord\t3\t0\t0\t" + Hex("Plan week") + "\n");
+		TestBinder.Settings = null;
+		TestBinder.Failure = null;
+		TestBinder.Disconnected = false;
+	}
+
+	public void Dispose()
+	{
+		Directory.Delete(work, true);
+	}
+
+	string HotSync()
+	{
+		ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HotSyncManager.exe") + "\" Garv");
+		start.UseShellExecute = false;
+		start.RedirectStandardOutput = true;
+		start.RedirectStandardError = true;
+		start.EnvironmentVariables["PALM_DESKTOP_STATE"] = Path.Combine(work, "state");
+		start.EnvironmentVariables["PALM_DESKTOP_DATA"] = Path.Combine(work, "desktop");
+		start.EnvironmentVariables["PALM_HANDHELD"] = handheld;
+		using (Process process = Process.Start(start)) {
+			string error = null;
+			process.ErrorDataReceived += delegate(object sender, DataReceivedEventArgs e) { error += e.Data + "\n"; };
+			process.BeginErrorReadLine();
+			string output = process.StandardOutput.ReadToEnd();
+			Assert.True(process.WaitForExit(60000));
+			return output + error;
+		}
+	}
+
+	[Fact]
+	public void AHotSyncReadsAndWritesTheHandheldThroughTheBinder()
+	{
+		string[] read = null;
+		TestBinder.Work = delegate(IHandheld palm) {
+			palm.UpdateSyncStatusDialog("Garviria", "Memos");
+			using (IHandheldDatabase memos = palm.OpenDatabase("MemoDB", "Memos", true, false)) {
+				Assert.Equal("memo", memos.DatabaseInfo.Creator);
+				read = memos.GetRecordIdListInDatabaseOrder().Select(id => Encoding.ASCII.GetString(memos.ReadRecord(id).Data)).ToArray();
+				Assert.True(((DatabaseRecord)memos.Catalog()[1]).Dirty);
+				DatabaseRecord record = new DatabaseRecord();
+				record.Data = Encoding.ASCII.GetBytes("From the binder");
+				memos.AddRecord("note", record);
+				memos.RemoveRecord(2, "Call Bob");
+			}
+			Assert.Null(palm.OpenDatabase("NoSuchDB", "none", false, false));
+			using (IHandheldDatabase notes = palm.CreateDatabase("GarvDB", "Garviria", 1, "Garv", false))
+				notes.ApplicationInfo = new byte[] { 1, 2, 3 };
+			palm.LogEvent(PalmLogEventType.Text, false, "3 memos read");
+		};
+
+		string output = HotSync();
+
+		Assert.Contains("OpenConduit: 0x0", output.Split('\n'));
+		Assert.Contains("Garviria: Memos", output.Split('\n'));
+		Assert.Equal(new[] { "Buy milk", "Call Bob", "Plan week" }, read);
+		Assert.Equal("Alice", TestBinder.Settings[Ipc.UserNameSetting]);
+		Assert.Equal("Garv", TestBinder.Settings[Ipc.ConduitCreatorIdSetting]);
+		Assert.Equal("notes", TestBinder.Settings["Viewer"]);
+		Assert.True(TestBinder.Disconnected);
+
+		string memo = File.ReadAllText(Path.Combine(handheld, "MemoDB.db"));
+		Assert.Contains("record\t4\t0\t0\t" + Hex("From the binder"), memo);
+		Assert.DoesNotContain(Hex("Call Bob"), memo);
+		// The sync is complete: the records are no longer dirty.
+		Assert.Contains("record\t1\t0\t0\t" + Hex("Buy milk"), memo);
+		Assert.Contains("appinfo\t010203", File.ReadAllText(Path.Combine(handheld, "GarvDB.db")));
+		Assert.Contains("3 memos read", File.ReadAllText(Path.Combine(handheld, "hotsync.log")));
+	}
+
+	[Fact]
+	public void ACancelOnTheHandheldSurfacesAsItsException()
+	{
+		File.WriteAllText(Path.Combine(handheld, "cancel"), "");
+		TestBinder.Work = delegate(IHandheld palm) { palm.OpenDatabase("MemoDB", "Memos", true, false); };
+
+		string output = HotSync();
+
+		Assert.IsType<PalmSynchronizationCancelledByPalmUserException>(TestBinder.Failure);
+		Assert.Contains("OpenConduit: 0x10004405", output.Split('\n'));
+	}
+
+	[Fact]
+	public void ALostConnectionSurfacesAsTheInterruptedException()
+	{
+		TestBinder.Work = delegate(IHandheld palm) {
+			IHandheldDatabase memos = palm.OpenDatabase("MemoDB", "Memos", true, false);
+			memos.ReadRecord(1);
+			File.WriteAllText(Path.Combine(handheld, "unplugged"), "");
+			DatabaseRecord record = new DatabaseRecord();
+			record.Data = new byte[] { 1 };
+			memos.AddRecord("lost", record);
+		};
+
+		string output = HotSync();
+
+		Assert.IsType<PalmSynchronizationInterruptedException>(TestBinder.Failure);
+		Assert.Contains("OpenConduit: 0x10006410", output.Split('\n'));
+		Assert.DoesNotContain("lost", File.ReadAllText(Path.Combine(handheld, "MemoDB.db")));
+	}
+}
