@@ -23,7 +23,7 @@ Namespace Infragistics.Win
 			threeStateValue = False
 		End Sub
 
-        Public Overrides ReadOnly Property ButtonState() As UIElementButtonState
+        Public Overrides Property ButtonState() As UIElementButtonState
             Get
 
                 ' Checked adds StateButtonDown and Indeterminate adds the Indeterminate flag to
@@ -40,6 +40,9 @@ Namespace Infragistics.Win
                 Return state
 
             End Get
+            Set(ByVal value As UIElementButtonState)
+                MyBase.ButtonState = value
+            End Set
         End Property
 
         ''' <summary>

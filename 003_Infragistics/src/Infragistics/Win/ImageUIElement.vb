@@ -50,11 +50,12 @@ Namespace Infragistics.Win
         End Property
 
 
-        Public Overrides Property BorderStyle() As UIElementBorderStyle
+        Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
             Get
                 Return Me.borderStyleValue
             End Get
-            Set(ByVal Value As UIElementBorderStyle)
+        End Property
+        Friend Sub SetBorderStyle(ByVal Value As UIElementBorderStyle)
                 ' Values outside the enum, such as a cast integer, are rejected. The stored style
                 ' stays unchanged when this throws.
                 If Not System.Enum.IsDefined(GetType(UIElementBorderStyle), CType(Value, System.Enum)) Then
@@ -62,18 +63,17 @@ Namespace Infragistics.Win
                 End If
 
                 Me.borderStyleValue = Value
-            End Set
-        End Property
+        End Sub
 
 
-        Public Overrides Property BorderSides() As System.Windows.Forms.Border3DSide
+        Public Overrides ReadOnly Property BorderSides() As System.Windows.Forms.Border3DSide
             Get
                 Return Me.borderSidesValue
             End Get
-            Set(ByVal Value As System.Windows.Forms.Border3DSide)
-                Me.borderSidesValue = Value
-            End Set
         End Property
+        Friend Sub SetBorderSides(ByVal Value As System.Windows.Forms.Border3DSide)
+                Me.borderSidesValue = Value
+        End Sub
     End Class 'ImageUIElement
 
 End Namespace 'Infragistics.Win

@@ -476,11 +476,11 @@ Namespace Infragistics.Win
 			If Not Me._valueListItems Is Nothing Then
 				' The deserialization constructor assigns these objects without hooking their
 				' events, so their changes reach this list only from here on.
-				AddHandler Me._valueListItems.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me._valueListItems.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not (Me.appearanceHolder Is Nothing) Then
-				AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			Me.OnDeserialization(sender)
@@ -538,7 +538,7 @@ Namespace Infragistics.Win
 				Me._valueListItems = New ValueListItemsCollection(Me)
 
 				If Not (Me._valueListItems Is Nothing) Then
-					AddHandler Me._valueListItems.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._valueListItems.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				RaiseEvent InitializeValueListItems(Me, EventArgs.Empty)
@@ -680,7 +680,7 @@ Namespace Infragistics.Win
 				' the holder itself says.
 				If Me.appearanceHolder Is Nothing Then
 					Me.appearanceHolder = New AppearanceHolder()
-					AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not (Me._appearances Is Nothing) Then
@@ -696,7 +696,7 @@ Namespace Infragistics.Win
 
 					If Me.appearanceHolder Is Nothing Then
 						Me.appearanceHolder = New AppearanceHolder()
-						AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not (Me._appearances Is Nothing) Then
@@ -1018,7 +1018,7 @@ Namespace Infragistics.Win
 		Protected Overrides Sub OnDispose()
 			' The handler is removed first, so nothing raised by the reset reaches this list.
 			If Not (Me.appearanceHolder Is Nothing) Then
-				RemoveHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.appearanceHolder.Reset()
 				Me.appearanceHolder = Nothing
 			End If

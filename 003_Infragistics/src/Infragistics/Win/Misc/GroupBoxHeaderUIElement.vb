@@ -365,7 +365,7 @@ Namespace Infragistics.Win.Misc
 
         End Sub
 
-        Public Overrides Property BorderStyle() As UIElementBorderStyle
+        Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
             Get
                 If Me.GroupBox Is Nothing Then
                     ' With no group box the header has no border. The setter ignores the value, so
@@ -377,9 +377,6 @@ Namespace Infragistics.Win.Misc
                 End If
             End Get
 
-            Set(ByVal Value As UIElementBorderStyle)
-
-            End Set
         End Property
 
         Public ReadOnly Property GroupBox() As UltraGroupBox

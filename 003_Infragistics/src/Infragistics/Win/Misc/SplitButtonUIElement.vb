@@ -52,14 +52,14 @@ Namespace Infragistics.Win.Misc
 
 #Region "BorderSides"
 
-        Public Overrides Property BorderSides() As Border3DSide
+        Public Overrides ReadOnly Property BorderSides() As Border3DSide
             Get
                 Return Me.sides
             End Get
-            Set(ByVal value As Border3DSide)
-                Me.sides = value
-            End Set
         End Property
+        Friend Sub SetBorderSides(ByVal value As Border3DSide)
+                Me.sides = value
+        End Sub
 
 #End Region ' BorderSides
 

@@ -159,7 +159,7 @@ Namespace Infragistics.Win.Misc
                 If Me.pressedAppearanceHolder Is Nothing Then
                     Me.pressedAppearanceHolder = New AppearanceHolder
                     ' Dispose removes this handler.
-                    AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' This is reassigned on every read, so the holder always resolves against the
@@ -178,7 +178,7 @@ Namespace Infragistics.Win.Misc
 
                     If Me.pressedAppearanceHolder Is Nothing Then
                         Me.pressedAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     ' The collection is set before the appearance so the new value is stored
@@ -647,7 +647,7 @@ Namespace Infragistics.Win.Misc
                 ' Removing the handler stops the holder from keeping a reference to this control
                 ' after disposal.
                 If Not Me.pressedAppearanceHolder Is Nothing Then
-                    RemoveHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    RemoveHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Me.pressedAppearanceHolder = Nothing
                 End If
             End If

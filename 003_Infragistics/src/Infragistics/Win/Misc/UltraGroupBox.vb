@@ -846,7 +846,7 @@ Namespace Infragistics.Win.Misc
             ''' <summary>
             ''' An empty AccessibleName is returned as is; only Nothing falls back to the caption.
             ''' </summary>
-            Public Overrides ReadOnly Property Name() As String
+            Public Overrides Property Name() As String
                 Get
                     If Not Me.groupBox.AccessibleName Is Nothing Then
                         Return Me.groupBox.AccessibleName
@@ -854,6 +854,9 @@ Namespace Infragistics.Win.Misc
 
                     Return Me.groupBox.Text
                 End Get
+                Set(ByVal value As String)
+                    MyBase.Name = value
+                End Set
             End Property
 
             ''' <summary>

@@ -49,7 +49,7 @@ Namespace Infragistics.Win.Misc.CommonControls
                 Dim initStruct As New NativeWindowMethods.INITCommonControls(Me.CommonControlType)
                 ' Initialize the common control class
                 '
-                NativeWindowMethods.InitCommonControls(initStruct)
+                NativeWindowMethods.InitCommonControlsEx(initStruct)
             End If
 
             ' Must come after the registration above, because the native window needs its class

@@ -1,0 +1,369 @@
+' Stand-in for the control vendor's value list helpers (Infragistics.Win: ValueListItemsCollection,
+' ValueListsCollection, ValueListDropDown, Utils), which are not in the code base. Written from the callers in
+' 003 (ValueList.vb, ValueListItem.vb, FontData.vb).
+Imports System.ComponentModel
+Imports System.Runtime.Serialization
+Imports System.Linq
+
+Namespace Infragistics.Win
+
+    ''' <summary>The items of a value list: found by data value or display text, sorted by the list's SortStyle.</summary>
+    <Serializable()> _
+    Public Class ValueListItemsCollection
+        Inherits Infragistics.Shared.SubObjectsCollectionBase
+
+        Private _valueList As ValueList
+        Private _sorted As Boolean
+
+        Public Sub New(ByVal valueList As ValueList)
+            Me._valueList = valueList
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As ValueListItem
+            Get
+                Return CType(Me.GetItem(index), ValueListItem)
+            End Get
+        End Property
+
+        Public Function Add(ByVal item As ValueListItem) As ValueListItem
+            item.InitValueList(Me._valueList)
+            Me.InternalAdd(item)
+            Me.Changed()
+            Return item
+        End Function
+
+        Public Function Add(ByVal dataValue As Object) As ValueListItem
+            Return Me.Add(dataValue, Nothing)
+        End Function
+
+        Public Function Add(ByVal dataValue As Object, ByVal displayText As String) As ValueListItem
+            Dim item As New ValueListItem(Me._valueList)
+            item.DataValue = dataValue
+            If displayText IsNot Nothing Then item.DisplayText = displayText
+            Return Me.Add(item)
+        End Function
+
+        Public Sub Insert(ByVal index As Integer, ByVal item As ValueListItem)
+            item.InitValueList(Me._valueList)
+            Me.InternalInsert(index, item)
+            Me.Changed()
+        End Sub
+
+        Public Sub Remove(ByVal item As ValueListItem)
+            Me.InternalRemove(item)
+            Me.Changed()
+        End Sub
+
+        Public Sub RemoveAt(ByVal index As Integer)
+            Me.InternalRemove(Me.List(index))
+            Me.Changed()
+        End Sub
+
+        Public Sub Clear()
+            Me.InternalClear()
+            Me.Changed()
+        End Sub
+
+        Private Sub Changed()
+            Me._sorted = False
+            Me.NotifyPropChange("ValueListItems")
+        End Sub
+
+        Protected Overrides Sub OnSubObjectPropChanged(ByVal propChange As Infragistics.Shared.PropChangeInfo)
+            Me._sorted = False
+            Me.NotifyPropChange("ValueListItems", propChange)
+        End Sub
+
+        Friend Sub DirtySortFlag()
+            Me._sorted = False
+        End Sub
+
+        ''' <summary>Sorts the items as the value list's SortStyle says (once, until the items change).</summary>
+        Friend Sub SortItems()
+            If Me._sorted OrElse Me._valueList Is Nothing Then Return
+            Me._sorted = True
+            Dim style As ValueListSortStyle = Me._valueList.SortStyle
+            If style = ValueListSortStyle.None Then Return
+            Dim items As New List(Of ValueListItem)()
+            For Each o As Object In Me.List
+                items.Add(CType(o, ValueListItem))
+            Next
+            Dim byValue As Boolean = style = ValueListSortStyle.AscendingByValue OrElse style = ValueListSortStyle.DescendingByValue
+            Dim descending As Boolean = style = ValueListSortStyle.Descending OrElse style = ValueListSortStyle.DescendingByValue
+            Dim ordered As List(Of ValueListItem) = items.Select(Function(it, i) New KeyValuePair(Of Integer, ValueListItem)(i, it)) _
+                .OrderBy(Function(p) p, Comparer(Of KeyValuePair(Of Integer, ValueListItem)).Create(
+                    Function(a, b)
+                        Dim c As Integer = ValueListItemsCollection.CompareItems(a.Value, b.Value, byValue)
+                        If descending Then c = -c
+                        If c = 0 Then c = a.Key.CompareTo(b.Key)
+                        Return c
+                    End Function)).Select(Function(p) p.Value).ToList()
+            Me.List.Clear()
+            Me.List.AddRange(ordered)
+        End Sub
+
+        Private Shared Function CompareItems(ByVal a As ValueListItem, ByVal b As ValueListItem, ByVal byValue As Boolean) As Integer
+            If byValue Then
+                Dim x As Object = a.DataValue
+                Dim y As Object = b.DataValue
+                If x Is Nothing OrElse TypeOf x Is DBNull Then Return If(y Is Nothing OrElse TypeOf y Is DBNull, 0, -1)
+                If y Is Nothing OrElse TypeOf y Is DBNull Then Return 1
+                If x.GetType() Is y.GetType() AndAlso TypeOf x Is IComparable Then Return CType(x, IComparable).CompareTo(y)
+                Return String.Compare(x.ToString(), y.ToString(), StringComparison.CurrentCultureIgnoreCase)
+            End If
+            Return String.Compare(a.DisplayText, b.DisplayText, StringComparison.CurrentCultureIgnoreCase)
+        End Function
+
+        Friend ReadOnly Property HasNullDataValues() As Boolean
+            Get
+                For Each it As ValueListItem In Me.List
+                    If it.DataValue Is Nothing OrElse TypeOf it.DataValue Is DBNull Then Return True
+                Next
+                Return False
+            End Get
+        End Property
+
+        ''' <summary>The first item whose data value matches; index gets its position (-1 when none).</summary>
+        Friend Function GetItemFromDataValue(ByRef index As Integer, ByVal dataValue As Object) As ValueListItem
+            For i As Integer = 0 To Me.Count - 1
+                If Me(i).DoesDataValueMatch(dataValue) Then
+                    index = i
+                    Return Me(i)
+                End If
+            Next
+            index = -1
+            Return Nothing
+        End Function
+
+        ''' <summary>The first item from beginAtIndex + 1 whose text matches (or starts with the text when partial).</summary>
+        Friend Function GetItemFromDisplayText(ByRef index As Integer, ByVal displayText As String, ByVal beginAtIndex As Integer, ByVal [partial] As Boolean) As ValueListItem
+            For i As Integer = Math.Max(0, beginAtIndex + 1) To Me.Count - 1
+                If Me(i).DoesTextMatch(displayText, [partial]) Then
+                    index = i
+                    Return Me(i)
+                End If
+            Next
+            index = -1
+            Return Nothing
+        End Function
+
+        ''' <summary>The first item whose own DisplayText (not a text made from its value) equals the text.</summary>
+        Friend Function GetItemFromDisplayTextOnly(ByRef index As Integer, ByVal displayText As String) As ValueListItem
+            For i As Integer = 0 To Me.Count - 1
+                Dim own As String = Me(i).DisplayText
+                If own IsNot Nothing AndAlso String.Compare(own, displayText, True, System.Globalization.CultureInfo.CurrentCulture) = 0 Then
+                    index = i
+                    Return Me(i)
+                End If
+            Next
+            Return Me.GetItemFromDataValue(index, displayText)
+        End Function
+
+        Friend Function FindFirstPicture() As ValueListItem
+            For Each it As ValueListItem In Me.List
+                If it.DisplayPicture Then Return it
+            Next
+            Return Nothing
+        End Function
+
+        Friend Sub InitValueList(ByVal valueList As ValueList)
+            Me._valueList = valueList
+            For Each it As ValueListItem In Me.List
+                it.InitValueList(valueList)
+            Next
+        End Sub
+
+        Friend Sub InitAppearanceHolders()
+            For Each it As ValueListItem In Me.List
+                it.InitAppearanceHolders()
+            Next
+        End Sub
+
+        Friend Sub InitializeFrom(ByVal source As ValueListItemsCollection)
+            Me.InternalClear()
+            If source Is Nothing Then Return
+            For Each it As ValueListItem In source.List
+                Dim copy As New ValueListItem(Me._valueList)
+                copy.InitializeFrom(it)
+                Me.InternalAdd(copy)
+            Next
+            Me._sorted = False
+        End Sub
+    End Class
+
+    ''' <summary>The value lists of a control, by index or key.</summary>
+    Public Class ValueListsCollection
+        Inherits Infragistics.Shared.KeyedSubObjectsCollectionBase
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As ValueList
+            Get
+                Return CType(Me.GetItem(index), ValueList)
+            End Get
+        End Property
+
+        Default Public ReadOnly Property Item(ByVal key As String) As ValueList
+            Get
+                Return CType(Me.GetItem(key), ValueList)
+            End Get
+        End Property
+
+        Public Function Add(ByVal key As String) As ValueList
+            Dim vl As New ValueList(key)
+            Me.Add(vl)
+            Return vl
+        End Function
+
+        Public Function Add(ByVal valueList As ValueList) As Integer
+            valueList.Collection = Me
+            Return Me.InternalAdd(valueList)
+        End Function
+
+        Public Sub Remove(ByVal valueList As ValueList)
+            Me.InternalRemove(valueList)
+        End Sub
+    End Class
+
+    ''' <summary>The list that drops down under a value list's owner: an owner-drawn list box in a popup.</summary>
+    Public Class ValueListDropDown
+        Inherits ListBox
+
+        Private ReadOnly _valueList As ValueList
+        Private _droppedDown As Boolean
+        Private _maxDropDownItems As Integer = 8
+        Private _origin As Rectangle
+        Friend suppressOnSelectedItemChanged As Boolean
+        Friend ContentSupplier As Object
+        Friend ContentsVersion As Integer = -1
+
+        Public Sub New(ByVal valueList As ValueList)
+            Me._valueList = valueList
+            Me.IntegralHeight = False
+        End Sub
+
+        Public Property MaxDropDownItems() As Integer
+            Get
+                Return Me._maxDropDownItems
+            End Get
+            Set(ByVal value As Integer)
+                Me._maxDropDownItems = Math.Max(1, value)
+            End Set
+        End Property
+
+        ''' <summary>Shows the list under the area set by SetListOriginAndExtent, or hides it.</summary>
+        Public Property DroppedDown() As Boolean
+            Get
+                Return Me._droppedDown
+            End Get
+            Set(ByVal value As Boolean)
+                If value = Me._droppedDown Then Return
+                Me._droppedDown = value
+                If value Then
+                    Dim rows As Integer = Math.Max(1, Math.Min(Me.Items.Count, Me._maxDropDownItems))
+                    Me.Bounds = New Rectangle(Me._origin.Left, Me._origin.Bottom, Math.Max(Me._origin.Width, 40), rows * Me.ItemHeight + 4)
+                    Me.Visible = True
+                    Me.BringToFront()
+                Else
+                    Me.Visible = False
+                End If
+            End Set
+        End Property
+
+        Public Sub SetListOriginAndExtent(ByVal area As Rectangle)
+            Me._origin = area
+        End Sub
+
+        Public Sub ResetContents()
+            Me.Items.Clear()
+        End Sub
+
+        ''' <summary>Fills the list from its value list when the value list's contents changed since the last fill.</summary>
+        Public Sub VerifyItemsCollection()
+            Me._valueList.LoadCombo(Me)
+        End Sub
+
+        Public Sub AddOwnerDrawItem(ByVal item As ValueListItem, ByVal graphics As Graphics, ByVal imageSize As Size, ByVal appearance As AppearanceData, ByRef width As Integer)
+            Me.AddOwnerDrawItem(item, graphics, imageSize, appearance, width, False)
+        End Sub
+
+        Public Sub AddOwnerDrawItem(ByVal item As ValueListItem, ByVal graphics As Graphics, ByVal imageSize As Size, ByVal appearance As AppearanceData, ByRef width As Integer, ByVal report As Boolean)
+            Me.Items.Add(item)
+            Dim text As String = item.DisplayString
+            If graphics IsNot Nothing AndAlso text IsNot Nothing Then
+                width = Math.Max(width, CInt(Math.Ceiling(graphics.MeasureString(text, Me.Font).Width)) + imageSize.Width)
+            End If
+        End Sub
+
+        Public Function GetItemData(ByVal index As Integer) As Object
+            If index < 0 OrElse index >= Me.Items.Count Then Return Nothing
+            Return Me.Items(index)
+        End Function
+
+        Public Sub SendMouseWheelMessage(ByVal args As MouseEventArgs)
+            Me.OnMouseWheel(args)
+        End Sub
+
+        Protected Overrides Sub OnSelectedIndexChanged(ByVal e As EventArgs)
+            If Me.suppressOnSelectedItemChanged Then Return
+            MyBase.OnSelectedIndexChanged(e)
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Shared.Serialization
+
+    ''' <summary>Conversion and serialization helpers of the core.</summary>
+    Public NotInheritable Class Utils
+        Private Sub New()
+        End Sub
+
+        Public Shared Function ConvertToString(ByVal value As Object, ByVal format As String, ByVal provider As IFormatProvider) As String
+            If value Is Nothing OrElse TypeOf value Is DBNull Then Return String.Empty
+            If format IsNot Nothing AndAlso format.Length > 0 AndAlso TypeOf value Is IFormattable Then Return CType(value, IFormattable).ToString(format, provider)
+            Return Convert.ToString(value, provider)
+        End Function
+
+        Public Shared Function ConvertValue(ByVal value As Object, ByVal type As Type, ByVal ignoreErrors As Boolean) As Object
+            Try
+                If value Is Nothing OrElse TypeOf value Is DBNull Then Return If(type Is GetType(String), String.Empty, Nothing)
+                If type.IsInstanceOfType(value) Then Return value
+                Return Convert.ChangeType(value, type, System.Globalization.CultureInfo.CurrentCulture)
+            Catch ex As Exception
+                If Not ignoreErrors Then Throw
+                Return Nothing
+            End Try
+        End Function
+
+        Public Shared Function ConvertValue(ByVal value As Object, ByVal type As Type) As Object
+            Return ConvertValue(value, type, False)
+        End Function
+
+        Public Shared Sub SerializeProperty(ByVal info As SerializationInfo, ByVal name As String, ByVal value As Object)
+            info.AddValue(name, value)
+        End Sub
+
+        Public Shared Sub SerializeObjectProperty(ByVal info As SerializationInfo, ByVal name As String, ByVal value As Object)
+            info.AddValue(name, value)
+        End Sub
+
+        Public Shared Function DeserializeProperty(ByVal entry As SerializationEntry, ByVal type As Type, ByVal defaultValue As Object) As Object
+            If entry.Value Is Nothing Then Return defaultValue
+            If type.IsInstanceOfType(entry.Value) Then Return entry.Value
+            If type.IsEnum Then Return [Enum].ToObject(type, entry.Value)
+            Try
+                Return Convert.ChangeType(entry.Value, type, System.Globalization.CultureInfo.InvariantCulture)
+            Catch ex As InvalidCastException
+                Return defaultValue
+            End Try
+        End Function
+
+        Public Shared Function DeserializeObjectProperty(ByVal entry As SerializationEntry) As Object
+            Return entry.Value
+        End Function
+
+        Public Shared Function IsSafelySerializable(ByVal value As Object) As Boolean
+            Return value Is Nothing OrElse value.GetType().IsSerializable
+        End Function
+    End Class
+
+End Namespace
