@@ -1,5 +1,5 @@
 ' Example of the control suite's Misc controls (003): puts each on a form and drives it.
-' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe [--close]
+' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe [family] [--close]
 Imports Infragistics.Win.Misc
 Imports Infragistics.Win.Misc.CommonControls
 Imports Infragistics.Win.Layout
@@ -87,7 +87,11 @@ Namespace InfragisticsExample
         Public Sub Main(ByVal args As String())
             Application.EnableVisualStyles()
             Dim form As Form = BuildForm()
-            If args.Length > 0 AndAlso args(0) = "--close" Then
+            ' A family's name as the first argument shows that family's form (its <Family>Example module).
+            If args.Length > 0 AndAlso args(0) <> "--close" Then
+                form = CType(Type.GetType("InfragisticsExample." & args(0) & "Example", True, True).GetMethod("BuildForm").Invoke(Nothing, Nothing), Form)
+            End If
+            If args.Length > 0 AndAlso args(args.Length - 1) = "--close" Then
                 AddHandler form.Shown, Sub(s, e)
                                            Application.DoEvents()
                                            Console.WriteLine("Shown: " & form.Controls.Count & " controls")
