@@ -34,6 +34,7 @@ namespace Garviria.Binder
                 string folder = Path.GetDirectoryName(Assembly.GetExecutingAssembly().CodeBase);
                 folder = folder.Replace(@"file:///", "");
                 folder = folder.Replace(@"file:\", "");
+                folder = folder.Replace(@"file:", "");
                 folder = Path.Combine(folder, "Binder.exe");
                 // The host is started with "/noui" so it runs without a user interface and only
                 // serves this remote object.

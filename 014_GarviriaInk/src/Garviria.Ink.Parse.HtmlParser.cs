@@ -1,5 +1,7 @@
 using System;
 using System.Text;
+using Attribute = Garviria.Ink.Converters.RtfParser.Attribute;
+using AttributeList = Garviria.Ink.Converters.RtfParser.AttributeList;
 
 namespace Garviria.Ink
 {

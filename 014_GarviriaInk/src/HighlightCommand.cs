@@ -16,6 +16,7 @@ namespace Garviria.Ink
 
         public HighlightCommand(object[] objects)
         {
+            fObjects.AddRange(objects);
         }
 
         public ArrayList Objects

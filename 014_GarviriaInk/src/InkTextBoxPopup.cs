@@ -11,7 +11,6 @@ using System.Windows.Forms;
 
 using Microsoft.Ink;
 using Microsoft.StylusInput;
-using Microsoft.StylusInput.DataStructures;
 using Microsoft.StylusInput.PluginData;
 
 using Timer = System.Timers.Timer;
@@ -700,10 +699,10 @@ namespace Garviria.Ink
             this.fDoodle.Size = new System.Drawing.Size(600, 184);
             this.fDoodle.TabIndex = 1;
             this.fDoodle.Text = "fDoodle";
-            this.fDoodle.StrokesDeleting += new Microsoft.Ink.StrokeSelectionEventHandler(this.Doodle_StrokesDeleting);
-            this.fDoodle.StrokesAdded += new Microsoft.Ink.StrokeSelectionEventHandler(this.Doodle_StrokesAdded);
-            this.fDoodle.StrokesMoved += new Microsoft.Ink.StrokeSelectionEventHandler(this.Doodle_StrokesMoved);
-            this.fDoodle.StrokesMoving += new Microsoft.Ink.StrokeSelectionEventHandler(this.Doodle_StrokesMoving);
+            this.fDoodle.StrokesDeleting += new StrokeSelectionEventHandler(this.Doodle_StrokesDeleting);
+            this.fDoodle.StrokesAdded += new StrokeSelectionEventHandler(this.Doodle_StrokesAdded);
+            this.fDoodle.StrokesMoved += new StrokeSelectionEventHandler(this.Doodle_StrokesMoved);
+            this.fDoodle.StrokesMoving += new StrokeSelectionEventHandler(this.Doodle_StrokesMoving);
             this.fDoodle.Paint += new System.Windows.Forms.PaintEventHandler(this.Doodle_Paint);
             this.fDoodle.ApplicationGesture += new Garviria.Ink.ApplicationGestureEventHandler(this.Doodle_ApplicationGesture);
             // 

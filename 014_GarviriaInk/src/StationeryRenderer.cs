@@ -161,7 +161,7 @@ namespace Garviria.Ink
             }
 
             // Draws an image only when it has a style, a non-zero opacity and an image object.
-            if (fStationery.BackgroundImageStyle != StationeryImageStyle.NotRendered && 
+            if (fStationery.BackgroundImageStyle != StationeryImageStyle.None && 
                 fStationery.BackgroundImageTransparency > 0.0 &&
                 fStationery.BackgroundImage != null)
             {

@@ -624,13 +624,13 @@ namespace Garviria.Ink
         {
             lock (this.SyncRoot)
             {
-                bool both = sizeHandles.Contains(SelectionHitResult.E);
+                bool both = sizeHandles.Contains(SelectionHitResult.East);
 
                 sizeHandles.Clear();
 
                 if (both)
                 {
-                    sizeHandles.Add(SelectionHitResult.E);
+                    sizeHandles.Add(SelectionHitResult.East);
                 }
             }
         }

@@ -1116,25 +1116,8 @@ public static unsafe rl* gpg(rl* self, int* x, int* y) {
 return self;
 }
 
-/// <summary>
-/// pwz must be non-null and zero-terminated. The string is copied up to the first zero character.
-/// </summary>
-public static unsafe string ManageString(ushort* pwz) {
-string text = new string((char*)pwz);
-return text;
-}
-
 public static unsafe void gph(rs* self) {
 gpo((ru*)self);
-}
-
-/// <summary>
-/// Contact details with zero length are skipped, so no empty locator is added to the collection.
-/// </summary>
-public static unsafe void gpi(Garviria.Data.Items.ContactLocatorCollection locators, an* strData, Garviria.Data.Items.ContactLocatorType locatorType) {
-if (dco(strData) > 0) {
-locators.Add(new  Garviria.Data.Items.ContactLocator(locatorType, Garviria.Ink.InkString.FromPlainText(ManageString(dcr(strData)))));
-}
 }
 
 }

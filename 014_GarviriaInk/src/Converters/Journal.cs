@@ -565,7 +565,7 @@ namespace Garviria.Ink.Converters
             else xml.Read();// Started BlockStart, but didn't receive BlockEnd
         }
 
-        private static void ParseNodes( Garviria.Ink.Note.Document doc, Note.Elements elements, XmlReader xml )
+        private static void ParseNodes( Garviria.Ink.Note.Document doc, Garviria.Ink.Elements elements, XmlReader xml )
         {
             if( !xml.IsEmptyElement )
             {
@@ -595,9 +595,9 @@ namespace Garviria.Ink.Converters
         /// This returns the parsed children of a GroupNode. The group bounds are read only to
         /// advance past its attributes.
         /// </summary>
-        private static Note.Elements ParseGroup( Garviria.Ink.Note.Document doc, XmlReader xml )
+        private static Garviria.Ink.Elements ParseGroup( Garviria.Ink.Note.Document doc, XmlReader xml )
         {
-            Note.Elements elements = new Note.Elements(doc, typeof(Note.InkElement));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(doc, typeof(Garviria.Ink.InkElement));
             Rectangle rectangleGroup = Rectangle.Empty;
 
             while( xml.MoveToNextAttribute() )
@@ -617,7 +617,7 @@ namespace Garviria.Ink.Converters
             return elements;
         }
 
-        private static Note.InkDrawingElement ParseDrawing( Garviria.Ink.Note.Document doc, XmlReader xml )
+        private static Garviria.Ink.InkDrawingElement ParseDrawing( Garviria.Ink.Note.Document doc, XmlReader xml )
         {
             Rectangle rectangleDrawing = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
@@ -651,16 +651,16 @@ namespace Garviria.Ink.Converters
 
             // Stroke ids are created for the pasted strokes, which now live in the document's Ink
             // object.
-            return new Note.InkDrawingElement(doc, rectangleDrawing, doc.InkIds.CreateStrokeIds(strokes));
+            return new Garviria.Ink.InkDrawingElement(doc, rectangleDrawing, doc.InkIds.CreateStrokeIds(strokes));
         }
 
         /// <summary>
         /// This builds a paragraph from its lines. Each Baseline adds a rotation about the
         /// paragraph centre to the matrix.
         /// </summary>
-        private static Note.InkParagraphElement ParseParagraph( Garviria.Ink.Note.Document doc, XmlReader xml )
+        private static Garviria.Ink.InkParagraphElement ParseParagraph( Garviria.Ink.Note.Document doc, XmlReader xml )
         {
-            Note.Elements elements = new Note.Elements(doc, typeof(Note.InkLineElement));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(doc, typeof(Garviria.Ink.InkLineElement));
             Rectangle rectangleParagraph = Rectangle.Empty;
             // The matrix starts as identity. A paragraph without Baseline elements is therefore
             // unrotated.
@@ -728,7 +728,7 @@ namespace Garviria.Ink.Converters
                                 break;
 
                             case @"Line":
-                                Note.InkLineElement element = ParseLine(doc, xml);
+                                Garviria.Ink.InkLineElement element = ParseLine(doc, xml);
                                 elements.Add(element);
                                 break;
                             default:
@@ -741,15 +741,15 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            return new Note.InkParagraphElement(doc, rectangleParagraph, doc.InkIds, matrix, elements);
+            return new Garviria.Ink.InkParagraphElement(doc, rectangleParagraph, doc.InkIds, matrix, elements);
         }
 
-        private static Note.InkLineElement ParseLine( Garviria.Ink.Note.Document doc, XmlReader xml )
+        private static Garviria.Ink.InkLineElement ParseLine( Garviria.Ink.Note.Document doc, XmlReader xml )
         {
             // This collects the strokes of every word in the line. Only the words and their union
             // rectangle go into the line element.
             Strokes strokes = doc.Ink.CreateStrokes();
-            Note.Elements elements = new Note.Elements(doc, typeof(Note.InkWordElement));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(doc, typeof(Garviria.Ink.InkWordElement));
             Rectangle rectangleLine = Rectangle.Empty;
 
             if( !xml.IsEmptyElement )
@@ -759,7 +759,7 @@ namespace Garviria.Ink.Converters
                 {
                     if  ( xml.NodeType == XmlNodeType.Element && xml.Name == @"InkWord" )
                     {
-                        Note.InkWordElement element = ParseWord(doc, xml);
+                        Garviria.Ink.InkWordElement element = ParseWord(doc, xml);
                         strokes.Add(element.GetStrokes());
                         elements.Add(element);
                         // Rectangle.Empty cannot be unioned without pulling in (0,0), so the first
@@ -771,14 +771,14 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            return new Note.InkLineElement(doc, rectangleLine, doc.InkIds, elements);
+            return new Garviria.Ink.InkLineElement(doc, rectangleLine, doc.InkIds, elements);
         }
 
         /// <summary>
         /// This builds an ink word: its box, recognition alternates with confidence, and strokes
         /// scaled into the box. Journal bold and italic stroke flags are then baked into the ink.
         /// </summary>
-        private static Note.InkWordElement ParseWord( Garviria.Ink.Note.Document doc, XmlReader xml )
+        private static Garviria.Ink.InkWordElement ParseWord( Garviria.Ink.Note.Document doc, XmlReader xml )
         {
             Rectangle rectangleWord = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
@@ -820,12 +820,12 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            Note.Alternates alternates = new Note.Alternates(doc);
+            Garviria.Ink.Alternates alternates = new Garviria.Ink.Alternates(doc);
             // Only the first alternate, the top recognition result, gets the parsed confidence.
             // Every later alternate is marked Poor.
             foreach( string s in alternatesArrayList )
             {
-                alternates.Add( new Note.Alternate(doc, s, confidence));
+                alternates.Add( new Garviria.Ink.Alternate(doc, s, confidence));
                 confidence = RecognitionConfidence.Poor;
             }
 
@@ -872,7 +872,7 @@ namespace Garviria.Ink.Converters
                 Format.SetStyle(stroke.DrawingAttributes, flags);
             }
 
-            return new Note.InkWordElement(doc, rectangleWord, doc.InkIds.CreateStrokeIds(strokes), alternates);
+            return new Garviria.Ink.InkWordElement(doc, rectangleWord, doc.InkIds.CreateStrokeIds(strokes), alternates);
         }
 
         /// <summary>
@@ -984,13 +984,13 @@ namespace Garviria.Ink.Converters
                                     {
                                         if  ( xml.NodeType == XmlNodeType.Element )
                                         {
-                                            Scribble.Element node = ParseNode(page, xml);
+                                            Garviria.Ink.Element node = ParseNode(page, xml);
                                             if( null != node )
                                             {
                                                 // Ink elements and all other elements go into
                                                 // separate page collections. Unknown node types
                                                 // return null and are dropped.
-                                                if( node is Scribble.InkElement )
+                                                if( node is Garviria.Ink.InkElement )
                                                 {
                                                     page.InkElements.Add(node);
                                                 }
@@ -1040,11 +1040,11 @@ namespace Garviria.Ink.Converters
                     Stream xmlBitmapStream = new MemoryStream(rawData);
                     // Image.FromStream throws on data that is not an image, which aborts the
                     // import.
-                    Image xmlImage = Image.FromStream(xmlBitmapStream);
+                    System.Drawing.Image xmlImage = System.Drawing.Image.FromStream(xmlBitmapStream);
 
                     if( xmlImage is System.Drawing.Imaging.Metafile )
                     {
-                        page.IBinder = Scribble.Image.ImportEmf( rawData, null );
+                        page.IBinder = Image.ImportEmf( rawData, null );
                     }
                 }
             }
@@ -1055,7 +1055,7 @@ namespace Garviria.Ink.Converters
         /// This dispatches one content element by name. An unknown element is skipped whole and
         /// yields null, so callers must check the result.
         /// </summary>
-        private static Scribble.Element ParseNode( Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.Element ParseNode( Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
             switch( xml.Name )
             {
@@ -1072,11 +1072,11 @@ namespace Garviria.Ink.Converters
             }
         }
 
-        private static Scribble.GroupElement ParseGroup(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.GroupElement ParseGroup(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
             // A group keeps nested elements of any type, including further groups, through
             // recursion into ParseNode.
-            Scribble.Elements elements = new Scribble.Elements(page.Document, typeof(Scribble.Element));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(page.Document, typeof(Garviria.Ink.Element));
 
             Rectangle rectangleGroup = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
@@ -1098,7 +1098,7 @@ namespace Garviria.Ink.Converters
                 {
                     if  ( xml.NodeType == XmlNodeType.Element )
                     {
-                        Scribble.Element node = ParseNode(page, xml);
+                        Garviria.Ink.Element node = ParseNode(page, xml);
                         if( null != node ) elements.Add(node);
                     }
                     else xml.Skip();
@@ -1106,7 +1106,7 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            return new Scribble.GroupElement(page, rectangleGroup, elements);
+            return new Garviria.Ink.GroupElement(page, rectangleGroup, elements);
         }
 
         /// <summary>
@@ -1114,9 +1114,9 @@ namespace Garviria.Ink.Converters
         /// each character's font and color. Other paragraph formatting is reset to normal, left
         /// aligned, with no list.
         /// </summary>
-        private static Scribble.TextElement ParseText(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.TextElement ParseText(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
-            Scribble.TextElement element = null;
+            Garviria.Ink.TextElement element = null;
             Rectangle rectangleText = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
             {
@@ -1139,7 +1139,7 @@ namespace Garviria.Ink.Converters
                 // Times New Roman 10 is only the element's base attributes. Each inserted
                 // character carries its own font.
                 Font fontDefault = new Font("Times New Roman", 10);
-                element = new Scribble.TextElement(page, rectangleText.X, rectangleText.Y, rectangleText.Width, new Scribble.TextAttributes(fontDefault));
+                element = new Garviria.Ink.TextElement(page, rectangleText.X, rectangleText.Y, rectangleText.Width, new Garviria.Ink.TextAttributes(fontDefault));
 
                 // The formatter is suspended so the text is not re-laid out after every
                 // single-character insert. The bounding box is read only after formatting resumes.
@@ -1149,7 +1149,7 @@ namespace Garviria.Ink.Converters
                     // Each character is selected on its own, so SelectionFont and SelectionColor
                     // describe exactly that character.
                     richTextBox.Select(i, 1);
-                    element.Insert(element.Length, richTextBox.SelectedText, new Scribble.TextAttributes(richTextBox.SelectionFont, richTextBox.SelectionColor, null, Baseline.Normal, Alignment.Left, ListFormat.None, 0, 0));
+                    element.Insert(element.Length, richTextBox.SelectedText, new Garviria.Ink.TextAttributes(richTextBox.SelectionFont, richTextBox.SelectionColor, null, Baseline.Normal, Alignment.Left, ListFormat.None, 0, 0));
                 }
                 element.SuspendFormatter = false;
                 Rectangle bbox = element.BoundingBox;
@@ -1167,9 +1167,9 @@ namespace Garviria.Ink.Converters
         /// This decodes an Image element into a picture element placed at its XML rectangle. An
         /// empty element yields null.
         /// </summary>
-        private static Scribble.PictureElement ParseImage( Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.PictureElement ParseImage( Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
-            Scribble.PictureElement element = null;
+            Garviria.Ink.PictureElement element = null;
             Rectangle rectangleImage = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
             {
@@ -1198,7 +1198,7 @@ namespace Garviria.Ink.Converters
 
                 if( null != rawData )
                 {
-                    element = new Scribble.PictureElement(page, rectangleImage, rawData);
+                    element = new Garviria.Ink.PictureElement(page, rectangleImage, rawData);
                 }
             }
             else xml.Read();// Started BlockStart, but didn't receive BlockEnd
@@ -1209,9 +1209,9 @@ namespace Garviria.Ink.Converters
         /// <summary>
         /// A flag is an image element tagged with one fixed 80 by 80 flag descriptor.
         /// </summary>
-        private static Scribble.PictureElement ParseFlag(Garviria.Ink.Scribble.Page page, XmlReader xml)
+        private static Garviria.Ink.PictureElement ParseFlag(Garviria.Ink.Scribble.Page page, XmlReader xml)
         {
-            Scribble.PictureElement element = ParseImage(page, xml);
+            Garviria.Ink.PictureElement element = ParseImage(page, xml);
 
             if (element != null)
             {
@@ -1224,7 +1224,7 @@ namespace Garviria.Ink.Converters
             return element;
         }
 
-        private static Scribble.InkDrawingElement ParseDrawing(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.InkDrawingElement ParseDrawing(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
             Rectangle rectangleDrawing = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
@@ -1256,16 +1256,16 @@ namespace Garviria.Ink.Converters
 
             // Stroke ids come from the page's ink ids, but the element belongs to the page's
             // document.
-            return new Scribble.InkDrawingElement(page.Document, rectangleDrawing, page.InkIds.CreateStrokeIds(strokes));
+            return new Garviria.Ink.InkDrawingElement(page.Document, rectangleDrawing, page.InkIds.CreateStrokeIds(strokes));
         }
 
         /// <summary>
         /// This matches the note paragraph: each Baseline composes a rotation about the integer
         /// centre of the paragraph rectangle.
         /// </summary>
-        private static Scribble.InkParagraphElement ParseParagraph(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.InkParagraphElement ParseParagraph(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
-            Scribble.Elements elements = new Scribble.Elements(page.Document, typeof(Scribble.InkLineElement));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(page.Document, typeof(Garviria.Ink.InkLineElement));
             Rectangle rectangleParagraph = Rectangle.Empty;
             Matrix matrix = new Matrix();
 
@@ -1325,7 +1325,7 @@ namespace Garviria.Ink.Converters
                                 break;
 
                             case @"Line":
-                                Scribble.InkLineElement element = ParseLine(page, xml);
+                                Garviria.Ink.InkLineElement element = ParseLine(page, xml);
                                 elements.Add(element);
                                 break;
                             default:
@@ -1338,16 +1338,16 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            return new Scribble.InkParagraphElement(page.Document, rectangleParagraph, page.InkIds, matrix, elements);
+            return new Garviria.Ink.InkParagraphElement(page.Document, rectangleParagraph, page.InkIds, matrix, elements);
         }
 
         /// <summary>
         /// Unlike the note version, strokes are not collected here. Each word already owns its
         /// strokes through its ids.
         /// </summary>
-        private static Scribble.InkLineElement ParseLine(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.InkLineElement ParseLine(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
-            Scribble.Elements elements = new Scribble.Elements(page.Document, typeof(Scribble.InkWordElement));
+            Garviria.Ink.Elements elements = new Garviria.Ink.Elements(page.Document, typeof(Garviria.Ink.InkWordElement));
             Rectangle rectangleLine = Rectangle.Empty;
 
             if( !xml.IsEmptyElement )
@@ -1357,7 +1357,7 @@ namespace Garviria.Ink.Converters
                 {
                     if  ( xml.NodeType == XmlNodeType.Element && xml.Name == @"InkWord" )
                     {
-                        Scribble.InkWordElement element = ParseWord(page, xml);
+                        Garviria.Ink.InkWordElement element = ParseWord(page, xml);
                         elements.Add(element);
                         // The first word's box seeds the union so Rectangle.Empty does not drag
                         // the line box to (0,0).
@@ -1368,14 +1368,14 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            return new Scribble.InkLineElement(page.Document, rectangleLine, page.InkIds, elements);
+            return new Garviria.Ink.InkLineElement(page.Document, rectangleLine, page.InkIds, elements);
         }
 
         /// <summary>
         /// This mirrors the note word parser for a page: alternates, confidence, strokes scaled
         /// into the box, then bold and italic baked into the ink.
         /// </summary>
-        private static Scribble.InkWordElement ParseWord(Garviria.Ink.Scribble.Page page, XmlReader xml )
+        private static Garviria.Ink.InkWordElement ParseWord(Garviria.Ink.Scribble.Page page, XmlReader xml )
         {
             Rectangle rectangleWord = Rectangle.Empty;
             while( xml.MoveToNextAttribute() )
@@ -1415,10 +1415,10 @@ namespace Garviria.Ink.Converters
             }
             xml.Read();// Read EndElement
 
-            Scribble.Alternates alternates = new Scribble.Alternates(page.Document);
+            Garviria.Ink.Alternates alternates = new Garviria.Ink.Alternates(page.Document);
             foreach( string s in alternatesArrayList )
             {
-                alternates.Add( new Scribble.Alternate(page.Document, s, confidence));
+                alternates.Add( new Garviria.Ink.Alternate(page.Document, s, confidence));
                 // Only the first alternate keeps the parsed confidence. The rest are Poor.
                 confidence = RecognitionConfidence.Poor;
             }
@@ -1460,7 +1460,7 @@ namespace Garviria.Ink.Converters
                 Format.SetStyle(stroke.DrawingAttributes, flags);
             }
 
-            return new Scribble.InkWordElement(page.Document, rectangleWord, page.InkIds.CreateStrokeIds(strokes), alternates);
+            return new Garviria.Ink.InkWordElement(page.Document, rectangleWord, page.InkIds.CreateStrokeIds(strokes), alternates);
         }
 
         /// <summary>

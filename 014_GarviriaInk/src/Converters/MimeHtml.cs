@@ -64,7 +64,7 @@ namespace Garviria.Ink.Converters
 
 		public void Save(Stream stream)
 		{
-			StreamWriter sw = new StreamWriter(stream);
+			System.IO.StreamWriter sw = new System.IO.StreamWriter(stream);
 			sw.WriteLine("MIME-Version: 1.0");
 
 			//create the message data to be sent
@@ -100,9 +100,9 @@ namespace Garviria.Ink.Converters
 
 		public void AddAttachment(object attachment, string contentId)
 		{
-			if (attachment is Image) 
+			if (attachment is System.Drawing.Image) 
 			{
-				Image img = (Image)attachment;
+				System.Drawing.Image img = (System.Drawing.Image)attachment;
 
 				MemoryStream stream = new MemoryStream();
 				img.Save(stream, ImageFormat.Png);

@@ -222,7 +222,7 @@ namespace Garviria.Ink.Dialogs
 				
 					// The number counts earlier numbered paragraphs at the same level. With two
 					// such paragraphs before this one, the prefix is "3. ".
-					if(attr.ListFormat != ListFormat.NotList && cursor == p0) 
+					if(attr.ListFormat != ListFormat.None && cursor == p0) 
 					{
 						int count = textElement.GetParagraphLevel(p);
 						for(int i = 0;i < count;i++) 

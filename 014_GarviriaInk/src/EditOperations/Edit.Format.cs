@@ -53,7 +53,7 @@ namespace Garviria.Ink.EditOperations
 
 		private Scribble.Scribble fScribble;
 		private Scribble.ScribbleSelection fSelection;
-		private Garviria.Ink.Scribble.Format fFormat;
+		private Garviria.Ink.Format fFormat;
 		private ArrayList fPageInfos = new ArrayList();
 		
 		public FormatElements(Scribble.Scribble scribble)
@@ -62,7 +62,7 @@ namespace Garviria.Ink.EditOperations
 			fScribble = scribble;
 		}
 
-		public override Scribble.Selection Undo(Scribble.Selection selection)
+		public override Selection Undo(Selection selection)
 		{
 			// Pages, and the stroke steps inside each page, are undone last-first so each restore
 			// sees the state it recorded.
@@ -117,7 +117,7 @@ namespace Garviria.Ink.EditOperations
 			return fSelection;
 		}
 
-		public override Scribble.Selection Redo(Scribble.Selection selection)
+		public override Selection Redo(Selection selection)
 		{
 			// Redo replays pages in recording order, using the NewFormat values captured by Do.
 			foreach (PageInfo pageInfo in fPageInfos)
@@ -165,7 +165,7 @@ namespace Garviria.Ink.EditOperations
 		/// Applies the format to the selection and records everything needed to undo it. Call this
 		/// once per instance; fPageInfos only grows.
 		/// </summary>
-		public Scribble.Selection Do(Scribble.Selection selection, Garviria.Ink.Scribble.Format format)
+		public Selection Do(Selection selection, Garviria.Ink.Format format)
 		{
 			fSelection = (Scribble.ScribbleSelection)selection;
 			fFormat = format;
@@ -244,8 +244,8 @@ namespace Garviria.Ink.EditOperations
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;
-				Garviria.Ink.Scribble.Format.SetStyle(da, fFormat.Style);
-				Garviria.Ink.Scribble.Format.SetMask(da, fFormat.Mask);
+				Garviria.Ink.Format.SetStyle(da, fFormat.Style);
+				Garviria.Ink.Format.SetMask(da, fFormat.Mask);
 				
 				FormatStrokes formatStrokes = new FormatStrokes(fScribble);
 				// Every stroke on the page is restyled, since a whole page is selected.
@@ -282,8 +282,8 @@ namespace Garviria.Ink.EditOperations
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;
-				Garviria.Ink.Scribble.Format.SetStyle(da, fFormat.Style);
-				Garviria.Ink.Scribble.Format.SetMask(da, fFormat.Mask);
+				Garviria.Ink.Format.SetStyle(da, fFormat.Style);
+				Garviria.Ink.Format.SetMask(da, fFormat.Mask);
 
 				FormatStrokes formatStrokes = new FormatStrokes(fScribble);
 				formatStrokes.Do(fScribble.CreateSelection(selection, elementSelectionPage.GetStrokes()), da);
@@ -394,8 +394,8 @@ namespace Garviria.Ink.EditOperations
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;
-				Garviria.Ink.Scribble.Format.SetStyle(da, fFormat.Style);
-				Garviria.Ink.Scribble.Format.SetMask(da, fFormat.Mask);
+				Garviria.Ink.Format.SetStyle(da, fFormat.Style);
+				Garviria.Ink.Format.SetMask(da, fFormat.Mask);
 
 				FormatStrokes formatStrokes = new FormatStrokes(fScribble);
 				formatStrokes.Do(fScribble.CreateSelection(selection, (element as InkElement).GetStrokes()), da);

@@ -35,12 +35,12 @@ namespace Garviria.Ink.EditOperations
 			fScribble = scribble;
 		}
 
-		public override Scribble.Selection Undo(Scribble.Selection selection)
+		public override Selection Undo(Selection selection)
 		{
 			return fGroup ? UngroupSelection() : GroupSelection();
 		}
 
-		public override Scribble.Selection Redo(Scribble.Selection selection)
+		public override Selection Redo(Selection selection)
 		{
 			return fGroup ? GroupSelection() : UngroupSelection();
 		}
@@ -49,7 +49,7 @@ namespace Garviria.Ink.EditOperations
 		/// Groups the given strokes: each complete ink word or line becomes its own automatic
 		/// group, and the leftover ink becomes one more.
 		/// </summary>
-		public Scribble.Selection GroupStrokes(Scribble.Selection selection, Scribble.Page page, Microsoft.Ink.Strokes strokes)
+		public Selection GroupStrokes(Selection selection, Scribble.Page page, Microsoft.Ink.Strokes strokes)
 		{
 			fGroup = true;
 
@@ -120,7 +120,7 @@ namespace Garviria.Ink.EditOperations
 			return fGroupedSelection;
 		}
 
-		public Scribble.Selection UngroupAutomaticGroup(Scribble.Selection selection)
+		public Selection UngroupAutomaticGroup(Selection selection)
 		{
 			fGroup = false;
 
@@ -140,7 +140,7 @@ namespace Garviria.Ink.EditOperations
 			return fUngroupedSelection;
 		}
 
-		public Scribble.Selection Group(Scribble.Selection selection)
+		public Selection Group(Selection selection)
 		{
 			fGroup = true;
 
@@ -200,7 +200,7 @@ namespace Garviria.Ink.EditOperations
 			return GroupSelection();
 		}
 
-		public Scribble.Selection Ungroup(Scribble.Selection selection)
+		public Selection Ungroup(Selection selection)
 		{
 			fGroup = false;
 
@@ -257,7 +257,7 @@ namespace Garviria.Ink.EditOperations
 			return UngroupSelection();
 		}
 
-		private Scribble.Selection GroupSelection()
+		private Selection GroupSelection()
 		{
 			for (int i = 0; i < fGroupElements.Length; i++)
 			{
@@ -292,7 +292,7 @@ namespace Garviria.Ink.EditOperations
 			return fGroupedSelection;
 		}
 		
-		private Scribble.Selection UngroupSelection()
+		private Selection UngroupSelection()
 		{
 			int i = 0;
 

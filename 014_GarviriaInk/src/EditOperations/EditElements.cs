@@ -15,7 +15,6 @@ namespace Garviria.Ink.EditOperations
 {
 	using Garviria.Ink;
 	using Garviria.Ink.Scribble;
-	using Garviria.Ink.SubObjects;
 
 	//=========================================================================
 	//=========================================================================
@@ -354,6 +353,11 @@ namespace Garviria.Ink.EditOperations
 		}
 
 		//-------------------------------------------------------------------
+
+		public Selection Insert(Selection selection, int index, DrawElement element)
+		{
+			return Insert(selection, index, new DrawElement[] { element });
+		}
 
 		public Selection Insert(Selection selection, int index, DrawElement[] elements)
 		{
@@ -2180,7 +2184,7 @@ namespace Garviria.Ink.EditOperations
 				while (!parser.Eof())
 				{
 					char ch = parser.Parse();
-					if (ch == '<')
+					if (ch == '\0')
 					{
 						if (str.Length > 0)
 						{
@@ -2188,7 +2192,7 @@ namespace Garviria.Ink.EditOperations
 							str = new StringBuilder();
 						}
 
-						AttributeList tag = parser.GetTag();
+						Converters.RtfParser.AttributeList tag = parser.GetTag();
 						string tagname = tag.Name.ToLower(CultureInfo.InvariantCulture);
 
 						bool closeTag = false;
@@ -2475,8 +2479,8 @@ namespace Garviria.Ink.EditOperations
 								normal = !closeTag;
 								if (normal == false)
 								{
-									int cPar = eText.GetCursorParagraph(cursor).Index;
-									int column = eText.GetParagraphColumn(cPar);
+									int cParagraph = eText.GetCursorParagraph(cursor).Index;
+									int column = eText.GetParagraphColumn(cParagraph);
 
 									eText.ShiftColumn(cursor, 0, -column);
 								}
@@ -2497,8 +2501,8 @@ namespace Garviria.Ink.EditOperations
 									break;
 								}
 								{
-									int cPar = eText.GetCursorParagraph(cursor).Index;
-									int column = eText.GetParagraphColumn(cPar);
+									int cParagraph = eText.GetCursorParagraph(cursor).Index;
+									int column = eText.GetParagraphColumn(cParagraph);
 
 									eText.ShiftColumn(cursor, 0, -column);
 								}
@@ -2531,7 +2535,7 @@ namespace Garviria.Ink.EditOperations
 										int colWidth = -1;
 										if (wstr.EndsWith("%"))
 										{
-											int w = fScribble.Document.Stationery.MinWidth;
+											int w = fScribble.Stationery.MinWidth;
 											if (w == 0)
 											{
 												w = 8 * 2540;
@@ -2930,9 +2934,9 @@ namespace Garviria.Ink.EditOperations
 									while (!parser.Eof())
 									{
 										char t = parser.Parse();
-										if (t == '<')
+										if (t == '\0')
 										{
-											AttributeList tType = parser.GetTag();
+											Converters.RtfParser.AttributeList tType = parser.GetTag();
 											string type = tType.Name.ToLower(CultureInfo.InvariantCulture);
 											if (type == tempCloseTag)
 											{

@@ -1,8 +1,6 @@
 using System.Windows.Forms;
 using System.Drawing;
 using Microsoft.Ink;
-using DMarkers = MSInk.DStrokesInkOverlayClass.SelectionChangedMarker;
-using OurUtilities;
 
 namespace Garviria.Ink.EditOperations
 {

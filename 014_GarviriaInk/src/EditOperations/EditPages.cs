@@ -6,7 +6,6 @@ using System.Xml;
 using System.Xml.Serialization;
 
 using Garviria.Ink.Scribble;
-using Garviria.Ink.ComponentModel;
 
 namespace Garviria.Ink.EditOperations
 {

@@ -205,7 +205,7 @@ namespace Garviria.Ink.EditOperations
 				}
 
 				style = style | (Format.GetStyle(oldAttributes) & ~mask); // Combine styles
-				style &= ~(FormatFlags.Underline | FormatFlags.Strikethrough); // Remove flags that Ink does not support
+				style &= ~(FormatFlags.Underline | FormatFlags.Strikeout); // Remove flags that Ink does not support
 
 				Microsoft.Ink.DrawingAttributes newStrokeAttributes = stroke.DrawingAttributes.Clone();
 				Format.SetStyle(newStrokeAttributes, style);

@@ -365,7 +365,7 @@ namespace Garviria.Ink.Scribble
 
                 // The HTML fragment is read back as ASCII, so it is expected to hold only ASCII
                 // characters.
-                StreamReader strdr = new StreamReader(stream, new ASCIIEncoding());
+                System.IO.StreamReader strdr = new System.IO.StreamReader(stream, new ASCIIEncoding());
 
                 return strdr.ReadToEnd();
             }
@@ -628,7 +628,7 @@ namespace Garviria.Ink.Scribble
                             pageRect = Rectangle.Union(pageRect, tmpRect);
                         }
 
-                        Renderer renderer = new Renderer();
+                        Microsoft.Ink.Renderer renderer = new Microsoft.Ink.Renderer();
                         // The renderer is moved by the same offset as the elements so strokes and
                         // drawn elements stay aligned in the bitmap.
                         renderer.Move((padding - rect.X), (padding - rect.Y));
@@ -890,7 +890,7 @@ namespace Garviria.Ink.Scribble
                             graphicsDC.SmoothingMode = System.Drawing.Drawing2D.SmoothingMode.AntiAlias;
                             graphicsDC.TextRenderingHint = System.Drawing.Text.TextRenderingHint.ClearTypeGridFit;
 
-                            Renderer renderer = new Renderer();
+                            Microsoft.Ink.Renderer renderer = new Microsoft.Ink.Renderer();
                             renderer.Move((padding - rect.X), (padding - rect.Y));
                             renderer.Draw(graphicsDC, pageData.Ink.Strokes);
                         }

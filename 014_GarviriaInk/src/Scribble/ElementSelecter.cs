@@ -13,23 +13,6 @@ namespace Garviria.Ink.Scribble
 	#region Selection
 
 	/// <summary>
-	/// Selection mode states.
-	/// </summary>
-	internal enum SelectionModeState
-	{ 
-		None = 0, 
-		Element,
-		Simple, 
-		Excluded, 
-		Added, 
-		RemovedIntersectionBounds, 
-		RemovedIntersectionPoints,
-		MovingElements, 
-		RectangleSelect,
-		RectangleMove
-	};
-
-	/// <summary>
 	/// Used as the parameter for the InsertShapeMode object.
 	/// </summary>
 	public class ShapeMode : WritingInstrumentMode

@@ -27,7 +27,7 @@ namespace Garviria.Ink.Scribble
 			Strokes strokes
 			)
 		{
-			return CreateSelection(cursorPage, strokes, null);
+			return CreateSelection(cursorPage, strokes, (DrawElement[])null);
 		}
 
 		internal static ElementSelection CreateSelection(Page cursorPage,
@@ -36,6 +36,14 @@ namespace Garviria.Ink.Scribble
 			)
 		{
 			return CreateSelection(cursorPage, caretLocation, strokes, null);
+		}
+
+		public static ElementSelection CreateSelection(Page cursorPage,
+			Strokes strokes,
+			DrawElement element
+			)
+		{
+			return CreateSelection(cursorPage, strokes, new DrawElement[] { element });
 		}
 
 		public static ElementSelection CreateSelection(Page cursorPage,

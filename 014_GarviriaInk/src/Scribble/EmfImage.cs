@@ -897,7 +897,7 @@ namespace Garviria.Ink.Scribble
 				 return lf;
 			  }
 		   }
-		   if ((int)fFsl >= (int)FontSwapLevel.Generic)
+		   if ((int)fFsl >= (int)FontSwapLevel.ForceReplace)
 		   {
 			  string forceFontName = StringTools.StripChars(fForceFontName, charsToSkip).ToLower(CultureInfo.InvariantCulture);
 			  if (!forceFontName.Equals(fontName))
@@ -1068,10 +1068,13 @@ namespace Garviria.Ink.Scribble
 				Win32.ReleaseDC(IntPtr.Zero, globalDC);
 				using (Graphics g = Graphics.FromHdc(metaHdc))
 				{
+					// libgdiplus can't enumerate a metafile's records: there it is drawn instead.
+					try {
 					g.EnumerateMetafile(
 						fMetafile,
 						new Point(0, 0),
 						proc);
+					} catch (NotImplementedException) { g.DrawImage(fMetafile, 0, 0); }
 				}
 				Win32.DeleteDC(metaHdc);
 			}
@@ -1267,12 +1270,14 @@ namespace Garviria.Ink.Scribble
 					metaHdc = Win32.CreateCompatibleDC(globalDC);
 					Win32.ReleaseDC(IntPtr.Zero, globalDC);
 					Graphics g = Graphics.FromHdc(metaHdc);
+					try {
 					g.EnumerateMetafile(
 						fMetafile,
 						new Point(0, 0),
 						new Rectangle(0, 0, fMetafile.Width, fMetafile.Height),
 						GraphicsUnit.Pixel,
 						proc);
+					} catch (NotImplementedException) { g.DrawImage(fMetafile, 0, 0); }
 					Win32.DeleteDC(metaHdc);
 
 					if (metaRectAndText != null) {
@@ -1474,7 +1479,9 @@ namespace Garviria.Ink.Scribble
 					fMetafile.Height * 2540 / (int)fMetafile.VerticalResolution);
 				Graphics.EnumerateMetafileProc proc =
 					new Graphics.EnumerateMetafileProc(OnEnumMetafileBeautify);
+				try {
 				graphics.EnumerateMetafile(fMetafile, clipRectangle, srcRect, GraphicsUnit.Pixel, proc);
+				} catch (NotImplementedException) { graphics.DrawImage(fMetafile, clipRectangle, srcRect, GraphicsUnit.Pixel); }
 				if (fHitTermOffsets.Length > 0)
 				{
 					DrawHighlights(graphics, fHitTermOffsets, clipRectangle);

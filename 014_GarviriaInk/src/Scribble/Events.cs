@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using Garviria.Ink.Editing;
 
 namespace Garviria.Ink.Scribble {
   public delegate void HyperlinkCancelEventHandler(object sender, HyperlinkCancelEventArgs e);
@@ -25,7 +24,6 @@ namespace Garviria.Ink.Scribble {
     string Term { get; }
     Rectangle BoundingBox { get; }
   }
-  public delegate void PageEventHandler(object sender, PageEventArgs e);
   internal enum SelectionModeState {
     Text    = 0,
     Element = 1,

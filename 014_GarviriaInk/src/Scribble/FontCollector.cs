@@ -28,7 +28,10 @@ namespace Garviria.Ink.Scribble {
       IntPtr memDc = Win32.CreateCompatibleDC(scrnDc);
       Win32.ReleaseDC(IntPtr.Zero, scrnDc);
       using (Graphics gr = Graphics.FromHdc(memDc)) {
+        // libgdiplus can't enumerate a metafile's records: there it is drawn instead.
+        try {
         gr.EnumerateMetafile(fMetafile, new Point(0,0), proc);
+        } catch (NotImplementedException) { gr.DrawImage(fMetafile, 0, 0); }
       }
       Win32.DeleteDC(memDc);
     }

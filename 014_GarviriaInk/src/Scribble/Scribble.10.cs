@@ -9,11 +9,7 @@ using System.Windows.Forms;
 using System.Runtime.InteropServices;
 using Microsoft.Ink;
 using Garviria.Common;
-using Garviria.Common.Collections;
-using D = Garviria.Common.Diagnostics;
-using Garviria.Common.Coordinates;
 using static Garviria.Common.Win32;
-using Garviria.Ink.Internal;
 
 namespace Garviria.Ink.Scribble
 {

@@ -246,7 +246,7 @@ namespace Garviria.Ink.Scribble
 
 			// The title baseline is a snap target only on the first page, and only when the title
 			// is drawn and has a style.
-			if (p.Stationery.TitleRectangleStyle == RectangleDrawStyle.None || p != fDocument.Pages[0] || RenderStationeryTitle == false)
+			if (p.Stationery.TitleRectangleStyle == StationeryRectangleStyle.None || p != fDocument.Pages[0] || RenderStationeryTitle == false)
 			{
 				adjustedTitle = 0;
 			}

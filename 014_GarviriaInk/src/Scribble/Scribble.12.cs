@@ -10,7 +10,6 @@ using System.Diagnostics;
 using System.Web;
 
 using Garviria.Ink;
-using Garviria.Ink.Scribble.Resources;
 
 namespace Garviria.Ink.Scribble
 {

@@ -6,8 +6,6 @@ using System.ComponentModel.Design.Serialization;
 using System.Windows.Forms;
 using Microsoft.Ink;
 
-using Garviria.Ink.Scribble.Rendering;
-using Garviria.Ink.Scribble.UI;
 
 namespace Garviria.Ink.Scribble
 {
@@ -40,7 +38,7 @@ namespace Garviria.Ink.Scribble
 
 			// Step by the vertical rule spacing when the page has vertical rules, else by
 			// DEFAULT_SNAP.
-			int snap = curPage.Stationery.VerticalLineStyle != VerticalLineStyle.None ? curPage.Stationery.VerticalLineSpaceBetween : DEFAULT_SNAP;
+			int snap = curPage.Stationery.VerticalLineStyle != StationeryLineStyle.None ? curPage.Stationery.VerticalLineSpaceBetween : DEFAULT_SNAP;
 			int newCaretX = fCaretPlacement.X + snap;
 			int newCaretY = fCaretGuide.Y;
 
@@ -237,7 +235,7 @@ namespace Garviria.Ink.Scribble
 					return MoveToPoint(sel.CursorPage, DefaultCaretPosition(sel.CursorPage), false, true, true, true);
 			}
 
-			int snap = sel.CursorPage.Stationery.HorizontalLineStyle != HorizontalLineStyle.None ? sel.CursorPage.Stationery.HorizontalLineSpaceBetween : DEFAULT_SNAP;
+			int snap = sel.CursorPage.Stationery.HorizontalLineStyle != StationeryLineStyle.None ? sel.CursorPage.Stationery.HorizontalLineSpaceBetween : DEFAULT_SNAP;
 
 			int newCaretX = fCaretGuide.X;
 			int newCaretY = fCaretPlacement.Y - snap;
@@ -326,7 +324,7 @@ namespace Garviria.Ink.Scribble
 					return MoveToPoint(sel.CursorPage, DefaultCaretPosition(sel.CursorPage), false, true, true, true);
 			}
 
-			int snap = sel.CursorPage.Stationery.HorizontalLineStyle != HorizontalLineStyle.None ? sel.CursorPage.Stationery.HorizontalLineSpaceBetween : DEFAULT_SNAP;
+			int snap = sel.CursorPage.Stationery.HorizontalLineStyle != StationeryLineStyle.None ? sel.CursorPage.Stationery.HorizontalLineSpaceBetween : DEFAULT_SNAP;
 			int newCaretX = fCaretGuide.X;
 			int newCaretY = fCaretPlacement.Y + snap;
 			bool newCaretGuide = false;
@@ -619,14 +617,14 @@ namespace Garviria.Ink.Scribble
 				int maxX = fScrollMax.Width - 1270;
 				caretX = (maxX / DEFAULT_SNAP) * DEFAULT_SNAP;
 
-				if (stationery.VerticalLineStyle != VerticalLineStyle.None)
+				if (stationery.VerticalLineStyle != StationeryLineStyle.None)
 					caretX = ((maxX - stationery.VerticalLineSpaceBefore) / stationery.VerticalLineSpaceBetween) * stationery.VerticalLineSpaceBetween + stationery.VerticalLineSpaceBefore;
 			}
 			else
 			{
-				if (stationery.LeftMarginLineStyle != LeftMarginLineStyle.None)
+				if (stationery.LeftMarginLineStyle != StationeryLineStyle.None)
 					caretX = stationery.LeftMarginLineSpacing;
-				else if (stationery.VerticalLineStyle != VerticalLineStyle.None)
+				else if (stationery.VerticalLineStyle != StationeryLineStyle.None)
 				{
 					caretX = stationery.VerticalLineSpaceBefore;
 					// A zero offset before the first rule means the first rule is at one spacing.
@@ -645,17 +643,17 @@ namespace Garviria.Ink.Scribble
 				int maxY = fScrollMax.Height - 317;
 				caretY = (maxY / DEFAULT_SNAP) * DEFAULT_SNAP;
 
-				if (stationery.HorizontalLineStyle != HorizontalLineStyle.None)
+				if (stationery.HorizontalLineStyle != StationeryLineStyle.None)
 					caretY = ((maxY - stationery.HorizontalLineSpaceBefore) / stationery.HorizontalLineSpaceBetween) * stationery.HorizontalLineSpaceBetween + stationery.HorizontalLineSpaceBefore;
 			}
-			else if (fRenderTitle && stationery.TitleRectangleStyle != TitleRectangleStyle.None && page == fDocument.Pages[0])
+			else if (fRenderTitle && stationery.TitleRectangleStyle != StationeryRectangleStyle.None && page == fDocument.Pages[0])
 			{
 				// On the first page with a title shown, start on the title baseline.
 				caretY = stationery.TitleRectangle.Bottom - stationery.TitleBaselineSpaceAfter;
 			}
 			else
 			{
-				if (stationery.HorizontalLineStyle != HorizontalLineStyle.None)
+				if (stationery.HorizontalLineStyle != StationeryLineStyle.None)
 				{
 					caretY = stationery.HorizontalLineSpaceBefore;
 					if (caretY == 0)

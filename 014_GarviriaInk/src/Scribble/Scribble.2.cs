@@ -10,7 +10,6 @@ namespace Garviria.Ink.Scribble
     using System.Drawing.Text;
     using System.Windows.Forms;    
     using Garviria.Ink;
-    using Garviria.Ink.Utilities;
     using Garviria.Ink.Dialogs;
     using Garviria.Ink.EditOperations;
 

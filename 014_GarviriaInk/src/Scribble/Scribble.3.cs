@@ -10,7 +10,6 @@ using Garviria.Common;
 using Garviria.Ink;
 using Garviria.Ink.Dialogs;
 using Garviria.Ink.EditOperations;
-using Garviria.Ink.StylusModes;
 
 namespace Garviria.Ink.Scribble {
     /// <summary>

@@ -511,6 +511,10 @@ namespace Garviria.Ink.Scribble
 			}
 			return CreateSelection(selection);
 		}
+        internal Selection CreateSelection(Selection selection, Strokes strokes, DrawElement element)
+        {
+            return CreateSelection(selection, strokes, new DrawElement[] { element });
+        }
         internal Selection CreateSelection(Selection selection, Strokes strokes, DrawElement[] elements)
         {
             // Nothing to select falls back to a caret on the same page.

@@ -10,7 +10,6 @@ using Microsoft.StylusInput;
 
 using Garviria.Common;
 
-using Garviria.Ink.Binder;
 using Garviria.Ink.EditOperations;
 
 namespace Garviria.Ink.Scribble

@@ -15,14 +15,9 @@ using Microsoft.Ink;
 using Microsoft.StylusInput;
 using Microsoft.StylusInput.PluginData;
 using Garviria.Common;
-using Garviria.Common.Data;
-using Garviria.Common.Management;
-using Garviria.Common.Settings;
 using Garviria.Ink;
 using Garviria.Ink.Dialogs;
 using Garviria.Ink.EditOperations;
-using Garviria.Ink.InkEditOperations;
-using Garviria.Ink.InputMethodEditor;
 
 namespace Garviria.Ink.Scribble
 {
@@ -501,7 +496,7 @@ public partial class Scribble : Doodle
 	{
 		base.OnOverlayApplicationGesture(e);
 
-		if (e.Gesture == ApplicationGesture.Tap)
+		if (e.Gesture == Microsoft.Ink.ApplicationGesture.Tap)
 		{
 			Rectangle bounds = e.Strokes.GetBoundingBox();
 			Point point = bounds.Location;
@@ -626,7 +621,7 @@ public partial class Scribble : Doodle
 		/// <summary>
 		/// Element that the cursor was in last time the mouse was clicked
 		/// </summary>
-		public DrawElement Element;
+		public Element Element;
 		public int Paragraph;
 		public CursorRange Word;
 		public DateTime Time;
@@ -934,7 +929,7 @@ public partial class Scribble : Doodle
             if (fPage.Size != fLastPageSize)
             {
                 fLastPageSize = fPage.Size;
-                if (fPage.Stationery.BackgroundImageStyle != ImageStyle.None && !fPage.Stationery.AlignImageWithMinSize)
+                if (fPage.Stationery.BackgroundImageStyle != StationeryImageStyle.None && !fPage.Stationery.AlignImageWithMinSize)
                 {
                     Invalidate();
                 }

@@ -10,7 +10,6 @@ using System.Collections;
 using System.Windows.Forms;
 using Microsoft.Ink;
 using Garviria.Common;
-using Garviria.Color;
 using Garviria.Ink;
 using Garviria.Ink.EditOperations;
 using Garviria.Ink.Dialogs;
@@ -42,7 +41,7 @@ namespace Garviria.Ink.Scribble {
 		bool fHyperlinkHotSpot;
 		bool fDragging;
 		bool fMoving;
-		ElementData.MetaData fDragMetaData = null;
+		ElementData.MetaData fDragMetaData;
 		ScrollingDirections fScrollingDirections = ScrollingDirections.Both;
 
 		bool fIgnoreLassoed = false;

@@ -12,7 +12,7 @@ using Garviria.Common.Controls;
 
 namespace Garviria.Ink.Scribble
 {
-	[Designer(typeof(Garviria.Ink.Scribble.Designer))]
+	[Designer(typeof(Garviria.Ink.Designer))]
 	[ToolboxBitmap(typeof(ScribbleContainer))]
 	public class ScribbleContainer : System.Windows.Forms.Control, ICommandTarget
 	{
@@ -491,7 +491,7 @@ namespace Garviria.Ink.Scribble
         #region Hidden Public Properties
         [Browsable(false)]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-        public virtual Garviria.Ink.Scribble.StylusState StylusState
+        public virtual Garviria.Ink.StylusState StylusState
         {
             get { return fScribble.StylusState; }
             set { fScribble.StylusState = value; }
@@ -539,7 +539,7 @@ namespace Garviria.Ink.Scribble
         }
         [Browsable(false)]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-        public Garviria.Ink.Scribble.ColorCollection ColorCollection
+        public Garviria.Ink.ColorCollection ColorCollection
         {
             get { return fScribble.ColorCollection; }
             set { fScribble.ColorCollection = value; }
@@ -619,7 +619,7 @@ namespace Garviria.Ink.Scribble
         }
         [Browsable(false)]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-        public Garviria.Ink.Scribble.Selection Selection
+        public Garviria.Ink.Selection Selection
         {
             get { return fScribble.Selection; }
             set { fScribble.Selection = value; }
@@ -648,7 +648,7 @@ namespace Garviria.Ink.Scribble
         }
         [Browsable(false)]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-        public Garviria.Ink.Scribble.Stationery Stationery
+        public Garviria.Ink.Stationery Stationery
         {
             get { return fScribble.Stationery; }
             set { fScribble.Stationery = value; }
@@ -678,7 +678,7 @@ namespace Garviria.Ink.Scribble
         }
         [Browsable(false)]
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-        public virtual Garviria.Ink.Scribble.StylusMode StylusMode
+        public virtual Garviria.Ink.StylusMode StylusMode
         {
             get { return fScribble.StylusMode; }
             set { fScribble.StylusMode = value; }

@@ -95,6 +95,11 @@ namespace Upgrade
 			else if (strAppName == "Backpack")
 			{
 				fDBFolderPrefix = "Backpack";
+				// Courses and announcements are Backpack's own kinds: shown and checked only there.
+				fCourses.Visible = true;
+				fCourses.Checked = true;
+				fAnnouncements.Visible = true;
+				fAnnouncements.Checked = true;
 			} 
 			else 
 			{
@@ -161,6 +166,32 @@ namespace Upgrade
 			// The source query matches nothing.
 			job.SourceQuery = SqlWhere.MatchNone;
 			config.Jobs.Add(job);
+		}
+
+		/// <summary>
+		/// On OK: replaces this provider's jobs in the configuration with one import job for each
+		/// checked kind, reading the database named in the path box.
+		/// </summary>
+		public void Commit()
+		{
+			fFilePath = fDatabasePath.Text;
+			for (int i = fConfig.Jobs.Count - 1; i >= 0; i--)
+			{
+				if (((BinderSyncJobConfiguration)fConfig.Jobs[i]).ProviderType == fSyncProviderType)
+				{
+					fConfig.Jobs.RemoveAt(i);
+				}
+			}
+			if (fNotes.Checked) AddJobToConfig(fConfig, "Import Notes", SettingNotes);
+			if (fAppointments.Checked) AddJobToConfig(fConfig, "Import Appointments", SettingAppointments);
+			if (fTasks.Checked) AddJobToConfig(fConfig, "Import Tasks", SettingTasks);
+			if (fContacts.Checked) AddJobToConfig(fConfig, "Import Contacts", SettingContacts);
+			if (fDailyNotes.Checked) AddJobToConfig(fConfig, "Import Daily Notes", SettingDailyNotes);
+			if (fCourses.Checked) AddJobToConfig(fConfig, "Import Courses", SettingCourses);
+			if (fAnnouncements.Checked) AddJobToConfig(fConfig, "Import Announcements", SettingAnnouncements);
+			if (fMissionValues.Checked) AddJobToConfig(fConfig, "Import Mission / Values", SettingMissionValues);
+			if (fGoals.Checked) AddJobToConfig(fConfig, "Import Goals", SettingGoals);
+			if (fCompasses.Checked) AddJobToConfig(fConfig, "Import Weekly Compasses", SettingCompasses);
 		}
 
 		/// <summary>

@@ -6,7 +6,7 @@ namespace Upgrade
 {
 	/// <summary>
 	/// Modal password prompt. OK and Cancel carry DialogResult values and act as accept and cancel
-	/// buttons, so Enter returns OK and Escape returns Cancel.
+	/// buttons, so Enter returns OK (once the password is right) and Escape returns Cancel.
 	/// </summary>
 	public class EnterPassword : System.Windows.Forms.Form
 	{
@@ -28,6 +28,36 @@ namespace Upgrade
 			// Required for Windows Form Designer support
 			//
 			InitializeComponent();
+			this.fOK.Click += new System.EventHandler(this.OK_Click);
+		}
+
+		/// <summary>
+		/// OK closes the form only when the typed password hashes to the folder's stored hash; a
+		/// wrong one is refused: the box is cleared and the form stays open.
+		/// </summary>
+		private void OK_Click(object sender, System.EventArgs e)
+		{
+			if (HashPassword(fPassword.Text) != m_ulPasswordHash)
+			{
+				this.DialogResult = System.Windows.Forms.DialogResult.None;
+				this.fInstructions.Text = "The password is incorrect. Enter your password to continue:";
+				fPassword.Text = "";
+				fPassword.Focus();
+			}
+		}
+
+		/// <summary>
+		/// The older database's password hash: each UTF-16 unit is mixed in with the linear step and
+		/// shift the plug-in uses for its string keys, from a seed of 0.
+		/// </summary>
+		internal static uint HashPassword(string password)
+		{
+			uint dwHash = 0;
+			foreach (char ch in password)
+			{
+				dwHash = ((dwHash * 214013u) + 2531011u) ^ (dwHash << 5) ^ ch;
+			}
+			return dwHash;
 		}
 
 		public void set_PasswordHash(uint ulPasswordHash)

@@ -6,6 +6,7 @@ namespace Upgrade
 
   using Garviria.Ink;
   using Garviria.Data.Items;
+  using static global::Module;
 
   internal partial class Module
   {

@@ -26,6 +26,14 @@ namespace Upgrade
 
         private int fItemType;
 
+        public OnePlannerId(
+                    string path,
+                    int itemType)
+        {
+            fPath=path;
+            fItemType=itemType;
+        }
+
         /// <summary>
         /// Hashing and equality use only the path, so two ids with the same path but different item
         /// types count as the same item.
@@ -150,7 +158,7 @@ namespace Upgrade
                 if (document!=null) {
                     return document;
                 }
-                Module.Sleep(500);
+                global::Module.Sleep(500);
             }
             return null;
         }
@@ -395,6 +403,19 @@ namespace Upgrade
                 result=caps;
                 return result;
             }
+        }
+
+        /// <summary>
+        /// Opens the older database the job names and starts the upgrade over it.
+        /// </summary>
+        public virtual unsafe void StartSession(ISyncSession session)
+        {
+            string path;
+
+            fSession=session;
+            path=((ISyncImportSession)session).JobSettings.ReadString(null,ConfigurationControl.SettingPath,"");
+            fUpgrade=new UpgradeMgr(Biz.IManager.Open(path),session);
+            fUpgrade.StartSession();
         }
 
         public virtual void ReportChanges(object __unnamed000)

@@ -1,7 +1,6 @@
 using System;
 using System.IO;
 using System.Text;
-using Garviria.Ink.FontMapping.Rtf;
 
 namespace Garviria.Ink.Converters.RtfParser
 {
@@ -14,7 +13,7 @@ namespace Garviria.Ink.Converters.RtfParser
   
         const int _EOF = -1;
         private TextReader rtf;
-        public RtfLex(StreamReader rtffile) {
+        public RtfLex(System.IO.StreamReader rtffile) {
             rtf = rtffile;
         }
         public RtfLex(StringReader rtftext) {

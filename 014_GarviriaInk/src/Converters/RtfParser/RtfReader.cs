@@ -30,8 +30,8 @@ namespace Garviria.Ink.Converters.RtfParser
 		{
 			int		rc = 0;
 			// The reader keeps the stream wrapped here; it is not disposed by this class.
-			rtf = new StreamReader(stream);
-			lex = new RtfLex((StreamReader)rtf);
+			rtf = new System.IO.StreamReader(stream);
+			lex = new RtfLex((System.IO.StreamReader)rtf);
 			return(rc);
 		}
 		/// <summary>

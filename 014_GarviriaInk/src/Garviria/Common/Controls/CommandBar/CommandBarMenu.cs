@@ -1,7 +1,6 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
-using Garviria.Common.Controls.Office;
 
 namespace Garviria.Common.Controls.CommandBar
 {

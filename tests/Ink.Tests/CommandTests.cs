@@ -1,0 +1,203 @@
+using System;
+using System.Drawing;
+using System.Windows.Forms;
+using Garviria.Ink;
+using Garviria.Ink.Dialogs;
+using Garviria.Ink.Scribble;
+using Xunit;
+
+namespace Ink.Tests
+{
+    /// <summary>
+    /// Commands a host routes to the editor through its ICommandTarget.
+    /// </summary>
+    public class CommandTests : IDisposable
+    {
+        private Editor editor = new Editor();
+        private ScribbleContainer target;
+
+        public CommandTests()
+        {
+            target = editor.Container;
+        }
+
+        public void Dispose()
+        {
+            editor.Dispose();
+        }
+
+        private void Execute(Command command)
+        {
+            Assert.True(target.GetCommandStatus(command), command.GetType().Name + " is not available");
+            target.ExecuteCommand(command);
+            Application.DoEvents();
+        }
+
+        private RectangleElement AddRectangle(int x)
+        {
+            RectangleElement element = new RectangleElement(target.Page, new Rectangle(x, 1000, 1000, 1000));
+            Execute(new InsertElementCommand(element));
+            return element;
+        }
+
+        [Fact]
+        public void CutCopyAndPaste()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new CopyCommand());
+            Execute(new PasteCommand());
+            Assert.Equal(2, editor.Scribble.Ink.Strokes.Count);
+
+            editor.SelectInk();
+            Execute(new CutCommand());
+            Assert.Equal(0, editor.Scribble.Ink.Strokes.Count);
+            Execute(new PasteCommand());
+            Assert.Equal(2, editor.Scribble.Ink.Strokes.Count);
+        }
+
+        [Fact]
+        public void ZOrderCommandsReorderTheElements()
+        {
+            RectangleElement first = AddRectangle(1000);
+            RectangleElement second = AddRectangle(1500);
+            Assert.Equal(0, target.Page.DrawElements.IndexOf(first));
+
+            editor.Scribble.Selection = ElementSelection.CreateSelection(target.Page, null, first);
+            Execute(new BringToFrontCommand());
+            Assert.Equal(1, target.Page.DrawElements.IndexOf(first));
+            editor.Scribble.Selection = ElementSelection.CreateSelection(target.Page, null, first);
+            Execute(new SendToBackCommand());
+            Assert.Equal(0, target.Page.DrawElements.IndexOf(first));
+        }
+
+        [Fact]
+        public void InsertTextMakesATextElement()
+        {
+            Execute(new InsertTextCommand("hello"));
+            TextElement text = Assert.IsType<TextElement>(Assert.Single(target.Page.DrawElements));
+            Assert.StartsWith("hello", text.GetPlainText());
+        }
+
+        [Fact]
+        public void SnapToGridIsSwitchedByItsCommand()
+        {
+            SnapToGridCommand snap = new SnapToGridCommand();
+            Assert.True(target.GetCommandStatus(snap));
+            snap.State = !snap.State;
+            target.ExecuteCommand(snap);
+            Assert.Equal(snap.State, target.SnapToLine);
+        }
+
+        [Fact]
+        public void ChangeStationeryReplacesThePagesStationery()
+        {
+            ChangeStationeryCommand change = new ChangeStationeryCommand(null);
+            Assert.True(target.GetCommandStatus(change));
+            Stationery stationery = (Stationery)change.Stationery.Clone();
+            stationery.HorizontalLineSpaceBetween = 1234;
+            change.Stationery = stationery;
+            target.ExecuteCommand(change);
+            Assert.Equal(1234, target.Page.Stationery.HorizontalLineSpaceBetween);
+            Execute(new UndoCommand());
+            Assert.NotEqual(1234, target.Page.Stationery.HorizontalLineSpaceBetween);
+        }
+
+        [Fact]
+        public void FitToPageZoomsToShowTheWholePage()
+        {
+            ChangeStationeryCommand change = new ChangeStationeryCommand(null);
+            target.GetCommandStatus(change);
+            Stationery letter = (Stationery)change.Stationery.Clone();
+            letter.MinWidth = 21590;
+            letter.MinHeight = 27940;
+            change.Stationery = letter;
+            target.ExecuteCommand(change);
+
+            Execute(new FitToPageCommand());
+            // The 564 pixel high view holds the 27940 unit (1056 pixel) high page at about half size.
+            Assert.InRange(target.Zoom, 0.4f, 0.6f);
+        }
+
+        [Fact]
+        public void ExtendPageDownMakesThePageLonger()
+        {
+            Point before = target.Scribble.ScrollPosition;
+            Execute(new ExtendPageCommand(ExtendPageDirection.Down));
+            Assert.NotEqual(before.Y, target.Scribble.ScrollPosition.Y);
+            Assert.Equal(before.X, target.Scribble.ScrollPosition.X);
+        }
+
+        [Fact]
+        public void ApplyFlagPutsAFlagOnTheSelection()
+        {
+            Execute(new InsertTextCommand("flag me"));
+            editor.Scribble.SelectAll();
+            Execute(new ApplyFlagCommand(editor.Toolbar.Flags[0]));
+            DrawElement text = (DrawElement)target.Page.DrawElements[0];
+            Assert.Equal(editor.Toolbar.Flags[0].TypeName, text.GetFlags()[0].TypeName);
+        }
+
+        [Fact]
+        public void EditHyperlinkTurnsTheSelectedTextIntoALink()
+        {
+            Execute(new InsertTextCommand("site"));
+            editor.Scribble.SelectAll();
+            using (DialogAnswer answer = new DialogAnswer(DialogResult.OK, delegate(Form f)
+                {
+                    ((EditHyperlink)f).Url = "http://example.org/";
+                }))
+            {
+                Execute(new EditHyperlinkCommand());
+                Assert.IsType<EditHyperlink>(answer.Seen);
+            }
+            TextElement text = (TextElement)target.Page.DrawElements[0];
+            Assert.Equal("http://example.org/", text.GetCursorAttributes(1).Link);
+        }
+
+        [Fact]
+        public void CopyAsTextOpensTheConversionDialogOnTheSelectedInk()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            using (DialogAnswer answer = new DialogAnswer(DialogResult.Cancel, null))
+            {
+                Execute(new CopyAsTextCommand());
+                Assert.IsType<ConvertInkToText>(answer.Seen);
+                // The dialog's selection timer outlives it; this editor is about to go.
+                ((Timer)typeof(ConvertInkToText).GetField("fSelectionTimer", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(answer.Seen)).Stop();
+            }
+        }
+
+        [Fact]
+        public void ConvertToTextKeepsInkThatNothingRecognized()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new ConvertToTextCommand());
+            Assert.Equal(1, editor.Scribble.Ink.Strokes.Count);
+            Assert.Equal(0, target.Page.DrawElements.Count);
+        }
+
+        [Fact]
+        public void RotateInkTurnsTheSelectedInk()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Rectangle before = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            // RotateInkCommand carries no angle and the editor doesn't route it: the host calls
+            // the rotation directly.
+            editor.Scribble.RotateInk(90f, new System.Collections.ArrayList { 0 });
+            Rectangle after = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            Assert.InRange(after.Height, before.Width - 2, before.Width + 2);
+            Assert.InRange(after.Width, before.Height - 2, before.Height + 2);
+        }
+
+        [Fact]
+        public void HighlightMarksTheGivenArea()
+        {
+            target.ExecuteCommand(new HighlightCommand(new object[] { new Rectangle(1000, 1000, 500, 500) }));
+            Assert.True(target.Scribble.ShowNextHighlight());
+        }
+    }
+}
