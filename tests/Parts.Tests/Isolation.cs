@@ -1,7 +1,7 @@
 using System;
 using System.IO;
 
-// Every test of this assembly runs against its own registry, application data and stand-in state,
+// Every test of this assembly runs against its own machine registry, application data and stand-in state,
 // set before any of them touches Mono's registry or Spitfile's store, which read these once.
 static class Isolation
 {
@@ -11,6 +11,9 @@ static class Isolation
 	{
 		Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"));
 		Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Work, "config"));
+		// Mono's inotify watcher drops a file that arrives by a rename from a name outside the filter
+		// (Spitfile's side files); its polling watcher sees the file itself.
+		Environment.SetEnvironmentVariable("MONO_MANAGED_WATCHER", "1");
 		Environment.SetEnvironmentVariable("PRINTER_STUB_DIR", Path.Combine(Work, "stub"));
 		string root = AppDomain.CurrentDomain.BaseDirectory;
 		while (!File.Exists(Path.Combine(root, "Garviria.sln")))

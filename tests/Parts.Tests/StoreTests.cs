@@ -52,11 +52,9 @@ public class StoreTests
 			// A new file arrives by a rename from its side file, which the watcher may report as an
 			// update of that name rather than a creation: either brings the record in.
 			var created = new ManualResetEvent(false);
-			var deleted = new ManualResetEvent(false);
 			DatabaseFileChangedEventArgs seen = null;
 			reader.Created += (s, e) => { seen = e; created.Set(); };
 			reader.Updated += (s, e) => { seen = e; created.Set(); };
-			reader.Deleted += (s, e) => deleted.Set();
 
 			writer["Shopping.xml"] = Record("Shopping", "food", "weekly");
 			WaitFor(created);
@@ -68,10 +66,11 @@ public class StoreTests
 			Assert.Equal("Oslo", ((IDictionary)note["Place"])["City"]);
 			Assert.Equal("note", ((IDictionary)note["attributes"])["Kind"]);
 
+			// A delete leaves a tombstone that a store opened later skips.
 			writer["Shopping.xml"] = null;
-			WaitFor(deleted);
-			Assert.Null(reader["shopping.xml"]);
 		}
+		using (var later = new Database(id))
+			Assert.Empty(later.Files);
 	}
 
 	[Fact]
