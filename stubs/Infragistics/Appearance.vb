@@ -8,6 +8,7 @@ Namespace Infragistics.Win
 
     <Flags()> _
     Public Enum AppearancePropFlags As Long
+        None = 0L
         BackColor = &H1L
         BackColor2 = &H2L
         BackColorDisabled = &H4L
@@ -44,6 +45,7 @@ Namespace Infragistics.Win
         ThemedElementAlpha = &H200000000L
         FontData = FontBold Or FontItalic Or FontName Or FontSize Or FontStrikeout Or FontUnderline
         AllRender = &H3FFFFFFFFL
+        AllRenderAndCursor = AllRender
     End Enum
 
     Public Enum AppearancePropIds
@@ -55,6 +57,23 @@ Namespace Infragistics.Win
         ForeColor
         BorderColor
         Other
+        ' The single properties whose change an appearance reports, for the listeners that look for one.
+        TextHAlign
+        TextVAlign
+        ImageHAlign
+        ImageVAlign
+        AlphaLevel
+        BackColor2
+        BackColorAlpha
+        BackColorDisabled
+        BorderAlpha
+        BorderColor3DBase
+        ForeColorDisabled
+        ForegroundAlpha
+        ImageAlpha
+        ImageBackground
+        ImageBackgroundAlpha
+        ThemedElementAlpha
     End Enum
 
     Public Enum Alpha
@@ -67,6 +86,7 @@ Namespace Infragistics.Win
     Public Enum BackHatchStyle
         [Default]
         None
+        Percent50
     End Enum
 
     Public Enum GradientAlignment
@@ -74,6 +94,7 @@ Namespace Infragistics.Win
         Element
         Client
         Form
+        Container
     End Enum
 
     Public Enum GradientStyle
@@ -121,6 +142,7 @@ Namespace Infragistics.Win
         Container
         Relative
         Form
+        Client
     End Enum
 
     Public Enum ImageBackgroundStyle
@@ -299,6 +321,20 @@ Namespace Infragistics.Win
             Dim row As Integer = If(vAlign = VAlign.Middle, 1, If(vAlign = VAlign.Bottom, 2, 0))
             Return CType(1 << (row * 4 + col), ContentAlignment)
         End Function
+
+        ''' <summary>The horizontal and vertical alignments that make up a content alignment.</summary>
+        Public Shared Sub HVAlignFromContentAlignment(ByVal alignment As ContentAlignment, ByRef hAlign As HAlign, ByRef vAlign As VAlign)
+            Dim bit As Integer = CInt(alignment)
+            Dim index As Integer = 0
+            While bit > 1
+                bit >>= 1
+                index += 1
+            End While
+            Dim col As Integer = index Mod 4
+            Dim row As Integer = index \ 4
+            hAlign = If(col = 1, HAlign.Center, If(col = 2, HAlign.Right, HAlign.Left))
+            vAlign = If(row = 1, VAlign.Middle, If(row = 2, VAlign.Bottom, VAlign.Top))
+        End Sub
     End Structure
 
     ''' <summary>A free-standing appearance: holds its own values and notifies listeners when one changes.</summary>
@@ -701,7 +737,7 @@ Namespace Infragistics.Win
     ''' the appearance's changes on to the owner.
     ''' </summary>
     <Serializable()> _
-    Public Class AppearanceHolder
+    Partial Public Class AppearanceHolder
         Inherits Infragistics.Shared.SubObjectBase
 
         Private _appearance As Appearance

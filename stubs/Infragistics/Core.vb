@@ -44,6 +44,8 @@ Namespace Infragistics.Win
         Office2003ToolbarButton
         Office2007RibbonButton
         VisualStudio2005Button
+        ButtonSoft
+        Button3DOldStyle = Button3DOld
     End Enum
 
     <Flags()> _
@@ -55,6 +57,10 @@ Namespace Infragistics.Win
         StateButtonDown = 4
         Pressed = 8
         Indeterminate = 16
+        Inactive = 32
+        None = 0
+        ' The mouse is over the (flat) button: drawn highlighted.
+        Hot = MouseOver
     End Enum
 
     Public Enum UIElementButtonType
@@ -67,6 +73,7 @@ Namespace Infragistics.Win
         RightOfImage
         AboveImage
         BelowImage
+        [Default]
     End Enum
 
     Public Enum ScaleImage
@@ -100,6 +107,10 @@ Namespace Infragistics.Win
         AboveExclusionRect
         LeftOfExclusionRect
         RightOfExclusionRect
+        AlignLeft
+        AlignRight
+        Auto
+        Below_LeftAlign
     End Enum
 
     Public Enum ValueListSortStyle
@@ -128,6 +139,8 @@ Namespace Infragistics.Win
         ShiftAlt = Shift Or Alt
         ShiftCtrl = Shift Or Ctrl
         All = Shift Or Ctrl Or Alt
+        None = 0
+        AltShift = Alt Or Shift
     End Enum
 
     <Flags()> _
@@ -169,14 +182,16 @@ Namespace Infragistics.Win
     Public Enum KeyEventType
         KeyDown
         KeyUp
+        NC_KEYDOWN
+        NC_KEYUP
     End Enum
 
     ''' <summary>Action code paired with the state bits it needs and must not have, and the key that fires it.</summary>
     Public MustInherit Class KeyActionMappingBase
         Private ReadOnly _keyCode As Keys
-        Private ReadOnly _actionCode As [Enum]
-        Private ReadOnly _stateDisallowed As Long
-        Private ReadOnly _stateRequired As Long
+        Private _actionCode As [Enum]
+        Private _stateDisallowed As Long
+        Private _stateRequired As Long
         Private ReadOnly _specialKeysDisallowed As SpecialKeys
         Private ReadOnly _specialKeysRequired As SpecialKeys
         Private _byPassTrailingActions As Boolean
@@ -200,6 +215,33 @@ Namespace Infragistics.Win
             Get
                 Return Me._actionCode
             End Get
+        End Property
+
+        Public Property ActionCode() As [Enum]
+            Get
+                Return Me._actionCode
+            End Get
+            Set(ByVal value As [Enum])
+                Me._actionCode = value
+            End Set
+        End Property
+
+        Public Property StateDisallowed() As Long
+            Get
+                Return Me._stateDisallowed
+            End Get
+            Set(ByVal value As Long)
+                Me._stateDisallowed = value
+            End Set
+        End Property
+
+        Public Property StateRequired() As Long
+            Get
+                Return Me._stateRequired
+            End Get
+            Set(ByVal value As Long)
+                Me._stateRequired = value
+            End Set
         End Property
 
         Public Property ByPassTrailingActions() As Boolean
@@ -233,6 +275,30 @@ Namespace Infragistics.Win
     End Interface
 
     Public Interface ISelectionManager
+        Function ActivateItem(ByVal item As Infragistics.Shared.ISelectableItem) As Boolean
+        Sub ClearInitialSelection()
+        Sub DoDragScrollHorizontal(ByVal timerInterval As Integer)
+        Sub DoDragScrollVertical(ByVal timerInterval As Integer)
+        Function DoesDragNeedScrollHorizontal(ByVal mouseLocation As Point, ByRef timerInterval As Integer) As Boolean
+        Function DoesDragNeedScrollVertical(ByVal mouseLocation As Point, ByRef timerInterval As Integer) As Boolean
+        Sub EnterSnakingMode(ByVal item As Infragistics.Shared.ISelectableItem)
+        Function GetControl() As Control
+        Function GetPivotItem(ByVal item As Infragistics.Shared.ISelectableItem) As Infragistics.Shared.ISelectableItem
+        Function GetSelectionStrategy(ByVal item As Infragistics.Shared.ISelectableItem) As ISelectionStrategy
+        Function IsItemSelectableWithCurrentSelection(ByVal item As Infragistics.Shared.ISelectableItem) As Boolean
+        Function IsMaxSelectedItemsExceeded(ByVal item As Infragistics.Shared.ISelectableItem) As Boolean
+        Function ItemNearestPoint(ByVal point As Point, ByVal lastItem As Infragistics.Shared.ISelectableItem) As Infragistics.Shared.ISelectableItem
+        Sub OnDragEnd(ByVal cancelled As Boolean)
+        Sub OnDragMove(ByRef msginfo As MouseMessageInfo)
+        Function OnDragStart(ByVal item As Infragistics.Shared.ISelectableItem, ByVal mousePosition As Point) As Boolean
+        Sub OnMouseUp(ByRef msginfo As MouseMessageInfo)
+        Function SelectItem(ByVal item As Infragistics.Shared.ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean
+        Function SelectRange(ByVal item As Infragistics.Shared.ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean
+        Sub SetInitialSelection(ByVal item As Infragistics.Shared.ISelectableItem)
+        Sub SetPivotItem(ByVal item As Infragistics.Shared.ISelectableItem, ByVal isRangeSelect As Boolean)
+        Sub TranslateItem(ByRef item As Infragistics.Shared.ISelectableItem)
+        Function UnselectItem(ByVal item As Infragistics.Shared.ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean
+        Function UnselectRange(ByVal item As Infragistics.Shared.ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean
     End Interface
 
     Public Interface IUIElementDrawFilter
@@ -251,6 +317,7 @@ Namespace Infragistics.Win
 
     Public Interface IDrawString
         Sub DrawString(ByVal graphics As Graphics, ByVal text As String, ByVal font As Font, ByVal brush As Brush, ByVal rect As RectangleF, ByVal format As StringFormat)
+        Function Measure(ByVal graphics As Graphics, ByVal font As Font, ByVal format As StringFormat, ByVal text As String) As Size
     End Interface
 
     Public Interface IUltraControl
@@ -313,7 +380,14 @@ Namespace Infragistics.Win
         ReadOnly Property Control() As Control
         ReadOnly Property SizeOfImages() As Size
         Sub OnCloseUp()
-        Sub ResolveValueListAppearance(ByRef appData As AppearanceData, ByRef flags As AppearancePropFlags)
+        Sub ResolveValueListAppearance(ByRef appData As AppearanceData, ByVal flags As AppearancePropFlags)
+        ReadOnly Property EditControl() As Control
+        ReadOnly Property ImageList() As ImageList
+        ReadOnly Property IsDropDownList() As Boolean
+        ReadOnly Property ValueLists() As ValueListsCollection
+        Sub OnListGotFocus()
+        Sub OnSelectedItemChanged()
+        Sub OnSelectionChangeCommitted()
     End Interface
 
     Public Interface IValueList
@@ -546,6 +620,26 @@ Namespace Infragistics.Win
             End Get
         End Property
 
+        Private familyManagers As List(Of System.Resources.ResourceManager)
+
+        ''' <summary>The string from the families' own string tables (resources named *.FamilyStrings), if one has it.</summary>
+        Private Function GetFamilyString(ByVal name As String) As String
+            If familyManagers Is Nothing Then
+                Dim managers As New List(Of System.Resources.ResourceManager)()
+                For Each resource As String In GetType(SR).Assembly.GetManifestResourceNames()
+                    If resource.EndsWith("FamilyStrings.resources", StringComparison.Ordinal) Then
+                        managers.Add(New System.Resources.ResourceManager(resource.Substring(0, resource.Length - ".resources".Length), GetType(SR).Assembly))
+                    End If
+                Next
+                familyManagers = managers
+            End If
+            For Each manager As System.Resources.ResourceManager In familyManagers
+                Dim text As String = manager.GetString(name, resourceCulture)
+                If text IsNot Nothing Then Return text
+            Next
+            Return Nothing
+        End Function
+
         ''' <summary>The string of a resource key, formatted with args; the key itself when there is none.</summary>
         Friend Function GetString(ByVal name As String, ByVal ParamArray args() As Object) As String
             Dim text As String = Nothing
@@ -553,6 +647,7 @@ Namespace Infragistics.Win
                 text = ResourceManager.GetString(name, resourceCulture)
             Catch ex As System.Resources.MissingManifestResourceException
             End Try
+            If text Is Nothing Then text = GetFamilyString(name)
             If text Is Nothing Then text = name
             If args IsNot Nothing AndAlso args.Length > 0 Then
                 Try
@@ -565,7 +660,7 @@ Namespace Infragistics.Win
     End Module
 
     ''' <summary>Helpers of the core that the controls call.</summary>
-    Public NotInheritable Class Utilities
+    Partial Public NotInheritable Class Utilities
         Private Sub New()
         End Sub
 
@@ -575,7 +670,7 @@ Namespace Infragistics.Win
             Return color
         End Function
 
-        Public Shared Function CreateSolidBrush(ByVal color As Color) As Brush
+        Public Shared Function CreateSolidBrush(ByVal color As Color) As SolidBrush
             Return New SolidBrush(color)
         End Function
 

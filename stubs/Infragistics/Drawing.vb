@@ -11,7 +11,7 @@ Imports System.Runtime.InteropServices
 
 Namespace Infragistics.Win
 
-    Public NotInheritable Class DrawCache
+    Partial Public NotInheritable Class DrawCache
         Private Sub New()
         End Sub
 
@@ -53,7 +53,7 @@ Namespace Infragistics.Win
         End Function
     End Class
 
-    Public NotInheritable Class DrawUtility
+    Partial Public NotInheritable Class DrawUtility
         Private Sub New()
         End Sub
 
@@ -72,6 +72,10 @@ Namespace Infragistics.Win
                     w = 1
             End Select
             Return New UIElementBorderWidths(If((sides And Border3DSide.Left) <> 0, w, 0), If((sides And Border3DSide.Top) <> 0, w, 0), If((sides And Border3DSide.Right) <> 0, w, 0), If((sides And Border3DSide.Bottom) <> 0, w, 0))
+        End Function
+
+        Public Shared Function CalculateButtonBorderWidths(ByVal style As UIElementButtonStyle, ByVal state As UIElementButtonState) As UIElementBorderWidths
+            Return CalculateButtonBorderWidths(style, state, Border3DSide.All, Nothing, False)
         End Function
 
         Public Shared Function CalculateButtonBorderWidths(ByVal style As UIElementButtonStyle, ByVal state As UIElementButtonState, ByVal sides As Border3DSide, ByVal element As UIElement, ByVal themed As Boolean) As UIElementBorderWidths
@@ -256,7 +260,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>Visual styles: not available here, so every theme draw returns False and the caller draws plainly.</summary>
-    Public NotInheritable Class XPThemes
+    Partial Public NotInheritable Class XPThemes
         Private Sub New()
         End Sub
 
@@ -328,7 +332,7 @@ Namespace Infragistics.Win
             End Function
         End Class
 
-        Public NotInheritable Class Explorer
+        Partial Public NotInheritable Class Explorer
             Public Shared Function DrawButton(ByVal buttonType As Object, ByVal state As Object, ByRef drawParams As UIElementDrawParams, ByVal rect As Rectangle, ByVal clipRect As Rectangle) As Boolean
                 Return False
             End Function
@@ -357,31 +361,523 @@ Namespace Infragistics.Win
         End Class
     End Class
 
+    ''' <summary>A MicrosoftColorTable of system colours: the base of the looks' colour tables, which override the colours they know.</summary>
+    Public Class SystemColorsTable
+        Inherits MicrosoftColorTable
+
+        Public Overrides ReadOnly Property AddRemoveHighlight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property AddRemoveOpenHighlight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property DockAreaGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property DockAreaGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property FloatingControlContainerToolbar() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property FloatingToolbarCaption() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property FloatingToolbarCaptionText() As Color
+            Get
+                Return SystemColors.ControlText
+            End Get
+        End Property
+        Public Overrides ReadOnly Property GrabHandleDarkSquare() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightMouseDownGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightMouseDownGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightNotPressedGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightNotPressedGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightNotPressedTaskPaneNavigationAreaButton() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightPopupMenuItem() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightPressedGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightPressedGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightPressedTaskPaneNavigationAreaButton() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightQuickCustomizeFloating() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightQuickCustomizeGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightQuickCustomizeGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightTaskPaneScrollButton() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property HighlightTaskPaneScrollButtonBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MainMenuBarGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MainMenuBarGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuExpandButtonGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuExpandButtonGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuIconAreaGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuIconAreaGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuIconAreaExpandedGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuIconAreaExpandedGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuItemCheckmark() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuItemCheckmarkHighlight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property MenuDroppedBackColor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneCurrentGroupHeaderForecolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneCurrentGroupHeaderGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneCurrentGroupHeaderGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneGroupHeaderGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneGroupHeaderGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneGroupHeaderForecolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneHotGroupHeaderGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneHotGroupHeaderGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneHotGroupHeaderForecolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneHotOverflowButtonGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneHotOverflowButtonGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneItemAreaBackcolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneOverflowButtonBackcolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPanePressedGroupHeaderGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPanePressedGroupHeaderGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPanePressedGroupHeaderForecolor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPanePressedOverflowButtonGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPanePressedOverflowButtonGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSelectedGroupHeaderGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSelectedGroupHeaderGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSelectedGroupHeaderForecolor() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSelectedOverflowButtonGradientLight() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSelectedOverflowButtonGradientDark() As Color
+            Get
+                Return SystemColors.Highlight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSplitterGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSplitterGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSplitterDarkSquare() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSplitterLightSquare() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneSplitterMiddleSquare() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneLabelItemGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneLabelItemGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property OutlookNavPaneItemWithNoImageForeColor() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PopupMenuBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PopupMenuToolOpenGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PopupMenuToolOpenGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PressedGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property PressedGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property QuickCustomizeGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property QuickCustomizeGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property QuickCustomizeOpenGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property QuickCustomizeOpenGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property QuickCustomizeOpenFloating() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property SeparatorLight() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property SeparatorDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneActiveCaptionLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneActiveCaptionDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneContentArea() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneNavigationArea() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneNavigationToolSeparatorDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneNavigationToolSeparatorLight() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneScrollButton() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TaskPaneScrollButtonBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property TearawayStrip() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarCornerShadowDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarCornerShadowLight() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarCornerShadowMedium() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarGradientLight() As Color
+            Get
+                Return SystemColors.ControlLightLight
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarGradientDark() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolbarUnderline() As Color
+            Get
+                Return SystemColors.Control
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolBorder() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ToolBorderMouseDown() As Color
+            Get
+                Return SystemColors.ControlDark
+            End Get
+        End Property
+    End Class
+
     ''' <summary>The Office 2003 colours the group box draws with.</summary>
     Public NotInheritable Class Office2003ColorTable
         Private Sub New()
         End Sub
 
-        Public NotInheritable Class Colors
-            Public Shared ReadOnly Property MainMenuBarGradientDark() As Color
+        Private Shared _colors As Office2003Colors
+
+        ''' <summary>The colour table (a MicrosoftColorTable) of this look.</summary>
+        Public Shared ReadOnly Property Colors() As Office2003Colors
+            Get
+                If _colors Is Nothing Then _colors = New Office2003Colors()
+                Return _colors
+            End Get
+        End Property
+
+        Public NotInheritable Class Office2003Colors
+            Inherits SystemColorsTable
+            Public Overrides ReadOnly Property MainMenuBarGradientDark() As Color
                 Get
                     Return Color.FromArgb(158, 190, 245)
                 End Get
             End Property
 
-            Public Shared ReadOnly Property OutlookNavPaneBorder() As Color
+            Public Overrides ReadOnly Property OutlookNavPaneBorder() As Color
                 Get
                     Return Color.FromArgb(0, 45, 150)
                 End Get
             End Property
 
-            Public Shared ReadOnly Property OutlookNavPaneLabelItemGradientDark() As Color
+            Public Overrides ReadOnly Property OutlookNavPaneLabelItemGradientDark() As Color
                 Get
                     Return Color.FromArgb(123, 164, 224)
                 End Get
             End Property
 
-            Public Shared ReadOnly Property OutlookNavPaneLabelItemGradientLight() As Color
+            Public Overrides ReadOnly Property OutlookNavPaneLabelItemGradientLight() As Color
                 Get
                     Return Color.FromArgb(227, 239, 255)
                 End Get
@@ -390,7 +886,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>Win32 calls of the core. Under Mono there is no Win32: each does nothing and returns a neutral value.</summary>
-    Friend NotInheritable Class NativeWindowMethods
+    Partial Friend NotInheritable Class NativeWindowMethods
         Private Sub New()
         End Sub
 
@@ -419,6 +915,8 @@ Namespace Infragistics.Win
 
         <Flags()> _
         Friend Enum WindowStyle
+            WS_OVERLAPPED = &H0
+            WS_BORDER = &H800000
             WS_VSCROLL = &H200000
             WS_HSCROLL = &H100000
         End Enum
@@ -540,7 +1038,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>Shows a control as a drop-down in a borderless top-level window and closes it when it loses focus.</summary>
-    Public NotInheritable Class DropDownManager
+    Partial Public NotInheritable Class DropDownManager
         Private Sub New()
         End Sub
 
@@ -559,6 +1057,7 @@ Namespace Infragistics.Win
 
             Protected Overrides Sub OnDeactivate(ByVal e As EventArgs)
                 MyBase.OnDeactivate(e)
+                If DropDownManager.IsAutoCloseUpSuspended Then Return
                 DropDownManager.CloseDropDown(Me.Owner2)
             End Sub
         End Class
@@ -825,7 +1324,7 @@ End Namespace
 Namespace Infragistics.Win.UltraWinScrollBar
 
     ''' <summary>The scroll bar element (the scroll bar family's own, not in the code base yet); the core asks only its type.</summary>
-    Public Class ScrollBarUIElement
+    Partial Public Class ScrollBarUIElement
         Inherits UIElement
 
         Public Sub New(ByVal parent As UIElement)

@@ -8,7 +8,7 @@ Imports System.Drawing.Text
 Namespace Infragistics.Win
 
     ''' <summary>A clickable element: tracks mouse over/down, clicks on mouse up inside, keeps a check state when toggling.</summary>
-    Public MustInherit Class ButtonUIElementBase
+    Partial Public MustInherit Class ButtonUIElementBase
         Inherits UIElement
 
         Private _buttonType As UIElementButtonType
@@ -195,6 +195,7 @@ Namespace Infragistics.Win
         ''' <summary>Own settings first (through the parent chain), then the button's default colours.</summary>
         Protected Overrides Sub InitAppearance(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags)
             If Me._appearance IsNot Nothing Then Me._appearance.MergeData(appearance, requestedProps)
+            Me.InitializeDefaultAppearance(appearance, requestedProps)
             MyBase.InitAppearance(appearance, requestedProps)
             If (requestedProps And AppearancePropFlags.BackColor) <> 0 Then
                 appearance.BackColor = Me.DefaultBackColor
@@ -289,7 +290,7 @@ Namespace Infragistics.Win
         End Function
 
         ''' <summary>Raises ElementClick (derived elements that override OnClick call FireClickEvent themselves).</summary>
-        Protected Overridable Sub OnClick()
+        Protected Overrides Sub OnClick()
             Me.FireClickEvent()
         End Sub
 
@@ -372,7 +373,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>An element that draws a string with its resolved appearance.</summary>
-    Public MustInherit Class TextUIElementBase
+    Partial Public MustInherit Class TextUIElementBase
         Inherits UIElement
 
         Private _multiLine As Boolean
@@ -449,7 +450,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>A text element holding its own text.</summary>
-    Public Class TextUIElement
+    Partial Public Class TextUIElement
         Inherits TextUIElementBase
 
         Private _text As String
@@ -480,7 +481,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>An element that lays out and draws an image and a text, as its provider says.</summary>
-    Public Class ImageAndTextUIElement
+    Partial Public Class ImageAndTextUIElement
         Inherits UIElement
 
         Private _provider As IUIElementImageAndTextProvider
@@ -673,7 +674,7 @@ Namespace Infragistics.Win
     End Structure
 
     ''' <summary>An element the user drags to resize (splitters): mouse down starts, moves are clamped, mouse up applies.</summary>
-    Public MustInherit Class AdjustableUIElement
+    Partial Public MustInherit Class AdjustableUIElement
         Inherits UIElement
 
         Private ReadOnly _leftRight As Boolean

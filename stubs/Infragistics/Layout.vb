@@ -49,6 +49,11 @@ Namespace Infragistics.Win.Layout
         ReadOnly Property PreferredSize() As Size
         ReadOnly Property MinimumSize() As Size
         ReadOnly Property IsVisible() As Boolean
+    End Interface
+
+    ''' <summary>A layout item that takes the bounds the layout managers' LayoutContainer(Rectangle) gives it.</summary>
+    Public Interface IBoundsLayoutItem
+        Inherits ILayoutItem
         Sub SetBounds(ByVal bounds As Rectangle)
     End Interface
 
@@ -177,9 +182,9 @@ Namespace Infragistics.Win.Layout
                     Dim s As Size = item.PreferredSize
                     Dim m As Integer = Me.MainSize(s)
                     If Me.Vertical Then
-                        item.SetBounds(New Rectangle(containerRect.X + cross, containerRect.Y + pos, s.Width, s.Height))
+                        DirectCast(item, IBoundsLayoutItem).SetBounds(New Rectangle(containerRect.X + cross, containerRect.Y + pos, s.Width, s.Height))
                     Else
-                        item.SetBounds(New Rectangle(containerRect.X + pos, containerRect.Y + cross, s.Width, s.Height))
+                        DirectCast(item, IBoundsLayoutItem).SetBounds(New Rectangle(containerRect.X + pos, containerRect.Y + cross, s.Width, s.Height))
                     End If
                     pos += m + mainGap + extra
                 Next
@@ -337,7 +342,7 @@ Namespace Infragistics.Win.Layout
     ''' Places items in the cells of a grid: each column is as wide as its widest item and each row as high as its
     ''' highest; room left over goes to columns and rows by weight (or to all when ExpandToFit is set).
     ''' </summary>
-    Public Class GridBagLayoutManager
+    Partial Public Class GridBagLayoutManager
         Inherits LayoutManagerBase
 
         Public ExpandToFitWidth As Boolean
@@ -409,7 +414,7 @@ Namespace Infragistics.Win.Layout
                     Case AnchorType.Top, AnchorType.TopLeft, AnchorType.TopRight : iy = area.Y
                     Case AnchorType.Bottom, AnchorType.BottomLeft, AnchorType.BottomRight : iy = area.Bottom - s.Height
                 End Select
-                item.SetBounds(New Rectangle(ix, iy, s.Width, s.Height))
+                DirectCast(item, IBoundsLayoutItem).SetBounds(New Rectangle(ix, iy, s.Width, s.Height))
             Next
         End Sub
 

@@ -25,7 +25,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>The masked editor's text accessibility helper: Windows accessibility only, nothing to do here.</summary>
-    Public Class EditorWithMask
+    Partial Public Class EditorWithMask
         Public NotInheritable Class AccessibleTextManager
             Private Sub New()
             End Sub
@@ -55,7 +55,7 @@ Namespace Infragistics.Win
     Public Delegate Sub PropertyChangedEventHandler(ByVal sender As Object, ByVal e As PropertyChangedEventArgs)
 
     ''' <summary>The Windows XP menu highlight colours.</summary>
-    Public NotInheritable Class XPItemColor
+    Partial Public NotInheritable Class XPItemColor
         Private Sub New()
         End Sub
 
@@ -79,18 +79,29 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>The Visual Studio 2005 toolbar colours.</summary>
-    Public NotInheritable Class VisualStudio2005ColorTable
+    Partial Public NotInheritable Class VisualStudio2005ColorTable
         Private Sub New()
         End Sub
 
-        Public NotInheritable Class Colors
-            Public Shared ReadOnly Property ToolbarGradientDark() As Color
+        Private Shared _colors As VisualStudio2005Colors
+
+        ''' <summary>The colour table (a MicrosoftColorTable) of this look.</summary>
+        Public Shared ReadOnly Property Colors() As VisualStudio2005Colors
+            Get
+                If _colors Is Nothing Then _colors = New VisualStudio2005Colors()
+                Return _colors
+            End Get
+        End Property
+
+        Partial Public NotInheritable Class VisualStudio2005Colors
+            Inherits SystemColorsTable
+            Public Overrides ReadOnly Property ToolbarGradientDark() As Color
                 Get
                     Return Color.FromArgb(195, 195, 176)
                 End Get
             End Property
 
-            Public Shared ReadOnly Property ToolbarGradientLight() As Color
+            Public Overrides ReadOnly Property ToolbarGradientLight() As Color
                 Get
                     Return Color.FromArgb(250, 249, 245)
                 End Get

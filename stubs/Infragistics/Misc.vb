@@ -198,7 +198,7 @@ Namespace Infragistics.Win.Misc
 
     ''' <summary>A control of the container as a layout item: its preferred size and a constraint.</summary>
     Public Class ControlLayoutItem
-        Implements ILayoutItem
+        Implements IBoundsLayoutItem
 
         Private ReadOnly _control As Control
         Private _constraint As Object
@@ -256,7 +256,7 @@ Namespace Infragistics.Win.Misc
             End Get
         End Property
 
-        Private Sub ILayoutItem_SetBounds(ByVal bounds As Rectangle) Implements ILayoutItem.SetBounds
+        Private Sub ILayoutItem_SetBounds(ByVal bounds As Rectangle) Implements IBoundsLayoutItem.SetBounds
             Me._control.Bounds = bounds
         End Sub
     End Class

@@ -7,7 +7,7 @@ Imports System.Runtime.Serialization
 Namespace Infragistics.Shared
 
     ''' <summary>One change notification: who changed, which property, and the change that caused it.</summary>
-    Public Class PropChangeInfo
+    Partial Public Class PropChangeInfo
         Private ReadOnly _source As Object
         Private ReadOnly _propId As Object
         Private ReadOnly _trigger As PropChangeInfo
@@ -65,6 +65,18 @@ Namespace Infragistics.Shared
 
         Private _disposed As Boolean
 
+        ''' <summary>A deep copy of a serializable object, made by serializing it and reading it back through binder.</summary>
+        Public Shared Function CloneSerializableObject(ByVal source As Object, ByVal binder As SerializationBinder) As Object
+            If source Is Nothing Then Return Nothing
+            Dim formatter As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(Nothing, New StreamingContext(StreamingContextStates.Clone))
+            Using stream As New System.IO.MemoryStream()
+                formatter.Serialize(stream, source)
+                stream.Position = 0
+                formatter.Binder = binder
+                Return formatter.Deserialize(stream)
+            End Using
+        End Function
+
         ''' <summary>Whether a type is signed with the same public key as this library (so it may be trusted).</summary>
         Public Shared Function HasSamePublicKey(ByVal type As Type) As Boolean
             Dim a As Byte() = type.Assembly.GetName().GetPublicKey()
@@ -94,7 +106,7 @@ Namespace Infragistics.Shared
 
     ''' <summary>Base of the object model's sub-objects: property change notification to listeners and a Tag.</summary>
     <Serializable()> _
-    Public MustInherit Class SubObjectBase
+    Partial Public MustInherit Class SubObjectBase
         Inherits DisposableObject
 
         Protected tagValue As Object
@@ -138,9 +150,15 @@ Namespace Infragistics.Shared
         End Sub
 
         Protected Overridable Sub NotifyPropChange(ByVal propId As Object, ByVal trigger As PropChangeInfo)
+            Dim pci As New PropChangeInfo(Me, propId, trigger)
+            Me.OnObjectPropChanged(pci)
             If Me._listeners IsNot Nothing Then
-                Me._listeners(New PropChangeInfo(Me, propId, trigger))
+                Me._listeners(pci)
             End If
+        End Sub
+
+        ''' <summary>Called for each change of this object before its listeners hear of it.</summary>
+        Protected Overridable Sub OnObjectPropChanged(ByVal propChange As PropChangeInfo)
         End Sub
 
         ''' <summary>Handler to hook on the SubObjectPropChanged event of owned sub-objects.</summary>
@@ -174,12 +192,13 @@ Namespace Infragistics.Shared
 
         Protected Overrides Sub OnDispose()
             Me._listeners = Nothing
+            Me.RaiseSubObjectDisposed()
         End Sub
     End Class
 
     ''' <summary>A sub-object with a string key, kept unique within its collection.</summary>
     <Serializable()> _
-    Public MustInherit Class KeyedSubObjectBase
+    Partial Public MustInherit Class KeyedSubObjectBase
         Inherits SubObjectBase
 
         Private _key As String
@@ -219,7 +238,7 @@ Namespace Infragistics.Shared
             End Set
         End Property
 
-        Public Function ShouldSerializeKey() As Boolean
+        Public Overridable Function ShouldSerializeKey() As Boolean
             Return Me._key IsNot Nothing AndAlso Me._key.Length > 0
         End Function
 
@@ -257,7 +276,7 @@ Namespace Infragistics.Shared
             End Get
         End Property
 
-        Protected ReadOnly Property List() As ArrayList
+        Protected Overridable ReadOnly Property List() As ArrayList
             Get
                 If Me._list Is Nothing Then Me._list = New ArrayList(Math.Max(0, Me.InitialCapacity))
                 Return Me._list
@@ -292,8 +311,12 @@ Namespace Infragistics.Shared
             End Set
         End Property
 
-        Protected Overridable Function GetItem(ByVal index As Integer) As Object
+        Public Overridable Function GetItem(ByVal index As Integer) As Object
             Return Me.List(index)
+        End Function
+
+        Protected Overridable Function CreateArray() As Object()
+            Return New Object(Me.Count - 1) {}
         End Function
 
         Protected Overridable Function InternalAdd(ByVal item As Object) As Integer
@@ -331,7 +354,7 @@ Namespace Infragistics.Shared
             Return Me._list IsNot Nothing AndAlso Me._list.Contains(value)
         End Function
 
-        Public Function IndexOf(ByVal value As Object) As Integer Implements IList.IndexOf
+        Public Overridable Function IndexOf(ByVal value As Object) As Integer Implements IList.IndexOf
             If Me._list Is Nothing Then Return -1
             Return Me._list.IndexOf(value)
         End Function
@@ -340,7 +363,7 @@ Namespace Infragistics.Shared
             Return Me.List.GetEnumerator()
         End Function
 
-        Public Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
+        Public Overridable Sub CopyTo(ByVal array As Array, ByVal index As Integer) Implements ICollection.CopyTo
             Me.List.CopyTo(array, index)
         End Sub
 
@@ -402,10 +425,10 @@ Namespace Infragistics.Shared
     End Class
 
     ''' <summary>A collection of keyed sub-objects, reachable by index or by key (keys are case-insensitive).</summary>
-    Public MustInherit Class KeyedSubObjectsCollectionBase
+    Partial Public MustInherit Class KeyedSubObjectsCollectionBase
         Inherits SubObjectsCollectionBase
 
-        Protected Overloads Function GetItem(ByVal key As String) As Object
+        Protected Overridable Overloads Function GetItem(ByVal key As String) As IKeyedSubObject
             Dim item As KeyedSubObjectBase = Me.GetItemByKey(key)
             If item Is Nothing Then Throw New ArgumentException("Key not found: " & key)
             Return item
@@ -462,8 +485,15 @@ Namespace Infragistics.Shared
             If keyed.ShouldSerializeKey() AndAlso Me.GetItemByKey(keyed.Key) IsNot Nothing Then
                 Throw New ArgumentException("Key already exists in the collection: " & keyed.Key)
             End If
-            keyed._collection = Me
+            If Me.IsPrimaryCollection Then keyed._collection = Me
         End Sub
+
+        ''' <summary>False for a collection that lists items owned by another (it does not become their PrimaryCollection).</summary>
+        Protected Overridable ReadOnly Property IsPrimaryCollection() As Boolean
+            Get
+                Return True
+            End Get
+        End Property
     End Class
 
     ''' <summary>Enumerates a disposable object collection.</summary>

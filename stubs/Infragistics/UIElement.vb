@@ -11,6 +11,27 @@ Namespace Infragistics.Win
     Public Class UIElementsCollection
         Inherits CollectionBase
 
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal initialCapacity As Integer)
+            MyBase.New(initialCapacity)
+        End Sub
+
+        ''' <summary>Disposes the elements left in the collection and empties it.</summary>
+        Public Sub DisposeElements()
+            For Each element As UIElement In Me.InnerList.ToArray()
+                If element IsNot Nothing Then element.Dispose()
+            Next
+            Me.Clear()
+        End Sub
+
+        ' Callers blank out a slot (Item(i) = Nothing) while they re-use elements from an old collection.
+        Protected Overrides Sub OnValidate(ByVal value As Object)
+            If value IsNot Nothing AndAlso Not TypeOf value Is UIElement Then Throw New ArgumentException("value")
+        End Sub
+
         Public Function Add(ByVal element As UIElement) As Integer
             Return Me.List.Add(element)
         End Function
@@ -31,10 +52,13 @@ Namespace Infragistics.Win
             Return Me.List.IndexOf(element)
         End Function
 
-        Default Public ReadOnly Property Item(ByVal index As Integer) As UIElement
+        Default Public Property Item(ByVal index As Integer) As UIElement
             Get
                 Return CType(Me.List(index), UIElement)
             End Get
+            Set(ByVal value As UIElement)
+                Me.List(index) = value
+            End Set
         End Property
 
         Public Function ToArray() As UIElement()
@@ -50,6 +74,7 @@ Namespace Infragistics.Win
         MouseDoubleClick
         MouseHover
         MouseWheel
+        MouseDownUp
     End Enum
 
     Public Structure UIElementBorderWidths
@@ -67,7 +92,7 @@ Namespace Infragistics.Win
     End Structure
 
     ''' <summary>A rectangular piece of a control's surface that draws itself and takes input; elements nest.</summary>
-    Public MustInherit Class UIElement
+    Partial Public MustInherit Class UIElement
         Implements IDisposable
 
         Protected Friend parentElement As UIElement
@@ -292,8 +317,9 @@ Namespace Infragistics.Win
                 End If
             End If
             If recursive AndAlso Me.childElementsCollection IsNot Nothing Then
-                For Each child As UIElement In Me.childElementsCollection
-                    child.VerifyChildElements(True)
+                ' A child's layout may re-lay out this element (and so replace its children): walk a copy.
+                For Each child As UIElement In Me.childElementsCollection.ToArray()
+                    If child IsNot Nothing Then child.VerifyChildElements(True)
                 Next
             End If
         End Sub
@@ -310,7 +336,7 @@ Namespace Infragistics.Win
             Me.Offset(deltaX, deltaY, True)
         End Sub
 
-        Public Sub Offset(ByVal deltaX As Integer, ByVal deltaY As Integer, ByVal recursive As Boolean)
+        Public Overridable Sub Offset(ByVal deltaX As Integer, ByVal deltaY As Integer, ByVal recursive As Boolean)
             Dim r As Rectangle = Me.rectValue
             r.Offset(deltaX, deltaY)
             Me.rectValue = r
@@ -627,7 +653,7 @@ Namespace Infragistics.Win
             Return Me.ElementFromPoint(point)
         End Function
 
-        Public Function GetBorderWidths(ByVal style As UIElementBorderStyle, ByVal sides As Border3DSide) As UIElementBorderWidths
+        Public Overridable Function GetBorderWidths(ByVal style As UIElementBorderStyle, ByVal sides As Border3DSide) As UIElementBorderWidths
             Return DrawUtility.CalculateBorderWidths(style, sides, Me)
         End Function
 
@@ -657,7 +683,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>The element that covers a whole control: paints it and feeds it the control's mouse input.</summary>
-    Public MustInherit Class ControlUIElementBase
+    Partial Public MustInherit Class ControlUIElementBase
         Inherits UIElement
 
         Private ReadOnly _control As Control
@@ -665,6 +691,7 @@ Namespace Infragistics.Win
         Friend drawing As Boolean
         Private _lastEntered As UIElement
         Private _capture As UIElement
+        Private _mouseDownElement As UIElement
         Private _hooked As Boolean
 
         Protected Sub New(ByVal control As Control, ByVal ultraControl As IUltraControl)
@@ -672,7 +699,7 @@ Namespace Infragistics.Win
             Me._control = control
             Me._ultraControl = ultraControl
             If control IsNot Nothing Then
-                Me.Rect = New Rectangle(Point.Empty, control.ClientSize)
+                Me.rectValue = New Rectangle(Point.Empty, control.ClientSize)
                 AddHandler control.MouseDown, AddressOf Me.Control_MouseDown
                 AddHandler control.MouseUp, AddressOf Me.Control_MouseUp
                 AddHandler control.MouseMove, AddressOf Me.Control_MouseMove
@@ -745,7 +772,12 @@ Namespace Infragistics.Win
             End Try
         End Sub
 
+        ''' <summary>Performs, in order, the actions the control's key action mappings give the key in the current state.</summary>
         Public Overridable Sub ProcessKeyDown(ByVal control As Control, ByVal e As KeyEventArgs)
+            Dim special As SpecialKeys = If(e.Shift, SpecialKeys.Shift, 0) Or If(e.Control, SpecialKeys.Ctrl, 0) Or If(e.Alt, SpecialKeys.Alt, 0)
+            For Each mapping As KeyActionMappingBase In Me.GetKeyActionMappingsForKeyCode(e.KeyCode, special)
+                If Me.PerformKeyAction(mapping.ActionCode, e.Shift, e.Control) Then e.Handled = True
+            Next
         End Sub
 
         ''' <summary>Ends a mouse capture held by an element (its capture is aborted).</summary>
@@ -755,9 +787,12 @@ Namespace Infragistics.Win
             If c IsNot Nothing Then c.InternalCaptureAborted()
         End Sub
 
-        ''' <summary>The key action mappings of the control for a key (the Misc controls have none).</summary>
+        ''' <summary>The key action mappings of the control that apply to a key in the current state (none when the control has no mappings).</summary>
         Public Overridable Function GetKeyActionMappingsForKeyCode(ByVal keyCode As Keys, ByVal specialKeys As SpecialKeys) As KeyActionMappingBase()
-            Return New KeyActionMappingBase() {}
+            Dim mappings As KeyActionMappingBase() = Nothing
+            If Me.KeyActionMappings IsNot Nothing Then mappings = Me.KeyActionMappings.GetActionMappings(keyCode, Me.CurrentState, specialKeys)
+            If mappings Is Nothing Then Return New KeyActionMappingBase() {}
+            Return mappings
         End Function
 
         Private Sub Control_Resize(ByVal sender As Object, ByVal e As EventArgs)
@@ -766,14 +801,17 @@ Namespace Infragistics.Win
         End Sub
 
         Private Sub Control_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
+            If Me.OnPreMouseDown(New MouseMessageInfo(e)) Then Return
             Me.VerifyChildElements(True)
             Dim target As UIElement = Me.ElementFromPoint(New Point(e.X, e.Y))
+            Me._mouseDownElement = target
             Dim capture As UIElement = Nothing
             While target IsNot Nothing
                 If target.InternalMouseDown(e, capture) Then Exit While
                 target = target.Parent
             End While
             Me._capture = capture
+            If capture IsNot Nothing Then _withCapture = Me
         End Sub
 
         Private Sub Control_MouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -784,10 +822,12 @@ Namespace Infragistics.Win
                 Return
             End If
             target = Me.ElementFromPoint(New Point(e.X, e.Y))
+            Dim over As UIElement = target
             While target IsNot Nothing
                 If target.InternalMouseUp(e) Then Exit While
                 target = target.Parent
             End While
+            If target Is Nothing AndAlso over IsNot Nothing AndAlso over Is Me._mouseDownElement Then over.InternalClick()
         End Sub
 
         Private Sub Control_MouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
@@ -939,7 +979,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>What an element needs while drawing: the graphics, the resolved appearance and plain drawing helpers.</summary>
-    Public Structure UIElementDrawParams
+    Partial Public Structure UIElementDrawParams
         Private _graphics As Graphics
         Private _element As UIElement
         Private _controlElement As ControlUIElementBase

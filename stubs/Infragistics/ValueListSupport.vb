@@ -9,7 +9,7 @@ Namespace Infragistics.Win
 
     ''' <summary>The items of a value list: found by data value or display text, sorted by the list's SortStyle.</summary>
     <Serializable()> _
-    Public Class ValueListItemsCollection
+    Partial Public Class ValueListItemsCollection
         Inherits Infragistics.Shared.SubObjectsCollectionBase
 
         Private _valueList As ValueList
@@ -28,7 +28,7 @@ Namespace Infragistics.Win
         Public Function Add(ByVal item As ValueListItem) As ValueListItem
             item.InitValueList(Me._valueList)
             Me.InternalAdd(item)
-            Me.Changed()
+            Me.Changed(ValueListPropIds.Add)
             Return item
         End Function
 
@@ -46,27 +46,36 @@ Namespace Infragistics.Win
         Public Sub Insert(ByVal index As Integer, ByVal item As ValueListItem)
             item.InitValueList(Me._valueList)
             Me.InternalInsert(index, item)
-            Me.Changed()
+            Me.Changed(ValueListPropIds.Add)
         End Sub
+
+        Public Function Insert(ByVal index As Integer, ByVal dataValue As Object, ByVal displayText As String) As ValueListItem
+            Dim item As New ValueListItem(Me._valueList)
+            item.DataValue = dataValue
+            If displayText IsNot Nothing Then item.DisplayText = displayText
+            Me.Insert(index, item)
+            Return item
+        End Function
 
         Public Sub Remove(ByVal item As ValueListItem)
             Me.InternalRemove(item)
-            Me.Changed()
+            Me.Changed(ValueListPropIds.Remove)
         End Sub
 
         Public Sub RemoveAt(ByVal index As Integer)
             Me.InternalRemove(Me.List(index))
-            Me.Changed()
+            Me.Changed(ValueListPropIds.Remove)
         End Sub
 
         Public Sub Clear()
             Me.InternalClear()
-            Me.Changed()
+            Me.Changed(ValueListPropIds.Clear)
         End Sub
 
-        Private Sub Changed()
+        ''' <summary>The items changed (added, removed, cleared): the value list reloads its drop-down.</summary>
+        Private Sub Changed(ByVal propId As ValueListPropIds)
             Me._sorted = False
-            Me.NotifyPropChange("ValueListItems")
+            Me.NotifyPropChange(propId)
         End Sub
 
         Protected Overrides Sub OnSubObjectPropChanged(ByVal propChange As Infragistics.Shared.PropChangeInfo)
@@ -221,6 +230,30 @@ Namespace Infragistics.Win
         Public Sub Remove(ByVal valueList As ValueList)
             Me.InternalRemove(valueList)
         End Sub
+
+        Public Sub New()
+        End Sub
+
+        ''' <summary>A collection whose value lists may use the appearances of the collection (as the grid's layout gives).</summary>
+        Public Sub New(ByVal appearances As AppearancesCollection)
+            Me._appearances = appearances
+        End Sub
+
+        Private _appearances As AppearancesCollection
+
+        Friend Sub InitAppearances(ByVal appearances As AppearancesCollection)
+            Me._appearances = appearances
+        End Sub
+
+        Public Sub Clear()
+            Me.InternalClear()
+        End Sub
+
+        ''' <summary>The value list at the position recorded for it (the grid serializes a column's value list by it); Nothing when out of range.</summary>
+        Friend Function GetValueListFromInternalID(ByVal id As Integer) As ValueList
+            If id < 0 OrElse id >= Me.Count Then Return Nothing
+            Return Me(id)
+        End Function
     End Class
 
     ''' <summary>The list that drops down under a value list's owner: an owner-drawn list box in a popup.</summary>
@@ -313,7 +346,7 @@ End Namespace
 Namespace Infragistics.Shared.Serialization
 
     ''' <summary>Conversion and serialization helpers of the core.</summary>
-    Public NotInheritable Class Utils
+    Partial Public NotInheritable Class Utils
         Private Sub New()
         End Sub
 

@@ -680,6 +680,7 @@ End Namespace
 #End Region ' SpinButtonUIElement Base Class
 
 #Region " CalendarCombo.SpinButtonUIElement Class "
+#If INFRAGISTICS_SCHEDULE Then
 Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
     ''' <summary>
@@ -877,4 +878,5 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
 End Namespace
 
+#End If
 #End Region ' CalendarCombo.SpinButtonUIElement Class

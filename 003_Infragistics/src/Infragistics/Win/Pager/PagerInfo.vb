@@ -836,7 +836,7 @@ Namespace Infragistics.Win.Pager
         Private Sub CreateAppearanceHolder(ByRef appearanceHolder As Infragistics.Win.AppearanceHolder)
             If appearanceHolder Is Nothing Then
                 appearanceHolder = New AppearanceHolder
-                AddHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
             End If
         End Sub
 #End Region ' CreateAppearanceHolder
@@ -872,7 +872,7 @@ Namespace Infragistics.Win.Pager
         ''' </summary>
         Private Sub DisposeAppearanceHolder(ByRef appearanceHolder As Infragistics.Win.AppearanceHolder)
             If Not (appearanceHolder Is Nothing) Then
-                RemoveHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                RemoveHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 
                 ' reset the appearance holder
                 '

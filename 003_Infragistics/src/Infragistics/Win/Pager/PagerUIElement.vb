@@ -184,16 +184,13 @@ Namespace Infragistics.Win.Pager
 
 #Region "BorderStyle"
 
-        Public Overrides Property BorderStyle() As UIElementBorderStyle
+        Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
             Get
                 Dim pagerInfo As PagerInfo = Me.PagerInfo
                 Return If(pagerInfo Is Nothing, UIElementBorderStyle.None, pagerInfo.BorderStyleResolved)
             End Get
-            Set(ByVal value As UIElementBorderStyle)
-                ' The border style is always derived from PagerInfo, so setting it is not
-                ' supported.
-                Throw New NotSupportedException
-            End Set
+            ' The border style is always derived from PagerInfo, so setting it is not
+            ' supported.
         End Property
 
 #End Region ' BorderStyle

@@ -173,7 +173,7 @@ Namespace Infragistics.Win.Printing
 				' even when every side is zero.
 				If Me.paddingValue Is Nothing Then
 					Me.paddingValue = New Margins(0, 0, 0, 0, False)
-					AddHandler Me.paddingValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.paddingValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me.paddingValue
@@ -215,7 +215,7 @@ Namespace Infragistics.Win.Printing
 			Get
 				If Me.marginsValue Is Nothing Then
 					Me.marginsValue = New Margins(0, 0, 0, 0, False)
-					AddHandler Me.marginsValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.marginsValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me.marginsValue
@@ -253,7 +253,7 @@ Namespace Infragistics.Win.Printing
 		Private Sub CreateAppearanceHolder(ByRef appearanceHolder As AppearanceHolder)
 			If appearanceHolder Is Nothing Then
 				appearanceHolder = New AppearanceHolder()
-				AddHandler appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 		End Sub
 
@@ -575,7 +575,7 @@ Namespace Infragistics.Win.Printing
 			If Me.HasAppearance OrElse source.HasAppearance Then
 				If Me.appearanceHolder Is Nothing Then
 					Me.appearanceHolder = New AppearanceHolder()
-					AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If source.HasAppearance Then
@@ -636,7 +636,7 @@ Namespace Infragistics.Win.Printing
 			If Not Me.appearanceHolder Is Nothing Then
 				' The handler is removed before the reset, so clearing the holder is not reported
 				' through this section.
-				RemoveHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				RemoveHandler Me.appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 				Me.appearanceHolder.Reset()
 				Me.appearanceHolder = Nothing
 			End If
@@ -690,15 +690,15 @@ Namespace Infragistics.Win.Printing
 		''' </summary>
 		Private Sub DeserializationCallbackOnDeserialization(ByVal sender As Object) Implements System.Runtime.Serialization.IDeserializationCallback.OnDeserialization
 			If Not Me.appearanceHolder Is Nothing Then
-				AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler Me.appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 
 			If Not (Me.marginsValue Is Nothing) Then
-				AddHandler Me.marginsValue.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler Me.marginsValue.SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 
 			If Not (Me.paddingValue Is Nothing) Then
-				AddHandler Me.paddingValue.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler Me.paddingValue.SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 
 			Me.OnDeserialization(sender)

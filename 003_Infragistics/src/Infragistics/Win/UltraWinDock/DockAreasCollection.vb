@@ -165,7 +165,7 @@ Namespace Infragistics.Win.UltraWinDock
 					' Cleared so a pane added again does not carry its old position.
 					pane.DockedBefore = Guid.Empty
 
-					RemoveHandler pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 					' Notify the manager that the pane is going away.
 					Me.manager.PaneRemoved(pane)
@@ -207,7 +207,7 @@ Namespace Infragistics.Win.UltraWinDock
 				Throw New ArgumentException(SR.GetString("LE_V2_Exception_22"))
 			End If
 
-			RemoveHandler pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			RemoveHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			pane.DockedBefore = Guid.Empty
 
@@ -320,7 +320,7 @@ Namespace Infragistics.Win.UltraWinDock
 			End If
 
 			Me.InternalInsert(index, pane)
-			AddHandler pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			AddHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			' Set the pane's manager.
 			'
@@ -466,7 +466,7 @@ Namespace Infragistics.Win.UltraWinDock
 			' The deserializing constructor adds panes through InternalAdd, and the change handler
 			' is attached here instead.
 			For Each item As DockAreaPane In Me
-				AddHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Next item
 
 		End Sub

@@ -207,7 +207,7 @@ Namespace Infragistics.Win.UltraWinDock
 
                     ' The handler is attached once, when the collection is created. A collection
                     ' restored by deserialization gets it in OnDeserializationCallback instead.
-                    AddHandler Me._panes.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._panes.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._panes
@@ -248,7 +248,7 @@ Namespace Infragistics.Win.UltraWinDock
                     Me._defaultPaneSettings = New PaneSettings
                     If Not Me.Manager Is Nothing Then Me._defaultPaneSettings.InitControl(Me.Manager)
 
-                    AddHandler Me._defaultPaneSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._defaultPaneSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._defaultPaneSettings
@@ -306,7 +306,7 @@ Namespace Infragistics.Win.UltraWinDock
                     Me._groupSettings = New GroupSettings
                     If Not Me.Manager Is Nothing Then Me._groupSettings.InitControl(Me.Manager)
 
-                    AddHandler Me._groupSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._groupSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._groupSettings
@@ -2144,15 +2144,15 @@ Namespace Infragistics.Win.UltraWinDock
             ' getters that normally attach the handler. Without this step, child changes after a
             ' load would never reach this group.
             If Not Me._panes Is Nothing Then
-                AddHandler Me._panes.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._panes.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me._defaultPaneSettings Is Nothing Then
-                AddHandler Me._defaultPaneSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._defaultPaneSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me._groupSettings Is Nothing Then
-                AddHandler Me._groupSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._groupSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             MyBase.OnDeserializationCallback()

@@ -332,7 +332,7 @@ Namespace Infragistics.Win.UltraWinDock
                         Me._settings.InitControl(Me.Manager)
                     End If
 
-                    AddHandler Me._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._settings
@@ -2921,7 +2921,7 @@ Namespace Infragistics.Win.UltraWinDock
             ' Settings restored from the stream did not go through the Settings getter, so the
             ' change handler is attached here instead.
             If Not Me._settings Is Nothing Then
-                AddHandler Me._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' No layout has run yet after loading, so the display size starts as the stored size,

@@ -73,7 +73,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' Detach from the old pane first so its property changes stop dirtying this
 				' window.
 				If Not (Me._pane Is Nothing) Then
-					RemoveHandler Me._pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' PaneId follows the pane's InternalIdString and goes back to Nothing when the
@@ -86,7 +86,7 @@ Namespace Infragistics.Win.UltraWinDock
 				End If
 
 				If Me.ControlPane IsNot Nothing Then
-					AddHandler Me._pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' Only an element that already exists is re-initialized here. The ControlUIElement

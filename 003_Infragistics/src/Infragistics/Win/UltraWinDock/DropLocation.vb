@@ -1212,7 +1212,7 @@ Namespace Infragistics.Win.UltraWinDock
 
 			pl.IncludeUnpinnedTabAreas = False
 
-			Dim found As Boolean = pl.FindPaneElement(pt, parentWindow, Me._dragPane)
+			pl.FindPaneElement(pt, parentWindow, Me._dragPane)
 
 			Return pl.Element
 		End Function

@@ -169,7 +169,7 @@ Namespace Infragistics.Win.UltraWinDock
 		End Property
 
 		Private Sub OnKeyHookMessage(ByVal sender As Object, ByVal e As KeyHookEventArgs)
-			If e.EventType = KeyHookEventArgs.EventTypes.KeyDown Then
+			If e.EventType = KeyEventType.KeyDown Then
 				If Me.ControlUIElement IsNot Nothing Then
 					Me.ControlUIElement.ProcessKeyDown(Me, e)
 				End If

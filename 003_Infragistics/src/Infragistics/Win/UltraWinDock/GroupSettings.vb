@@ -290,7 +290,7 @@ Namespace Infragistics.Win.UltraWinDock
                 ' HasTabAreaAppearance, which creates nothing.
                 If Me.tabAreaAppearanceHolder Is Nothing Then
                     Me.tabAreaAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The collection is reassigned on every read while a manager is set. A holder
@@ -307,7 +307,7 @@ Namespace Infragistics.Win.UltraWinDock
                 If (Me.tabAreaAppearanceHolder Is Nothing OrElse Not Me.tabAreaAppearanceHolder.HasAppearance OrElse value IsNot Me.tabAreaAppearanceHolder.Appearance) Then
                     If Me.tabAreaAppearanceHolder Is Nothing Then
                         Me.tabAreaAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.manager Is Nothing Then
@@ -529,7 +529,7 @@ Namespace Infragistics.Win.UltraWinDock
         Protected Overrides Sub OnDispose()
             Me.manager = Nothing
             If Not Me.tabAreaAppearanceHolder Is Nothing Then
-                RemoveHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.tabAreaAppearanceHolder.Reset()
                 Me.tabAreaAppearanceHolder = Nothing
             End If
@@ -555,7 +555,7 @@ Namespace Infragistics.Win.UltraWinDock
         Private Sub IDeserializationCallback_OnDeserialization(ByVal sender As Object) Implements IDeserializationCallback.OnDeserialization
             ' add the event handler back after deserialization
             If Not Me.tabAreaAppearanceHolder Is Nothing Then
-                AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
             ' Runs after the handler is attached, so derived classes see a fully connected tab
             ' area holder.
@@ -900,7 +900,7 @@ Namespace Infragistics.Win.UltraWinDock
                             l *= 1.0627451F
                             If l > 1 Then l = 1
 
-                            defaultColor = Infragistics.Shared.XPItemColor.ColorFromHLS(h, l, s)
+                            defaultColor = XPItemColor.ColorFromHLS(h, l, s)
 
                     End Select
                 End If

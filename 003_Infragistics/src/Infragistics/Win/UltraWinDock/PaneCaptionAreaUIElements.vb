@@ -230,7 +230,7 @@ Namespace Infragistics.Win.UltraWinDock
 
         Private Sub DrawGrabHandleStyleOffice2003(ByVal drawParams As Infragistics.Win.UIElementDrawParams)
             Dim rect As Rectangle = Me.RectInsideBorders
-            Dim brDark As Brush = Infragistics.Win.Utilities.CreateSolidBrush(Office2003Colors.GrabHandleDarkSquare)
+            Dim brDark As Brush = Infragistics.Win.Utilities.CreateSolidBrush(Office2003ColorTable.Colors.GrabHandleDarkSquare)
             ' This is the shared system brush, so it must not be disposed. Only the dark brush
             ' created above is disposed at the end.
             Dim brLight As Brush = Brushes.White

@@ -166,9 +166,9 @@ Namespace Infragistics.Win.UltraWinDock
 					rect = New Rectangle(Me.Rect.Location, New Size(13, 13))
 
 					Select Case Me.Pane.CaptionLocation
-						Case Layout.Location.Default, Layout.Location.Bottom, Layout.Location.Top
+						Case Location.Default, Location.Bottom, Location.Top
 							Infragistics.Win.DrawUtility.AdjustHAlign(HAlign.Center, rect, Me.Rect)
-						Case Layout.Location.Left, Layout.Location.Right
+						Case Location.Left, Location.Right
 							Infragistics.Win.DrawUtility.AdjustVAlign(VAlign.Middle, rect, Me.Rect)
 					End Select
 				End If
@@ -225,7 +225,7 @@ Namespace Infragistics.Win.UltraWinDock
 						foreColor = XPThemes.Window.GetThemeSystemColor(SystemColor.ControlDark)
 						' Lightness is scaled by 1.2 while hue and saturation are kept. For
 						' example, 0.5 becomes 0.6.
-						foreColor = Infragistics.Shared.XPItemColor.ColorFromHLS(foreColor.GetHue(), foreColor.GetBrightness() * 1.2F, foreColor.GetSaturation())
+						foreColor = XPItemColor.ColorFromHLS(foreColor.GetHue(), foreColor.GetBrightness() * 1.2F, foreColor.GetSaturation())
 				End Select
 
 				Dim fillBrush As Brush = drawParams.CreateSolidBrush(foreColor)
@@ -437,7 +437,7 @@ Namespace Infragistics.Win.UltraWinDock
 					If Me.UltraDockManager.CaptionStyleResolved = CaptionStyle.Office2003 Then
 						appearance.ForeColor = SystemColors.WindowText
 					Else
-						appearance.ForeColor = Office2003Colors.FloatingToolbarCaptionText
+						appearance.ForeColor = Office2003ColorTable.Colors.FloatingToolbarCaptionText
 					End If
 					requestedProps = requestedProps And Not AppearancePropFlags.ForeColor
 				End If

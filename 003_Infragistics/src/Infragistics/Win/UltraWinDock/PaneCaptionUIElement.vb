@@ -86,7 +86,7 @@ Namespace Infragistics.Win.UltraWinDock
 			' Start with a rect equal to the inside bounds of the caption.
 			Dim workRect As Rectangle = Me.RectInsideBorders
 
-			Dim location As Infragistics.Win.UltraWinDock.Location = pane.CaptionLocation
+			Dim location As Infragistics.Win.Location = pane.CaptionLocation
 
 			' add the close btn
 			Dim isOffice2003Style As Boolean = pane.Manager.CaptionStyleResolved = Infragistics.Win.UltraWinDock.CaptionStyle.Office2003
@@ -132,7 +132,7 @@ Namespace Infragistics.Win.UltraWinDock
 		End Sub
 
 		Private Shared ReadOnly MAX_BUTTON_SIZE As Integer = 17
-		Private Sub AddButton(ByVal btn As Infragistics.Win.PaneButton, ByVal pane As DockablePaneBase, ByVal location As Infragistics.Win.UltraWinDock.Location, ByRef workRect As Rectangle, ByVal oldElements As Infragistics.Win.UIElementsCollection)
+		Private Sub AddButton(ByVal btn As Infragistics.Win.PaneButton, ByVal pane As DockablePaneBase, ByVal location As Infragistics.Win.Location, ByRef workRect As Rectangle, ByVal oldElements As Infragistics.Win.UIElementsCollection)
 
 			' see if we should show the button
 			If Not pane.ShowButton(btn) Then Return
@@ -228,7 +228,7 @@ Namespace Infragistics.Win.UltraWinDock
 			Dim manager As UltraDockManager = pane.Manager
 			If manager Is Nothing OrElse manager.CaptionStyleResolved <> CaptionStyle.Office2003 Then Return
 
-			Dim location As Infragistics.Win.UltraWinDock.Location = pane.CaptionLocation
+			Dim location As Infragistics.Win.Location = pane.CaptionLocation
 
 			Dim verticalPane As Boolean = location = Location.Left OrElse location = Location.Right
 

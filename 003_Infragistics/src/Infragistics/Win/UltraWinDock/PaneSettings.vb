@@ -486,7 +486,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' reports only whether the holder actually holds an appearance.
 				If Me.appearanceHolderValue Is Nothing Then
 					Me.appearanceHolderValue = New AppearanceHolder
-					AddHandler Me.appearanceHolderValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' Re-pointed to the manager's collection on every read, so a holder created before
@@ -506,7 +506,7 @@ Namespace Infragistics.Win.UltraWinDock
 					' change handler.
 					If Me.appearanceHolderValue Is Nothing Then
 						Me.appearanceHolderValue = New AppearanceHolder
-						AddHandler Me.appearanceHolderValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -557,7 +557,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.ActiveCaptionAppearance and saved under "ActiveCaptionAppearance".
 				If Me.activeCaptionAppearanceHolder Is Nothing Then
 					Me.activeCaptionAppearanceHolder = New AppearanceHolder
-					AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -573,7 +573,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.activeCaptionAppearanceHolder.Appearance Then
 					If Me.activeCaptionAppearanceHolder Is Nothing Then
 						Me.activeCaptionAppearanceHolder = New AppearanceHolder
-						AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -616,7 +616,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.ActivePaneAppearance and saved under "ActivePaneAppearance".
 				If Me.activePaneAppearanceHolder Is Nothing Then
 					Me.activePaneAppearanceHolder = New AppearanceHolder
-					AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -632,7 +632,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.activePaneAppearanceHolder.Appearance Then
 					If Me.activePaneAppearanceHolder Is Nothing Then
 						Me.activePaneAppearanceHolder = New AppearanceHolder
-						AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -675,7 +675,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.ActiveTabAppearance and saved under "ActiveTabAppearance".
 				If Me.activeTabAppearanceHolder Is Nothing Then
 					Me.activeTabAppearanceHolder = New AppearanceHolder
-					AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -691,7 +691,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.activeTabAppearanceHolder.Appearance Then
 					If Me.activeTabAppearanceHolder Is Nothing Then
 						Me.activeTabAppearanceHolder = New AppearanceHolder
-						AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -734,7 +734,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.CaptionAppearance and saved under "CaptionAppearance".
 				If Me.captionAppearanceHolder Is Nothing Then
 					Me.captionAppearanceHolder = New AppearanceHolder
-					AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -750,7 +750,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.captionAppearanceHolder.Appearance Then
 					If Me.captionAppearanceHolder Is Nothing Then
 						Me.captionAppearanceHolder = New AppearanceHolder
-						AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -794,7 +794,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' "HotTrackingCaptionAppearance".
 				If Me.hotTrackingCaptionAppearanceHolder Is Nothing Then
 					Me.hotTrackingCaptionAppearanceHolder = New AppearanceHolder
-					AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -810,7 +810,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.hotTrackingCaptionAppearanceHolder.Appearance Then
 					If Me.hotTrackingCaptionAppearanceHolder Is Nothing Then
 						Me.hotTrackingCaptionAppearanceHolder = New AppearanceHolder
-						AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -853,7 +853,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.HotTrackingTabAppearance and saved under "HotTrackingTabAppearance".
 				If Me.hotTrackingTabAppearanceHolder Is Nothing Then
 					Me.hotTrackingTabAppearanceHolder = New AppearanceHolder
-					AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -869,7 +869,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.hotTrackingTabAppearanceHolder.Appearance Then
 					If Me.hotTrackingTabAppearanceHolder Is Nothing Then
 						Me.hotTrackingTabAppearanceHolder = New AppearanceHolder
-						AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -912,7 +912,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.PaneAppearance and saved under "PaneAppearance".
 				If Me.paneAppearanceHolder Is Nothing Then
 					Me.paneAppearanceHolder = New AppearanceHolder
-					AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -928,7 +928,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.paneAppearanceHolder.Appearance Then
 					If Me.paneAppearanceHolder Is Nothing Then
 						Me.paneAppearanceHolder = New AppearanceHolder
-						AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -971,7 +971,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.TabAppearance and saved under "TabAppearance".
 				If Me.tabAppearanceHolder Is Nothing Then
 					Me.tabAppearanceHolder = New AppearanceHolder
-					AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -987,7 +987,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.tabAppearanceHolder.Appearance Then
 					If Me.tabAppearanceHolder Is Nothing Then
 						Me.tabAppearanceHolder = New AppearanceHolder
-						AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -1031,7 +1031,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' "ActiveSlidingGroupAppearance".
 				If Me.activeSlidingGroupAppearanceHolder Is Nothing Then
 					Me.activeSlidingGroupAppearanceHolder = New AppearanceHolder
-					AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -1047,7 +1047,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.activeSlidingGroupAppearanceHolder.Appearance Then
 					If Me.activeSlidingGroupAppearanceHolder Is Nothing Then
 						Me.activeSlidingGroupAppearanceHolder = New AppearanceHolder
-						AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -1091,7 +1091,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' "HotTrackingSlidingGroupAppearance".
 				If Me.hotTrackingSlidingGroupAppearanceHolder Is Nothing Then
 					Me.hotTrackingSlidingGroupAppearanceHolder = New AppearanceHolder
-					AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -1107,7 +1107,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.hotTrackingSlidingGroupAppearanceHolder.Appearance Then
 					If Me.hotTrackingSlidingGroupAppearanceHolder Is Nothing Then
 						Me.hotTrackingSlidingGroupAppearanceHolder = New AppearanceHolder
-						AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -1150,7 +1150,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.SlidingGroupAppearance and saved under "SlidingGroupAppearance".
 				If Me.slidingGroupAppearanceHolder Is Nothing Then
 					Me.slidingGroupAppearanceHolder = New AppearanceHolder
-					AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -1166,7 +1166,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.slidingGroupAppearanceHolder.Appearance Then
 					If Me.slidingGroupAppearanceHolder Is Nothing Then
 						Me.slidingGroupAppearanceHolder = New AppearanceHolder
-						AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -1209,7 +1209,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' PropertyIds.SelectedTabAppearance and saved under "SelectedTabAppearance".
 				If Me.selectedTabAppearanceHolder Is Nothing Then
 					Me.selectedTabAppearanceHolder = New AppearanceHolder
-					AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -1225,7 +1225,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.selectedTabAppearanceHolder.Appearance Then
 					If Me.selectedTabAppearanceHolder Is Nothing Then
 						Me.selectedTabAppearanceHolder = New AppearanceHolder
-						AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -1269,7 +1269,7 @@ Namespace Infragistics.Win.UltraWinDock
 				' "SelectedSlidingGroupAppearance".
 				If Me.selectedSlidingGroupAppearanceHolder Is Nothing Then
 					Me.selectedSlidingGroupAppearanceHolder = New AppearanceHolder
-					AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.manager Is Nothing Then
@@ -1285,7 +1285,7 @@ Namespace Infragistics.Win.UltraWinDock
 				   Not value Is Me.selectedSlidingGroupAppearanceHolder.Appearance Then
 					If Me.selectedSlidingGroupAppearanceHolder Is Nothing Then
 						Me.selectedSlidingGroupAppearanceHolder = New AppearanceHolder
-						AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.manager Is Nothing Then
@@ -2219,73 +2219,73 @@ Namespace Infragistics.Win.UltraWinDock
 			If Not Me.activeCaptionAppearanceHolder Is Nothing Then
 				' Unhooking before Reset keeps the holder's reset from re-entering
 				' OnSubObjectPropChanged on an object that is being disposed.
-				RemoveHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.activeCaptionAppearanceHolder.Reset()
 				Me.activeCaptionAppearanceHolder = Nothing
 			End If
 
 			If Not Me.activePaneAppearanceHolder Is Nothing Then
-				RemoveHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.activePaneAppearanceHolder.Reset()
 				Me.activePaneAppearanceHolder = Nothing
 			End If
 
 			If Not Me.activeTabAppearanceHolder Is Nothing Then
-				RemoveHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.activeTabAppearanceHolder.Reset()
 				Me.activeTabAppearanceHolder = Nothing
 			End If
 
 			If Not Me.captionAppearanceHolder Is Nothing Then
-				RemoveHandler Me.captionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.captionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.captionAppearanceHolder.Reset()
 				Me.captionAppearanceHolder = Nothing
 			End If
 
 			If Not Me.hotTrackingCaptionAppearanceHolder Is Nothing Then
-				RemoveHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.hotTrackingCaptionAppearanceHolder.Reset()
 				Me.hotTrackingCaptionAppearanceHolder = Nothing
 			End If
 
 			If Not Me.hotTrackingTabAppearanceHolder Is Nothing Then
-				RemoveHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.hotTrackingTabAppearanceHolder.Reset()
 				Me.hotTrackingTabAppearanceHolder = Nothing
 			End If
 
 			If Not Me.paneAppearanceHolder Is Nothing Then
-				RemoveHandler Me.paneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.paneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.paneAppearanceHolder.Reset()
 				Me.paneAppearanceHolder = Nothing
 			End If
 
 			If Not Me.tabAppearanceHolder Is Nothing Then
-				RemoveHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.tabAppearanceHolder.Reset()
 				Me.tabAppearanceHolder = Nothing
 			End If
 
 			If Not Me.slidingGroupAppearanceHolder Is Nothing Then
-				RemoveHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.slidingGroupAppearanceHolder.Reset()
 				Me.slidingGroupAppearanceHolder = Nothing
 			End If
 
 			If Not Me.activeSlidingGroupAppearanceHolder Is Nothing Then
-				RemoveHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.activeSlidingGroupAppearanceHolder.Reset()
 				Me.activeSlidingGroupAppearanceHolder = Nothing
 			End If
 
 			If Not Me.hotTrackingSlidingGroupAppearanceHolder Is Nothing Then
-				RemoveHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.hotTrackingSlidingGroupAppearanceHolder.Reset()
 				Me.hotTrackingSlidingGroupAppearanceHolder = Nothing
 			End If
 
 			If Not Me.appearanceHolderValue Is Nothing Then
-				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.appearanceHolderValue.Reset()
 				Me.appearanceHolderValue = Nothing
 			End If
@@ -2315,59 +2315,59 @@ Namespace Infragistics.Win.UltraWinDock
 		Private Sub IDeserializationCallback_OnDeserialization(ByVal sender As Object) Implements IDeserializationCallback.OnDeserialization
 			' Hook into the holders for deserialized objects.
 			If Not Me.activeCaptionAppearanceHolder Is Nothing Then
-				AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activeCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.activePaneAppearanceHolder Is Nothing Then
-				AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activePaneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.activeTabAppearanceHolder Is Nothing Then
-				AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.captionAppearanceHolder Is Nothing Then
-				AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.captionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.hotTrackingCaptionAppearanceHolder Is Nothing Then
-				AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.hotTrackingCaptionAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.hotTrackingTabAppearanceHolder Is Nothing Then
-				AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.hotTrackingTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.paneAppearanceHolder Is Nothing Then
-				AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.paneAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.tabAppearanceHolder Is Nothing Then
-				AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.slidingGroupAppearanceHolder Is Nothing Then
-				AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.slidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.activeSlidingGroupAppearanceHolder Is Nothing Then
-				AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activeSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.hotTrackingSlidingGroupAppearanceHolder Is Nothing Then
-				AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.hotTrackingSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.appearanceHolderValue Is Nothing Then
-				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.selectedSlidingGroupAppearanceHolder Is Nothing Then
-				AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.selectedTabAppearanceHolder Is Nothing Then
-				AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 

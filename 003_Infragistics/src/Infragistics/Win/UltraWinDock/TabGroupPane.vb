@@ -1147,7 +1147,7 @@ Namespace Infragistics.Win.UltraWinDock
 	<Serializable(), _
 	Editor(GetType(DockablePanesCollectionEditor), GetType(UITypeEditor)), _
 	TypeConverter(GetType(PanesCollectionConverter))> _
-	Public Class DockableControlPanesCollection
+	Partial Public Class DockableControlPanesCollection
 		Inherits KeyedSubObjectsCollectionBase
 		Implements ISerializable, IEnumerable, IDeserializationCallback
 

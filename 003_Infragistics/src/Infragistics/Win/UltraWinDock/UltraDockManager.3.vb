@@ -495,7 +495,7 @@ Namespace Infragistics.Win.UltraWinDock
 
 #Region "MSColors"
 
-        Friend ReadOnly Property MSColors() As Infragistics.Win.UltraWinDock.MicrosoftColorTable
+        Friend ReadOnly Property MSColors() As MicrosoftColorTable
             Get
                 ' Allow them to register a custom table.
                 '

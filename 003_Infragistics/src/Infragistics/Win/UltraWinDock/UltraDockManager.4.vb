@@ -97,7 +97,7 @@ Namespace Infragistics.Win.UltraWinDock
 
             ' The first element accepted is the deepest one under the point, and the walk stops
             ' there.
-            Me.elementFromPoint = element
+            Me._elementFromPoint = element
 
             Return True
 

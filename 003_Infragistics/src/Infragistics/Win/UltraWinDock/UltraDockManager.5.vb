@@ -664,7 +664,7 @@ Partial Public Class UltraDockManager
 
 #Region "GetOwningTabInfo method"
 
-	Friend Function GetOwningTabInfo(ByVal pane As DockablePaneBase) As Infragistics.Win.UltraWinTabs.TabManagerBase
+	Friend Function GetOwningTabInfo(ByVal pane As DockablePaneBase) As TabManagerBase
 
 		' 2/1/06 BR09324
 		' We need to check to see if the control pane's associated docked group pane has
@@ -680,7 +680,7 @@ Partial Public Class UltraDockManager
 			Dim cp As DockableControlPane = TryCast(pane, DockableControlPane)
 			If Not cp Is Nothing AndAlso cp.DockedState = DockedState.Docked Then
 				Dim groupPane As DockableGroupPane = pane.Parent
-				Dim tabManager As Infragistics.Win.UltraWinTabs.TabManagerBase
+				Dim tabManager As TabManagerBase
 
 				For Each area As UnpinnedTabArea In Me.UnpinnedTabAreas
 					If Not area Is Nothing AndAlso Not area.TabGroups Is Nothing Then
@@ -829,7 +829,7 @@ Partial Public Class UltraDockManager
 
 		' Passing reset forces the pass even when LayoutStyle is None. FillPane is then Nothing,
 		' so every docked area gets the dock style of its DockedLocation.
-		If Not reset AndAlso DockLayoutStyle.None = Me.LayoutStyle Then
+		If Not reset AndAlso DockAreaLayoutStyle.None = Me.LayoutStyle Then
 			Return
 		End If
 
@@ -893,7 +893,7 @@ Partial Public Class UltraDockManager
 	'
 	Friend ReadOnly Property FillPane() As DockAreaPane
 		Get
-			If Me.LayoutStyle = DockLayoutStyle.None Then
+			If Me.LayoutStyle = DockAreaLayoutStyle.None Then
 				Return Nothing
 			End If
 
@@ -1455,7 +1455,7 @@ Partial Public Class UltraDockManager
 
 				' Handlers are detached before each Reset or Dispose, so any change notifications
 				' those calls raise do not reach SubObjectPropChangeHandler during teardown.
-				RemoveHandler Me.unpinnedTabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.unpinnedTabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.unpinnedTabAreaAppearanceHolder.Reset()
 				Me.unpinnedTabAreaAppearanceHolder = Nothing
@@ -1465,7 +1465,7 @@ Partial Public Class UltraDockManager
 			'
 			If Not Me.splitterBarAppearanceHolder Is Nothing Then
 
-				RemoveHandler Me.splitterBarAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.splitterBarAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.splitterBarAppearanceHolder.Reset()
 				Me.splitterBarAppearanceHolder = Nothing
@@ -1476,7 +1476,7 @@ Partial Public Class UltraDockManager
 				' remove the appearances collection's ChangeEvent
 				' from our object notification sink
 				'
-				RemoveHandler Me.appearances.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.appearances.Dispose()
 				Me.appearances = Nothing
@@ -1485,7 +1485,7 @@ Partial Public Class UltraDockManager
 
 			If Not Me._dockAreas Is Nothing AndAlso Not Me._dockAreas.Disposed Then
 
-				RemoveHandler Me._dockAreas.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me._dockAreas.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me._dockAreas.Dispose()
 				Me._dockAreas = Nothing
@@ -1494,7 +1494,7 @@ Partial Public Class UltraDockManager
 
 			If Not Me._controlPanes Is Nothing AndAlso Not Me._controlPanes.Disposed Then
 
-				RemoveHandler Me._controlPanes.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me._controlPanes.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me._controlPanes.Dispose()
 				Me._controlPanes = Nothing
@@ -1508,10 +1508,10 @@ Partial Public Class UltraDockManager
 			'
 			If Not Me.defaultGroupSettings Is Nothing AndAlso Not Me.defaultGroupSettings.Disposed Then
 
-				RemoveHandler Me.defaultGroupSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.defaultGroupSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.defaultGroupSettings.Dispose()
-				Me.defaultGroupSettings = Nothing
+				Me._defaultGroupSettings = Nothing
 
 			End If
 
@@ -1520,10 +1520,10 @@ Partial Public Class UltraDockManager
 			'
 			If Not Me.defaultPaneSettings Is Nothing AndAlso Not Me.defaultPaneSettings.Disposed Then
 
-				RemoveHandler Me.defaultPaneSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.defaultPaneSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.defaultPaneSettings.Dispose()
-				Me.defaultPaneSettings = Nothing
+				Me._defaultPaneSettings = Nothing
 
 			End If
 

@@ -24,11 +24,7 @@ Namespace Infragistics.Win.UltraWinDock
     Partial Public Class UltraDockManager
         Inherits UltraComponentControlManagerBase
 
-        Private activePane As DockableControlPane
-        Private _autoHideControl As AutoHideControl
         Private _container As IContainer
-        Private _initializingComponent As Boolean
-        Private _isUnhooking As Boolean
 
 #Region "Private Instance Methods"
 
@@ -486,7 +482,7 @@ Namespace Infragistics.Win.UltraWinDock
             End If
 
             Me.HookHostControl()
-            Me.activePane = Nothing
+            Me._activePane = Nothing
             Me.InitializeHostFormActivationState()
             Me.NotifyPossibleActivePaneChange()
 

@@ -19,7 +19,6 @@ Namespace Infragistics.Win.UltraWinDock
 
         ' The control that this dock manager will handle doing docking for.
         '
-        Private _hostControl As System.Windows.Forms.ContainerControl
 
         ' Stores the active pane (only one pane a time can be the active pane, but that one pane
         ' may be grouped with other panes)
@@ -35,37 +34,29 @@ Namespace Infragistics.Win.UltraWinDock
         ' List of the docking areas in use.  This excludes the autohide control and unpinned
         ' tab areas, which don't house actual docked panes
         '
-        Private _windowDockingAreas As ArrayList
 
         ' The list of dockable windows that have been created.
         '
-        Private _dockableWindows As ArrayList
 
         ' The list of floating windows that have been created.
         '
-        Private _floatingWindows As ArrayList
 
         ' The list of MDI child forms used for floating MDI windows
         '
-        Private _mdiChildForms As ArrayList
 
         ' Stores dockable windows that are not currently being used and can be reused when needed
         ' instead of creating a new DockableWindow instance
         '
-        Private _unusedDockableWindows As ArrayList
 
         ' Store unoccupied window docking areas that can be reused instead of creating new
         ' instances
         '
-        Private _unusedWindowDockingAreas As ArrayList
 
         ' Store unoccupied floating windows
         '
-        Private _unusedFloatingWindows As ArrayList
 
         ' Indicates that the dock manager is being disposed
         '
-        Private _isDisposing As Boolean
 
         ' Keeps track of whether the host form is active or not.
         '
@@ -78,7 +69,6 @@ Namespace Infragistics.Win.UltraWinDock
 
         ' Watches the parent chain of the host control
         '
-        Private _parentManager As ControlParentManager
 
         ' Keeps track of the hooked parent form of the host form
         '
@@ -787,8 +777,8 @@ Namespace Infragistics.Win.UltraWinDock
         ''' </summary>
         Friend Function IsActivePane(pane As DockableControlPane) As Boolean
             Dim isActive As Boolean = VerifyActivePane(pane)
-            If pane Is activePane AndAlso Not isActive Then
-                activePane = Nothing
+            If pane Is _activePane AndAlso Not isActive Then
+                _activePane = Nothing
                 InvalidatePaneAndAncestors(pane)
             End If
             Return isActive
@@ -821,7 +811,7 @@ Namespace Infragistics.Win.UltraWinDock
             End If
             ' While a group pane is being dragged, the cached active pane is kept as it is.
             If TypeOf Me.DragManager.DragPane Is DockableGroupPane Then
-                Return pane Is activePane
+                Return pane Is _activePane
             End If
             If Me.DragManager.IsDragging AndAlso Me.DragManager.DragPane IsNot Nothing Then
                 Return False
@@ -944,8 +934,8 @@ Namespace Infragistics.Win.UltraWinDock
             End If
             isCheckingActivePane = True
             Try
-                If activePane IsNot Nothing Then
-                    Dim previousPane As DockableControlPane = activePane
+                If _activePane IsNot Nothing Then
+                    Dim previousPane As DockableControlPane = _activePane
                     ' If the current active pane still reports active, nothing has changed. The
                     ' Finally block still clears the guard flag on this early return.
                     If previousPane.IsActive Then
@@ -956,13 +946,13 @@ Namespace Infragistics.Win.UltraWinDock
                     InvalidatePaneAndAncestors(previousPane)
                     ' The field is cleared before the new search, so a pane that checks IsActive
                     ' during the search does not match the stale value.
-                    activePane = Nothing
+                    _activePane = Nothing
                 End If
-                activePane = TryCast(FindPaneWithCriteria(Nothing, New UltraDockManager.DoesPaneMeetCriteria(AddressOf IsControlPaneActive)), DockableControlPane)
-                If activePane IsNot Nothing Then
+                _activePane = TryCast(FindPaneWithCriteria(Nothing, New UltraDockManager.DoesPaneMeetCriteria(AddressOf IsControlPaneActive)), DockableControlPane)
+                If _activePane IsNot Nothing Then
                     Dim paneBase As DockablePaneBase
                     Dim style As ChildPaneStyle
-                    paneBase = activePane
+                    paneBase = _activePane
                     ' Walks up from the active pane and marks every enclosing tab group or sliding
                     ' group as the selected tab. This brings the active pane to the front in each
                     ' group.
@@ -973,8 +963,8 @@ Namespace Infragistics.Win.UltraWinDock
                         End If
                         paneBase = paneBase.Parent
                     Loop
-                    InvalidatePaneAndAncestors(activePane)
-                    Dim activateArgs As New ControlPaneEventArgs(activePane)
+                    InvalidatePaneAndAncestors(_activePane)
+                    Dim activateArgs As New ControlPaneEventArgs(_activePane)
                     FireEvent(DockManagerEventIds.PaneActivate, activateArgs)
                 End If
             Finally

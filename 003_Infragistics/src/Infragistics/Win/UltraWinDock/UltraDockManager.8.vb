@@ -17,13 +17,10 @@ Namespace Infragistics.Win.UltraWinDock
 
 #Region "Member Variables"
 
-        Private _dockAreas As DockAreasCollection
 
         ' Version numbers used to find out when the cached panes collection
         ' has to be rebuilt.
         '
-        Private _panesCollectionVersion As Integer
-        Private _lastCheckedPanesCollectionVersion As Integer
 
 #End Region
 
@@ -410,7 +407,6 @@ Namespace Infragistics.Win.UltraWinDock
         ''' <summary>
         ''' Cached so AddHandler and RemoveHandler always get the same delegate instance.
         ''' </summary>
-        Private _formLoadHandler As EventHandler
         Private ReadOnly Property FormLoadHandler() As EventHandler
             Get
                 If Nothing Is _formLoadHandler Then _formLoadHandler = AddressOf Me.OnFormLoad
@@ -480,7 +476,6 @@ Namespace Infragistics.Win.UltraWinDock
             RemoveHandler control.Disposed, AddressOf Me.OnHostDisposedAfterLoad
         End Sub
 
-        Private _formDeactivateHandler As EventHandler
         Private ReadOnly Property FormDeactivateHandler() As EventHandler
             Get
                 If Nothing Is _formDeactivateHandler Then _formDeactivateHandler = AddressOf Me.OnFormDeactivated
@@ -488,7 +483,6 @@ Namespace Infragistics.Win.UltraWinDock
             End Get
         End Property
 
-        Private _formActivateHandler As EventHandler
         Private ReadOnly Property FormActivateHandler() As EventHandler
             Get
                 If Nothing Is _formActivateHandler Then _formActivateHandler = AddressOf Me.OnFormActivated
@@ -707,7 +701,7 @@ Namespace Infragistics.Win.UltraWinDock
         ''' only the repaint depends on CanHotTrack.
         ''' </summary>
         Friend Sub InternalMouseEnterElement(ByVal e As UIElementEventArgs)
-            lastEnteredElement = e.Element
+            _lastEnteredElement = e.Element
 
             Dim element As UIElement = e.Element
 
@@ -735,7 +729,7 @@ Namespace Infragistics.Win.UltraWinDock
         ''' tracked, and hides the tooltip.
         ''' </summary>
         Friend Sub InternalMouseLeaveElement(ByVal e As UIElementEventArgs)
-            lastEnteredElement = Nothing
+            _lastEnteredElement = Nothing
 
             Dim element As UIElement = e.Element
 
@@ -1078,7 +1072,6 @@ Namespace Infragistics.Win.UltraWinDock
             Return
         End Sub
 
-        Private _menuItemClickHandler As EventHandler
         Private ReadOnly Property MenuItemClickHandler() As EventHandler
             Get
                 If Nothing Is Me._menuItemClickHandler Then Me._menuItemClickHandler = AddressOf Me.OnMenuItemClick

@@ -21,30 +21,6 @@ Namespace Infragistics.Win.UltraWinDock
 #Region "Member Variables"
 
 		' Default DragWindowColor
-		Private _borderStyleSplitterBars As Infragistics.Win.UIElementBorderStyle
-		Private _controlPanes As DockableControlPanesCollection
-		Private _defaultPaneSettings As PaneSettings
-		Private _defaultGroupSettings As GroupSettings
-		Private _dragWindowStyle As DragWindowStyle
-		Private _imageSizeCaption As Size
-		Private _imageSizeTab As Size
-		Private _scaleImages As ScaleImage
-		Private _showFloatingWindows As Boolean
-		Private _showPinButton As Boolean
-		Private _showCloseButton As Boolean
-		Private _showMaximizeButton As Boolean
-		Private _showMinimizeButton As Boolean
-		Private _showToolTips As Boolean
-		Private _splitterBarWidth As Integer
-		Private _useDefaultContextMenus As Boolean
-		Private _showUnpinnedTabAreas As DefaultableBoolean
-		Private _captionButtonStyle As Infragistics.Win.UIElementButtonStyle
-		Private _hotTracking As Boolean
-		Private _dragWindowOpacity As Double
-		Private _dragWindowColor As Color
-		Private _captionButtonAlignment As CaptionButtonAlignment
-		Private _showDisabledButtons As Boolean
-		Private _animationEnabled As Boolean
 		''' <summary>
 		''' GetObjectData writes AutoHideDelay only when it differs from this value.
 		''' </summary>
@@ -221,7 +197,7 @@ Namespace Infragistics.Win.UltraWinDock
 
 			' Set in every mode, design-time or not.
 			Me.initializing = True
-			Me.initializingComponent = True
+			Me._initializingComponent = True
 			Me.OnBeginInit()
 		End Sub
 

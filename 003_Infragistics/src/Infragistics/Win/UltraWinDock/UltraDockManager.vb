@@ -50,7 +50,7 @@ Namespace Infragistics.Win.UltraWinDock
         Private Shared ReadOnly DefaultImageSize As Size
         Private Shared ReadOnly MinimumImageSize As Size
         Private Shared ReadOnly DefaultResolvedImageSize As Size
-        Const ScaleImagesDefault As ScaleImage = UltraWinDock.ScaleImage.OnlyWhenNeeded
+        Const ScaleImagesDefault As ScaleImage = ScaleImage.OnlyWhenNeeded
         Const ShowFloatingWindowsDefault As Boolean = True
         Const ShowPinButtonDefault As Boolean = True
         Const ShowCloseButtonDefault As Boolean = True
@@ -67,12 +67,12 @@ Namespace Infragistics.Win.UltraWinDock
         Const CompressUnpinnedTabsDefault As Boolean = True
         Const UnpinnedTabHoverActionDefault As UnpinnedTabHoverAction = UltraWinDock.UnpinnedTabHoverAction.Flyout
 
-        Private Shared ReadOnly areLayeredWindowsSupported As Boolean
+        Private Shared ReadOnly _areLayeredWindowsSupported As Boolean
 
         Private Shared ReadOnly isXP As Boolean
 
         Const LayoutStyleDefault As DockAreaLayoutStyle = DockAreaLayoutStyle.Standard
-        Private isSerializing As Boolean
+        Private _isSerializing As Boolean
         ''' <summary>
         ''' This is filled only by the serialization constructor, with one slot per unpinned tab
         ''' area side. It stays Nothing when the stream held no UnpinnedTabInfo entries, and sides
@@ -108,8 +108,8 @@ Namespace Infragistics.Win.UltraWinDock
         Private Shared ReadOnly EventAfterHideFlyout As Object
 
         Private inheritedPaneIds As ArrayList
-        Private eventManager As DockEventManager = Nothing
-        Private hostControl As System.Windows.Forms.ContainerControl = Nothing
+        Private _eventManager As DockEventManager = Nothing
+        Private _hostControl As System.Windows.Forms.ContainerControl = Nothing
         Private _appearances As AppearancesCollection = Nothing
         Private _activePane As DockableControlPane = Nothing
         ''' <summary>
@@ -124,46 +124,46 @@ Namespace Infragistics.Win.UltraWinDock
         ''' look modified to the designer.
         ''' </summary>
         Private _borderStyleUnpinnedTabArea As UIElementBorderStyle = UIElementBorderStyle.Default
-        Private borderStyleSplitterBars As UIElementBorderStyle = UIElementBorderStyle.Default
-        Private controlPanes As DockableControlPanesCollection = Nothing
-        Private defaultPaneSettings As PaneSettings = Nothing
-        Private defaultGroupSettings As GroupSettings = Nothing
-        Private dragWindowStyle As DragWindowStyle = UltraWinDock.DragWindowStyle.Outline
-        Private imageList As System.Windows.Forms.ImageList = Nothing
-        Private imageSizeCaption As Size = DefaultImageSize
-        Private imageSizeTab As Size = DefaultImageSize
-        Private dockAreas As DockAreasCollection = Nothing
-        Private scaleImages As ScaleImage = UltraWinDock.ScaleImage.OnlyWhenNeeded
-        Private showFloatingWindows As Boolean = True
-        Private showPinButton As Boolean = True
-        Private showMenuButton As DefaultableBoolean = DefaultableBoolean.Default
-        Private showCloseButton As Boolean = True
-        Private showMaximizeButton As Boolean = False
-        Private showMinimizeButton As Boolean = False
-        Private showToolTips As Boolean = True
+        Private _borderStyleSplitterBars As UIElementBorderStyle = UIElementBorderStyle.Default
+        Private _controlPanes As DockableControlPanesCollection = Nothing
+        Private _defaultPaneSettings As PaneSettings = Nothing
+        Private _defaultGroupSettings As GroupSettings = Nothing
+        Private _dragWindowStyle As DragWindowStyle = UltraWinDock.DragWindowStyle.Outline
+        Private _imageList As System.Windows.Forms.ImageList = Nothing
+        Private _imageSizeCaption As Size = DefaultImageSize
+        Private _imageSizeTab As Size = DefaultImageSize
+        Private _dockAreas As DockAreasCollection = Nothing
+        Private _scaleImages As ScaleImage = ScaleImage.OnlyWhenNeeded
+        Private _showFloatingWindows As Boolean = True
+        Private _showPinButton As Boolean = True
+        Private _showMenuButton As DefaultableBoolean = DefaultableBoolean.Default
+        Private _showCloseButton As Boolean = True
+        Private _showMaximizeButton As Boolean = False
+        Private _showMinimizeButton As Boolean = False
+        Private _showToolTips As Boolean = True
         Private splitterBarAppearanceHolder As AppearanceHolder = Nothing
-        Private splitterBarWidth As Integer = 5
+        Private _splitterBarWidth As Integer = 5
         Private unpinnedTabAreaAppearanceHolder As AppearanceHolder = Nothing
-        Private useDefaultContextMenus As Boolean = True
-        Private showUnpinnedTabAreas As DefaultableBoolean = DefaultableBoolean.Default
-        Private captionButtonStyle As UIElementButtonStyle = UIElementButtonStyle.Default
-        Private hotTracking As Boolean = True
-        Private dragWindowOpacity As Double = 0.5
-        Private dragWindowColor As Color = DragWindowColorDefault
+        Private _useDefaultContextMenus As Boolean = True
+        Private _showUnpinnedTabAreas As DefaultableBoolean = DefaultableBoolean.Default
+        Private _captionButtonStyle As UIElementButtonStyle = UIElementButtonStyle.Default
+        Private _hotTracking As Boolean = True
+        Private _dragWindowOpacity As Double = 0.5
+        Private _dragWindowColor As Color = DragWindowColorDefault
         Private hotTrackingPane As DockablePaneBase = Nothing
         Private hotTrackingArea As HotTrackPaneArea = HotTrackPaneArea.None
-        Private captionButtonAlignment As CaptionButtonAlignment = UltraWinDock.CaptionButtonAlignment.Far
-        Private showDisabledButtons As Boolean = True
+        Private _captionButtonAlignment As CaptionButtonAlignment = UltraWinDock.CaptionButtonAlignment.Far
+        Private _showDisabledButtons As Boolean = True
         Private layoutSuspendCount As Integer = 0
-        Private animationSpeed As AnimationSpeed = UltraWinDock.AnimationSpeed.StandardSpeed
-        Private animationEnabled As Boolean = True
-        Private windowStyle As WindowStyle = UltraWinDock.WindowStyle.VSNet
-        Private captionStyle As CaptionStyle = UltraWinDock.CaptionStyle.Default
-        Private imageTransparentColor As Color = Color.Transparent
-        Private allowDrop As Boolean = True
-        Private compressUnpinnedTabs As Boolean = True
-        Private unpinnedTabStyle As Infragistics.Win.UltraWinTabs.TabStyle = Infragistics.Win.UltraWinTabs.TabStyle.Default
-        Private unpinnedTabHoverAction As UnpinnedTabHoverAction = UltraWinDock.UnpinnedTabHoverAction.Flyout
+        Private _animationSpeed As AnimationSpeed = UltraWinDock.AnimationSpeed.StandardSpeed
+        Private _animationEnabled As Boolean = True
+        Private _windowStyle As WindowStyle = UltraWinDock.WindowStyle.VSNet
+        Private _captionStyle As CaptionStyle = UltraWinDock.CaptionStyle.Default
+        Private _imageTransparentColor As Color = Color.Transparent
+        Private _allowDrop As Boolean = True
+        Private _compressUnpinnedTabs As Boolean = True
+        Private _unpinnedTabStyle As Infragistics.Win.UltraWinTabs.TabStyle = Infragistics.Win.UltraWinTabs.TabStyle.Default
+        Private _unpinnedTabHoverAction As UnpinnedTabHoverAction = UltraWinDock.UnpinnedTabHoverAction.Flyout
         Private _layoutStyle As DockAreaLayoutStyle = DockAreaLayoutStyle.Standard
         ''' <summary>
         ''' An upper bound of 3 gives four slots. This matches the four-slot array used for
@@ -171,14 +171,14 @@ Namespace Infragistics.Win.UltraWinDock
         ''' </summary>
         Private tabAreas As UnpinnedTabArea() = New UnpinnedTabArea(3) {}
         Private uninitializedTabAreas As ArrayList = Nothing
-        Private autoHideControl As AutoHideControl = Nothing
-        Private windowDockingAreas As ArrayList = Nothing
-        Private dockableWindows As ArrayList = Nothing
-        Private floatingWindows As ArrayList = Nothing
-        Private mdiChildForms As ArrayList = Nothing
-        Private unusedDockableWindows As ArrayList = Nothing
-        Private unusedWindowDockingAreas As ArrayList = Nothing
-        Private unusedFloatingWindows As ArrayList = Nothing
+        Private _autoHideControl As AutoHideControl = Nothing
+        Private _windowDockingAreas As ArrayList = Nothing
+        Private _dockableWindows As ArrayList = Nothing
+        Private _floatingWindows As ArrayList = Nothing
+        Private _mdiChildForms As ArrayList = Nothing
+        Private _unusedDockableWindows As ArrayList = Nothing
+        Private _unusedWindowDockingAreas As ArrayList = Nothing
+        Private _unusedFloatingWindows As ArrayList = Nothing
         Private paneButtonImages As Image() = Nothing
         Private paneButtonImageStreams As System.IO.Stream() = Nothing
         Private container As IContainer = Nothing
@@ -189,24 +189,24 @@ Namespace Infragistics.Win.UltraWinDock
         ''' Integer.MinValue. The two therefore differ from the start, and the first comparison
         ''' between them sees a change.
         ''' </summary>
-        Private panesCollectionVersion As Integer = -2147483647
-        Private lastCheckedPanesCollectionVersion As Integer = Integer.MinValue
+        Private _panesCollectionVersion As Integer = -2147483647
+        Private _lastCheckedPanesCollectionVersion As Integer = Integer.MinValue
         Private panesCollection As HybridDictionary = Nothing
-        Private isDisposing As Boolean = False
+        Private _isDisposing As Boolean = False
         Private tooltip As ToolTip = Nothing
-        Private formDeactivateHandler As EventHandler = Nothing
-        Private formActivateHandler As EventHandler = Nothing
-        Private formLoadHandler As EventHandler = Nothing
-        Private dragManager As DragManager = Nothing
+        Private _formDeactivateHandler As EventHandler = Nothing
+        Private _formActivateHandler As EventHandler = Nothing
+        Private _formLoadHandler As EventHandler = Nothing
+        Private _dragManager As DragManager = Nothing
         Private isHostFormActive As Boolean = False
         Private hookedHostControlForm As System.Windows.Forms.Form = Nothing
         Private contextMenuManager As Infragistics.Win.IGControls.IGContextMenu = Nothing
-        Private menuItemClickHandler As EventHandler = Nothing
-        Private initializingComponent As Boolean = False
-        Private lastEnteredElement As UIElement = Nothing
+        Private _menuItemClickHandler As EventHandler = Nothing
+        Private _initializingComponent As Boolean = False
+        Private _lastEnteredElement As UIElement = Nothing
         Private hideFloatingWindows As Boolean = False
         Private dragOverElement As UIElement = Nothing
-        Private isLoadingFromStream As Boolean = False
+        Private _isLoadingFromStream As Boolean = False
         Private isUnpinning As Boolean = False
         Private isPinning As Boolean = False
         Private hostControlLayoutCount As Integer = 0
@@ -217,10 +217,10 @@ Namespace Infragistics.Win.UltraWinDock
         Private pinnedPaneToDisplay As DockableControlPane = Nothing
         Private isRemovingUnreferencedDockAreas As Boolean = False
         Private isResuming As Boolean = False
-        Private elementFromPoint As UIElement = Nothing
-        Private isUnhooking As Boolean = False
+        Private _elementFromPoint As UIElement = Nothing
+        Private _isUnhooking As Boolean = False
         Private isCheckingActivePane As Boolean = False
-        Private parentManager As ControlParentManager = Nothing
+        Private _parentManager As ControlParentManager = Nothing
         Private hookedHostFormParent As System.Windows.Forms.Form = Nothing
         Private initializingCollections As Boolean = False
         Private loadingBaseClassSettings As Boolean = False
@@ -284,13 +284,13 @@ Namespace Infragistics.Win.UltraWinDock
                         Me._borderStyleUnpinnedTabArea = DirectCast(Utils.DeserializeProperty(entry, GetType(UIElementBorderStyle), Me._borderStyleUnpinnedTabArea), UIElementBorderStyle)
                         Continue For
                     Case "ControlPanes"
-                        Me.controlPanes = DirectCast(Utils.DeserializeProperty(entry, GetType(DockableControlPanesCollection), Me.controlPanes), DockableControlPanesCollection)
+                        Me._controlPanes = DirectCast(Utils.DeserializeProperty(entry, GetType(DockableControlPanesCollection), Me._controlPanes), DockableControlPanesCollection)
                         Continue For
                     Case "DefaultGroupSettings"
-                        Me.defaultGroupSettings = DirectCast(Utils.DeserializeProperty(entry, GetType(GroupSettings), Me.defaultGroupSettings), GroupSettings)
+                        Me._defaultGroupSettings = DirectCast(Utils.DeserializeProperty(entry, GetType(GroupSettings), Me._defaultGroupSettings), GroupSettings)
                         Continue For
                     Case "DefaultPaneSettings"
-                        Me.defaultPaneSettings = DirectCast(Utils.DeserializeProperty(entry, GetType(PaneSettings), Me.defaultPaneSettings), PaneSettings)
+                        Me._defaultPaneSettings = DirectCast(Utils.DeserializeProperty(entry, GetType(PaneSettings), Me._defaultPaneSettings), PaneSettings)
                         Continue For
                     Case "DragWindowStyle"
                         Me.dragWindowStyle = DirectCast(Utils.DeserializeProperty(entry, GetType(DragWindowStyle), Me.dragWindowStyle), DragWindowStyle)
@@ -302,7 +302,7 @@ Namespace Infragistics.Win.UltraWinDock
                         Me.Cursor = DirectCast(Utils.DeserializeProperty(entry, GetType(System.Windows.Forms.Cursor), Me.Cursor), System.Windows.Forms.Cursor)
                         Continue For
                     Case "DockAreas"
-                        Me.dockAreas = DirectCast(Utils.DeserializeProperty(entry, GetType(DockAreasCollection), Me.dockAreas), DockAreasCollection)
+                        Me._dockAreas = DirectCast(Utils.DeserializeProperty(entry, GetType(DockAreasCollection), Me._dockAreas), DockAreasCollection)
                         Continue For
                     Case "ImageSizeCaption"
                         Me.imageSizeCaption = DirectCast(Utils.DeserializeProperty(entry, GetType(System.Drawing.Size), Me.imageSizeCaption), Size)

@@ -135,7 +135,7 @@ Namespace Infragistics.Win.UltraWinDock
                 info = New UnpinnedTabManager(group)
 
                 ' add the handler to the tabinfo
-                AddHandler info.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler info.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.TabGroups.Add(info)
             End If
@@ -150,7 +150,7 @@ Namespace Infragistics.Win.UltraWinDock
             ' was previously removed by the RemoveUnpinnedPane() method.
             If Not info.Tabs.Contains(pane.Tab) Then
                 info.Tabs.Add(pane.Tab)
-                AddHandler pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' Mark this as the active tab and the first displayed tab, if necessary
@@ -179,14 +179,14 @@ Namespace Infragistics.Win.UltraWinDock
             ' removed first so it no longer triggers layout here.
             If info.Tabs.Count = 0 Then
                 Me.TabGroups.Remove(info)
-                RemoveHandler info.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler info.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 info.Dispose()
             Else
                 info.Dirty(True, True, False)
             End If
 
             ' remove the property change notification
-            RemoveHandler pane.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             ' The tab goes back into the group's own tab list at the pane's visible index, so it
             ' returns to its place among the docked tabs. The Contains check keeps it from being
@@ -299,7 +299,7 @@ Namespace Infragistics.Win.UltraWinDock
 
             Me.TabGroups.Remove(uiInfo)
 
-            RemoveHandler uiInfo.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler uiInfo.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             uiInfo.Dispose()
 

@@ -785,7 +785,7 @@ Namespace Infragistics.Win.UltraWinEditors
 				Me.childElementsCollection = Nothing
 			End If
 
-			Dim existingElement As EditorWithMaskEmbeddableUIElement = CType(UIElement.ExtractExistingElement(CType(oldElements, System.Collections.ArrayList), GetType(EditorWithMaskEmbeddableUIElement), True), EditorWithMaskEmbeddableUIElement)
+			Dim existingElement As EditorWithMaskEmbeddableUIElement = CType(UIElement.ExtractExistingElement(oldElements, GetType(EditorWithMaskEmbeddableUIElement), True), EditorWithMaskEmbeddableUIElement)
 
 			Dim editorElement As EditorWithMaskEmbeddableUIElement = TryCast(numericEditor.Editor.GetEmbeddableElement(Me, numericEditor.Owner, numericEditor, True, False, True, existingElement), EditorWithMaskEmbeddableUIElement)
 

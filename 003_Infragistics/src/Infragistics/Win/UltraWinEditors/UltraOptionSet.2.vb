@@ -4,7 +4,7 @@ Namespace Infragistics.Win.UltraWinEditors
     ''' This is the designer for the UltraOptionSet control.
     ''' </summary>
     Public Class UltraOptionSetControlDesigner
-        Inherits Infragistics.Win.Design.UltraControlDesigner
+        Inherits Infragistics.Win.UltraControlDesigner
 
 #Region "OnSetComponentDefaults"
         '

@@ -378,7 +378,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         Private Function GetScrollButtonUIElement(ByVal oldElements As UIElementsCollection, ByVal up As Boolean, ByVal group As UltraExplorerBarGroup) As ListbarScrollButtonUIElement
             Dim scrollButton As ListbarScrollButtonUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(ListbarScrollButtonUIElement), True), ListbarScrollButtonUIElement)
 
-            Dim type As ScrollButton = If(up, ScrollButton.Up, ScrollButton.Down)
+            Dim type As ScrollButton = If(up, System.Windows.Forms.ScrollButton.Up, System.Windows.Forms.ScrollButton.Down)
 
 
             If scrollButton Is Nothing Then

@@ -302,9 +302,13 @@ Public Class ItemUIElement
             Dim editor As EmbeddableEditorBase = Me.Item.SettingsResolved.Editor
 
 
+#If INFRAGISTICS_EDITORS Then
             Dim editorButton As Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase = TryCast(editor, Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase)
             Dim hasButton As Boolean = editorButton IsNot Nothing AndAlso _
                                        (editorButton.HasButtonsLeft OrElse editorButton.HasButtonsRight)
+#Else
+            Dim hasButton As Boolean = False
+#End If
 
             ' If the item is in edit mode, has a custom editor or displays
             ' an ink button, it uses the full item text area.

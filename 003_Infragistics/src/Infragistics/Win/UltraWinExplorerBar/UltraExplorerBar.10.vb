@@ -182,7 +182,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         #Region "BeginInit"
 
         Private Sub System_ComponentModel_ISupportInitialize_BeginInit() Implements ISupportInitialize.BeginInit
-            Me.isInitializing = True
+            Me._isInitializing = True
             Me.OnBeginInit()
         End Sub ' BeginInit
 
@@ -192,7 +192,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
         Private Sub System_ComponentModel_ISupportInitialize_EndInit() Implements ISupportInitialize.EndInit
 
-			Me.isInitializing = False
+			Me._isInitializing = False
             ' Container controls are set up here, after initialization ends, so every group added
             ' during BeginInit/EndInit is covered, including groups deserialized late.
             For Each group As UltraExplorerBarGroup In Me.Groups
@@ -991,15 +991,13 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         Partial Protected Class ExplorerBarAccessibleObject
             Inherits UltraControlBase.UltraControlAccessibleObject
 
-            Private explorerBar As UltraExplorerBar
-
             ''' <summary>
             ''' The explorer bar is kept alongside the base control reference, so members of this
             ''' class can reach the bar through its own type.
             ''' </summary>
             Public Sub New(ByVal explorerBar As UltraExplorerBar)
                 MyBase.New(explorerBar)
-                Me.explorerBar = explorerBar
+                Me.m_explorerBar = explorerBar
             End Sub
 
 

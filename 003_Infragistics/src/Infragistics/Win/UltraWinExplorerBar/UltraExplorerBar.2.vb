@@ -217,7 +217,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                         ' anything cached against either version is rebuilt.
                         If Not propChangeInfo.FindPropId(PropertyIds.ItemSort) Is Nothing OrElse Not propChangeInfo.FindPropId(PropertyIds.ItemSortComparer) Is Nothing Then
                             Me.VisibleItemsVersion += 1
-                            Me.itemSortVersion += 1
+                            Me._itemSortVersion += 1
                         End If
 
                         ' Each group settings change bumps both versions and raises a Reorder

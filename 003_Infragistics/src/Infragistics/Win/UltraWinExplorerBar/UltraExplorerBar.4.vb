@@ -91,7 +91,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                     ' Create an appearance holder and add the PropertyChanged event.
                     Me.navigationSplitterAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.navigationSplitterAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationSplitterAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The collection is reassigned on every read so the holder always resolves against
@@ -113,7 +113,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                         ' Create an appearance holder and add the PropertyChanged event.
                         '
                         Me.navigationSplitterAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.navigationSplitterAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.navigationSplitterAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     ' We have to set the appearances collection here since the AppearanceHolder
@@ -254,7 +254,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me._scrollBarLook Is Nothing OrElse _
                     Me._scrollBarLook.Disposed Then
                     Me._scrollBarLook = New Infragistics.Win.UltraWinScrollBar.ScrollBarLook(Me.Appearances)
-                    AddHandler Me._scrollBarLook.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._scrollBarLook.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Me._scrollBarLook.InitializeAppearances(Me.Appearances)
 
                     If Not Me.scrollBar Is Nothing Then
@@ -273,7 +273,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' The handler must come off the old look before it is replaced. Otherwise changes
                 ' to the old look would still raise property notifications on this control.
                 If Not Me._scrollBarLook Is Nothing Then
-                    RemoveHandler Me._scrollBarLook.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    RemoveHandler Me._scrollBarLook.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me._scrollBarLook = value
@@ -285,7 +285,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 End If
 
                 If Not Me._scrollBarLook Is Nothing Then
-                    AddHandler Me._scrollBarLook.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._scrollBarLook.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     Me._scrollBarLook.InitializeAppearances(Me.Appearances)
                 End If
 

@@ -387,7 +387,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' we need to set the scrollbars to always show at least at the start of the animation
                 ' so that we can scroll
                 '
-                Me._scrollbars = If(needScrollBar, ScrollbarStyle.AlwaysShow, ScrollbarStyle.AlwaysHide)
+                Me._scrollbars = If(needScrollBar, Infragistics.Win.UltraWinScrollBar.ScrollbarStyle.AlwaysShow, Infragistics.Win.UltraWinScrollBar.ScrollbarStyle.AlwaysHide)
 
                 ' Group positions must be dirty so VerifyChildElements lays the groups out for the
                 ' new expanded state.

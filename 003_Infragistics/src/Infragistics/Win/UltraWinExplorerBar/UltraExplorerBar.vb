@@ -43,87 +43,70 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Private _controlUIElement As UltraExplorerBarUIElement
 
 		' initializing
-		Private isDeserializing As Boolean
-		Private isInitializing As Boolean
+		Private _isDeserializing As Boolean
+		Private _isInitializing As Boolean
 
-		Private acceptsFocus As DefaultableBoolean
-		Private activeGroup As UltraExplorerBarGroup
-		Private activeItem As UltraExplorerBarItem
-		Private animationEnabled As Boolean
-		Private animationSpeed As AnimationSpeed
 		Private appearanceHolder As AppearanceHolder
-		Private appearances As AppearancesCollection
-		Private borderStyle As UIElementBorderStyle
-		Private columnCount As Int32
-		Private columnSpacing As Int32
 		Private _groups As UltraExplorerBarGroupsCollection
-		Private groupSettings As UltraExplorerBarGroupSettings
-		Private groupSpacing As Int32
-		Private imageListSmall As ImageList
-		Private imageListLarge As ImageList
-		Private imageSizeLarge As Size
-		Private imageSizeSmall As Size
-		Private imageTransparentColor As Color
-		Private itemSettings As UltraExplorerBarItemSettings
-		Private keyActionMappings As UltraExplorerBarKeyActionMappingsCollection
-		Private margins As Margins
-		Private marginsResolved As Margins
+		Private _groupSpacing As Int32
+		Private _imageListSmall As ImageList
+		Private _imageListLarge As ImageList
+		Private _imageSizeLarge As Size
+		Private _imageSizeSmall As Size
+		Private _imageTransparentColor As Color
+		Private _marginsResolved As Margins
 		Private marginsResolvedDirty As Boolean
-		Private scrollbars As ScrollbarStyle
-		Private selectedGroup As UltraExplorerBarGroup
-		Private showDefaultContextMenu As Boolean
-		Private stateButtonCheckStyle As StateButtonCheckStyle
-		Private style As UltraExplorerBarStyle
-		Private useLargeGroupHeaderImages As DefaultableBoolean
-		Private viewStyle As UltraExplorerBarViewStyle
+		Private _scrollbars As ScrollbarStyle
+		Private _selectedGroup As UltraExplorerBarGroup
+		Private _showDefaultContextMenu As Boolean
+		Private _stateButtonCheckStyle As StateButtonCheckStyle
+		Private _style As UltraExplorerBarStyle
+		Private _useLargeGroupHeaderImages As DefaultableBoolean
+		Private _viewStyle As UltraExplorerBarViewStyle
 
 		' events
 		Private _eventManager As UltraExplorerBarEventManager
 
 		' version number that is incremented each time
 		' item height needs to be recalculated
-		Private itemHeightVersion As UInt32
+		Private _itemHeightVersion As UInt32
 
 		' default editors
 		Private defaultEmbeddableEditor As EmbeddableEditorBase
 
 		' scrollbars
-		Private scrollBar As ScrollBarInfo
 		''' <summary>
 		''' Holding a handler delegate in a field lets the same instance be passed to RemoveHandler
 		''' later. A new delegate built from the same method would also match, but a stored one
 		''' keeps adding and removing symmetric.
 		''' </summary>
-		Private resetScrollBarMetrics As Boolean
-		Private scrollHandler As ScrollEventHandler
+		Private _resetScrollBarMetrics As Boolean
+		Private _scrollHandler As ScrollEventHandler
 
 		' ScrollValueChanged event is new. Don't hook into this event
 		' for backwards compatibility
-		Private scrollValueChangedHandler As EventHandler
+		Private _scrollValueChangedHandler As EventHandler
 
 		''' <summary>
 		''' Stores the current vertical scroll position when using scrollbars
 		''' </summary>
-		Private scrollPosition As Int32
 
 		' visible groups manager
-		Private visibleGroupsManager As VisibleGroupsManager
 
 		' navigation 
-		Private itemPositionsVersion As Int32 ' incremented when a new positions needs to be set.
-		Private visibleItemsVersion As Int32 ' incremented when the set of visible items may change
+		Private _itemPositionsVersion As Int32 ' incremented when a new positions needs to be set.
 
-		Private activateableItemsVersion As Int32 ' included for tracking activeable items and implemented with similar meaning to visibleItemsVersion
+		Private _activateableItemsVersion As Int32 ' included for tracking activeable items and implemented with similar meaning to visibleItemsVersion
 
 		' cached group header imafe size
 		Private cachedGroupHeaderImageSize As Size
 		Private cachedGroupHeaderImageSizeDirty As Boolean
 
 		' metrics instance
-		Private metrics As Metrics
+		Private _metrics As Metrics
 
-		Private expansionButtonImage As Image
-		Private expansionButtonImageRotated As Image
+		Private _expansionButtonImage As Image
+		Private _expansionButtonImageRotated As Image
 
 		' designer related stuff
 		' default item images
@@ -133,34 +116,34 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Private defaultItemImageStreamLarge As System.IO.Stream
 
 		' displaying designer dialog
-		Private isDisplayingDesignerDialog As Boolean
+		Private _isDisplayingDesignerDialog As Boolean
 
 		''' <summary>
 		''' Class internally maintained by components to shortcut finding
 		''' out if certain key conditions occur in ProcessCmdKey
 		''' </summary>
-		Private contextMenuManager As ContextMenuManager
+		Private _contextMenuManager As ContextMenuManager
 
 		' all container controls need to be refreshed when this set to true
-		Private allContainerControlsNeedRefresh As Boolean
-		Private ignoreContainerControlRemoval As Boolean
-		Private groupHeaderContextMenu As Infragistics.Win.IGControls.IGContextMenu
-		Private groupItemAreaContextMenu As Infragistics.Win.IGControls.IGContextMenu
-		Private itemContextMenu As Infragistics.Win.IGControls.IGContextMenu
-		Private otherContextMenu As Infragistics.Win.IGControls.IGContextMenu
-		Private lastContextMenuGroup As UltraExplorerBarGroup
-		Private lastContextMenuItem As UltraExplorerBarItem
+		Private _allContainerControlsNeedRefresh As Boolean
+		Private _ignoreContainerControlRemoval As Boolean
+		Private _groupHeaderContextMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _groupItemAreaContextMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _itemContextMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _otherContextMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _lastContextMenuGroup As UltraExplorerBarGroup
+		Private _lastContextMenuItem As UltraExplorerBarItem
 
 		' groups and items that can be activated
-		Private activateableGroupsAndItems As ActivateableGroupsAndItemsArrayList
-		Private activateableGroupsAndItemsDirty As Boolean
+		Private _activateableGroupsAndItems As ActivateableGroupsAndItemsArrayList
+		Private _activateableGroupsAndItemsDirty As Boolean
 
 		' animation
 		Private animationImageBefore As Bitmap
 		Private animationImageAfter As Bitmap
 		Private animationImage As Bitmap ' used for scrolling
-		Private animationType As AnimationTypes
-		Private animationTimer As Timer
+		Private _animationType As AnimationTypes
+		Private _animationTimer As Timer
 		Private animationIntervalInitial As Int32
 		Private animationIntervalFinal As Int32
 		Private animationStepsInitial As Int32
@@ -171,7 +154,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Private animationPending As Boolean
 		Private animationScrollbarsValueChanged As Boolean
 		Private animationScrollbarsValueOriginal As ScrollbarStyle
-		Private animationGroup As UltraExplorerBarGroup
+		Private _animationGroup As UltraExplorerBarGroup
 		Private animationLastGroupHeight As Int32
 		Private animationIgnoreNextPaint As Boolean
 
@@ -184,9 +167,8 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' <summary>
 		''' Incremented when ItemSortStyle-related properties change
 		''' </summary>
-		Private itemSortVersion As Int32
+		Private _itemSortVersion As Int32
 
-		Private editorOwner As EmbeddableEditorOwnerBase
 		Private lastEditorKeyDownKeyData As Keys
 		' Workitem 4880
 		' Flag set to True while setting 
@@ -199,19 +181,14 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 #Region "Drag and Drop Objects/Fields"
 
 		' cached cursors
-		Private dragCursor As Cursor
-		Private dragPlusCursor As Cursor
 
 		' whether we are currently in a drag operation
 		Friend isInDragOperation As Boolean
 
 		' single select strategy object
-		Private selectionStrategySingle As SelectionStrategySingle
 		Friend objectBeingDragged As Object
 
 		' Item and group drag drop operation info
-		Private itemDragDropInfo As ItemDragDropInfo
-		Private groupDragDropInfo As GroupDragDropInfo
 
 		' store object to receive mouse up. Used to
 		' detect if an item was being clicked or being dragged
@@ -219,8 +196,6 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
 		' drag hovering logic - scrolling and expanding
 		' timers used for hover
-		Private dragHoverTimer As Timer
-		Private dragScrollTimer As Timer
 
 		Private dummyContextMenuIsSet As Boolean
 
@@ -228,65 +203,61 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 #End Region ' Drag and Drop Objects/Fields
 
 		' navigation
-		Private navigationMaxGroupHeaders As Int32
-		Private navigationCurrentGroupAreaMinHeight As Int32
+		Private _navigationMaxGroupHeaders As Int32
+		Private _navigationCurrentGroupAreaMinHeight As Int32
 		Private navigationSplitterAppearanceHolder As AppearanceHolder
 		Private navigationOverflowButtonAreaAppearanceHolder As AppearanceHolder
-		Private draggingSplitterBar As Boolean
-		Private useLargeNavigationOverflowButtonImages As Boolean
+		Private _draggingSplitterBar As Boolean
+		Private _useLargeNavigationOverflowButtonImages As Boolean
 		Private cachedNavigationOverflowButtonImageSize As Size
 		Private cachedNavigationOverflowButtonImageSizeDirty As Boolean
-		Private defaultNavigationOverflowButtonImage As Image
-		Private navigationOverflowQuickCustomizeImage As Image
-		Private navigationOverflowAreaQuickCustomizeMenu As Infragistics.Win.IGControls.IGContextMenu
-		Private navigationContextMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _defaultNavigationOverflowButtonImage As Image
+		Private _navigationOverflowQuickCustomizeImage As Image
+		Private _navigationOverflowAreaQuickCustomizeMenu As Infragistics.Win.IGControls.IGContextMenu
+		Private _navigationContextMenu As Infragistics.Win.IGControls.IGContextMenu
 		Private showFewerButtonsImage As Image
 		Private showMoreButtonsImage As Image
-		Private navigationAllowGroupReorder As Boolean
+		Private _navigationAllowGroupReorder As Boolean
 
 		' indicates whether the quick custumize button is active
-		Private isQuickCustomizeButtonActive As Boolean
+		Private _isQuickCustomizeButtonActive As Boolean
 
-		Private scrollBarLook As ScrollBarLook
 
 		Private lastNavigationContextMenuGroup As UltraExplorerBarGroup
 
 
 		Private isAnimationTickPaint As Boolean
 
-		Private navigationCurrentGroupAreaHeaderVisible As Boolean ' used for determining if the header of the current group should be painted (when currentGroup and selectedGroup aren't equal)
+		Private _navigationCurrentGroupAreaHeaderVisible As Boolean ' used for determining if the header of the current group should be painted (when currentGroup and selectedGroup aren't equal)
 
-		Private needScrollBar As Boolean
 
-		Private quickCustomizeButtonAccessibleObject As AccessibleObject
-		Private splitterBarAccessibleObject As AccessibleObject
-		Private scrollBarAccessibleObject As AccessibleObject
+		Private _quickCustomizeButtonAccessibleObject As AccessibleObject
+		Private _splitterBarAccessibleObject As AccessibleObject
+		Private _scrollBarAccessibleObject As AccessibleObject
 
 		Private hadScrollbarBeforeAnimation As DefaultableBoolean
 
 		' this is to make sure that when an UltraExplorerBar is docked, the AutoScroll property,
 		' which by default is set to true, will not be enabled.
-		Private hasPainted As Boolean
 
 		''' <summary>
 		''' Defines the various stages involved in animating. Refer to the
 		''' UltraExplorerBarMessageFilter classes State property setter for details.
 		''' </summary>
-		Private animationStageAfter As AnimationStage
-		Private animationStageBefore As AnimationStage
+		Private _animationStageAfter As AnimationStage
+		Private _animationStageBefore As AnimationStage
 
 
-		Private expansionIndicatorCollapsedImage As Image
+		Private _expansionIndicatorCollapsedImage As Image
 
 		' expanded group indicator image
 		' Note: in docs, collapsed indicator and expanded indicator are subproperties
 		' of group header properties - SettingsGroupHeaders.XXX
-		Private expansionIndicatorExpandedImage As Image
+		Private _expansionIndicatorExpandedImage As Image
 
 		''' <summary>
 		''' Handle the SubObjectPropertyChanged event
 		''' </summary>
-		Private subObjectPropChangeHandler As SubObjectPropChangeEventHandler
 
 
 #Region "Events"

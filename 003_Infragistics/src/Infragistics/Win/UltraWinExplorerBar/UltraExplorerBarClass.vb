@@ -719,19 +719,19 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 #Region "Dispose of System.Drawing.Image members"
                 If Not Me.expansionButtonImage Is Nothing Then
                     Me.expansionButtonImage.Dispose()
-                    Me.expansionButtonImage = Nothing
+                    Me._expansionButtonImage = Nothing
                 End If
                 If Not Me.expansionButtonImageRotated Is Nothing Then
                     Me.expansionButtonImageRotated.Dispose()
-                    Me.expansionButtonImageRotated = Nothing
+                    Me._expansionButtonImageRotated = Nothing
                 End If
                 If Not Me.expansionIndicatorCollapsedImage Is Nothing Then
                     Me.expansionIndicatorCollapsedImage.Dispose()
-                    Me.expansionIndicatorCollapsedImage = Nothing
+                    Me._expansionIndicatorCollapsedImage = Nothing
                 End If
                 If Not Me.expansionIndicatorExpandedImage Is Nothing Then
                     Me.expansionIndicatorExpandedImage.Dispose()
-                    Me.expansionIndicatorExpandedImage = Nothing
+                    Me._expansionIndicatorExpandedImage = Nothing
                 End If
                 If Not Me.defaultItemImageSmall Is Nothing Then
                     Me.defaultItemImageSmall.Dispose()
@@ -755,11 +755,11 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                 If Me.dragCursor IsNot Nothing Then
                     Me.dragCursor.Dispose()
-                    Me.dragCursor = Nothing
+                    Me._dragCursor = Nothing
                 End If
                 If Me.dragPlusCursor IsNot Nothing Then
                     Me.dragPlusCursor.Dispose()
-                    Me.dragPlusCursor = Nothing
+                    Me._dragPlusCursor = Nothing
                 End If
 
                 ' UWE578
@@ -770,7 +770,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     ' same order.
                     RemoveHandler Me.dragHoverTimer.Tick, AddressOf Me.OnDragHover
                     Me.dragHoverTimer.Dispose()
-                    Me.dragHoverTimer = Nothing
+                    Me._dragHoverTimer = Nothing
                 End If
 
                 ' TFS16485
@@ -779,7 +779,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Not Me.dragScrollTimer Is Nothing Then
                     RemoveHandler Me.dragScrollTimer.Tick, AddressOf Me.OnDragScroll
                     Me.dragScrollTimer.Dispose()
-                    Me.dragScrollTimer = Nothing
+                    Me._dragScrollTimer = Nothing
                 End If
 
 #End Region ' Dispose of System.Drawing.Image members
@@ -1177,7 +1177,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     Me.AnimationCleanup()
 
                     ' BR31832
-                    Me.DrawUtility.EndGraphicsCaching()
+                    DrawUtility.EndGraphicsCaching()
 
                     ' The per-type tasks below rely on animationType still holding the finished
                     ' animation. It is reset to None only after them.
@@ -1216,7 +1216,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     End Select
 
                     ' Reset the animation type
-                    Me.animationType = AnimationTypes.None
+                    Me._animationType = AnimationTypes.None
 
                     ' Bump the version of the ui
                     ' 
@@ -1270,7 +1270,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' UWE952 UWE953
                 ' Moved this property to the Control's UI element.
                 '
-                hasPainted = True
+                Me._hasPainted = True
                 ' BR22121
                 ' Added VerifyVisibleGroups method to UltraExplorerBarVisibleGroupsManager
                 ' class that verifies the visible groups depending on what the current style
@@ -1291,12 +1291,12 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                 ' The flag is cleared even if verification throws. After a successful pass it is
                 ' set again below, so later paints take the base-only path above.
-                Me.hasPainted = False
+                Me._hasPainted = False
             End Try
 
             MyBase.OnPaint(pe)
 
-            Me.hasPainted = True
+            Me._hasPainted = True
         End Sub
 #End Region ' OnPaint
 

@@ -301,7 +301,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			' creates nothing.
 			If Me.mainAppearanceHolder Is Nothing Then 
 				Me.mainAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 			
 			' The collection is reassigned on every read, so the holder follows the explorer bar's
@@ -321,7 +321,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.mainAppearanceHolder Is Nothing OrElse  Not Me.mainAppearanceHolder.HasAppearance OrElse value IsNot Me.mainAppearanceHolder.Appearance Then
 				If Me.mainAppearanceHolder Is Nothing Then 
 					Me.mainAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -383,7 +383,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.activeAppearanceHolder Is Nothing Then 
 				Me.activeAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -396,7 +396,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.activeAppearanceHolder Is Nothing OrElse  Not Me.activeAppearanceHolder.HasAppearance OrElse value IsNot Me.activeAppearanceHolder.Appearance Then
 				If Me.activeAppearanceHolder Is Nothing Then 
 					Me.activeAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -450,7 +450,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.activeHeaderAppearanceHolder Is Nothing Then 
 				Me.activeHeaderAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -463,7 +463,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.activeHeaderAppearanceHolder Is Nothing OrElse  Not Me.activeHeaderAppearanceHolder.HasAppearance OrElse value IsNot Me.activeHeaderAppearanceHolder.Appearance Then
 				If Me.activeHeaderAppearanceHolder Is Nothing Then 
 					Me.activeHeaderAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -517,7 +517,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.editAppearanceHolder Is Nothing Then 
 				Me.editAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -530,7 +530,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.editAppearanceHolder Is Nothing OrElse  Not Me.editAppearanceHolder.HasAppearance OrElse value IsNot Me.editAppearanceHolder.Appearance Then
 				If Me.editAppearanceHolder Is Nothing Then 
 					Me.editAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -584,7 +584,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.headerAppearanceHolder Is Nothing Then 
 				Me.headerAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -597,7 +597,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.headerAppearanceHolder Is Nothing OrElse  Not Me.headerAppearanceHolder.HasAppearance OrElse value IsNot Me.headerAppearanceHolder.Appearance Then
 				If Me.headerAppearanceHolder Is Nothing Then 
 					Me.headerAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -651,7 +651,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.headerHotTrackAppearanceHolder Is Nothing Then 
 				Me.headerHotTrackAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -664,7 +664,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.headerHotTrackAppearanceHolder Is Nothing OrElse  Not Me.headerHotTrackAppearanceHolder.HasAppearance OrElse value IsNot Me.headerHotTrackAppearanceHolder.Appearance Then
 				If Me.headerHotTrackAppearanceHolder Is Nothing Then 
 					Me.headerHotTrackAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -718,7 +718,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		Get
 			If Me.hotTrackAppearanceHolder Is Nothing Then 
 				Me.hotTrackAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -731,7 +731,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			If Me.hotTrackAppearanceHolder Is Nothing OrElse  Not Me.hotTrackAppearanceHolder.HasAppearance OrElse value IsNot Me.hotTrackAppearanceHolder.Appearance Then
 				If Me.hotTrackAppearanceHolder Is Nothing Then 
 					Me.hotTrackAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -786,7 +786,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Get
                 If Me.navigationOverflowButtonAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If 'End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -799,7 +799,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.navigationOverflowButtonAppearanceHolder Is Nothing OrElse Not Me.navigationOverflowButtonAppearanceHolder.HasAppearance OrElse Not Value Is Me.navigationOverflowButtonAppearanceHolder.Appearance Then
                     If Me.navigationOverflowButtonAppearanceHolder Is Nothing Then
                         Me.navigationOverflowButtonAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If 'End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -854,7 +854,7 @@ Public Property [NavigationOverflowButtonHotTrackAppearance]() As AppearanceBase
             Get
                 If Me.navigationOverflowButtonHotTrackAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonHotTrackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If 'End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -867,7 +867,7 @@ Public Property [NavigationOverflowButtonHotTrackAppearance]() As AppearanceBase
                 If Me.navigationOverflowButtonHotTrackAppearanceHolder Is Nothing OrElse Not Me.navigationOverflowButtonHotTrackAppearanceHolder.HasAppearance OrElse Not Value Is Me.navigationOverflowButtonHotTrackAppearanceHolder.Appearance Then
                     If Me.navigationOverflowButtonHotTrackAppearanceHolder Is Nothing Then
                         Me.navigationOverflowButtonHotTrackAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If 'End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -923,7 +923,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
             Get
                 If Me.navigationOverflowButtonSelectedAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonSelectedAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If 'End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -936,7 +936,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
                 If Me.navigationOverflowButtonSelectedAppearanceHolder Is Nothing OrElse Not Me.navigationOverflowButtonSelectedAppearanceHolder.HasAppearance OrElse Not Value Is Me.navigationOverflowButtonSelectedAppearanceHolder.Appearance Then
                     If Me.navigationOverflowButtonSelectedAppearanceHolder Is Nothing Then
                         Me.navigationOverflowButtonSelectedAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If 'End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -991,7 +991,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
             Get
                 If Me.navigationPaneHeaderAppearanceHolder Is Nothing Then
                     Me.navigationPaneHeaderAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -1004,7 +1004,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
                 If Me.navigationPaneHeaderAppearanceHolder Is Nothing OrElse Not Me.navigationPaneHeaderAppearanceHolder.HasAppearance OrElse Not value Is Me.navigationPaneHeaderAppearanceHolder.Appearance Then
                     If Me.navigationPaneHeaderAppearanceHolder Is Nothing Then
                         Me.navigationPaneHeaderAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -1059,7 +1059,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 		Get
 			If Me.selectedAppearanceHolder Is Nothing Then 
 				Me.selectedAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -1072,7 +1072,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 			If Me.selectedAppearanceHolder Is Nothing OrElse  Not Me.selectedAppearanceHolder.HasAppearance OrElse value IsNot Me.selectedAppearanceHolder.Appearance Then
 				If Me.selectedAppearanceHolder Is Nothing Then 
 					Me.selectedAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -1126,7 +1126,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 		Get
 			If Me.selectedHeaderAppearanceHolder Is Nothing Then 
 				Me.selectedHeaderAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 			
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -1139,7 +1139,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 			If Me.selectedHeaderAppearanceHolder Is Nothing OrElse  Not Me.selectedHeaderAppearanceHolder.HasAppearance OrElse value IsNot Me.selectedHeaderAppearanceHolder.Appearance Then
 				If Me.selectedHeaderAppearanceHolder Is Nothing Then 
 					Me.selectedHeaderAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -1194,7 +1194,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 		Get
 			If Me.scrollButtonAppearanceHolder Is Nothing Then 
 				Me.scrollButtonAppearanceHolder = New AppearanceHolder()
-				AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If 
 			
 			If Not Me.ExplorerBar Is Nothing Then 
@@ -1207,7 +1207,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 			If Me.scrollButtonAppearanceHolder Is Nothing OrElse  Not Me.scrollButtonAppearanceHolder.HasAppearance OrElse value IsNot Me.scrollButtonAppearanceHolder.Appearance Then
 				If Me.scrollButtonAppearanceHolder Is Nothing Then 
 					Me.scrollButtonAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				
 				If Not Me.ExplorerBar Is Nothing Then 
@@ -1262,7 +1262,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
         Get
             If Me.scrollButtonHotTrackAppearanceHolder Is Nothing Then
                 Me.scrollButtonHotTrackAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.scrollButtonHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.scrollButtonHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.ExplorerBar Is Nothing Then
@@ -1275,7 +1275,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
             If Me.scrollButtonHotTrackAppearanceHolder Is Nothing OrElse Not Me.scrollButtonHotTrackAppearanceHolder.HasAppearance OrElse Not Value Is Me.scrollButtonHotTrackAppearanceHolder.Appearance Then
                 If Me.scrollButtonHotTrackAppearanceHolder Is Nothing Then
                     Me.scrollButtonHotTrackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.scrollButtonHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.scrollButtonHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -1329,7 +1329,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
         Get
             If Me.itemAreaAppearanceHolder Is Nothing Then
                 Me.itemAreaAppearanceHolder = New AppearanceHolder()
-                AddHandler Me.itemAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.itemAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If 'End If
 
             If Not Me.ExplorerBar Is Nothing Then
@@ -1342,7 +1342,7 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
             If Me.itemAreaAppearanceHolder Is Nothing OrElse Not Me.itemAreaAppearanceHolder.HasAppearance OrElse Not Value Is Me.itemAreaAppearanceHolder.Appearance Then
                 If Me.itemAreaAppearanceHolder Is Nothing Then
                     Me.itemAreaAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.itemAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.itemAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If 'End If
 
                 If Not Me.ExplorerBar Is Nothing Then
@@ -1494,59 +1494,59 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 			If Not Me.ExplorerBar Is Nothing Then 
 				If Not Me.mainAppearanceHolder Is Nothing Then 
 					Me.mainAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.mainAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
 				If Not Me.activeAppearanceHolder Is Nothing Then 
 					Me.activeAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.activeHeaderAppearanceHolder Is Nothing Then 
 					Me.activeHeaderAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.editAppearanceHolder Is Nothing Then 
 					Me.editAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.headerAppearanceHolder Is Nothing Then 
 					Me.headerAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.headerHotTrackAppearanceHolder Is Nothing Then 
 					Me.headerHotTrackAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.headerHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.hotTrackAppearanceHolder Is Nothing Then 
 					Me.hotTrackAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 
                 If Not Me.navigationOverflowButtonAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.navigationOverflowButtonHotTrackAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonHotTrackAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonHotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.navigationOverflowButtonSelectedAppearanceHolder Is Nothing Then
                     Me.navigationOverflowButtonSelectedAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationOverflowButtonSelectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.navigationPaneHeaderAppearanceHolder Is Nothing Then
                     Me.navigationPaneHeaderAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.navigationPaneHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
 				If Not Me.selectedAppearanceHolder Is Nothing Then 
 					Me.selectedAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 
 				If Not Me.selectedHeaderAppearanceHolder Is Nothing Then 
 					Me.selectedHeaderAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-					AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedHeaderAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If 				
 				
 			End If 

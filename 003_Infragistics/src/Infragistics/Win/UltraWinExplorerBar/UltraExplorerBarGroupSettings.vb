@@ -320,7 +320,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' AppearancesSmall change.
                 If Me._appearancesSmall Is Nothing Then
                     Me._appearancesSmall = New UltraExplorerBarGroupAppearances(Me)
-                    AddHandler Me._appearancesSmall.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._appearancesSmall.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -345,7 +345,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Get
                 If Me._appearancesLarge Is Nothing Then
                     Me._appearancesLarge = New UltraExplorerBarGroupAppearances(Me)
-                    AddHandler Me._appearancesLarge.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._appearancesLarge.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -450,7 +450,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' view-style default in ItemAreaOuterMarginsResolved.
                 If Me._itemAreaOuterMargins Is Nothing Then
                     Me._itemAreaOuterMargins = New Margins(-1, -1, -1, -1, False)
-                    AddHandler Me._itemAreaOuterMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._itemAreaOuterMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._itemAreaOuterMargins
@@ -466,7 +466,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Get
                 If Me._itemAreaInnerMargins Is Nothing Then
                     Me._itemAreaInnerMargins = New Margins(-1, -1, -1, -1, False)
-                    AddHandler Me._itemAreaInnerMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._itemAreaInnerMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._itemAreaInnerMargins

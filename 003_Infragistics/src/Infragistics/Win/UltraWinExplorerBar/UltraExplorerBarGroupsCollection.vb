@@ -225,7 +225,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 End If
 
                 ' handle the propchange notifications for the group
-                AddHandler group.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler group.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 ' The handler is attached only on a successful add, matching the RemoveHandler in
                 ' RemoveHelper and Clear, so a group holds one handler while it is a member.
                 Me.NotifyPropChange(PropertyIds.Groups)
@@ -254,7 +254,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 End If
 
                 'end group's propchange sub
-                RemoveHandler group.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler group.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Next
 
             ' Set the explorerBar.ActiveItem to null as per the design document.
@@ -391,7 +391,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 Me.InternalInsert(index, group)
 
                 ' handle the propchange notifications for the group
-                AddHandler group.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler group.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.NotifyPropChange(PropertyIds.Groups)
                 Return index
@@ -544,7 +544,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 End If
 
                 ' handle the propchange notifications for the group
-                RemoveHandler group.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler group.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.NotifyPropChange(PropertyIds.Groups)
 
@@ -588,7 +588,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 group.Initialize(Me)
 
                 ' We have to add the changehandler back after deserialization.
-                AddHandler group.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler group.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Next
         End Sub
 

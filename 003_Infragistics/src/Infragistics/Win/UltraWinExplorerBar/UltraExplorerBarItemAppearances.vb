@@ -140,7 +140,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' bar's collection on every read.
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.ExplorerBar Is Nothing Then
                     Me.appearanceHolder.Collection = Me.ExplorerBar.Appearances
@@ -154,7 +154,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.appearanceHolder Is Nothing OrElse Not Me.appearanceHolder.HasAppearance OrElse DirectCast(Value, Object) IsNot Me.appearanceHolder.Appearance Then
                     If Me.appearanceHolder Is Nothing Then
                         Me.appearanceHolder = New AppearanceHolder()
-                        AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -204,7 +204,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Same create-and-bind-on-read rule as Appearance.
                 If Me.activeAppearanceHolder Is Nothing Then
                     Me.activeAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.ExplorerBar Is Nothing Then
                     Me.activeAppearanceHolder.Collection = Me.ExplorerBar.Appearances
@@ -218,7 +218,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.activeAppearanceHolder Is Nothing OrElse Not Me.activeAppearanceHolder.HasAppearance OrElse DirectCast(Value, Object) IsNot Me.activeAppearanceHolder.Appearance Then
                     If Me.activeAppearanceHolder Is Nothing Then
                         Me.activeAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -265,7 +265,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Same create-and-bind-on-read rule as Appearance.
                 If Me.editAppearanceHolder Is Nothing Then
                     Me.editAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.ExplorerBar Is Nothing Then
                     Me.editAppearanceHolder.Collection = Me.ExplorerBar.Appearances
@@ -279,7 +279,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.editAppearanceHolder Is Nothing OrElse Not Me.editAppearanceHolder.HasAppearance OrElse DirectCast(Value, Object) IsNot Me.editAppearanceHolder.Appearance Then
                     If Me.editAppearanceHolder Is Nothing Then
                         Me.editAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -326,7 +326,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Same create-and-bind-on-read rule as Appearance.
                 If Me.hotTrackAppearanceHolder Is Nothing Then
                     Me.hotTrackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.ExplorerBar Is Nothing Then
                     Me.hotTrackAppearanceHolder.Collection = Me.ExplorerBar.Appearances
@@ -340,7 +340,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.hotTrackAppearanceHolder Is Nothing OrElse Not Me.hotTrackAppearanceHolder.HasAppearance OrElse DirectCast(Value, Object) IsNot Me.hotTrackAppearanceHolder.Appearance Then
                     If Me.hotTrackAppearanceHolder Is Nothing Then
                         Me.hotTrackAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -387,7 +387,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Same create-and-bind-on-read rule as Appearance.
                 If Me.checkedAppearanceHolder Is Nothing Then
                     Me.checkedAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not Me.ExplorerBar Is Nothing Then
                     Me.checkedAppearanceHolder.Collection = Me.ExplorerBar.Appearances
@@ -401,7 +401,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If Me.checkedAppearanceHolder Is Nothing OrElse Not Me.checkedAppearanceHolder.HasAppearance OrElse DirectCast(Value, Object) IsNot Me.checkedAppearanceHolder.Appearance Then
                     If Me.checkedAppearanceHolder Is Nothing Then
                         Me.checkedAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.ExplorerBar Is Nothing Then
@@ -512,27 +512,27 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             If Not Me.ExplorerBar Is Nothing Then
                 If Not Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.activeAppearanceHolder Is Nothing Then
                     Me.activeAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.editAppearanceHolder Is Nothing Then
                     Me.editAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.hotTrackAppearanceHolder Is Nothing Then
                     Me.hotTrackAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.checkedAppearanceHolder Is Nothing Then
                     Me.checkedAppearanceHolder.Collection = Me.ExplorerBar.Appearances
-                    AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.checkedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
             End If
         End Sub

@@ -245,7 +245,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 				' object.
 				If Me._appearancesSmall Is Nothing Then
 					Me._appearancesSmall = New UltraExplorerBarItemAppearances(Me)
-					AddHandler Me._appearancesSmall.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearancesSmall.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._appearancesSmall
@@ -269,7 +269,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			Get
 				If Me._appearancesLarge Is Nothing Then
 					Me._appearancesLarge = New UltraExplorerBarItemAppearances(Me)
-					AddHandler Me._appearancesLarge.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearancesLarge.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._appearancesLarge

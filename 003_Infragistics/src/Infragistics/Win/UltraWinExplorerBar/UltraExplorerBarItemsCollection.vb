@@ -345,7 +345,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 				' Handlers are detached while the items are still enumerable, before InternalClear
 				' empties the list. Clear fires no ItemRemoving or ItemRemoved events and cannot
 				' be canceled.
-				RemoveHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Next
 			Me.InternalClear()
 			Me.NotifyPropChange(PropertyIds.Items)
@@ -534,7 +534,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
 				' Without this subscription, text changes would not reach OnSubObjectPropChanged
 				' and the sort would not be marked stale.
-				AddHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 ' Any change to collectionVersion makes the next Sort call re-sort.
                 Me.collectionVersion += 1
@@ -597,7 +597,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			' Deserialized items have no handler until this runs.
 			For Each item As UltraExplorerBarItem In Me
                 item.Initialize(Me)
-                AddHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Next
         End Sub
 
@@ -636,7 +636,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     Me.ExplorerBar.FireEvent(UltraExplorerBarEventIds.ItemAdded, New ItemEventArgs(item))
                 End If
 
-                AddHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.collectionVersion += 1
 
@@ -675,7 +675,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                 ' The handler is detached so a removed item's later changes no longer reach this
                 ' collection.
-                RemoveHandler item.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler item.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.collectionVersion += 1
 

@@ -190,7 +190,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     requestedProps = requestedProps And (Not AppearancePropFlags.BackGradientStyle)
                 End If
             ElseIf Me.IsViewStyleVisualStudio2005 Then
-                Dim ct As VisualStudio2005ColorTable = VisualStudio2005ColorTable.Colors
+                Dim ct As VisualStudio2005ColorTable.VisualStudio2005Colors = VisualStudio2005ColorTable.Colors
                 UltraExplorerBarUtility.SetAppearanceColor(appearance, requestedProps, AppearancePropFlags.BackColor, ct.ToolboxItemAreaGradientLight)
                 UltraExplorerBarUtility.SetAppearanceColor(appearance, requestedProps, AppearancePropFlags.BackColor2, ct.ToolboxItemAreaGradientDark)
 
@@ -368,7 +368,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         ''' read earlier.
         ''' </summary>
         Friend Sub BumpItemHeightVersion()
-            Me.itemHeightVersion += 1
+            Me._itemHeightVersion += 1
         End Sub
 
         Friend Sub BumpItemPositionsVersion()
@@ -379,10 +379,10 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             If Me.NeedScrollBar Then
                 If Me.scrollBar Is Nothing Then
 
-                    Me.scrollBar = New ScrollBarInfo(Me, WF.Orientation.Vertical, Me.Appearances)
+                    Me._scrollBar = New ScrollBarInfo(Me, WF.Orientation.Vertical, Me.Appearances)
                     ' The handlers are attached once, when the scroll bar is created.
-                    AddHandler Me.scrollBar.Scroll, AddressOf Me.ScrollHandler
-                    AddHandler Me.scrollBar.ValueChanged, AddressOf Me.ScrollValueChangedHandler
+                    AddHandler Me.scrollBar.Scroll, Me.ScrollHandler
+                    AddHandler Me.scrollBar.ValueChanged, Me.ScrollValueChangedHandler
 
                     ' We don't update the scrollbar metrics immediately here. We will update
                     ' the scroll metrics later after we have calculated the total scrollable
@@ -450,7 +450,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                 ' The flag is True only while the modal dialog is open. Finally clears it on every
                 ' exit path.
-                Me.isDisplayingDesignerDialog = True
+                Me._isDisplayingDesignerDialog = True
 
                 Dim dialog As New DesignerDialog(Me, initialTab)
                 dialog.ShowDialog(Me.FindForm())
@@ -459,7 +459,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     Throw ex
                 End If
             Finally
-                Me.isDisplayingDesignerDialog = False
+                Me._isDisplayingDesignerDialog = False
             End Try
         End Sub
 
@@ -487,13 +487,13 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             ' ignore the begin and end calls.
             If Not Me.IsOutlookNavigationPaneStyle Then Return
 
-            Me.draggingSplitterBar = True
+            Me._draggingSplitterBar = True
         End Sub
 
         Friend Sub OnDragSplitterEnd()
             If Not Me.IsOutlookNavigationPaneStyle Then Return
 
-            Me.draggingSplitterBar = False
+            Me._draggingSplitterBar = False
         End Sub
 
         ''' <summary>

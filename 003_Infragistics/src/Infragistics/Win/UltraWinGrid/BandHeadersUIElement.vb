@@ -1209,7 +1209,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Reuses a header element from the previous child list when one is available;
             ' otherwise a new one is created.
-            Dim elem As HeaderUIElement = CType(UIElement.ExtractExistingElement(CType(oldList, System.Collections.ArrayList), GetType(HeaderUIElement), True), HeaderUIElement)
+            Dim elem As HeaderUIElement = CType(UIElement.ExtractExistingElement(oldList, GetType(HeaderUIElement), True), HeaderUIElement)
 
             If elem Is Nothing Then
                 elem = New HeaderUIElement(Me)
@@ -1231,7 +1231,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return Nothing
             End If
 
-            Dim elem As RowSelectorHeaderUIElement = CType(UIElement.ExtractExistingElement(CType(oldList, System.Collections.ArrayList), GetType(RowSelectorHeaderUIElement), True), RowSelectorHeaderUIElement)
+            Dim elem As RowSelectorHeaderUIElement = CType(UIElement.ExtractExistingElement(oldList, GetType(RowSelectorHeaderUIElement), True), RowSelectorHeaderUIElement)
 
             If elem Is Nothing Then
                 elem = New RowSelectorHeaderUIElement(Me)

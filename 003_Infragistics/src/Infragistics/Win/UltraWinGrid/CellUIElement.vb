@@ -66,7 +66,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return
             End If
 
-            Dim editorOwnerInfo As Infragistics.Win.EmbeddableEditorOwnerInfo = Me.Column.EditorOwnerInfo
+            Dim editorOwnerInfo As EmbeddableEditorOwnerInfo = Me.Column.EditorOwnerInfo
             Dim text As String = Me.GetCellTextHelper()
             Dim textRect As Rectangle = Me.RectInsideBorders
             Dim padding As New Size(0, 0)
@@ -152,10 +152,10 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' Existing button, error icon and prompt elements are pulled out before Clear
                     ' so they can be re-added instead of recreated. Any that are not re-added are
                     ' dropped from the cell.
-                    cellBtnElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(CType(Me.childElementsCollection, System.Collections.ArrayList), GetType(Infragistics.Win.UltraWinGrid.CellButtonUIElement), True), Infragistics.Win.UltraWinGrid.CellButtonUIElement)
-                    editBtnElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(CType(Me.childElementsCollection, System.Collections.ArrayList), GetType(Infragistics.Win.UltraWinGrid.EditButtonUIElement), True), Infragistics.Win.UltraWinGrid.EditButtonUIElement)
-                    dataErrorIconElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(CType(Me.childElementsCollection, System.Collections.ArrayList), GetType(Infragistics.Win.UltraWinGrid.DataErrorIconUIElement), True), Infragistics.Win.UltraWinGrid.DataErrorIconUIElement)
-                    extractedRowPromptElement = CType(Infragistics.Win.UIElement.ExtractExistingElement(CType(Me.childElementsCollection, System.Collections.ArrayList), GetType(Infragistics.Win.UltraWinGrid.RowPromptUIElement), True), Infragistics.Win.UltraWinGrid.RowPromptUIElement)
+                    cellBtnElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(Me.childElementsCollection, GetType(Infragistics.Win.UltraWinGrid.CellButtonUIElement), True), Infragistics.Win.UltraWinGrid.CellButtonUIElement)
+                    editBtnElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(Me.childElementsCollection, GetType(Infragistics.Win.UltraWinGrid.EditButtonUIElement), True), Infragistics.Win.UltraWinGrid.EditButtonUIElement)
+                    dataErrorIconElem = CType(Infragistics.Win.UIElement.ExtractExistingElement(Me.childElementsCollection, GetType(Infragistics.Win.UltraWinGrid.DataErrorIconUIElement), True), Infragistics.Win.UltraWinGrid.DataErrorIconUIElement)
+                    extractedRowPromptElement = CType(Infragistics.Win.UIElement.ExtractExistingElement(Me.childElementsCollection, GetType(Infragistics.Win.UltraWinGrid.RowPromptUIElement), True), Infragistics.Win.UltraWinGrid.RowPromptUIElement)
 
                     ' we removed them above but we need to keep them since
                     ' we could add them back later 

@@ -138,7 +138,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If Nothing Is cell Then
                 cell = Me.Row.CreateCell(Me.Row.BandInternal.Columns(index))
 
-                AddHandler cell.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.List(index) = cell
             End If
@@ -297,7 +297,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.NotifyPropChange(newPropChange)
 
             If Me.ownerRow IsNot Nothing Then
-                Me.ownerRow.NotifyPropChange(PropertyIds.Cells, newPropChange)
+                Me.ownerRow.InternalNotifyPropChange(PropertyIds.Cells, newPropChange)
             End If
         End Sub
 

@@ -859,7 +859,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Grid.DisplayLayout.Bands(0).Columns("Operand").ValueList = GetOperandsValueLists()
             ' The editor's data type is Object so an operand cell can hold placeholder and special
             ' operand objects as well as text.
-            Grid.DisplayLayout.Bands(0).Columns("Operand").Editor = New EditorWithCombo(New Infragistics.Win.UltraWinEditors.DefaultEditorOwner(New DefaultEditorOwnerSettings() With {.DataType = GetType(Object)}))
+            Grid.DisplayLayout.Bands(0).Columns("Operand").Editor = New EditorWithCombo(New Infragistics.Win.UltraWinEditors.DefaultEditorOwner(New Infragistics.Win.UltraWinEditors.DefaultEditorOwnerSettings() With {.DataType = GetType(Object)}))
             Grid.DisplayLayout.Bands(0).Columns("Operand").ButtonDisplayStyle = ButtonDisplayStyle.Always
             Grid.DisplayLayout.Bands(0).Columns("Operand").NullText = "(DBNull)"
             Grid.DisplayLayout.AutoFitStyle = AutoFitStyle.ResizeAllColumns

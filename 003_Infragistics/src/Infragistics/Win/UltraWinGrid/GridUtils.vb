@@ -178,7 +178,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		End Function
 
         ' Performance Enhancement
-        Friend Shared Function ExtractExistingElement(ByVal list As ArrayList, ByVal type As Type, ByVal removeExtractedElement As Boolean) As Object
+        Friend Shared Function ExtractExistingElement(ByVal list As UIElementsCollection, ByVal type As Type, ByVal removeExtractedElement As Boolean) As Object
 
             ' Instead of creating an instance of a UIElement here, use a private class that inherits from UIElement
             Return DummyUIElement.ExtractExistingElementHelper(list, type, removeExtractedElement)
@@ -381,7 +381,10 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' </summary>
 		Private Class DummyUIElement
 			Inherits UIElement
-			Friend Shared Function ExtractExistingElementHelper(ByVal list As ArrayList, ByVal type As Type, ByVal removeExtractedElement As Boolean) As Object
+			Private Sub New()
+				MyBase.New(Nothing)
+			End Sub
+			Friend Shared Function ExtractExistingElementHelper(ByVal list As UIElementsCollection, ByVal type As Type, ByVal removeExtractedElement As Boolean) As Object
 				Return UIElement.ExtractExistingElement(list, type, removeExtractedElement)
 			End Function
 		End Class

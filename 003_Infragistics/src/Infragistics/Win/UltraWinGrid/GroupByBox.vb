@@ -205,7 +205,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' existed still joins the layout's appearances.
                 If Me.bandLabelAppearanceHolder Is Nothing Then
                     Me.bandLabelAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -223,7 +223,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     If Me.bandLabelAppearanceHolder Is Nothing Then
                         Me.bandLabelAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.Layout Is Nothing Then
@@ -256,7 +256,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me.promptAppearanceHolder Is Nothing Then
                     Me.promptAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
@@ -275,7 +275,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If Me.promptAppearanceHolder Is Nothing Then
 
                         Me.promptAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -824,7 +824,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Overrides Sub OnDispose()
             If Not bandLabelAppearanceHolder Is Nothing Then
 
-                RemoveHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me.bandLabelAppearanceHolder.Reset()
 

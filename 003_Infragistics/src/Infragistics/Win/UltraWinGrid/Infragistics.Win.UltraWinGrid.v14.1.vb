@@ -308,11 +308,13 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Hook the close up event of the operator editor
             AddHandler Me.lastHookedOperatorEditor.AfterCloseUp, AddressOf Me.OnOperatorDropDownClosUp
 
+#If INFRAGISTICS_EDITORS Then
             Dim buttonBase As Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase = TryCast(Me.lastHookedOperatorEditor, Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase)
 
             If buttonBase IsNot Nothing Then
                 AddHandler buttonBase.EditorButtonClick, AddressOf Me.OnOperatorEditorButtonClicked
             End If
+#End If
         End Sub
 
         Friend Sub UnhookOperatorEditor()
@@ -323,11 +325,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Unhook the close up event of the operator editor
                 RemoveHandler Me.lastHookedOperatorEditor.AfterCloseUp, AddressOf Me.OnOperatorDropDownClosUp
 
+#If INFRAGISTICS_EDITORS Then
                 Dim buttonBase As Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase = TryCast(Me.lastHookedOperatorEditor, Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase)
 
                 If buttonBase IsNot Nothing Then
                     RemoveHandler buttonBase.EditorButtonClick, AddressOf Me.OnOperatorEditorButtonClicked
                 End If
+#End If
 
                 Me.lastHookedOperatorEditor = Nothing
             End If
@@ -402,7 +406,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' The dialog edits a clone. The live filter changes only through
                         ' ApplyNewFiltersHelper.
                         Dim newFilter As ColumnFilter = columnFilter.Clone()
-                        Me.ColumnHeader.RowFilterDropDownOwner.ShowCustomFilterDialogHelper(newFilter, _
+                        Me.ColumnHeader.GetRowFilterDropDownOwner().ShowCustomFilterDialogHelper(newFilter, _
                                                                                  Me.Row.ParentCollection)
 
                         ' Add new filters to the existing Filters
@@ -1328,7 +1332,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Sub FilterConditionAdded(ByVal filterCondition As FilterCondition)
             ' Every condition added through Add is hooked. Clear and Remove unhook it, so its
             ' property changes surface as a FilterConditions change on this collection.
-            AddHandler filterCondition.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler filterCondition.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.NotifyPropChange(PropertyIds.Add)
         End Sub
 
@@ -1340,7 +1344,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             For i As Integer = 0 To Me.Count - 1
                 Dim filterCondition As FilterCondition = Me(i)
-                RemoveHandler filterCondition.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler filterCondition.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Next
 
             Me.InternalClear()
@@ -1354,7 +1358,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public Sub Remove(ByVal filterCondition As FilterCondition)
             If Me.Contains(filterCondition) Then
-                RemoveHandler filterCondition.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler filterCondition.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             Me.InternalRemove(filterCondition)

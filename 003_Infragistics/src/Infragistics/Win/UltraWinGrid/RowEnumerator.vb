@@ -21,9 +21,9 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' </summary>
 		''' <param name="rows">RowsCollection to iterate.</param>
 		Public Sub New( ByVal rows As RowsCollection )
-			' A Nothing collection throws NullReferenceException, and the cast throws
-			' InvalidCastException if the sparse array does not implement ICreateItemCallback.
-			Me.enumerator = rows.SparseArray.GetEnumerator( CType( rows.SparseArray, ICreateItemCallback ) )
+			' A Nothing collection throws NullReferenceException. The rows are enumerated in
+			' their collection's order.
+			Me.enumerator = CType( rows, IEnumerable ).GetEnumerator()
 		End Sub
 
 

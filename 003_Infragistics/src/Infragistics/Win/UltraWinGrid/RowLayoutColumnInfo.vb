@@ -200,14 +200,14 @@ Namespace Infragistics.Win.UltraWinGrid
             ' insets.
             If (Not (Me._cellInsets Is Nothing)) Then
                 RemoveHandler Me._cellInsets.SubObjectPropChanged, _
-                    New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    Me.SubObjectPropChangeHandler
                 Me._cellInsets = Nothing
             End If
 
 
             If (Not (Me._labelInsets Is Nothing)) Then
                 RemoveHandler Me._labelInsets.SubObjectPropChanged, _
-                    New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    Me.SubObjectPropChangeHandler
                 Me._labelInsets = Nothing
             End If
 
@@ -982,7 +982,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me._cellInsets = New Insets()
 
                     AddHandler Me._cellInsets.SubObjectPropChanged, _
-                        New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._cellInsets
@@ -997,7 +997,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me._labelInsets = New Insets()
 
                     AddHandler Me._labelInsets.SubObjectPropChanged, _
-                        New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._labelInsets

@@ -85,7 +85,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' HasGroupBySummaryValueAppearance to test without creating one.
                 If Nothing Is Me.groupBySummaryValueAppearanceValue Then
                     Me.groupBySummaryValueAppearanceValue = New Appearance()
-                    AddHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.groupBySummaryValueAppearanceValue
@@ -97,13 +97,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' detached appearance no longer raise notifications here.
                 If Me.groupBySummaryValueAppearanceValue IsNot Value Then
                     If Nothing IsNot Me.groupBySummaryValueAppearanceValue Then
-                        RemoveHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        RemoveHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.groupBySummaryValueAppearanceValue = Value
 
                     If Nothing IsNot Me.groupBySummaryValueAppearanceValue Then
-                        AddHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.groupBySummaryValueAppearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.NotifyPropChange(PropertyIds.GroupBySummaryValueAppearance, Nothing)
@@ -129,7 +129,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' creating one.
                 If Me.appearanceValue Is Nothing Then
                     Me.appearanceValue = New Appearance()
-                    AddHandler Me.appearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.appearanceValue
@@ -138,13 +138,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 If Me.appearanceValue IsNot Value Then
 
                     If Not (Me.appearanceValue Is Nothing) Then
-                        RemoveHandler Me.appearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        RemoveHandler Me.appearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.appearanceValue = Value
 
                     If Not (Me.appearanceValue Is Nothing) Then
-                        AddHandler Me.appearanceValue.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.NotifyPropChange(PropertyIds.Appearance, Nothing)

@@ -1466,7 +1466,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <MergableProperty(False), LocalizedDescription("LD_UltraCombo_P_ButtonsLeft"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property ButtonsLeft() As Infragistics.Win.UltraWinEditors.EditorButtonsCollection
             Get
-                Dim editor As Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase = Me.InternalEditor
+                Dim editor As UltraGridComboEditor = Me.InternalEditor
 
                 Return If(editor Is Nothing, Nothing, editor.ButtonsLeft)
             End Get
@@ -1492,7 +1492,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_UltraCombo_P_ButtonsRight"), MergableProperty(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property ButtonsRight() As Infragistics.Win.UltraWinEditors.EditorButtonsCollection
             Get
-                Dim editor As Infragistics.Win.UltraWinEditors.EmbeddableEditorButtonBase = Me.InternalEditor
+                Dim editor As UltraGridComboEditor = Me.InternalEditor
 
                 Return If(editor Is Nothing, Nothing, editor.ButtonsRight)
             End Get
@@ -3327,7 +3327,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' If new row is already the selected item then do 
                     ' nothing to avoid any infinite looping because of event firing
                     '
-                    If row Is Me.selectedRow Then
+                    If row Is Me._selectedRow Then
                         Return
                     End If
 
@@ -3402,12 +3402,12 @@ Namespace Infragistics.Win.UltraWinGrid
             rowChanged = Not (index = CType(Me, IValueList).SelectedItemIndex)
 
             If rowChanged Then
-                If Not Me.selectedRow Is Nothing Then
+                If Not Me._selectedRow Is Nothing Then
                     ' The old row is deselected before the editor is updated. The new row is
                     ' marked selected only after the editor has its context.
-                    Me.selectedRow.Selected = False
+                    Me._selectedRow.Selected = False
                 End If
-                Me.selectedRow = row
+                Me._selectedRow = row
 
                 Me.ScrollSelectedRowIntoView(True)
 
@@ -3439,8 +3439,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me.refreshingEditorValue = initialEditModeState
                 End Try
 
-                If Not Me.selectedRow Is Nothing Then
-                    Me.selectedRow.Selected = True
+                If Not Me._selectedRow Is Nothing Then
+                    Me._selectedRow.Selected = True
                 End If
             End If
 
@@ -3577,7 +3577,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return False
             End If
 
-            Dim e As New RowSelectedEventArgs(Me, Me.selectedRow)
+            Dim e As New RowSelectedEventArgs(Me, Me._selectedRow)
 
             Me.FireRowSelected(e)
 

@@ -27,13 +27,13 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' handle the PositionChanged on the BindingManagerBase
                 '
-                AddHandler lo_bind_manager.CurrentChanged, AddressOf currentChangedHandler
-                AddHandler lo_bind_manager.PositionChanged, AddressOf positionChangedHandler
-                AddHandler lo_bind_manager.ItemChanged, AddressOf itemChangedHandler
+                AddHandler lo_bind_manager.CurrentChanged, currentChangedHandler
+                AddHandler lo_bind_manager.PositionChanged, positionChangedHandler
+                AddHandler lo_bind_manager.ItemChanged, itemChangedHandler
 
                 ' handle when the collection of bindings change
                 '
-                AddHandler Me.m_bindingManager.Bindings.CollectionChanged, AddressOf bindingsChangedHandler
+                AddHandler Me.m_bindingManager.Bindings.CollectionChanged, bindingsChangedHandler
                 ' lastBoundList is recorded after the handlers are hooked, so later rebinds can be
                 ' detected by comparing lists.
                 Me.EnsureProperlyHookedIntoBindingListListChanged()
@@ -148,7 +148,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Friend Sub ResetBandOrigins(ByVal adjustChildBandsAlso As Boolean)
-            m_layout.ViewStyleImpl.AdjustBandOrigin(Me, m_parentBand, origin)
+            _layout.ViewStyleImpl.AdjustBandOrigin(Me, _parentBand, origin)
 
             If adjustChildBandsAlso Then
                 ' Only bands after this one in the collection are checked. A child band must
@@ -239,7 +239,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     ' Child card bands are indented by at least 8. They also take the largest
                     ' indent of any non-card sibling, so sibling bands line up.
-                    If Me.m_parentBand IsNot Nothing Then
+                    If Me._parentBand IsNot Nothing Then
                         maxCardIndent = 8
 
                         ' Take all non-card-view sibling bands into account.
@@ -247,7 +247,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         For index As Integer = 1 To (Me.Layout.Bands.Count) - 1
                             Dim otherCard As UltraGridBand = Me.Layout.Bands(index)
 
-                            If otherCard.ParentBand Is Me.m_parentBand AndAlso Not otherCard.CardView Then
+                            If otherCard.ParentBand Is Me._parentBand AndAlso Not otherCard.CardView Then
                                 ' This band is a card band, so it never counts itself here.
                                 maxCardIndent = Math.Max(maxCardIndent, otherCard.PreRowAreaExtent)
                             End If
@@ -272,7 +272,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ShowExpansionIndicator.CheckOnExpand = expansionResolved Then
 
                     indentationWidth = PRE_ROW_SELECTOR_WIDTH
-                ElseIf Me.m_layout.ViewStyleImpl.IsMultiBandDisplay Then
+                ElseIf Me._layout.ViewStyleImpl.IsMultiBandDisplay Then
                     ' If we are in a multi band display and the band has a parent band
                     ' and no group by columns, or has child bands, then indent by the
                     ' pre row selector width.
@@ -286,7 +286,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' An indentation of -1 means no explicit setting, so the computed expansion indent
                 ' is used. Any other value, including 0, replaces it.
-                Dim bmIndentation As Integer = Me.indentation
+                Dim bmIndentation As Integer = Me._indentation
 
                 ' If we are not overriding the default indentation then use the indentationWidth generated
                 ' from the above code. 
@@ -375,7 +375,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     End If
 
                     If stringHt = 0 Then
-                        stringHt = m_layout.DefaultFontHeight
+                        stringHt = _layout.DefaultFontHeight
                     End If
 
                     ' Make sure it is comparable to the height of the buttons.
@@ -411,9 +411,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' only used outside row layout.
                 If Me.UseRowLayoutResolved Then
                     If Me.AreColumnHeadersInSeparateLayoutArea Then
-                        cachedCardHeight = Math.Max(Me.PreferredHeaderLayoutSize.Height, Me.PreferredRowLayoutSize.Height)
+                        cachedCardHeight = Math.Max(Me._preferredHeaderLayoutSize.Height, Me._preferredRowLayoutSize.Height)
                     Else
-                        cachedCardHeight = Me.PreferredRowLayoutSize.Height
+                        cachedCardHeight = Me._preferredRowLayoutSize.Height
                     End If
                 End If
 
@@ -481,7 +481,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
 
                 If Me.UseRowLayoutResolved Then
-                    Return Me.PreferredHeaderLayoutSize.Width
+                    Return Me._preferredHeaderLayoutSize.Width
                 End If
 
                 If cachedCardLabelAreaWidth < 1 Then
@@ -495,7 +495,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                         gridClientWidth = Me.Layout.Grid.ControlForGridDisplay.ClientRectangle.Width - (2 * Me.Layout.GetBorderThickness(Me.Layout.BorderStyleResolved))
 
-                        If m_layout.AutoFitAllColumns Then
+                        If _layout.AutoFitAllColumns Then
                             gridClientWidth -= Me.GetOrigin(BandOrigin.RowSelector)
                         End If
 
@@ -568,7 +568,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private ReadOnly Property CardCellAreaWidth() As Integer
             Get
                 If Me.UseRowLayoutResolved Then
-                    Return Me.PreferredRowLayoutSize.Width
+                    Return Me._preferredRowLayoutSize.Width
                 End If
 
                 If cachedCardCellAreaWidth < 1 Then
@@ -579,7 +579,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If Not Me.Layout.Grid Is Nothing AndAlso Not Me.Layout.Grid.ControlForGridDisplay Is Nothing AndAlso Me.Layout.Grid.ControlForGridDisplay.Created AndAlso Me.Layout.Grid.ControlForGridDisplay.IsHandleCreated Then
                         getCardCellAreaWidth = Me.Layout.Grid.ControlForGridDisplay.ClientRectangle.Width - (2 * Me.Layout.GetBorderThickness(Me.Layout.BorderStyleResolved))
 
-                        If m_layout.AutoFitAllColumns Then
+                        If _layout.AutoFitAllColumns Then
                             getCardCellAreaWidth -= Me.GetOrigin(BandOrigin.RowSelector)
                         End If
 
@@ -808,11 +808,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Zero forces CardHeight to recompute.
                 Me.cachedCardHeight = 0
 
-                If Not Me.m_columns Is Nothing Then
+                If Not Me._columns Is Nothing Then
                     Dim i As Integer
-                    For i = 0 To Me.m_columns.Count - 1
+                    For i = 0 To Me._columns.Count - 1
                         ' recalculate the max height of the column font
-                        Me.m_columns(i).ClearFontCache()
+                        Me._columns(i).ClearFontCache()
 
                     Next
                 End If
@@ -850,8 +850,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.cachedCardLabelAreaWidth = 0
             Me.cachedCardCellAreaWidth = 0
 
-            If Not Me.m_columns Is Nothing Then
-                Me.m_columns.ClearDrawCache()
+            If Not Me._columns Is Nothing Then
+                Me._columns.ClearDrawCache()
             End If
         End Sub
 
@@ -923,7 +923,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Friend Sub BumpGroupByHierarchyVersion()
-            Me.m_groupByHierarchyVersion += 1
+            Me._groupByHierarchyVersion += 1
             If Not Me.Layout Is Nothing Then
                 Me.Layout.BumpGrandVerifyVersion()
             End If
@@ -931,7 +931,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Property GroupByHierarchyVersion() As Integer
             Get
-                Return Me.m_groupByHierarchyVersion
+                Return Me._groupByHierarchyVersion
             End Get
         End Property
 
@@ -1038,18 +1038,18 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The collection is created on first access, and the change handler is hooked only
                 ' once, here. HasColumnFilters, ColumnFiltersInternal and ResetColumnFilters never
                 ' create it.
-                If Me.m_columnFilters Is Nothing Then
-                    Me.m_columnFilters = New ColumnFiltersCollection(Me)
-                    AddHandler Me.m_columnFilters.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Me._columnFilters Is Nothing Then
+                    Me._columnFilters = New ColumnFiltersCollection(Me)
+                    AddHandler Me._columnFilters.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
-                Return Me.m_columnFilters
+                Return Me._columnFilters
             End Get
         End Property
 
         Friend ReadOnly Property ColumnFiltersInternal() As ColumnFiltersCollection
             Get
-                Return Me.m_columnFilters
+                Return Me._columnFilters
             End Get
         End Property
 
@@ -1058,7 +1058,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Friend ReadOnly Property HasColumnFilters() As Boolean
             Get
-                Return Not Me.m_columnFilters Is Nothing
+                Return Not Me._columnFilters Is Nothing
             End Get
         End Property
 
@@ -1067,8 +1067,8 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Friend Sub ResetColumnFilters()
-            If Not Me.m_columnFilters Is Nothing Then
-                Me.m_columnFilters.ClearAllFilters()
+            If Not Me._columnFilters Is Nothing Then
+                Me._columnFilters.ClearAllFilters()
             End If
         End Sub
 
@@ -1098,8 +1098,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return Me.overrideObj.AllowRowFiltering
                 End If
 
-                If Me.m_layout.HasOverride AndAlso Me.m_layout.OverrideInternal.ShouldSerializeAllowRowFiltering() Then
-                    Return Me.m_layout.OverrideInternal.AllowRowFiltering
+                If Me._layout.HasOverride AndAlso Me._layout.OverrideInternal.ShouldSerializeAllowRowFiltering() Then
+                    Return Me._layout.OverrideInternal.AllowRowFiltering
                 End If
 
                 If Me.FilterUITypeResolvedDefault = FilterUIType.Default Then
@@ -1125,10 +1125,10 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' Band and layout versions are added together, so a bump at either level changes
                 ' the result.
-                Dim version As Integer = Me.m_rowFiltersVersion
+                Dim version As Integer = Me._rowFiltersVersion
 
-                If Not Me.m_layout Is Nothing Then
-                    version += Me.m_layout.RowFiltersVersion
+                If Not Me._layout Is Nothing Then
+                    version += Me._layout.RowFiltersVersion
                 End If
 
                 Return version
@@ -1136,7 +1136,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Friend Sub BumpRowFiltersVersion()
-            Me.m_rowFiltersVersion += 1
+            Me._rowFiltersVersion += 1
             If Not Me.Layout Is Nothing Then
                 ' Cell child elements and the grand verify caches depend on the filters, so both
                 ' versions are bumped.

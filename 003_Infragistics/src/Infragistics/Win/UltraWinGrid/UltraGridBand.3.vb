@@ -24,7 +24,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend _columns As ColumnsCollection
         Private _groups As GroupsCollection
         Private _cardSettings As UltraGridCardSettings
-        Private bindingManager As System.Windows.Forms.BindingManagerBase
         Private _addButtonCaption As String
         Private _cardView As Boolean
         Private _autoPreviewIndentation As Integer
@@ -99,7 +98,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' tests the field directly so that checking it never creates the collection.
                 If Me._groups Is Nothing Then
                     Me._groups = New GroupsCollection(Me)
-                    AddHandler Me._groups.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._groups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._groups
@@ -151,7 +150,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me.overrideObj Is Nothing Then
                     Me.overrideObj = New UltraGridOverride(Me._layout)
-                    AddHandler Me.overrideObj.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.overrideObj.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.overrideObj
@@ -162,7 +161,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' this band.
                 If value IsNot Me.overrideObj Then
                     If Me.overrideObj IsNot Nothing Then
-                        RemoveHandler Me.overrideObj.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        RemoveHandler Me.overrideObj.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.overrideObj = value
@@ -170,7 +169,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' Nothing may be assigned. The getter then creates a fresh override on the
                     ' next read.
                     If Me.overrideObj IsNot Nothing Then
-                        AddHandler Me.overrideObj.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.overrideObj.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.NotifyPropChange(PropertyIds.Override, Nothing)
@@ -239,7 +238,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._cardSettings Is Nothing Then
                     Me._cardSettings = New UltraGridCardSettings(Me)
-                    AddHandler Me._cardSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._cardSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._cardSettings
@@ -357,7 +356,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' This runs before the override check, so an override cannot enable adding rows
                 ' when there is no binding manager or the grid is not an UltraGrid.
-                If Me.bindingManager Is Nothing OrElse Not TypeOf Me.Layout.Grid Is UltraGrid Then
+                If Me.m_bindingManager Is Nothing OrElse Not TypeOf Me.Layout.Grid Is UltraGrid Then
                     Return AllowAddNew.No
                 End If
 

@@ -23,7 +23,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		' Groups the columns of this band are arranged into.
 
-		Private _header As BandHeader
+		Private _header As BandHeader = Nothing
 
 		Private _hidden As Boolean
 
@@ -1073,7 +1073,7 @@ Namespace Infragistics.Win.UltraWinGrid
 					End If
 				Next column
 			Else
-				colHdrHeight = Me.cachedColHdrFontHeight * Me.colHeaderLines
+				colHdrHeight = Me.cachedColHdrFontHeight * Me._colHeaderLines
 			End If
 
 
@@ -1092,7 +1092,7 @@ Namespace Infragistics.Win.UltraWinGrid
 			' Row layout returns its own preferred header height, so includeOverlappedBorders has
 			' no effect there.
 			If Me.UseRowLayoutResolved Then
-				Return Me.PreferredHeaderLayoutSize.Height
+				Return Me._preferredHeaderLayoutSize.Height
 			End If
 
 			' Since we could have multiple levels of headers (ie in cases with groups)

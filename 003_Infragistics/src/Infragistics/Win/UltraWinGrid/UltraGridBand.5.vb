@@ -28,11 +28,11 @@ Namespace Infragistics.Win.UltraWinGrid
 			Dim flag As PropertyCategories = If(TypeOf (context.Context) Is PropertyCategories, CType(context.Context, PropertyCategories), CType(-1, PropertyCategories))
 
 			If Me.ShouldSerializeAddButtonCaption Then
-				Utils.SerializeProperty(info, "AddButtonCaption", Me.addButtonCaption)
+				Utils.SerializeProperty(info, "AddButtonCaption", Me._addButtonCaption)
 			End If
 
 			If Me.ShouldSerializeAddButtonToolTipText Then
-				Utils.SerializeProperty(info, "AddButtonToolTipText", Me.addButtonToolTipText)
+				Utils.SerializeProperty(info, "AddButtonToolTipText", Me._addButtonToolTipText)
 			End If
 
 			If Me.ShouldSerializeAutoPreviewField Then
@@ -40,31 +40,31 @@ Namespace Infragistics.Win.UltraWinGrid
 			End If
 
 			If Me.ShouldSerializeAutoPreviewEnabled Then
-				Utils.SerializeProperty(info, "AutoPreviewEnabled", Me.autoPreviewEnabled)
+				Utils.SerializeProperty(info, "AutoPreviewEnabled", Me._autoPreviewEnabled)
 			End If
 
 			If Me.ShouldSerializeAutoPreviewMaxLines Then
-				Utils.SerializeProperty(info, "AutoPreviewMaxLines", Me.autoPreviewMaxLines)
+				Utils.SerializeProperty(info, "AutoPreviewMaxLines", Me._autoPreviewMaxLines)
 			End If
 
 			If Me.ShouldSerializeCardView Then
-				Utils.SerializeProperty(info, "CardView", Me.cardView)
+				Utils.SerializeProperty(info, "CardView", Me._cardView)
 			End If
 
 			If Me.ShouldSerializeColHeaderLines Then
-				Utils.SerializeProperty(info, "ColHeaderLines", Me.colHeaderLines)
+				Utils.SerializeProperty(info, "ColHeaderLines", Me._colHeaderLines)
 			End If
 
 			If Me.ShouldSerializeColHeadersVisible Then
-				Utils.SerializeProperty(info, "ColHeadersVisible", Me.colHeadersVisible)
+				Utils.SerializeProperty(info, "ColHeadersVisible", Me._colHeadersVisible)
 			End If
 
 			If Me.ShouldSerializeExpandable Then
-				Utils.SerializeProperty(info, "Expandable", Me.expandable)
+				Utils.SerializeProperty(info, "Expandable", Me._expandable)
 			End If
 
 			If Me.ShouldSerializeIndentation() Then
-				Utils.SerializeProperty(info, "Indentation", Me.indentation)
+				Utils.SerializeProperty(info, "Indentation", Me._indentation)
 			End If
 
 			If Me.ShouldSerializeGroupHeaderLines() Then
@@ -72,7 +72,7 @@ Namespace Infragistics.Win.UltraWinGrid
 			End If
 
 			If Me.ShouldSerializeGroupHeadersVisible Then
-				Utils.SerializeProperty(info, "GroupHeadersVisible", Me.groupHeadersVisible)
+				Utils.SerializeProperty(info, "GroupHeadersVisible", Me._groupHeadersVisible)
 			End If
 
 			If Me.ShouldSerializeHeaderVisible() Then
@@ -101,7 +101,7 @@ Namespace Infragistics.Win.UltraWinGrid
 			End If
 
 			If Me.ShouldSerializeAutoPreviewIndentation Then
-				Utils.SerializeProperty(info, "AutoPreviewIndentation", Me.autoPreviewIndentation)
+				Utils.SerializeProperty(info, "AutoPreviewIndentation", Me._autoPreviewIndentation)
 			End If
 
 			' A live parent band's Index is preferred. Otherwise the index kept from an earlier
@@ -140,7 +140,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				Utils.SerializeProperty(info, "Hidden", Me.Hidden)
 			End If
 			If Me.ShouldSerializeSummaryFooterCaption() Then
-				Utils.SerializeProperty(info, "SummaryFooterCaption", Me.summaryFooterCaption)
+				Utils.SerializeProperty(info, "SummaryFooterCaption", Me._summaryFooterCaption)
 			End If
 
 			If Me.ShouldSerializeSummaries Then
@@ -173,11 +173,11 @@ Namespace Infragistics.Win.UltraWinGrid
 			End If
 
 			If Me.ShouldSerializeUseRowLayout() Then
-				Utils.SerializeProperty(info, "UseRowLayout", Me.useRowLayout)
+				Utils.SerializeProperty(info, "UseRowLayout", Me._useRowLayout)
 			End If
 
 			If Me.ShouldSerializeRowLayouts() Then
-				Utils.SerializeProperty(info, "RowLayouts", Me._rowLayouts)
+				Utils.SerializeProperty(info, "RowLayouts", Me.rowLayouts)
 			End If
 
 			If (Me.ShouldSerializeScrollTipField()) Then
@@ -204,7 +204,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 			Me._layout = Nothing
 			Me._parentBand = Nothing
-			Me.parentColumn = Nothing
+			Me.m_parentColumn = Nothing
 
 			' Entries are handled in stream order. Names with no matching Case are ignored, and a
 			' repeated name overwrites the earlier value.
@@ -216,43 +216,43 @@ Namespace Infragistics.Win.UltraWinGrid
 
 				Select Case SerilaizationID
 					Case "AddButtonCaption"
-						Me.addButtonCaption = CType(Utils.DeserializeProperty(entry, GetType(String), Me.addButtonCaption), String)
+						Me._addButtonCaption = CType(Utils.DeserializeProperty(entry, GetType(String), Me._addButtonCaption), String)
 
 					Case "AddButtonToolTipText"
-						Me.addButtonToolTipText = CType(Utils.DeserializeProperty(entry, GetType(String), Me.addButtonToolTipText), String)
+						Me._addButtonToolTipText = CType(Utils.DeserializeProperty(entry, GetType(String), Me._addButtonToolTipText), String)
 
 					Case "AutoPreviewField"
 						Me._autoPreviewField = CType(Utils.DeserializeProperty(entry, GetType(String), Me._autoPreviewField), String)
 
 					Case "AutoPreviewEnabled"
-						Me.autoPreviewEnabled = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.autoPreviewEnabled), Boolean)
+						Me._autoPreviewEnabled = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._autoPreviewEnabled), Boolean)
 
 					Case "AutoPreviewIndentation"
-						Me.autoPreviewIndentation = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.autoPreviewIndentation), Integer)
+						Me._autoPreviewIndentation = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me._autoPreviewIndentation), Integer)
 
 					Case "AutoPreviewMaxLines"
-						Me.autoPreviewMaxLines = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.autoPreviewMaxLines), Integer)
+						Me._autoPreviewMaxLines = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me._autoPreviewMaxLines), Integer)
 
 					Case "CardView"
-						Me.cardView = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.cardView), Boolean)
+						Me._cardView = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._cardView), Boolean)
 
 					Case "ColHeaderLines"
-						Me.colHeaderLines = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.colHeaderLines), Integer)
+						Me._colHeaderLines = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me._colHeaderLines), Integer)
 
 					Case "ColHeadersVisible"
-						Me.colHeadersVisible = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.colHeadersVisible), Boolean)
+						Me._colHeadersVisible = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._colHeadersVisible), Boolean)
 
 					Case "Expandable"
-						Me.expandable = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.expandable), Boolean)
+						Me._expandable = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._expandable), Boolean)
 
 					Case "Indentation"
-						Me.indentation = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.indentation), Integer)
+						Me._indentation = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me._indentation), Integer)
 
 					Case "GroupHeaderLines"
 						Me.GroupHeaderLines = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.GroupHeaderLines), Integer)
 
 					Case "GroupHeadersVisible"
-						Me.groupHeadersVisible = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.groupHeadersVisible), Boolean)
+						Me._groupHeadersVisible = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._groupHeadersVisible), Boolean)
 
 					Case "HeaderVisible"
 						Me._headerVisible = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._headerVisible), Boolean)
@@ -277,7 +277,7 @@ Namespace Infragistics.Win.UltraWinGrid
 						Me._cardSettings = CType(Utils.DeserializeProperty(entry, GetType(UltraGridCardSettings), Nothing), UltraGridCardSettings)
 
 					Case "ParentIndex"
-						Me.parentIndex = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.parentIndex), Integer)
+						Me.m_parentIndex = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me.m_parentIndex), Integer)
 
 					Case "Columns"
 						Me._columns = CType(Utils.DeserializeProperty(entry, GetType(ColumnsCollection), Nothing), ColumnsCollection)
@@ -306,7 +306,7 @@ Namespace Infragistics.Win.UltraWinGrid
 						Me._hidden = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._hidden), Boolean)
 
 					Case "SummaryFooterCaption"
-						Me.summaryFooterCaption = CType(Utils.DeserializeProperty(entry, GetType(String), Me.summaryFooterCaption), String)
+						Me._summaryFooterCaption = CType(Utils.DeserializeProperty(entry, GetType(String), Me._summaryFooterCaption), String)
 
 					Case "Summaries"
 						Me._summaries = CType(Utils.DeserializeProperty(entry, GetType(SummarySettingsCollection), Nothing), SummarySettingsCollection)
@@ -317,7 +317,7 @@ Namespace Infragistics.Win.UltraWinGrid
 					Case "UseRowLayout"
 						' These three pass fixed fallbacks (False, 0, Int32.MaxValue) rather than
 						' the current field value.
-						Me.useRowLayout = CType(Utils.DeserializeProperty(entry, GetType(Boolean), False), Boolean)
+						Me._useRowLayout = CType(Utils.DeserializeProperty(entry, GetType(Boolean), False), Boolean)
 
 					Case "MinRows"
 						Me._minRows = CType(Utils.DeserializeProperty(entry, GetType(Int32), 0), Int32)
@@ -326,16 +326,16 @@ Namespace Infragistics.Win.UltraWinGrid
 						Me._maxRows = CType(Utils.DeserializeProperty(entry, GetType(Int32), Int32.MaxValue), Int32)
 
 					Case "XsdSuppliedConstraints"
-						Me._xsdSuppliedConstraints = CType(Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinGrid.ClipboardUtils.XsdConstraintFlags), Me._xsdSuppliedConstraints), ClipboardUtils.XsdConstraintFlags)
+						Me._xsdSuppliedConstraints = CType(Utils.DeserializeProperty(entry, GetType(XsdConstraintFlags), Me._xsdSuppliedConstraints), XsdConstraintFlags)
 
 					Case "RowLayouts"
-						Me._rowLayouts = CType(Utils.DeserializeProperty(entry, GetType(RowLayoutsCollection), Nothing), RowLayoutsCollection)
+						Me.rowLayouts = CType(Utils.DeserializeProperty(entry, GetType(RowLayoutsCollection), Nothing), RowLayoutsCollection)
 
 					Case "RowLayoutLabelPosition"
 						Me._rowLayoutLabelPosition = CType(Utils.DeserializeProperty(entry, GetType(LabelPosition), Me._rowLayoutLabelPosition), LabelPosition)
 
 					Case "RowLayoutLabelStyle"
-						Me._rowLayoutLabelStyle = CType(Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinGrid.RowLayoutLabelStyle), Me._rowLayoutLabelStyle), Infragistics.Win.UltraWinGrid.RowLayoutLabelStyle)
+						Me.m_rowLayoutLabelStyle = CType(Utils.DeserializeProperty(entry, GetType(Infragistics.Win.UltraWinGrid.RowLayoutLabelStyle), Me.m_rowLayoutLabelStyle), Infragistics.Win.UltraWinGrid.RowLayoutLabelStyle)
 
 					Case "SpecialRowPromptField"
 						Me._specialRowPromptField = CType(Utils.DeserializeProperty(entry, GetType(String), Me._specialRowPromptField), String)
@@ -471,13 +471,13 @@ Namespace Infragistics.Win.UltraWinGrid
 				Me.Key = source.Key
 			End If
 
-			Me.addButtonCaption = source.addButtonCaption
-			Me.addButtonToolTipText = source.addButtonToolTipText
-			Me.autoPreviewMaxLines = source.autoPreviewMaxLines
-			Me.autoPreviewEnabled = source.autoPreviewEnabled
+			Me._addButtonCaption = source.addButtonCaption
+			Me._addButtonToolTipText = source.addButtonToolTipText
+			Me._autoPreviewMaxLines = source.autoPreviewMaxLines
+			Me._autoPreviewEnabled = source.autoPreviewEnabled
 			Me._autoPreviewField = source.AutoPreviewField
 			Me.ScrollTipField = source.ScrollTipField
-			Me.summaryFooterCaption = source.summaryFooterCaption
+			Me._summaryFooterCaption = source._summaryFooterCaption
 
 			' Need to copy over the tag so that we don't loose it after a SortChanged or 
 			' ColumnChooser usage etc...
@@ -487,25 +487,25 @@ Namespace Infragistics.Win.UltraWinGrid
 			End If
 
 			Me.LevelCount = source.LevelCount
-			Me.cardView = source.cardView
-			Me.colHeaderLines = source.colHeaderLines
+			Me._cardView = source.cardView
+			Me._colHeaderLines = source.colHeaderLines
 			Me._groupHeaderLines = source._groupHeaderLines
-			Me.indentation = source.indentation
+			Me._indentation = source.indentation
 			Me.HeaderVisible = source._headerVisible
-			Me.groupHeadersVisible = source.groupHeadersVisible
-			Me.colHeadersVisible = source.colHeadersVisible
-			Me.expandable = source.expandable
-			Me.autoPreviewIndentation = source.autoPreviewIndentation
+			Me._groupHeadersVisible = source.groupHeadersVisible
+			Me._colHeadersVisible = source.colHeadersVisible
+			Me._expandable = source.expandable
+			Me._autoPreviewIndentation = source.autoPreviewIndentation
 			Me._rowLayoutLabelPosition = source._rowLayoutLabelPosition
-			Me._rowLayoutLabelStyle = source._rowLayoutLabelStyle
+			Me.m_rowLayoutLabelStyle = source.m_rowLayoutLabelStyle
 
-			Me.useRowLayout = source.useRowLayout
+			Me._useRowLayout = source._useRowLayout
 			' When the source has no row layouts, existing ones are cleared so the target does not
 			' keep stale entries.
-			If Not (source._rowLayouts Is Nothing) AndAlso source._rowLayouts.Count > 0 Then
-				Me.RowLayouts.InitializeFrom(source._rowLayouts)
-			ElseIf Not Me._rowLayouts Is Nothing Then
-				Me._rowLayouts.Clear()
+			If Not (source.rowLayouts Is Nothing) AndAlso source.rowLayouts.Count > 0 Then
+				Me.RowLayouts.InitializeFrom(source.rowLayouts)
+			ElseIf Not Me.rowLayouts Is Nothing Then
+				Me.rowLayouts.Clear()
 			End If
 
 			Me._specialRowPromptField = source._specialRowPromptField

@@ -31,8 +31,8 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>
         ''' These containers are reused across layouts and re-initialized each time.
         ''' </summary>
-        Private _layoutContainerCellArea As LayoutContainerCellArea
-        Private _layoutContainerHeaderArea As LayoutContainerHeaderArea
+        Private _layoutContainerCellArea As LayoutContainerCellArea = Nothing
+        Private _layoutContainerHeaderArea As LayoutContainerHeaderArea = Nothing
 
 #End Region ' Row Layout Containers (for preserving intermediate layout state)
 
@@ -342,8 +342,8 @@ Namespace Infragistics.Win.UltraWinGrid
             ' The minimum extent takes the wider of the row and header minimums. The preferred
             ' extent uses only the row width.
             Dim extent As Integer = If(minimum,
-                System.Math.Max(Me.MinimumRowLayoutSize.Width, Me.MinimumHeaderLayoutSize.Width),
-                Me.PreferredRowLayoutSize.Width)
+                System.Math.Max(Me._minimumRowLayoutSize.Width, Me._minimumHeaderLayoutSize.Width),
+                Me._preferredRowLayoutSize.Width)
 
             If BandOrigin.RowCellArea = origin Then
                 Return extent
@@ -395,7 +395,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If Me.AreColumnHeadersInSeparateLayoutArea Then
                     ' In card view, labels are laid out at CardLabelWidthResolved and cells at
                     ' CardWidthResolved, not at the band extent.
-                    Dim cardLabelAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, Me.CardLabelWidthResolved, Me.PreferredHeaderLayoutSize.Height)
+                    Dim cardLabelAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, Me.CardLabelWidthResolved, Me._preferredHeaderLayoutSize.Height)
 
                     Dim cardLabelAreaContainer As LayoutContainerCardLabelArea = Me.GetCachedLayoutContainerCardLabelArea()
 
@@ -406,7 +406,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me._layoutItemDimensionsHeaderArea = Me.gridBagHeaderLayoutManager.GetLayoutItemDimensions(cardLabelAreaContainer, Nothing)
                 End If
 
-                Dim cardAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, Me.CardWidthResolved, Me.PreferredRowLayoutSize.Height)
+                Dim cardAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, Me.CardWidthResolved, Me._preferredRowLayoutSize.Height)
 
                 cardCellAreaContainer = Me.GetCachedLayoutContainerCardCellArea()
 
@@ -424,7 +424,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' contains the bounds of each of its elements
                 ' 
                 If Me.AreColumnHeadersInSeparateLayoutArea Then
-                    Dim headerAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, totalExtentLayout, Me.PreferredHeaderLayoutSize.Height)
+                    Dim headerAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, totalExtentLayout, Me._preferredHeaderLayoutSize.Height)
 
                     Dim headerAreaContainer As LayoutContainerHeaderArea = Me.GetCachedLayoutContainerHeaderArea()
 
@@ -435,7 +435,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me._layoutItemDimensionsHeaderArea = Me.gridBagHeaderLayoutManager.GetLayoutItemDimensions(headerAreaContainer, Nothing)
                 End If
 
-                Dim cellAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, totalExtentLayout, Me.PreferredRowLayoutSize.Height)
+                Dim cellAreaRect As System.Drawing.Rectangle = New System.Drawing.Rectangle(0, 0, totalExtentLayout, Me._preferredRowLayoutSize.Height)
 
                 cellAreaContainer = Me.GetCachedLayoutContainerCellArea()
 
@@ -522,7 +522,7 @@ Namespace Infragistics.Win.UltraWinGrid
             '
             Me.VerifyRowLayoutCache()
 
-            Dim rowHeight As Integer = Me.PreferredRowLayoutSize.Height
+            Dim rowHeight As Integer = Me._preferredRowLayoutSize.Height
 
             ' Add the upper and lower borders if cells have individual borders
             ' or there is cell spacing.
@@ -590,14 +590,14 @@ Namespace Infragistics.Win.UltraWinGrid
             '
             If TypeOf resizeItem Is ColumnHeader AndAlso Me.AreColumnHeadersInSeparateLayoutArea Then
                 gridBagLM = Me.gridBagHeaderLayoutManager
-                preferredItemDims = Me.LayoutItemDimensionsHeaderArea
+                preferredItemDims = Me._layoutItemDimensionsHeaderArea
                 actualItemDims = preferredItemDims
-                preferredLayoutSize = Me.PreferredHeaderLayoutSize
+                preferredLayoutSize = Me._preferredHeaderLayoutSize
             Else
                 gridBagLM = Me.gridBagRowLayoutManager
-                preferredItemDims = Me.LayoutItemDimensionsCellArea
+                preferredItemDims = Me._layoutItemDimensionsCellArea
                 actualItemDims = preferredItemDims
-                preferredLayoutSize = Me.PreferredRowLayoutSize
+                preferredLayoutSize = Me._preferredRowLayoutSize
             End If
 
             ' A container size of 0 on either axis falls back to the preferred layout size.
@@ -1023,10 +1023,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     If isHeader Then
                         layoutManager = Me.HeaderLayoutManager
-                        dims = Me.LayoutItemDimensionsHeaderArea
+                        dims = Me._layoutItemDimensionsHeaderArea
                     Else
                         layoutManager = Me.RowLayoutManager
-                        dims = Me.LayoutItemDimensionsCellArea
+                        dims = Me._layoutItemDimensionsCellArea
                     End If
 
                     If dims Is Nothing Then
@@ -1113,7 +1113,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' summary grids size alike.
             layoutManager.ExpandToFitWidth = True
             layoutManager.ExpandToFitHeight = True
-            layoutManager.LayoutMode = Infragistics.Win.Layout.GridBagLayoutManager.GridBagLayoutMode.LeftToRight
+            layoutManager.LayoutMode = Infragistics.Win.Layout.GridBagLayoutMode.LeftToRight
 
             Return layoutManager
         End Function

@@ -21,26 +21,26 @@ Namespace Infragistics.Win.UltraWinGrid
         ' Row sizing field used for banded layouts in print preview.
         '
 
-        Private _layoutContainerCardCellArea As LayoutContainerCardCellArea
+        Private _layoutContainerCardCellArea As LayoutContainerCardCellArea = Nothing
 
-        Private _layoutContainerCardLabelArea As LayoutContainerCardLabelArea
+        Private _layoutContainerCardLabelArea As LayoutContainerCardLabelArea = Nothing
 
-        Private _layoutContainerCalcSize As LayoutContainerCalcSize
+        Private _layoutContainerCalcSize As LayoutContainerCalcSize = Nothing
 
         Private _calcReference As BandReference
 
         Private _minRows As Integer
-        Private _maxRows As Integer
+        Private _maxRows As Integer = Integer.MaxValue
 
-        Private _xsdSuppliedConstraints As XsdConstraintFlags
+        Private _xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
 
         Private _mergedCellVersion As Integer
 
         Private _specialRowPromptField As String
 
-        Private _indentationGroupByRow As Integer
+        Private _indentationGroupByRow As Integer = -1
 
-        Private _indentationGroupByRowExpansionIndicator As Integer
+        Private _indentationGroupByRowExpansionIndicator As Integer = -1
 
 #End Region ' Private Vars
 

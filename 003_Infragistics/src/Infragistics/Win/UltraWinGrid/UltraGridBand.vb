@@ -26,22 +26,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Const SPECIAL_ROW_SEPARATOR_HEIGHT As Integer = 6
         Private Const SUMMARY_LAYOUT_MANAGER_CACHE_LENGTH As Integer = 32
 
-        Private m_layout As UltraGridLayout
-        Private m_parentBand As UltraGridBand
         Private m_parentColumn As UltraGridColumn
-        Private addButtonToolTipText As String
-        Private autoPreviewField As String
-        Private scrollTipField As String
-        Private dataMember As String
-        Private autoPreviewEnabled As Boolean
-        Private headerVisible As Boolean
-        Private colHeadersVisible As Boolean
-        Private groupHeadersVisible As Boolean
-        Private expandable As Boolean
-        Private autoPreviewMaxLines As Integer
-        Private colHeaderLines As Integer
-        Private groupHeaderLines As Integer
-        Private levelCount As Integer
+        Private _dataMember As String
         Private synchronizationAdjustment As Integer
         Private cachedColHdrFontHeight As Integer
         Private cachedGroupHdrFontHeight As Integer
@@ -53,22 +39,17 @@ Namespace Infragistics.Win.UltraWinGrid
         Private isGroupHdrFontHeightCached As Boolean
         Private isRowFontHeightCached As Boolean
         Private isMinRowHeightCached As Boolean
-        Private indentation As Integer
-        Private colHeadersAccessibilityObject As System.Windows.Forms.AccessibleObject
 
         '
-        Friend m_columns As ColumnsCollection = Nothing
 
 
         ' the collection of groups and the override
         ' object for this band
         '
-        Private groups As GroupsCollection = Nothing
         Private overrideObj As UltraGridOverride = Nothing
 
         ' Added Cards feature
         '
-        Private cardSettings As UltraGridCardSettings = Nothing
 
         ' store the bindingManager of the datasource here
         '
@@ -80,7 +61,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' band header
         '
-        Private m_header As BandHeader = Nothing
 
         ' origin and extent for the band - used only for precalculation purposes
         ' these numbers aren't used during painting
@@ -90,11 +70,9 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' our default add new button caption
         ' 
-        Private addButtonCaption As String = Nothing
 
         ' hidden band flag
         '
-        Private m_hidden As Boolean = False
 
         Private isSynchronizingRowHeights As Boolean = False
         Private synchronizedRowHeight As Integer = 0
@@ -110,7 +88,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' Added CardView feature.
         ' 
-        Private cardView As Boolean = False
 
         ' This version is used to track when rows are added to or removed 
         ' from the synchronizedRows collection when and individual row's 
@@ -122,12 +99,9 @@ Namespace Infragistics.Win.UltraWinGrid
         Private orderedColumnsDirty As Boolean = False
         Private orderedGroupsDirty As Boolean = False
 
-        Private autoPreviewIndentation As Integer = 0
-
-        Private majorRowHeightVersion As Integer = 0
 
 
-        Private sortedColumns As SortedColumnsCollection = Nothing
+
 
         ''' <summary>
         ''' Created once in Initialize and shared by wiring and unwiring.
@@ -148,8 +122,8 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Private m_parentIndex As Integer = -1
 
-        Private groupByHierarchyVersion As Integer = 0
-        Private columnsVersion As Integer = 0
+        Private _groupByHierarchyVersion As Integer = 0
+        Friend columnsVersion As Integer = 0
 
         ' Can't call IBindingList.End while adding a row via the InitializeAddRow
         ' or InitializeRow events during endNew. This var is used to prevent that.
@@ -180,12 +154,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' Filter row related changes.
         ' 
-        Private rowFiltersVersion As Integer = 0
-        Private columnFilters As ColumnFiltersCollection = Nothing
+        Private _rowFiltersVersion As Integer = 0
 
         ' NAS 6.1 Summaries
         '
-        Private summaries As SummarySettingsCollection = Nothing
 
         ''' <summary>
         ''' Compared in ItemChanged to detect a newly bound list; cleared by UnWireDataSource.
@@ -193,11 +165,11 @@ Namespace Infragistics.Win.UltraWinGrid
         Private lastBoundList As IList = Nothing
 
 
-        Private summaryFooterCaption As String = Nothing
+        Private _summaryFooterCaption As String = Nothing
 
         ' BR21719
         ' 
-        Private useRowLayout As Boolean = False
+        Private _useRowLayout As Boolean = False
 
         ' ==============================================================================================
         ' - Layout Related Members -====================================================================
@@ -215,33 +187,27 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' BR10888
         ' 
-        Private rowLayoutCacheVersion As Integer = 0
+        Friend rowLayoutCacheVersion As Integer = 0
         ''' <summary>
         ''' Starts at -1 against a cache version of 0, so the first check always finds the row
         ''' layout cache stale.
         ''' </summary>
         Private verifiedRowLayoutCacheVersion As Integer = -1
-        Private layoutItemDimensions As GridBagLayoutItemDimensionsCollection = Nothing
+        Friend layoutItemDimensions As GridBagLayoutItemDimensionsCollection = Nothing
 
         ' TFS85807
-        Private layoutItemDimensionsHeaderArea As GridBagLayoutItemDimensionsCollection = Nothing
-        Private layoutItemDimensionsCellArea As GridBagLayoutItemDimensionsCollection = Nothing
 
-        Private preferredRowLayoutSize As System.Drawing.Size = System.Drawing.Size.Empty
-        Private preferredHeaderLayoutSize As System.Drawing.Size = System.Drawing.Size.Empty
-        Private minimumRowLayoutSize As System.Drawing.Size = System.Drawing.Size.Empty
-        Private minimumHeaderLayoutSize As System.Drawing.Size = System.Drawing.Size.Empty
 
         ' TFS85807
-        Private layoutOrderedVisibleColumnHeaders As HeadersCollection = Nothing
-        Private layoutOrderedVisibleColumnHeadersVertical As HeadersCollection = Nothing
+        Private _layoutOrderedVisibleColumnHeaders As HeadersCollection = Nothing
+        Private _layoutOrderedVisibleColumnHeadersVertical As HeadersCollection = Nothing
 
         ''
         ''
         ''
         Private rowLayouts As RowLayoutsCollection = Nothing
 
-        Private rowLayoutLabelPosition As LabelPosition = LabelPosition.Default
+        Private _rowLayoutLabelPosition As LabelPosition = LabelPosition.Default
         Private m_rowLayoutLabelStyle As RowLayoutLabelStyle = Infragistics.Win.UltraWinGrid.RowLayoutLabelStyle.Separate
 
         ' Added inVerifyRowLayoutCache flag and DontVerifyRowLayoutCache method instead of just
@@ -253,13 +219,8 @@ Namespace Infragistics.Win.UltraWinGrid
         ''
         ''
         ''
-        Private layoutContainerCellArea As LayoutContainerCellArea = Nothing
-        Private layoutContainerHeaderArea As LayoutContainerHeaderArea = Nothing
-        Private layoutContainerCardCellArea As LayoutContainerCardCellArea = Nothing
-        Private layoutContainerCardLabelArea As LayoutContainerCardLabelArea = Nothing
         ' ==============================================================================================
 
-        Private layoutContainerCalcSize As LayoutContainerCalcSize = Nothing
 
         ' TFS13067
         Friend addedInBandsSerializer As Boolean = False
@@ -279,32 +240,24 @@ Namespace Infragistics.Win.UltraWinGrid
         Private cachedIsFilterUIEnabled As Boolean = False
 
 
-        Private calcReference As BandReference = Nothing
 
         ' BR04912
         ' 
-        Private minRows As Integer = 0
         ''' <summary>
         ''' Together with minRows of 0, this default gives the widest row count range.
         ''' </summary>
-        Private maxRows As Integer = Integer.MaxValue
 
         ' BR23553
         ' 
-        Private m_xsdSuppliedConstraints As XsdConstraintFlags = XsdConstraintFlags.None
 
-        Private mergedCellVersion As Integer = 0
 
         ' NAS 5.3 Special Row
         ' Added SpecialRowPromptField property.
-        Private specialRowPromptField As String = Nothing
 
         ' NAS 6.1
         ' Added IndentationGroupByRow and IndentationGroupByRowExpansionIndicator
         ' properties.
         ' 
-        Private indentationGroupByRow As Integer = -1
-        Private indentationGroupByRowExpansionIndicator As Integer = -1
 
         ' BR13164
         ' autoFit_columnLastAdjustmentFullyAppliedToIndex contains the last column index
@@ -341,8 +294,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 Throw New System.ArgumentNullException(SR.GetString("LE_ArgumentNullException_2"))
             End If
 
-            Me.m_layout = layout
-            Me.m_parentBand = parentBand
+            Me._layout = layout
+            Me._parentBand = parentBand
             Me.m_parentColumn = parentColumn
 
             Me.Initialize()
@@ -758,12 +711,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Each child's SubObjectPropChanged handler is removed before the child is disposed,
             ' and the field is then cleared.
-            If Not (Me.m_header Is Nothing) Then
+            If Not (Me._header Is Nothing) Then
                 ' BR07748
                 ' Unhook from the SubObjectPropChanged handler 
-                RemoveHandler Me.m_header.SubObjectPropChanged, Me.SubObjectPropChangeHandler
-                Me.m_header.Dispose()
-                Me.m_header = Nothing
+                RemoveHandler Me._header.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                Me._header.Dispose()
+                Me._header = Nothing
             End If
 
             If Not Me.overrideObj Is Nothing Then
@@ -774,20 +727,20 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.overrideObj = Nothing
             End If
 
-            If Not Me.m_columns Is Nothing Then
+            If Not Me._columns Is Nothing Then
                 ' BR07748
                 ' Unhook from the SubObjectPropChanged handler 
-                RemoveHandler Me.m_columns.SubObjectPropChanged, Me.SubObjectPropChangeHandler
-                Me.m_columns.Dispose()
-                Me.m_columns = Nothing
+                RemoveHandler Me._columns.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                Me._columns.Dispose()
+                Me._columns = Nothing
             End If
 
-            If Not Me.groups Is Nothing Then
+            If Not Me._groups Is Nothing Then
                 ' BR07748
                 ' Unhook from the SubObjectPropChanged handler 
-                RemoveHandler Me.groups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
-                Me.groups.Dispose()
-                Me.groups = Nothing
+                RemoveHandler Me._groups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                Me._groups.Dispose()
+                Me._groups = Nothing
             End If
 
             'this one is just a collection of references to
@@ -931,25 +884,25 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Created on first access and hooked to SubObjectPropChanged.
                 ' ShouldSerializeHeader and ResetHeader check the field, so neither ever creates a
                 ' header.
-                If Me.m_header Is Nothing Then
-                    Me.m_header = New BandHeader(Me)
+                If Me._header Is Nothing Then
+                    Me._header = New BandHeader(Me)
                     ' BR07748
-                    AddHandler Me.m_header.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    AddHandler Me._header.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
-                Return Me.m_header
+                Return Me._header
             End Get
 
         End Property
 
         Protected Function ShouldSerializeHeader() As Boolean
-            Return Me.m_header IsNot Nothing AndAlso Me.m_header.ShouldSerialize()
+            Return Me._header IsNot Nothing AndAlso Me._header.ShouldSerialize()
 
         End Function
 
         Public Sub ResetHeader()
-            If Me.m_header IsNot Nothing Then
-                Me.m_header.Reset()
+            If Me._header IsNot Nothing Then
+                Me._header.Reset()
             End If
 
         End Sub
@@ -967,7 +920,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     strategy = DirectCast(Me.overrideObj, ISelectionStrategyProvider).SelectionStrategyCell
                 End If
                 If strategy Is Nothing Then
-                    strategy = DirectCast(Me.m_layout, ISelectionStrategyProvider).SelectionStrategyCell
+                    strategy = DirectCast(Me._layout, ISelectionStrategyProvider).SelectionStrategyCell
                 End If
                 Return strategy
             End Get
@@ -980,7 +933,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     strategy = DirectCast(Me.overrideObj, ISelectionStrategyProvider).SelectionStrategyRow
                 End If
                 If strategy Is Nothing Then
-                    strategy = DirectCast(Me.m_layout, ISelectionStrategyProvider).SelectionStrategyRow
+                    strategy = DirectCast(Me._layout, ISelectionStrategyProvider).SelectionStrategyRow
                 End If
                 Return strategy
             End Get
@@ -994,7 +947,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     strategy = DirectCast(Me.overrideObj, ISelectionStrategyProvider).SelectionStrategyGroupByRow
                 End If
                 If strategy Is Nothing Then
-                    strategy = DirectCast(Me.m_layout, ISelectionStrategyProvider).SelectionStrategyGroupByRow
+                    strategy = DirectCast(Me._layout, ISelectionStrategyProvider).SelectionStrategyGroupByRow
                 End If
                 Return strategy
             End Get
@@ -1007,7 +960,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     strategy = DirectCast(Me.overrideObj, ISelectionStrategyProvider).SelectionStrategyColumn
                 End If
                 If strategy Is Nothing Then
-                    strategy = DirectCast(Me.m_layout, ISelectionStrategyProvider).SelectionStrategyColumn
+                    strategy = DirectCast(Me._layout, ISelectionStrategyProvider).SelectionStrategyColumn
                 End If
                 Return strategy
             End Get
@@ -1017,7 +970,7 @@ Namespace Infragistics.Win.UltraWinGrid
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public ReadOnly Property Layout() As UltraGridLayout
             Get
-                Return Me.m_layout
+                Return Me._layout
             End Get
         End Property
 
@@ -1037,8 +990,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' NotSupportedException. A band with no layout, as made by the key and index
                     ' constructor, can be renamed.
                     If Me.Layout.IsDisplayLayout OrElse _
-                        Me.m_layout.IsPrintLayout OrElse _
-                        Me.m_layout.IsExportLayout Then
+                        Me._layout.IsPrintLayout OrElse _
+                        Me._layout.IsExportLayout Then
                         Throw New System.NotSupportedException(SR.GetString("LE_NotSupportedException_3"))
                     End If
                 End If
@@ -1067,7 +1020,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Browsable(False)> _
         Public ReadOnly Property ParentBand() As UltraGridBand
             Get
-                Return Me.m_parentBand
+                Return Me._parentBand
             End Get
         End Property
 
@@ -1075,20 +1028,20 @@ Namespace Infragistics.Win.UltraWinGrid
         ' Added internal helper property IsRootBand 
         Friend ReadOnly Property IsRootBand() As Boolean
             Get
-                Return Nothing Is Me.m_parentBand
+                Return Nothing Is Me._parentBand
             End Get
         End Property
 
         Friend Sub SetParentBand(ByVal band As UltraGridBand)
-            Me.m_parentBand = band
+            Me._parentBand = band
         End Sub
 
         Friend ReadOnly Property ParentIndex() As Integer
             Get
                 ' A live parent band's index wins. Without one, the index given to the key and
                 ' index constructor is used; it is -1 by default.
-                If Not Me.m_parentBand Is Nothing Then
-                    Return Me.m_parentBand.Index
+                If Not Me._parentBand Is Nothing Then
+                    Return Me._parentBand.Index
                 Else
                     Return Me.m_parentIndex
                 End If
@@ -1102,8 +1055,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Found by matching this band's key to a column key in the parent band, then
                 ' cached. When nothing matches, Nothing is returned and the search repeats on the
                 ' next call.
-                If Me.m_parentColumn Is Nothing AndAlso Not Me.m_parentBand Is Nothing Then
-                    For Each col As UltraGridColumn In Me.m_parentBand.Columns
+                If Me.m_parentColumn Is Nothing AndAlso Not Me._parentBand Is Nothing Then
+                    For Each col As UltraGridColumn In Me._parentBand.Columns
                         If col.Key = Me.Key Then
                             Me.m_parentColumn = col
 
@@ -1173,7 +1126,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' A child band reacts only in view styles that show several bands. Hidden bands are
             ' ignored.
-            If Not Me.m_parentBand Is Nothing AndAlso Not Me.m_layout.ViewStyleImpl.IsMultiBandDisplay Then
+            If Not Me._parentBand Is Nothing AndAlso Not Me._layout.ViewStyleImpl.IsMultiBandDisplay Then
                 Exit Sub
             End If
 
@@ -1261,10 +1214,10 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
             End If
 
-            If Not Me.m_layout Is Nothing Then
+            If Not Me._layout Is Nothing Then
 
                 ' For a combo, the drop-down is dirtied on every item change that gets this far.
-                Dim combo As UltraCombo = TryCast(Me.m_layout.Grid, UltraCombo)
+                Dim combo As UltraCombo = TryCast(Me._layout.Grid, UltraCombo)
 
                 If Not combo Is Nothing Then
                     ' Dirty the drop down as well
@@ -1314,7 +1267,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             If Me.Layout.IgnoreDataSourePositionChange Then Exit Sub
 
-            If Not Me.m_parentBand Is Nothing AndAlso Not Me.m_layout.ViewStyleImpl.IsMultiBandDisplay Then
+            If Not Me._parentBand Is Nothing AndAlso Not Me._layout.ViewStyleImpl.IsMultiBandDisplay Then
                 Exit Sub
             End If
 
@@ -1367,7 +1320,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             If Me.Layout.IgnoreDataSourePositionChange Then Exit Sub
 
-            If Not Me.m_parentBand Is Nothing AndAlso Not Me.m_layout.ViewStyleImpl.IsMultiBandDisplay Then
+            If Not Me._parentBand Is Nothing AndAlso Not Me._layout.ViewStyleImpl.IsMultiBandDisplay Then
                 Exit Sub
             End If
 
@@ -1396,7 +1349,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 End If
 
-                Me.m_layout.Grid.Invalidate()
+                Me._layout.Grid.Invalidate()
             End If
 
             ' When the data source changes its position, make sure the active row in the
@@ -1447,17 +1400,17 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             Dim count As Integer
-            If Me.m_parentBand Is Nothing Then
-                count = If(dontSyncRows, Me.m_layout.Rows.ActualRowsCount_NoSync, Me.m_layout.Rows.ActualRowsCount)
+            If Me._parentBand Is Nothing Then
+                count = If(dontSyncRows, Me._layout.Rows.ActualRowsCount_NoSync, Me._layout.Rows.ActualRowsCount)
                 If Me.m_bindingManager.Position < count Then
-                    Return Me.m_layout.Rows.GetRowWithListIndex(Me.m_bindingManager.Position, dontSyncRows)
+                    Return Me._layout.Rows.GetRowWithListIndex(Me.m_bindingManager.Position, dontSyncRows)
                 Else
                     Return Nothing
                 End If
             Else
                 ' A child band's current row is searched under the parent band's current row,
                 ' recursing up to the root.
-                Dim parentRow As UltraGridRow = Me.m_parentBand.GetCurrentRow(ensureExpanded, dontSyncRows)
+                Dim parentRow As UltraGridRow = Me._parentBand.GetCurrentRow(ensureExpanded, dontSyncRows)
 
                 If Not parentRow Is Nothing Then
                     If ensureExpanded AndAlso Not parentRow.Expanded Then

@@ -21,35 +21,19 @@ Namespace Infragistics.Win.UltraWinGrid
 
 #Region "Member Variables"
 
-		Private m_band As UltraGridBand
-		Private m_propertyDescriptor As PropertyDescriptor
 
-		Private m_index As Integer
-		Friend m_width As Integer
-		Private m_level As Integer
 
-		Private m_format As String
-		Private m_formatInfo As IFormatProvider
 
-		Private m_activation As Activation
-		Private m_autoSizeEdit As DefaultableBoolean
-		Private m_buttonDisplayStyle As ButtonDisplayStyle
-		Private m_autoEdit As Boolean
 
 		' Appearance object
 		'
-		Private cellAppearanceHolder As AppearanceHolder
-		Private cellButtonAppearanceHolder As AppearanceHolder
 
-        Private m_group As UltraGridGroup
 
-		Private m_hidden As Boolean
 
 		' These variables are used during layout deserialization only.
 		' In which they are used in resolving the valuelist and the
 		' valuelist control.
 		'
-		Private valueListControlName As String
 
         ' used to optimize CardLabelSize calculation
 
@@ -63,8 +47,6 @@ Namespace Infragistics.Win.UltraWinGrid
 		' keeps us from overwriting the user's modifications of the derived-type 
 		' property descriptor created by CloneDataColumn.
 		'
-		Private cachedDataColumn_lastPropDesc As PropertyDescriptor
-		Private cachedDataColumn As DataColumn
 
 #End Region ' Member Variables
 
@@ -88,16 +70,16 @@ Namespace Infragistics.Win.UltraWinGrid
 					' The cached index is tried first. If the collection has been reordered or
 					' shortened, the slot no longer holds this column or the lookup throws, and
 					' the exception is swallowed so the search below runs instead.
-					If Me.m_index >= 0 AndAlso Me Is Me.m_band.columns.listInternal(Me.m_index) Then
-						Return Me.m_index
+					If Me._index >= 0 AndAlso Me Is Me._band.columns.listInternal(Me._index) Then
+						Return Me._index
 					End If
 				Catch
 				End Try
 
 				' Full search. Its result is cached so the next call can take the fast path above.
-				Me.m_index = Me.m_band.Columns.IndexOf(Me)
+				Me._index = Me._band.Columns.IndexOf(Me)
 
-				Return Me.m_index
+				Return Me._index
 			End Get
 		End Property
 #End Region ' Index
@@ -117,11 +99,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' larger of the label width plus 4 and the default cell width; e.g. a 60 pixel
                 ' label and a 50 pixel default give 64.
                 If (Me.Band Is Nothing OrElse Not Me.Band.UseRowLayoutResolved) AndAlso Me.synchronizedWidth > 0 Then Return Me.synchronizedWidth
-                If Me.m_width < 1 AndAlso Me.m_band IsNot Nothing Then
+                If Me._width < 1 AndAlso Me._band IsNot Nothing Then
                     If Me.Band.ColWidthResolved > 0 Then Return Me.Band.ColWidthResolved
                     Return Math.Max(Me.CardLabelSize.Width + 4, Me.CellWidthDefault)
-                End If ' Me.m_width < 1
-				Return Me.m_width
+                End If ' Me._width < 1
+				Return Me._width
 			End Get
 			Set(ByVal Value As Integer)
                 ' Negative widths are rejected. Zero is accepted and means unset, so the getter
@@ -141,8 +123,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' the value differs.
                     Me.SetWidth(Value, False, True, True, True, True)
                 Else
-                    If Me.m_width <> Value Then
-                        Me.m_width = Value
+                    If Me._width <> Value Then
+                        Me._width = Value
                         Me.NotifyPropChange(PropertyIds.Width, Nothing)
                     End If
                 End If
@@ -151,14 +133,14 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Protected Function ShouldSerializeWidth() As Boolean
 			' Only explicit positive widths serialize; zero stands for a derived width.
-			Return Me.m_width > 0
+			Return Me._width > 0
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
 		Public Sub ResetWidth()
 			' Writes the field directly, so unlike the setter this raises no property change
 			' notification.
-			Me.m_width = 0
+			Me._width = 0
 		End Sub
 
 		' Added Extent property to IWidthResolvableObject interface.
@@ -186,12 +168,12 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Without header wrapping, a non-empty cached size is reused. With wrapping, it is
             ' reused only while the layout's header height version matches the one recorded here.
             ' Otherwise the label is measured again from the cell font.
-            Me.m_band.ValidateColumnCardFontCache()
+            Me._band.ValidateColumnCardFontCache()
 
-            Dim verifiedHeaderHeight As Boolean = Me.Layout IsNot Nothing AndAlso Me.verifiedColumnHeaderHeightVersionNumber = Me.Layout.ColumnHeaderHeightVersionNumber
+            Dim verifiedHeaderHeight As Boolean = Me.Layout IsNot Nothing AndAlso Me._verifiedColumnHeaderHeightVersionNumber = Me.Layout.ColumnHeaderHeightVersionNumber
             Dim wrapHeaderText As Boolean = Me.Band IsNot Nothing AndAlso Me.Band.WrapHeaderTextResolved
 
-            If Not Me.cachedCardLabelSize.IsEmpty AndAlso Not wrapHeaderText Then
+            If Not Me._cachedCardLabelSize.IsEmpty AndAlso Not wrapHeaderText Then
                 Return
             ElseIf verifiedHeaderHeight AndAlso wrapHeaderText Then
                 Return
@@ -259,9 +241,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' If no positive width is left, the caption is measured without a width limit, so
                 ' it does not wrap.
                 If availableWidth > 0 Then
-                    Me.cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption, availableWidth)
+                    Me._cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption, availableWidth)
                 Else
-                    Me.cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption)
+                    Me._cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption)
                 End If
 
                 ' Update the verified header version number when the caption wrapping is turned
@@ -271,20 +253,20 @@ Namespace Infragistics.Win.UltraWinGrid
                 If Not verifiedHeaderHeight AndAlso Me.Layout IsNot Nothing Then
                     ' Recording the version lets later calls reuse this size until the layout
                     ' changes its header height version.
-                    Me.verifiedColumnHeaderHeightVersionNumber = Me.Layout.ColumnHeaderHeightVersionNumber
+                    Me._verifiedColumnHeaderHeightVersionNumber = Me.Layout.ColumnHeaderHeightVersionNumber
                 End If
             Else
-			    Me.cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption)
+			    Me._cachedCardLabelSize = Me.Layout.CalculateFontSize(lAppearance, caption)
             End If
 			
 			' These additions go into the cached size itself. Header adornments are kept out of
 			' the cache and added on every read by CardLabelSize.
 			If Me.Band.HeaderStyleResolved = HeaderStyle.WindowsXPCommand Then
-				Me.cachedCardLabelSize.Width += 7
+				Me._cachedCardLabelSize.Width += 7
 			End If
 			' Added whether or not the column is sorted. In the wrapping case it was subtracted
 			' from the available width above and is added back here.
-			Me.cachedCardLabelSize.Width += SortIndicatorUIElement.SORTIND_WIDTH
+			Me._cachedCardLabelSize.Width += SortIndicatorUIElement.SORTIND_WIDTH
 		End Sub
 
 		''' <summary>
@@ -333,7 +315,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 				' Size is a structure, so this is a copy and widening it leaves the cached size
 				' untouched.
-				Dim labelSize As Size = Me.cachedCardLabelSize
+				Dim labelSize As Size = Me._cachedCardLabelSize
 
 				' account for the width of any buttons, etc.
 				'
@@ -353,12 +335,12 @@ Namespace Infragistics.Win.UltraWinGrid
 				Me.VerifyCardLabelSizeCache()
 
 				Dim borderStyleCell As UIElementBorderStyle = Me.Band.BorderStyleCellResolved
-				Dim pad As Integer = Me.m_band.CellPaddingResolved
+				Dim pad As Integer = Me._band.CellPaddingResolved
 				' Take cell spacing into account because it's included in the row height in the 
 				' ultragrid print document in the row pre-calculations. So if we don't include
 				' the cell spacing here then we might print the cells that barely fit.
 				' 
-				Dim cellSpacing As Integer = Me.m_band.CellSpacingResolved
+				Dim cellSpacing As Integer = Me._band.CellSpacingResolved
 
                 Dim borderThickness As Integer = Me.Band.Layout.GetBorderThickness(borderStyleCell)
                 If Not Me.Layout Is Nothing AndAlso Me.Band.UseRowLayoutResolved Then
@@ -375,7 +357,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return Me.Layout.CalculateFontHeight(lAppearance) + 2 * (borderThickness + pad + cellSpacing)
                 Else
                     ' Never less than the band's default card label height.
-                    Return Math.Max(Me.m_band.CardLabelHeightDefault, Me.cachedCardLabelSize.Height + 2 * (borderThickness + pad + cellSpacing))
+                    Return Math.Max(Me._band.CardLabelHeightDefault, Me._cachedCardLabelSize.Height + 2 * (borderThickness + pad + cellSpacing))
                 End If
             End Get
 		End Property
@@ -404,12 +386,12 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Only the cached flag is returned. It changes only in InitPropertyDescriptor and
 				' InternalSetCachedIsChaptered, never on read.
-				Return Me.cachedIsChaptered
+				Return Me._cachedIsChaptered
 			End Get
 		End Property
 
 		Friend Sub InternalSetCachedIsChaptered(ByVal val As Boolean)
-			Me.cachedIsChaptered = val
+			Me._cachedIsChaptered = val
 		End Sub
 
 
@@ -422,46 +404,46 @@ Namespace Infragistics.Win.UltraWinGrid
 
 			' Hidden is only ever turned on here, never cleared. A column hidden before rebinding
 			' stays hidden even if the new descriptor is browsable.
-			Me.m_propertyDescriptor = descriptor
+			Me._propertyDescriptor = descriptor
 
 			' If property descriptor's Attributes has Browsable attribute of No
 			' then set the Hidden property of the column to true.
 			'
-			If Not Me.m_propertyDescriptor Is Nothing AndAlso Not Me.m_propertyDescriptor.Attributes Is Nothing AndAlso Me.m_propertyDescriptor.Attributes.Contains(BrowsableAttribute.No) Then
-				Me.m_hidden = True
+			If Not Me._propertyDescriptor Is Nothing AndAlso Not Me._propertyDescriptor.Attributes Is Nothing AndAlso Me._propertyDescriptor.Attributes.Contains(BrowsableAttribute.No) Then
+				Me._hidden = True
 			End If
 
-			If Not Me.m_hidden AndAlso Not Me.m_propertyDescriptor Is Nothing Then
-				If Not Me.m_propertyDescriptor.IsBrowsable Then
-					Me.m_hidden = True
+			If Not Me._hidden AndAlso Not Me._propertyDescriptor Is Nothing Then
+				If Not Me._propertyDescriptor.IsBrowsable Then
+					Me._hidden = True
 				End If
 			End If
 
 			' Chaptered means the property type implements IList but is not an array. E.g. a
 			' List(Of T) property is chaptered and an Integer() property is not. A missing
 			' descriptor is never chaptered.
-			Me.cachedIsChaptered = Not Me.m_propertyDescriptor Is Nothing AndAlso GetType(IList).IsAssignableFrom(Me.m_propertyDescriptor.PropertyType) _
-				AndAlso Not GetType(Array).IsAssignableFrom(Me.m_propertyDescriptor.PropertyType)
+			Me._cachedIsChaptered = Not Me._propertyDescriptor Is Nothing AndAlso GetType(IList).IsAssignableFrom(Me._propertyDescriptor.PropertyType) _
+				AndAlso Not GetType(Array).IsAssignableFrom(Me._propertyDescriptor.PropertyType)
 
 			' The image check stays on for a missing descriptor, for a ValuePropertyDescriptor,
 			' and for Object or Image typed properties. Any other property type turns it off.
-			Me.shouldCheckForImageCellValue = True
-			If Not Me.m_propertyDescriptor Is Nothing AndAlso Not TypeOf Me.m_propertyDescriptor Is ValuePropertyDescriptor Then
-				Dim propertyType As Type = Me.m_propertyDescriptor.PropertyType
+			Me._shouldCheckForImageCellValue = True
+			If Not Me._propertyDescriptor Is Nothing AndAlso Not TypeOf Me._propertyDescriptor Is ValuePropertyDescriptor Then
+				Dim propertyType As Type = Me._propertyDescriptor.PropertyType
 
 				If GetType(Object) IsNot propertyType AndAlso GetType(Image) IsNot propertyType AndAlso Not propertyType.IsSubclassOf(GetType(System.Drawing.Image)) Then
-					Me.shouldCheckForImageCellValue = False
+					Me._shouldCheckForImageCellValue = False
 				End If
 			End If
 
-			Me.bound = True
+			Me._bound = True
 
 			If Me.IsChaptered Then
 				' Chaptered columns carry the ChapteredColumnType marker instead of the list's own
 				' type.
-				Me.dataType = GetType(ChapteredColumnType)
+				Me._dataType = GetType(ChapteredColumnType)
 
-                Dim chaptedBand As UltraGridBand = If(Not Me.m_band Is Nothing AndAlso Not Me.Layout Is Nothing, Me.Layout.Bands.GetChildBand(Me), Nothing)
+                Dim chaptedBand As UltraGridBand = If(Not Me._band Is Nothing AndAlso Not Me.Layout Is Nothing, Me.Layout.Bands.GetChildBand(Me), Nothing)
 
 				' If the data binding manager's current list item is chaptered then
 				' add that to the band's chaildbands collection.
@@ -478,9 +460,9 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' band, else the band's data member and the property joined by a dot, e.g.
                         ' "Customers" and "Orders" give "Customers.Orders".
                         If Me.Band.DataMember Is Nothing OrElse Me.Band.DataMember.Length < 1 Then
-                            property_ = Me.m_propertyDescriptor.Name
+                            property_ = Me._propertyDescriptor.Name
                         Else
-                            property_ = Me.Band.DataMember & "." & Me.m_propertyDescriptor.Name
+                            property_ = Me.Band.DataMember & "." & Me._propertyDescriptor.Name
                         End If
 
                         ' The binding context returns the manager for that navigation path under
@@ -515,7 +497,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 				' If the column is not chaptered
 			Else
-				Me.dataType = Me.m_propertyDescriptor.PropertyType
+				Me._dataType = Me._propertyDescriptor.PropertyType
 
 				' The data type may have changed, so the default editor is chosen again on next
 				' use.
@@ -525,10 +507,10 @@ Namespace Infragistics.Win.UltraWinGrid
 				' when the column was bound to a data source and getting the DataColumn property, came from
 				' the resolved property descriptor (which referred to the cached dataColumn).
 				'
-				Me.cachedDataColumn_lastPropDesc = Nothing ' dont need to do a compare to validate its existance in the new dataSource
+				Me._cachedDataColumn_lastPropDesc = Nothing ' dont need to do a compare to validate its existance in the new dataSource
 				' Both cached values are cleared together, so the next lookup resolves the data
 				' column from the new descriptor.
-				Me.cachedDataColumn = Nothing
+				Me._cachedDataColumn = Nothing
 			End If
 		End Sub
 
@@ -541,7 +523,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		<Browsable(False)> _
 		Public ReadOnly Property PropertyDescriptor() As PropertyDescriptor
 			Get
-				Return Me.m_propertyDescriptor
+				Return Me._propertyDescriptor
 			End Get
 		End Property
 
@@ -555,7 +537,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		<LocalizedCategoryAttribute("LC_Appearance")> _
 		Public Property Level() As Integer
 			Get
-				Return Me.m_level
+				Return Me._level
 			End Get
 			Set(ByVal Value As Integer)
 				' Valid levels run from 0 to LevelCount - 1; with a single level only 0 passes.
@@ -566,7 +548,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' Set the level only if the bands level count is more than 1 or else
 				' we don't want change from one default value to another.
 				'
-				If Me.m_level <> Value AndAlso Me.Band.LevelCount > 1 Then
+				If Me._level <> Value AndAlso Me.Band.LevelCount > 1 Then
 					Me.InternalSetLevel(Value, True)
 				End If
 
@@ -583,7 +565,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' Optimization. Instead of walking the array of columns, use the OrderedColumnHeaders
 				' collection to find out the first visible header.
 				'
-				Return Me Is Me.m_band.OrderedColumnHeaders.FirstVisibleHeader.Column
+				Return Me Is Me._band.OrderedColumnHeaders.FirstVisibleHeader.Column
 			End Get
 		End Property
 
@@ -608,13 +590,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-                Return Me.m_format
+                Return Me._format
 			End Get
 			Set(ByVal Value As String)
                 ' Nothing and an empty string count as different. Nothing means not serialized,
                 ' while an empty string is serialized.
-                If Not String.Equals(Me.m_format, Value) Then
-                    Me.m_format = Value
+                If Not String.Equals(Me._format, Value) Then
+                    Me._format = Value
 
                     Me.NotifyPropChange(PropertyIds.ColumnFormat)
                 End If
@@ -622,13 +604,13 @@ Namespace Infragistics.Win.UltraWinGrid
 		End Property
 
 		Protected Friend Function ShouldSerializeFormat() As Boolean
-			Return Not Me.m_format Is Nothing
+			Return Not Me._format Is Nothing
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
 		Public Sub ResetFormat()
 			' Clears the field directly without a property change notification.
-			Me.m_format = Nothing
+			Me._format = Nothing
 		End Sub
 
 #End Region ' Format
@@ -650,13 +632,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-				Return Me.m_formatInfo
+				Return Me._formatInfo
 			End Get
 			Set(ByVal Value As IFormatProvider)
                 ' Reference comparison: a different provider instance with the same settings still
                 ' counts as a change.
-                If Me.m_formatInfo IsNot Value Then
-                    Me.m_formatInfo = Value
+                If Me._formatInfo IsNot Value Then
+                    Me._formatInfo = Value
 
                     ' The parsed mask depends on the format provider, so it must be rebuilt.
                     Me.ClearCachedParsedMask()
@@ -699,13 +681,13 @@ Namespace Infragistics.Win.UltraWinGrid
         <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public Property Group() As UltraGridGroup
             Get
-                Return Me.m_group
+                Return Me._group
             End Get
             Set(ByVal Value As UltraGridGroup)
                 ' When setting to null we want to maintain the columns current index, so pass "-1"
                 ' 
                 If Value IsNot Me.Group Then
-                    Me.SetGroup(Value, -1, Me.m_level)
+                    Me.SetGroup(Value, -1, Me._level)
                 End If
             End Set
         End Property
@@ -720,7 +702,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
 		Public ReadOnly Property IsBound() As Boolean
 			Get
-				Return Me.bound
+				Return Me._bound
 			End Get
 		End Property
 
@@ -744,8 +726,8 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
                 ' A bound column's key always comes from its descriptor name. A key stored on the
                 ' base object is ignored while bound.
-                If Me.IsBound AndAlso Me.m_propertyDescriptor IsNot Nothing Then
-					Return Me.m_propertyDescriptor.Name
+                If Me.IsBound AndAlso Me._propertyDescriptor IsNot Nothing Then
+					Return Me._propertyDescriptor.Name
 				Else
 					Return MyBase.Key
 				End If
@@ -753,8 +735,8 @@ Namespace Infragistics.Win.UltraWinGrid
 			Set(ByVal Value As String)
                 ' Renaming a bound column is refused in display, print and export layouts.
                 ' Elsewhere it is stored, but the getter keeps returning the descriptor name.
-                If Me.IsBound = True AndAlso Me.m_band IsNot Nothing AndAlso Me.m_band.Layout IsNot Nothing Then
-                    If Me.m_band.Layout.IsDisplayLayout OrElse Me.m_band.Layout.IsPrintLayout OrElse Me.m_band.Layout.IsExportLayout Then
+                If Me.IsBound = True AndAlso Me._band IsNot Nothing AndAlso Me._band.Layout IsNot Nothing Then
+                    If Me._band.Layout.IsDisplayLayout OrElse Me._band.Layout.IsPrintLayout OrElse Me._band.Layout.IsExportLayout Then
                         Throw New NotSupportedException(SR.GetString("LE_NotSupportedException_71"))
                     End If
                 End If
@@ -781,7 +763,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 			' Bound keys come from the data source and are never serialized; unbound keys
 			' serialize only when non-empty.
-			If Me.bound Then
+			If Me._bound Then
 				Return False
 			Else
 				Return Me.Key.Length > 0
@@ -811,13 +793,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-				Return Me.m_activation
+				Return Me._activation
 			End Get
 			Set(ByVal Value As Activation)
                 ' Rejects values outside the enumeration, such as an integer cast to Activation.
                 If Not [Enum].IsDefined(GetType(Activation), Value) Then Throw New ArgumentException(SR.GetString("LE_ArgumentException_32"))
-                If Me.m_activation <> Value Then
-                    Me.m_activation = Value
+                If Me._activation <> Value Then
+                    Me._activation = Value
 
                     Me.NotifyPropChange(PropertyIds.Activation, Nothing)
                 End If
@@ -827,7 +809,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		Protected Function ShouldSerializeCellActivation() As Boolean
 
             ' AllowEdit is the default and is not serialized.
-            Return Me.m_activation <> Activation.AllowEdit
+            Return Me._activation <> Activation.AllowEdit
         End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -849,31 +831,31 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
                 ' The holder is created lazily and hooked up only once. Its collection is
                 ' reassigned on every access, so it follows the current layout's appearances.
-                If Me.cellAppearanceHolder Is Nothing Then
-                    Me.cellAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
-                End If ' Me.cellAppearanceHolder Is Nothing
+                If Me._cellAppearanceHolder Is Nothing Then
+                    Me._cellAppearanceHolder = New AppearanceHolder
+                    AddHandler Me._cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                End If ' Me._cellAppearanceHolder Is Nothing
 
                 If Me.Layout IsNot Nothing Then
-                    Me.cellAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._cellAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
 
-                Return Me.cellAppearanceHolder.Appearance
+                Return Me._cellAppearanceHolder.Appearance
 			End Get
 			Set(ByVal Value As AppearanceBase)
                 ' The setter runs even for the same value when the holder has no appearance yet.
                 ' E.g. assigning Nothing to a fresh holder still raises a notification.
-                If Me.cellAppearanceHolder Is Nothing OrElse Not Me.cellAppearanceHolder.HasAppearance OrElse Value IsNot Me.cellAppearanceHolder.Appearance Then
-                    If Me.cellAppearanceHolder Is Nothing Then
-                        Me.cellAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.cellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
-                    End If ' Me.cellAppearanceHolder Is Nothing
+                If Me._cellAppearanceHolder Is Nothing OrElse Not Me._cellAppearanceHolder.HasAppearance OrElse Value IsNot Me._cellAppearanceHolder.Appearance Then
+                    If Me._cellAppearanceHolder Is Nothing Then
+                        Me._cellAppearanceHolder = New AppearanceHolder
+                        AddHandler Me._cellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    End If ' Me._cellAppearanceHolder Is Nothing
 
                     If Me.Layout IsNot Nothing Then
-                        Me.cellAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._cellAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
 
-                    Me.cellAppearanceHolder.Appearance = Value
+                    Me._cellAppearanceHolder.Appearance = Value
 
                     Me.NotifyPropChange(PropertyIds.CellAppearance)
                 End If
@@ -895,29 +877,29 @@ Namespace Infragistics.Win.UltraWinGrid
 		DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
 		Public Property CellButtonAppearance() As AppearanceBase
 			Get
-                If Me.cellButtonAppearanceHolder Is Nothing Then
-                    Me.cellButtonAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
-                End If ' Me.cellButtonAppearanceHolder Is Nothing
+                If Me._cellButtonAppearanceHolder Is Nothing Then
+                    Me._cellButtonAppearanceHolder = New AppearanceHolder
+                    AddHandler Me._cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                End If ' Me._cellButtonAppearanceHolder Is Nothing
 
                 If Me.Layout IsNot Nothing Then
-                    Me.cellButtonAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._cellButtonAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
 
-                Return Me.cellButtonAppearanceHolder.Appearance
+                Return Me._cellButtonAppearanceHolder.Appearance
 			End Get
 			Set(ByVal Value As AppearanceBase)
-                If Me.cellButtonAppearanceHolder Is Nothing OrElse Not Me.cellButtonAppearanceHolder.HasAppearance OrElse Value IsNot Me.cellButtonAppearanceHolder.Appearance Then
-                    If Me.cellButtonAppearanceHolder Is Nothing Then
-                        Me.cellButtonAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.cellButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
-                    End If ' Me.cellButtonAppearanceHolder Is Nothing
+                If Me._cellButtonAppearanceHolder Is Nothing OrElse Not Me._cellButtonAppearanceHolder.HasAppearance OrElse Value IsNot Me._cellButtonAppearanceHolder.Appearance Then
+                    If Me._cellButtonAppearanceHolder Is Nothing Then
+                        Me._cellButtonAppearanceHolder = New AppearanceHolder
+                        AddHandler Me._cellButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    End If ' Me._cellButtonAppearanceHolder Is Nothing
 
                     If Me.Layout IsNot Nothing Then
-                        Me.cellButtonAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._cellButtonAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
 
-                    Me.cellButtonAppearanceHolder.Appearance = Value
+                    Me._cellButtonAppearanceHolder.Appearance = Value
                     Me.NotifyPropChange(PropertyIds.CellButtonAppearance)
                 End If
 			End Set
@@ -928,13 +910,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
                 ' False until an appearance is actually held. Reading CellButtonAppearance alone
                 ' does not make this true.
-                Return Me.cellButtonAppearanceHolder IsNot Nothing AndAlso Me.cellButtonAppearanceHolder.HasAppearance
+                Return Me._cellButtonAppearanceHolder IsNot Nothing AndAlso Me._cellButtonAppearanceHolder.HasAppearance
 			End Get
 		End Property
 
 		Protected Function ShouldSerializeCellButtonAppearance() As Boolean
             ' Both an appearance and the holder's own check are required before serializing.
-            Return Me.HasCellButtonAppearance AndAlso Me.cellButtonAppearanceHolder.ShouldSerialize()
+            Return Me.HasCellButtonAppearance AndAlso Me._cellButtonAppearanceHolder.ShouldSerialize()
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -943,7 +925,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' the designer dirty state gets set.
             '
             If Me.HasCellButtonAppearance Then
-                Me.cellButtonAppearanceHolder.Reset()
+                Me._cellButtonAppearanceHolder.Reset()
                 Me.NotifyPropChange(PropertyIds.CellButtonAppearance)
             End If
 		End Sub
@@ -982,7 +964,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' If a databound/unbound ddulist or matrix control is 
                     ' manually disposed then set the ValueList property to null.
                     '
-                    If TypeOf list Is Control AndAlso CType(list, Control).IsDisposed AndAlso Not Me.inValueListSet Then
+                    If TypeOf list Is Control AndAlso CType(list, Control).IsDisposed AndAlso Not Me._inValueListSet Then
                         Me.ValueList = Nothing
                         Return Nothing
                     End If
@@ -990,23 +972,23 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return list
                 End If
 
-                If Me.valueListId <> 0 AndAlso Me.m_band IsNot Nothing AndAlso Me.m_band.Layout IsNot Nothing Then
-                    list = Me.m_band.Layout.ValueLists.GetValueListFromInternalID(Me.valueListId)
+                If Me._valueListId <> 0 AndAlso Me._band IsNot Nothing AndAlso Me._band.Layout IsNot Nothing Then
+                    list = Me._band.Layout.ValueLists.GetValueListFromInternalID(Me._valueListId)
                     ' Assigned through the setter so the list gets the same checks and event
                     ' hookup as an explicit assignment.
                     Me.ValueList = list
                     Me.DirtyDefaultEditor()
 
-                ElseIf Me.valueListControlName IsNot Nothing Then
-                    list = Me.FindDropDownFromName(Me.valueListControlName)
+                ElseIf Me._valueListControlName IsNot Nothing Then
+                    list = Me.FindDropDownFromName(Me._valueListControlName)
                     Me.ValueList = list
                     Me.DirtyDefaultEditor()
                 End If
 
                 ' Pending references are cleared after a single attempt, even when no matching
                 ' list or control was found.
-                Me.valueListId = 0
-                Me.valueListControlName = Nothing
+                Me._valueListId = 0
+                Me._valueListControlName = Nothing
 
                 Return list
             End Get
@@ -1019,10 +1001,10 @@ Namespace Infragistics.Win.UltraWinGrid
 					' control which causes the valuelist to set this flag to false.
 					' Otherwise, we'll end up looping back in here endlessly.
 					'
-                Dim prevValueListSetStatus As Boolean = Me.inValueListSet
+                Dim prevValueListSetStatus As Boolean = Me._inValueListSet
                 ' The previous flag is saved and restored rather than cleared, so nested
                 ' assignments keep the outer call's guard in place.
-                Me.inValueListSet = True
+                Me._inValueListSet = True
 
                 Try
 
@@ -1037,7 +1019,7 @@ Namespace Infragistics.Win.UltraWinGrid
                             ' another collection is rejected.
                             If newList.Appearances Is Nothing OrElse newList.Appearances.Disposed Then
                                 newList.InitAppearances(Me.Band.Layout.Appearances)
-                            ElseIf Not newList.Appearances Is Me.m_band.Layout.Appearances Then
+                            ElseIf Not newList.Appearances Is Me._band.Layout.Appearances Then
                                 Throw New ArgumentException(SR.GetString("LE_ArgumentException_72"), SR.GetString("LE_ArgumentException_312"))
                             End If
                         End If ' Me.Layout IsNot Nothing
@@ -1070,7 +1052,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         Dim lastList As ValueList = DirectCast(Me.Constraint.Enumeration, ValueList)
                         ' The old list is unhooked before replacement so its changes no longer
                         ' reach this column.
-                        RemoveHandler lastList.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        RemoveHandler lastList.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If ' Me.Constraint.Enumeration IsNot Nothing
 
 
@@ -1085,14 +1067,14 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     If sortedList IsNot Nothing Then
                         ' Set this for the value list also.
-                        AddHandler sortedList.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler sortedList.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.DirtyDefaultEditor()
                     Me.NotifyPropChange(PropertyIds.ValueList, Nothing)
                 Finally
 
-                    Me.inValueListSet = prevValueListSetStatus
+                    Me._inValueListSet = prevValueListSetStatus
                 End Try
             End Set
 		End Property
@@ -1113,8 +1095,8 @@ Namespace Infragistics.Win.UltraWinGrid
 		Public Sub ResetValueList()
 			Me.ValueList = Nothing
 			' The setter never touches the pending id and name, so they are cleared here as well.
-			Me.valueListId = 0
-			Me.valueListControlName = Nothing
+			Me._valueListId = 0
+			Me._valueListControlName = Nothing
 
 			Me.DirtyDefaultEditor()
 		End Sub
@@ -1126,7 +1108,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' </summary>
 		Friend ReadOnly Property HasValueList() As Boolean
 			Get
-				Return Me.Constraint.HasEnumeration OrElse Me.valueListId <> 0 OrElse Not Me.valueListControlName Is Nothing
+				Return Me.Constraint.HasEnumeration OrElse Me._valueListId <> 0 OrElse Not Me._valueListControlName Is Nothing
 			End Get
 		End Property
 
@@ -1137,7 +1119,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
 		Public ReadOnly Property HasCellAppearance() As Boolean
 			Get
-                Return Me.cellAppearanceHolder IsNot Nothing AndAlso Me.cellAppearanceHolder.HasAppearance
+                Return Me._cellAppearanceHolder IsNot Nothing AndAlso Me._cellAppearanceHolder.HasAppearance
 			End Get
 		End Property
 
@@ -1149,13 +1131,13 @@ Namespace Infragistics.Win.UltraWinGrid
 		Protected Function ShouldSerializeCellAppearance() As Boolean
             ' Both an appearance and the holder's own check are required; reset values on the
             ' appearance are not written out.
-            Return Me.HasCellAppearance AndAlso Me.cellAppearanceHolder.ShouldSerialize()
+            Return Me.HasCellAppearance AndAlso Me._cellAppearanceHolder.ShouldSerialize()
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
 		Public Sub ResetCellAppearance()
             If Me.HasCellAppearance Then
-                Me.cellAppearanceHolder.Reset()
+                Me._cellAppearanceHolder.Reset()
                 ' Notifies only when an appearance existed, so resetting an empty appearance
                 ' leaves the designer's dirty state alone.
                 Me.NotifyPropChange(PropertyIds.Appearance)
@@ -1178,11 +1160,11 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-				Return Me.m_autoEdit
+				Return Me._autoEdit
 			End Get
 			Set(ByVal Value As Boolean)
-                If Me.m_autoEdit <> Value Then
-                    Me.m_autoEdit = Value
+                If Me._autoEdit <> Value Then
+                    Me._autoEdit = Value
 
                     Me.NotifyPropChange(PropertyIds.AutoEdit, Nothing)
                 End If
@@ -1192,13 +1174,13 @@ Namespace Infragistics.Win.UltraWinGrid
 		Protected Function ShouldSerializeAutoEdit() As Boolean
 			' True is treated as the default; only False is serialized.
 			Dim _default As Boolean = True
-            Return Me.m_autoEdit <> _default
+            Return Me._autoEdit <> _default
         End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
 		Public Sub ResetAutoEdit()
             ' Writes the field directly, so no notification is raised.
-            Me.m_autoEdit = True
+            Me._autoEdit = True
 		End Sub
 
 #End Region ' AutoEdit
@@ -1402,13 +1384,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-				Return Me.m_autoSizeEdit
+				Return Me._autoSizeEdit
 			End Get
 			Set(ByVal Value As DefaultableBoolean)
                 ' Rejects values outside the enumeration.
                 If Not System.Enum.IsDefined(GetType(DefaultableBoolean), Value) Then Throw New ArgumentException(SR.GetString("LE_ArgumentException_74"))
-                If Me.m_autoSizeEdit <> Value Then
-                    Me.m_autoSizeEdit = Value
+                If Me._autoSizeEdit <> Value Then
+                    Me._autoSizeEdit = Value
 
                     Me.NotifyPropChange(PropertyIds.AutoSizeEdit, Nothing)
                 End If
@@ -1417,7 +1399,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Protected Function ShouldSerializeAutoSizeEdit() As Boolean
 			' Default is not serialized.
-			Return Me.m_autoSizeEdit <> DefaultableBoolean.Default
+			Return Me._autoSizeEdit <> DefaultableBoolean.Default
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1440,13 +1422,13 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				' Optimized so we don't use appearance if no property has been set.
 				'
-				Return Me.m_buttonDisplayStyle
+				Return Me._buttonDisplayStyle
 			End Get
 			Set(ByVal Value As ButtonDisplayStyle)
                 ' Rejects values outside the enumeration.
                 If Not System.Enum.IsDefined(GetType(ButtonDisplayStyle), Value) Then Throw New ArgumentException(SR.GetString("LE_ArgumentException_75"))
-                If Me.m_buttonDisplayStyle <> Value Then
-                    Me.m_buttonDisplayStyle = Value
+                If Me._buttonDisplayStyle <> Value Then
+                    Me._buttonDisplayStyle = Value
 
                     Me.NotifyPropChange(PropertyIds.ButtonDisplayStyle, Nothing)
                 End If
@@ -1455,7 +1437,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Protected Function ShouldSerializeButtonDisplayStyle() As Boolean
             ' OnMouseEnter is the default and is not serialized.
-            Return Me.m_buttonDisplayStyle <> Infragistics.Win.UltraWinGrid.ButtonDisplayStyle.OnMouseEnter
+            Return Me._buttonDisplayStyle <> Infragistics.Win.UltraWinGrid.ButtonDisplayStyle.OnMouseEnter
 		End Function
 
 		<EditorBrowsable(EditorBrowsableState.Advanced)> _

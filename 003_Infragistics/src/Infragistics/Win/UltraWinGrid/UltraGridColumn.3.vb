@@ -41,7 +41,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' The obsolete Case property has no field of its own; it maps to and from
                 ' m_characterCasing through GridUtils.
-                Return GridUtils.CharacterCasingToCase(Me.m_characterCasing)
+                Return GridUtils.CharacterCasingToCase(Me._characterCasing)
             End Get
 
             Set(ByVal value As [Case])
@@ -91,7 +91,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Behavior")> _
         Public Property CharacterCasing() As System.Windows.Forms.CharacterCasing
             Get
-                Return Me.m_characterCasing
+                Return Me._characterCasing
             End Get
 
             Set(ByVal value As System.Windows.Forms.CharacterCasing)
@@ -101,8 +101,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Throw New ArgumentException(SR.GetString("LE_ArgumentException_99"))
                 End If
 
-                If value <> Me.m_characterCasing Then
-                    Me.m_characterCasing = value
+                If value <> Me._characterCasing Then
+                    Me._characterCasing = value
                     Me.NotifyPropChange(PropertyIds.CharacterCasing, Nothing)
                 End If
             End Set
@@ -116,7 +116,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Function ShouldSerializeCharacterCasing() As Boolean
             ' For an enum, Nothing is the zero value, CharacterCasing.Normal, so only Upper or
             ' Lower is serialized.
-            Return Me.m_characterCasing <> Nothing
+            Return Me._characterCasing <> Nothing
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -146,12 +146,12 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Behavior")> _
         Public Property ColSpan() As Short
             Get
-                Return Me.m_colSpan
+                Return Me._colSpan
             End Get
 
             Set(ByVal value As Short)
-                If Me.m_colSpan <> value Then
-                    Me.m_colSpan = value
+                If Me._colSpan <> value Then
+                    Me._colSpan = value
 
                     Me.NotifyPropChange(PropertyIds.ColSpan, Nothing)
                 End If
@@ -165,7 +165,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Protected Function ShouldSerializeColSpan() As Boolean
             ' A span of 1 is the default; only other spans are serialized.
-            Return Me.m_colSpan <> 1
+            Return Me._colSpan <> 1
         End Function
 
         <EditorBrowsableAttribute(EditorBrowsableState.Advanced)> _
@@ -198,15 +198,15 @@ Namespace Infragistics.Win.UltraWinGrid
         LocalizedDescription("LD_AppearanceCache_P_MaskClipMode")> _
         Public Property MaskClipMode() As UltraWinMaskedEdit.MaskMode
             Get
-                Return Me.m_maskClipMode
+                Return Me._maskClipMode
             End Get
 
             Set(ByVal Value As UltraWinMaskedEdit.MaskMode)
                 If Not System.Enum.IsDefined(GetType(UltraWinMaskedEdit.MaskMode), Value) Then
                     Throw New ArgumentException(SR.GetString("LE_ArgumentException_77"))
                 End If
-                If Me.m_maskClipMode <> Value Then
-                    Me.m_maskClipMode = Value
+                If Me._maskClipMode <> Value Then
+                    Me._maskClipMode = Value
                     Me.NotifyPropChange(PropertyIds.MaskClipMode, Nothing)
                 End If
             End Set
@@ -215,7 +215,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Protected Function ShouldSerializeMaskClipMode() As Boolean
             ' Raw is the default for all three mask modes; only other values are serialized.
-            Return Me.m_maskClipMode <> UltraWinMaskedEdit.MaskMode.Raw
+            Return Me._maskClipMode <> UltraWinMaskedEdit.MaskMode.Raw
         End Function
 
 
@@ -245,15 +245,15 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Mask")> _
         Public Property MaskDataMode() As UltraWinMaskedEdit.MaskMode
             Get
-                Return Me.m_maskDataMode
+                Return Me._maskDataMode
             End Get
 
             Set(ByVal Value As UltraWinMaskedEdit.MaskMode)
                 If Not System.Enum.IsDefined(GetType(UltraWinMaskedEdit.MaskMode), Value) Then
                     Throw New ArgumentException(SR.GetString("LE_ArgumentException_78"))
                 End If
-                If Me.m_maskDataMode <> Value Then
-                    Me.m_maskDataMode = Value
+                If Me._maskDataMode <> Value Then
+                    Me._maskDataMode = Value
                     Me.NotifyPropChange(PropertyIds.MaskDataMode, Nothing)
                 End If
             End Set
@@ -261,7 +261,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 
         Protected Function ShouldSerializeMaskDataMode() As Boolean
-            Return Me.m_maskDataMode <> UltraWinMaskedEdit.MaskMode.Raw
+            Return Me._maskDataMode <> UltraWinMaskedEdit.MaskMode.Raw
         End Function
 
 
@@ -292,15 +292,15 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_AppearanceCache_P_MaskDisplayMode")> _
         Public Property MaskDisplayMode() As UltraWinMaskedEdit.MaskMode
             Get
-                Return Me.m_maskDisplayMode
+                Return Me._maskDisplayMode
             End Get
 
             Set(ByVal Value As UltraWinMaskedEdit.MaskMode)
                 If Not System.Enum.IsDefined(GetType(UltraWinMaskedEdit.MaskMode), Value) Then
                     Throw New ArgumentException(SR.GetString("LE_ArgumentException_79"))
                 End If
-                If Me.m_maskDisplayMode <> Value Then
-                    Me.m_maskDisplayMode = Value
+                If Me._maskDisplayMode <> Value Then
+                    Me._maskDisplayMode = Value
                     Me.NotifyPropChange(PropertyIds.MaskDisplayMode, Nothing)
                 End If
             End Set
@@ -308,7 +308,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 
         Protected Function ShouldSerializeMaskDisplayMode() As Boolean
-            Return Me.m_maskDisplayMode <> UltraWinMaskedEdit.MaskMode.Raw
+            Return Me._maskDisplayMode <> UltraWinMaskedEdit.MaskMode.Raw
         End Function
 
 
@@ -333,11 +333,11 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LDR_Column_P_UseEditorMaskSettings")> _
         Public Property UseEditorMaskSettings() As Boolean
             Get
-                Return Me.m_useEditorMaskSettings
+                Return Me._useEditorMaskSettings
             End Get
             Set(ByVal value As Boolean)
-                If value <> Me.m_useEditorMaskSettings Then
-                    Me.m_useEditorMaskSettings = value
+                If value <> Me._useEditorMaskSettings Then
+                    Me._useEditorMaskSettings = value
                     NotifyPropChange(PropertyIds.UseEditorMaskSettings)
                 End If
             End Set
@@ -348,7 +348,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>		
         Protected Function ShouldSerializeUseEditorMaskSettings() As Boolean
             ' False is the default, so only True is serialized.
-            Return Me.m_useEditorMaskSettings
+            Return Me._useEditorMaskSettings
         End Function
 
         ''' <summary>
@@ -375,7 +375,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' constraint holds an explicit max length. Otherwise they take the DataColumn's
                 ' MaxLength, which is -1 when the table sets no limit, or 0 when no DataColumn is
                 ' found.
-                If Not Me.bound Then Return Me.MaxLength
+                If Not Me._bound Then Return Me.MaxLength
                 If Me.ShouldSerializeFieldLen() Then Return Me.MaxLength
                 Dim column As DataColumn = GetDataColumn()
                 If (Not column Is Nothing) Then Return column.MaxLength
@@ -417,14 +417,14 @@ Namespace Infragistics.Win.UltraWinGrid
             ' hotspot when binding to a DataTable directly since it performs string
             ' search.
             '
-            If Me.cachedDataColumn_lastPropDesc Is Me.m_propertyDescriptor Then
+            If Me._cachedDataColumn_lastPropDesc Is Me._propertyDescriptor Then
                 ' The cache is keyed by reference to the property descriptor. A new descriptor
                 ' object forces a new search even when it has the same name. Only successful
                 ' lookups are cached, so a miss repeats the name search on every call.
-                Return Me.cachedDataColumn
+                Return Me._cachedDataColumn
             End If
 
-            If Not Me.Band Is Nothing AndAlso Not Me.m_propertyDescriptor Is Nothing Then
+            If Not Me.Band Is Nothing AndAlso Not Me._propertyDescriptor Is Nothing Then
                 Try
                     Dim view As DataView = TryCast(Me.Band.BindingList, DataView)
                     If Not view Is Nothing Then
@@ -434,11 +434,11 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' find.
                         If Nothing Is dt OrElse Nothing Is dt.Columns Then Return Nothing
 
-                        If dt.Columns.Contains(Me.m_propertyDescriptor.Name) Then
-                            Dim col As DataColumn = dt.Columns(Me.m_propertyDescriptor.Name)
+                        If dt.Columns.Contains(Me._propertyDescriptor.Name) Then
+                            Dim col As DataColumn = dt.Columns(Me._propertyDescriptor.Name)
 
-                            Me.cachedDataColumn_lastPropDesc = Me.m_propertyDescriptor
-                            Me.cachedDataColumn = col
+                            Me._cachedDataColumn_lastPropDesc = Me._propertyDescriptor
+                            Me._cachedDataColumn = col
 
                             Return col
                         End If
@@ -602,7 +602,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <EditorAttribute(GetType(ColumnDataTypeUITypeEditor), GetType(System.Drawing.Design.UITypeEditor))> _
         Public Property DataType() As Type
             Get
-                Return Me.m_dataType
+                Return Me._dataType
             End Get
 
             Set(ByVal Value As Type)
@@ -616,8 +616,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Throw New ArgumentNullException(SR.GetString("LE_ArgumentNullException_82"), SR.GetString("LE_ArgumentNullException_313"))
                 End If
 
-                If Me.m_dataType IsNot Value Then
-                    Me.m_dataType = Value
+                If Me._dataType IsNot Value Then
+                    Me._dataType = Value
 
                     ' reload the default editor so that it gets 
                     ' resolved againt this columns data type
@@ -637,7 +637,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Bound columns never serialize DataType. Unbound columns serialize any type other
             ' than String, which is the default that ResetDataType restores.
             If Me.IsBound Then Return False
-            Return Not Me.m_dataType Is GetType(String)
+            Return Not Me._dataType Is GetType(String)
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -650,7 +650,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Property ShouldCheckForImageCellValue() As Boolean
             Get
-                Return m_shouldCheckForImageCellValue
+                Return _shouldCheckForImageCellValue
             End Get
         End Property
 
@@ -658,8 +658,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' A header-level override other than Default decides the result outright, ahead of
                 ' the layout's AutoFitAllColumns.
-                If Not Me.header Is Nothing AndAlso Me.header.proportionalResizeOverride <> Infragistics.Win.DefaultableBoolean.Default Then
-                    Return Infragistics.Win.DefaultableBoolean.True = Me.header.proportionalResizeOverride
+                If Not Me._header Is Nothing AndAlso Me._header.proportionalResizeOverride <> Infragistics.Win.DefaultableBoolean.Default Then
+                    Return Infragistics.Win.DefaultableBoolean.True = Me._header.proportionalResizeOverride
                 ElseIf Not Me.Layout Is Nothing AndAlso Me.Layout.AutoFitAllColumns AndAlso Not Me.ProportionalResize Then
                     ' If AutoFitAllColumns is true then return true unless any visible column
                     ' has the ProportionalResize set to true.
@@ -707,12 +707,12 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Behavior")> _
         Public Property ProportionalResize() As Boolean
             Get
-                Return Me.m_proportionalResize
+                Return Me._proportionalResize
             End Get
             Set(ByVal value As Boolean)
 
-                If Me.m_proportionalResize <> value Then
-                    Me.m_proportionalResize = value
+                If Me._proportionalResize <> value Then
+                    Me._proportionalResize = value
                     Me.NotifyPropChange(PropertyIds.ProportionalResize, Nothing)
                 End If
             End Set
@@ -727,12 +727,12 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Protected Function ShouldSerializeLevel() As Boolean
             ' Level 0 is the default and is not serialized.
-            Return 0 < Me.level
+            Return 0 < Me._level
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetLevel()
-            Me.level = 0
+            Me._level = 0
         End Sub
 
         ' Fixed Columns
@@ -760,11 +760,11 @@ Namespace Infragistics.Win.UltraWinGrid
             <LocalizedCategory("LC_Behavior")> _
             Public Property LockedWidth() As Boolean
             Get
-                Return Me.m_lockedWidth
+                Return Me._lockedWidth
             End Get
             Set(ByVal value As Boolean)
-                If Me.m_lockedWidth <> value Then
-                    Me.m_lockedWidth = value
+                If Me._lockedWidth <> value Then
+                    Me._lockedWidth = value
                     Me.NotifyPropChange(PropertyIds.LockedWidth, Nothing)
                 End If
             End Set
@@ -793,7 +793,7 @@ Namespace Infragistics.Win.UltraWinGrid
         TypeConverter(GetType(Infragistics.Win.UltraWinGrid.MaskTypeConverter))> _
         Public Property MaskInput() As String Implements IEditType.MaskInput
             Get
-                Return Me.maskInputString
+                Return Me._maskInputString
             End Get
 
             Set(ByVal Value As String)
@@ -801,8 +801,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Because VB treats Nothing and "" as equal here, switching between them changes
                 ' nothing. The field, the cached parsed mask and the default editor stay as they
                 ' were, and no notification fires.
-                If Me.maskInputString <> Value Then
-                    Me.maskInputString = Value
+                If Me._maskInputString <> Value Then
+                    Me._maskInputString = Value
 
                     ' Clear the cached parsed mask
                     '
@@ -853,13 +853,13 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' The holder is created on first use and its change handler is hooked only then;
                 ' later calls reuse the same holder.
-                If Me.maskLiteralsAppearanceHolder Is Nothing Then
+                If Me._maskLiteralsAppearanceHolder Is Nothing Then
 
                     ' create the appearance holder. this will simply hold the
                     ' appearance data until an appearance object gets allocated
                     '
-                    Me.maskLiteralsAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.maskLiteralsAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    Me._maskLiteralsAppearanceHolder = New AppearanceHolder
+                    AddHandler Me._maskLiteralsAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -868,26 +868,26 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' be null.
                 '
                 If Not Me.Layout Is Nothing Then _
-                    Me.maskLiteralsAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._maskLiteralsAppearanceHolder.Collection = Me.Layout.Appearances
 
                 ' The holder's collection is refreshed from the current layout on every get. A
                 ' holder created while Layout was Nothing is attached once a layout exists.
-                Return Me.maskLiteralsAppearanceHolder.Appearance
+                Return Me._maskLiteralsAppearanceHolder.Appearance
             End Get
             Set(ByVal value As AppearanceBase)
 
                 ' Goes ahead when there is no holder, when the holder has no appearance yet, or
                 ' when a different appearance is assigned. Assigning the appearance already held
                 ' does nothing and raises no notification.
-                If Me.maskLiteralsAppearanceHolder Is Nothing OrElse Not Me.maskLiteralsAppearanceHolder.HasAppearance OrElse value IsNot Me.maskLiteralsAppearanceHolder.Appearance Then
+                If Me._maskLiteralsAppearanceHolder Is Nothing OrElse Not Me._maskLiteralsAppearanceHolder.HasAppearance OrElse value IsNot Me._maskLiteralsAppearanceHolder.Appearance Then
 
-                    If Me.maskLiteralsAppearanceHolder Is Nothing Then
+                    If Me._maskLiteralsAppearanceHolder Is Nothing Then
 
                         ' create the appearance holder. this will simply hold the
                         ' appearance data until an appearance object gets allocated
                         '
-                        Me.maskLiteralsAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.maskLiteralsAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        Me._maskLiteralsAppearanceHolder = New AppearanceHolder
+                        AddHandler Me._maskLiteralsAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -896,10 +896,10 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' be null.
                     '
                     If Not Me.Layout Is Nothing Then _
-                        Me.maskLiteralsAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._maskLiteralsAppearanceHolder.Collection = Me.Layout.Appearances
 
                     ' set the new value
-                    Me.maskLiteralsAppearanceHolder.Appearance = value
+                    Me._maskLiteralsAppearanceHolder.Appearance = value
                     Me.NotifyPropChange(PropertyIds.MaskLiteralsAppearance)
                 End If
             End Set
@@ -913,7 +913,7 @@ Namespace Infragistics.Win.UltraWinGrid
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public ReadOnly Property HasMaskLiteralsAppearance() As Boolean
             Get
-                Return Not Me.maskLiteralsAppearanceHolder Is Nothing AndAlso Me.maskLiteralsAppearanceHolder.HasAppearance
+                Return Not Me._maskLiteralsAppearanceHolder Is Nothing AndAlso Me._maskLiteralsAppearanceHolder.HasAppearance
             End Get
         End Property
 
@@ -924,7 +924,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Function ShouldSerializeMaskLiteralsAppearance() As Boolean
             ' Serialized only when an appearance has been allocated and the holder reports that it
             ' has something to write.
-            Return Me.HasMaskLiteralsAppearance AndAlso Me.maskLiteralsAppearanceHolder.ShouldSerialize()
+            Return Me.HasMaskLiteralsAppearance AndAlso Me._maskLiteralsAppearanceHolder.ShouldSerialize()
         End Function
 
         '/// <summary>
@@ -946,7 +946,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Without an allocated appearance there is nothing to reset, and no notification
             ' fires.
             If Me.HasMaskLiteralsAppearance Then
-                Me.maskLiteralsAppearanceHolder.Reset()
+                Me._maskLiteralsAppearanceHolder.Reset()
                 Me.NotifyPropChange(PropertyIds.MaskLiteralsAppearance)
             End If
         End Sub
@@ -957,7 +957,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Friend Function ShouldSerializeMaskInput() As Boolean
             ' Any mask other than Nothing is written, including an empty string, even though
             ' HasMask treats an empty mask as no mask.
-            Return Nothing IsNot Me.maskInputString
+            Return Nothing IsNot Me._maskInputString
         End Function
 
         ' UWG3702
@@ -986,7 +986,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_AppearanceCache_P_Nullable")> _
         Public Property Nullable() As Infragistics.Win.UltraWinGrid.Nullable
             Get
-                Return Me.m_nullable
+                Return Me._nullable
             End Get
             Set(ByVal Value As Infragistics.Win.UltraWinGrid.Nullable)
 
@@ -995,8 +995,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
 
                 ' set the value if its different
-                If Me.m_nullable <> Value Then
-                    Me.m_nullable = Value
+                If Me._nullable <> Value Then
+                    Me._nullable = Value
 
                     ' An explicit Nullable assignment clears only the Nullable bit in
                     ' XsdSuppliedConstraints, so the value is no longer marked as supplied by an
@@ -1017,7 +1017,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Protected Function ShouldSerializeNullable() As Boolean
             ' Automatic is the default; only other values are serialized.
-            Return Me.m_nullable <> Infragistics.Win.UltraWinGrid.Nullable.Automatic
+            Return Me._nullable <> Infragistics.Win.UltraWinGrid.Nullable.Automatic
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1037,19 +1037,19 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Resolution order is the column's own NullText, then the band override's, then
                 ' the layout override's. An empty string is returned when none is set or when the
                 ' band or layout is missing.
-                If Not Me.m_nullText Is Nothing Then
-                    Return Me.m_nullText
+                If Not Me._nullText Is Nothing Then
+                    Return Me._nullText
                 End If
 
-                If Me.m_band Is Nothing Then
+                If Me._band Is Nothing Then
                     Return String.Empty
                 End If
 
                 ' Check the band's Override since that's nearer than the layout's.
                 '
-                If Me.m_band.HasOverride Then
-                    If Not Me.m_band.Override.NullText Is Nothing Then
-                        Return Me.m_band.Override.NullText
+                If Me._band.HasOverride Then
+                    If Not Me._band.Override.NullText Is Nothing Then
+                        Return Me._band.Override.NullText
                     End If
                 End If
 
@@ -1080,15 +1080,15 @@ Namespace Infragistics.Win.UltraWinGrid
         <Localizable(True)> _
             Public Property NullText() As String
             Get
-                Return Me.m_nullText
+                Return Me._nullText
             End Get
 
             Set(ByVal value As String)
                 ' VB string comparison treats Nothing and an empty string as equal. So assigning
                 ' "" while the field is Nothing leaves it Nothing, and the reverse is true as
                 ' well. NullTextResolved then still falls back to the band and layout overrides.
-                If Me.m_nullText <> value Then
-                    Me.m_nullText = value
+                If Me._nullText <> value Then
+                    Me._nullText = value
                     Me.NotifyPropChange(PropertyIds.NullText)
                 End If
             End Set
@@ -1098,7 +1098,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '/// Serializes the NullText
         '/// </summary>
         Protected Function ShouldSerializeNullText() As Boolean
-            Return Not Me.m_nullText Is Nothing
+            Return Not Me._nullText Is Nothing
         End Function
 
         '/// <summary>
@@ -1121,13 +1121,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' maskInputString must clear it, or ApplyMask keeps working with the old mask.
                 If Me.HasMask Then
                     ' Use the cached version if it exists
-                    If Me.m_parsedMask Is Nothing Then
+                    If Me._parsedMask Is Nothing Then
                         ' No cached parsed mask exists, so create one and cache it
-                        Me.m_parsedMask = New UltraWinMaskedEdit.ParsedMask(Me.MaskInput)
+                        Me._parsedMask = New UltraWinMaskedEdit.ParsedMask(Me.MaskInput)
                     End If
 
                     ' return the cached version
-                    Return Me.m_parsedMask
+                    Return Me._parsedMask
                 End If
 
                 ' Otherwise, just return null
@@ -1137,7 +1137,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
 		Friend Sub ClearCachedParsedMask()
-			Me.m_parsedMask = Nothing
+			Me._parsedMask = Nothing
 		End Sub
 
         ''' <summary>
@@ -1148,7 +1148,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Function FormatWithMaskMode(ByVal text As String, ByVal maskMode As UltraWinMaskedEdit.MaskMode) As String
             ' We don't want to apply the mask if the cell allows for multiline
             '
-            If DefaultableBoolean.True <> Me.CellMultiLineResolved AndAlso HasMask AndAlso Not Me.ParsedMask Is Nothing AndAlso Not Me.m_parsedMask Is Nothing Then
+            If DefaultableBoolean.True <> Me.CellMultiLineResolved AndAlso HasMask AndAlso Not Me.ParsedMask Is Nothing AndAlso Not Me._parsedMask Is Nothing Then
                 ' If we are able to successfully parse and apply the masks, then
                 ' return the applied result.
                 '
@@ -1180,10 +1180,10 @@ Namespace Infragistics.Win.UltraWinGrid
         LocalizedDescription("LD_AppearanceCache_P_PromptChar")> _
         Public Property PromptChar() As Char Implements IEditType.PromptChar
             Get
-                Return Me.m_promptChar
+                Return Me._promptChar
             End Get
             Set(ByVal value As Char)
-                If Me.m_promptChar <> value Then
+                If Me._promptChar <> value Then
                     ' A null character (Nothing) is stored as a space. The comparison above runs
                     ' before this replacement, so assigning Nothing when the field already holds a
                     ' space still stores the space and raises a notification.
@@ -1191,7 +1191,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         value = Microsoft.VisualBasic.ChrW(32)
                     End If
 
-                    Me.m_promptChar = value
+                    Me._promptChar = value
                     Me.NotifyPropChange(PropertyIds.PromptChar, Nothing)
                 End If
             End Set
@@ -1211,17 +1211,17 @@ Namespace Infragistics.Win.UltraWinGrid
         LocalizedCategory("LC_Mask")> _
         Public Property PadChar() As Char Implements IEditType.PadChar
             Get
-                Return Me.m_padChar
+                Return Me._padChar
             End Get
             Set(ByVal value As Char)
-                If Me.m_padChar <> value Then
+                If Me._padChar <> value Then
                     ' As with PromptChar, Nothing is stored as a space, and the comparison above
                     ' runs before the replacement.
                     If value = Nothing Then
                         value = Microsoft.VisualBasic.ChrW(32)
                     End If
 
-                    Me.m_padChar = value
+                    Me._padChar = value
                     Me.NotifyPropChange(PropertyIds.PadChar, Nothing)
                 End If
             End Set
@@ -1233,7 +1233,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Protected Function ShouldSerializePromptChar() As Boolean
             ' The default prompt character is an underscore; only other values are serialized.
-            Return "_"c <> Me.m_promptChar
+            Return "_"c <> Me._promptChar
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1242,7 +1242,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Protected Function ShouldSerializePadChar() As Boolean
-            Return " "c <> Me.m_padChar
+            Return " "c <> Me._padChar
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1257,19 +1257,19 @@ Namespace Infragistics.Win.UltraWinGrid
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public Property GroupByEvaluator() As IGroupByEvaluator
             Get
-                Return Me.m_groupByEvaluator
+                Return Me._groupByEvaluator
             End Get
             Set(ByVal Value As IGroupByEvaluator)
                 ' The version bumps below run even when the same evaluator is assigned again.
                 ' Reassigning it therefore still invalidates the group-by hierarchy and the sort
                 ' for a group-by column.
-                If Me.m_groupByEvaluator IsNot Value Then
-                    Me.m_groupByEvaluator = Value
+                If Me._groupByEvaluator IsNot Value Then
+                    Me._groupByEvaluator = Value
                 End If
 
                 If Me.IsGroupByColumn Then
-                    Me.m_band.BumpGroupByHierarchyVersion()
-                    Me.m_band.SortedColumns.BumpSortVersion()
+                    Me._band.BumpGroupByHierarchyVersion()
+                    Me._band.SortedColumns.BumpSortVersion()
                 End If
             End Set
         End Property
@@ -1281,11 +1281,11 @@ Namespace Infragistics.Win.UltraWinGrid
         Browsable(False)> _
         Public Property GroupByComparer() As System.Collections.IComparer
             Get
-                Return Me.m_groupByComparer
+                Return Me._groupByComparer
             End Get
             Set(ByVal Value As System.Collections.IComparer)
-                If Me.m_groupByComparer IsNot Value Then
-                    Me.m_groupByComparer = Value
+                If Me._groupByComparer IsNot Value Then
+                    Me._groupByComparer = Value
 
                     ' Unlike GroupByEvaluator, only an actual change bumps the sort version, and
                     ' only for a group-by column in a band that has sorted columns.
@@ -1305,17 +1305,17 @@ Namespace Infragistics.Win.UltraWinGrid
         Browsable(False)> _
         Public Property SortComparer() As System.Collections.IComparer
             Get
-                Return Me.comparer
+                Return Me._comparer
             End Get
             Set(ByVal Value As System.Collections.IComparer)
-                If Me.comparer IsNot Value Then
-                    Me.comparer = Value
+                If Me._comparer IsNot Value Then
+                    Me._comparer = Value
                 End If
 
                 ' Runs even when the same comparer is assigned again; any column present in
                 ' SortedColumns gets its sort version bumped.
-                If Me.m_band.SortedColumns.Exists(Me.Key) Then
-                    Me.m_band.SortedColumns.BumpSortVersion()
+                If Me._band.SortedColumns.Exists(Me.Key) Then
+                    Me._band.SortedColumns.BumpSortVersion()
                 End If
             End Set
         End Property
@@ -1341,7 +1341,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_AppearanceCache_P_SortIndicator")> _
         Public Property SortIndicator() As SortIndicator
             Get
-                Return Me.m_sortIndicator
+                Return Me._sortIndicator
             End Get
             Set(ByVal Value As SortIndicator)
                 ' This setter throws ArgumentOutOfRangeException, not the ArgumentException used
@@ -1375,8 +1375,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me.Band.SetSortedColumn(Me, Value, False, HeaderClickAction.SortSingle = Me.Band.HeaderClickActionResolved)
                 Else
                     ' With no band, only Disabled is stored; every other value is ignored.
-                    If Me.m_sortIndicator <> Value AndAlso Infragistics.Win.UltraWinGrid.SortIndicator.Disabled = Value Then
-                        Me.m_sortIndicator = Value
+                    If Me._sortIndicator <> Value AndAlso Infragistics.Win.UltraWinGrid.SortIndicator.Disabled = Value Then
+                        Me._sortIndicator = Value
                     End If
                 End If
             End Set
@@ -1392,8 +1392,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 Throw New ArgumentOutOfRangeException(SR.GetString("LE_ArgumentOutOfRangeException_85"))
             End If
 
-            If Me.m_sortIndicator <> sortIdicator Then
-                Me.m_sortIndicator = sortIdicator
+            If Me._sortIndicator <> sortIdicator Then
+                Me._sortIndicator = sortIdicator
 
                 ' When the band has sorted columns, the sort version records the change; otherwise
                 ' the layout's grand verify version is bumped instead.
@@ -1436,7 +1436,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Function ShouldSerializeSortIndicatorInternal() As Boolean
             ' Reads the field rather than the SortIndicator property, and counts any value other
             ' than None.
-            Return Me.m_sortIndicator <> Infragistics.Win.UltraWinGrid.SortIndicator.None
+            Return Me._sortIndicator <> Infragistics.Win.UltraWinGrid.SortIndicator.None
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1461,7 +1461,7 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Behavior"), LocalizedDescription("LD_AppearanceCache_P_Style")> _
         Public Property Style() As ColumnStyle Implements IEditType.Style
             Get
-                Return Me.m_style
+                Return Me._style
             End Get
             Set(ByVal Value As ColumnStyle)
                 If Not System.Enum.IsDefined(GetType(ColumnStyle), Value) Then
@@ -1471,7 +1471,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' If the value was already set to the specified value, then no need to make
                 ' any changes.
                 '
-                If Me.m_style <> Value Then
+                If Me._style <> Value Then
                     ' Checkbox styles require the layout's CheckEditor to be able to render the
                     ' column's DataType. The check runs before the field is set, so a rejected
                     ' style leaves the old one in place. The check is skipped when the band or its
@@ -1483,7 +1483,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         End If
                     End If
 
-                    Me.m_style = Value
+                    Me._style = Value
 
                     ' reload the default editor so that it gets 
                     ' resolved againt this columns style
@@ -1501,7 +1501,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Protected Function ShouldSerializeStyle() As Boolean
             ' ColumnStyle.Default is the default; only other styles are serialized.
-            Return Me.m_style <> ColumnStyle.Default
+            Return Me._style <> ColumnStyle.Default
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1526,11 +1526,11 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Behavior"), LocalizedDescription("LD_AppearanceCache_P_TabStop")> _
         Public Property TabStop() As Boolean
             Get
-                Return Me.m_tabStop
+                Return Me._tabStop
             End Get
             Set(ByVal Value As Boolean)
-                If Me.m_tabStop <> Value Then
-                    Me.m_tabStop = Value
+                If Me._tabStop <> Value Then
+                    Me._tabStop = Value
 
                     Me.NotifyPropChange(PropertyIds.TabStop, Nothing)
                 End If
@@ -1544,7 +1544,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Function ShouldSerializeTabStop() As Boolean
             ' True is the default; only False is serialized.
             Dim defaultValue As Boolean = True
-            Return Me.m_tabStop <> defaultValue
+            Return Me._tabStop <> defaultValue
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -1558,13 +1558,13 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_AppearanceCache_P_VertScrollBar"), LocalizedCategory("LC_Appearance")> _
         Public Property VertScrollBar() As Boolean
             Get
-                Return Me.m_vertScrollBar
+                Return Me._vertScrollBar
             End Get
 
             Set(ByVal Value As Boolean)
 
-                If Me.m_vertScrollBar <> Value Then
-                    Me.m_vertScrollBar = Value
+                If Me._vertScrollBar <> Value Then
+                    Me._vertScrollBar = Value
 
                     Me.NotifyPropChange(PropertyIds.VertScrollBar, Nothing)
                 End If

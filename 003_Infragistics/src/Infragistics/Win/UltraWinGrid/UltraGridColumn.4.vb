@@ -366,7 +366,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return True
                 End If
 
-                Return Not Me.format Is Nothing AndAlso Me.format.Length > 0
+                Return Not Me._format Is Nothing AndAlso Me._format.Length > 0
             End Get
         End Property
 
@@ -375,7 +375,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' This is the fast path: with no format string and no format provider, the plain
                 ' ToString() is returned. DateTime is the only exception and still goes on to get
                 ' the short date pattern below.
-                If Me.format Is Nothing OrElse Me.format.Length < 1 Then
+                If Me._format Is Nothing OrElse Me._format.Length < 1 Then
                     If Me._formatInfo Is Nothing AndAlso Not dataValue.GetType() Is GetType(DateTime) Then
                         Return dataValue.ToString()
                     End If
@@ -392,11 +392,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Types are matched exactly with GetType() Is, so each branch applies only to that
                 ' boxed type.
                 If dataValue.GetType() Is GetType(Integer) Then
-                    Return DirectCast(dataValue, Integer).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Integer).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(DateTime) Then
-                    If Me.format Is Nothing OrElse Me.format.Length < 1 Then
+                    If Me._format Is Nothing OrElse Me._format.Length < 1 Then
                         Dim culture As CultureInfo = TryCast(Me._formatInfo, CultureInfo)
                         If culture Is Nothing Then
                             culture = CultureInfo.CurrentCulture
@@ -407,57 +407,57 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' is still passed for the digits and separators.
                         Return DirectCast(dataValue, DateTime).ToString(culture.DateTimeFormat.ShortDatePattern, Me._formatInfo)
                     End If
-                    Return DirectCast(dataValue, DateTime).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, DateTime).ToString(Me._format, Me._formatInfo)
                 End If
 
                 ' DayOfWeek is the only enum type given the format string. Every other enum falls
                 ' through to the plain ToString() at the end.
                 If dataValue.GetType() Is GetType(DayOfWeek) Then
-                    Return DirectCast(dataValue, [Enum]).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, [Enum]).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(UInteger) Then
-                    Return DirectCast(dataValue, UInteger).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, UInteger).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Long) Then
-                    Return DirectCast(dataValue, Long).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Long).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(ULong) Then
-                    Return DirectCast(dataValue, ULong).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, ULong).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Short) Then
-                    Return DirectCast(dataValue, Short).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Short).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(UShort) Then
-                    Return DirectCast(dataValue, UShort).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, UShort).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Double) Then
-                    Return DirectCast(dataValue, Double).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Double).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Single) Then
-                    Return DirectCast(dataValue, Single).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Single).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Decimal) Then
-                    Return DirectCast(dataValue, Decimal).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Decimal).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Byte) Then
-                    Return DirectCast(dataValue, Byte).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Byte).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(SByte) Then
-                    Return DirectCast(dataValue, SByte).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, SByte).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If dataValue.GetType() Is GetType(Guid) Then
-                    Return DirectCast(dataValue, Guid).ToString(Me.format, Me._formatInfo)
+                    Return DirectCast(dataValue, Guid).ToString(Me._format, Me._formatInfo)
                 End If
 
                 If GetType(Color) Is dataValue.GetType() Then
@@ -704,7 +704,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return 0
                 End If
 
-                Dim origin As Integer = Me.relativeOrigin
+                Dim origin As Integer = Me._relativeOrigin
 
                 ' in overlapping columns the column origin is relative to the 
                 ' spanned column origin
@@ -860,7 +860,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             If Me.ShouldSerializeCellAppearance Then
-                Utils.SerializeProperty(info, "CellAppearanceHolder", Me.cellAppearanceHolder)
+                Utils.SerializeProperty(info, "_cellAppearanceHolder", Me._cellAppearanceHolder)
             End If
 
             If Me.ShouldSerializeCellMultiLine Then
@@ -1010,17 +1010,17 @@ Namespace Infragistics.Win.UltraWinGrid
                     If 0 <> vl.InternalID AndAlso Not Me._band Is Nothing AndAlso _
                         Not Me._band.Layout Is Nothing AndAlso _
                         Me._band.Layout.ValueLists.Contains(vl) Then
-                        Utils.SerializeProperty(info, "ValueListId", vl.InternalID)
+                        Utils.SerializeProperty(info, "_valueListId", vl.InternalID)
                     Else
                         Utils.SerializeProperty(info, "ValueList", vl)
                     End If
                 ElseIf Me.ValueList Is Nothing Then
                     ' With no resolved value list, a previously loaded id or control name is
                     ' written back, so an unresolved reference survives a save.
-                    If Me.valueListId <> 0 Then
-                        Utils.SerializeProperty(info, "ValueListId", Me.valueListId)
-                    ElseIf Not Me.valueListControlName Is Nothing Then
-                        Utils.SerializeProperty(info, "ValueListControl", Me.valueListControlName)
+                    If Me._valueListId <> 0 Then
+                        Utils.SerializeProperty(info, "_valueListId", Me._valueListId)
+                    ElseIf Not Me._valueListControlName Is Nothing Then
+                        Utils.SerializeProperty(info, "ValueListControl", Me._valueListControlName)
                     End If
                 End If
             End If
@@ -1039,11 +1039,11 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             If Me.ShouldSerializeFormat Then
-                Utils.SerializeProperty(info, "Format", Me.format)
+                Utils.SerializeProperty(info, "Format", Me._format)
             End If
 
             'JM 02-9-07 BR17592 - Serialize AllowGroupBy, regardless of whether it has a default value or not.
-            Utils.SerializeProperty(info, "AllowGroupBy", Me.allowGroupBy)
+            Utils.SerializeProperty(info, "AllowGroupBy", Me._allowGroupBy)
 
             ' JJD 1/21/02 - UWG914
             ' Always serialize the unbound relative position, even if it is the default value, since it
@@ -1061,12 +1061,12 @@ Namespace Infragistics.Win.UltraWinGrid
             ' SSP 11/13/06 BR16950
             ' 
             If Me.ShouldSerializeMaskLiteralsAppearance() Then
-                Utils.SerializeProperty(info, "MaskListeralsAppearanceHolder", Me.maskLiteralsAppearanceHolder)
+                Utils.SerializeProperty(info, "MaskListeralsAppearanceHolder", Me._maskLiteralsAppearanceHolder)
             End If
 
             ' AS 4/8/02
             If Me.ShouldSerializeCellButtonAppearance() Then
-                Utils.SerializeProperty(info, "CellButtonAppearanceHolder", Me.cellButtonAppearanceHolder)
+                Utils.SerializeProperty(info, "_cellButtonAppearanceHolder", Me._cellButtonAppearanceHolder)
             End If
 
 
@@ -1084,9 +1084,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim ctrl As System.Windows.Forms.Control = Me.EditorControl
 
                 If Not ctrl Is Nothing Then
-                    Utils.SerializeProperty(info, "EditorControlName", ctrl.Name)
-                ElseIf Not Me.editorControlName Is Nothing Then
-                    Utils.SerializeProperty(info, "EditorControlName", Me.editorControlName)
+                    Utils.SerializeProperty(info, "_editorControlName", ctrl.Name)
+                ElseIf Not Me._editorControlName Is Nothing Then
+                    Utils.SerializeProperty(info, "_editorControlName", Me._editorControlName)
                 End If
             End If
 
@@ -1098,12 +1098,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' MRS 2/24/05 - BR02819
             If Me.ShouldSerializeRowLayoutColumnInfo Then
-                Utils.SerializeProperty(info, "RowLayoutColumnInfo", Me.rowLayoutColumnInfo)
+                Utils.SerializeProperty(info, "RowLayoutColumnInfo", Me._rowLayoutColumnInfo)
             End If
 
             ' JAS 3/11/05 BR02879 - Added DefaultAddRowCellValue property.
             If Me.ShouldSerializeDefaultCellValue() Then
-                Utils.SerializeObjectProperty(info, "DefaultCellValue", Me.defaultAddRowCellValue)
+                Utils.SerializeObjectProperty(info, "DefaultCellValue", Me._defaultAddRowCellValue)
             End If
 
             ' MRS v7.3 - InkControl
@@ -1119,7 +1119,7 @@ Namespace Infragistics.Win.UltraWinGrid
             '' CDS 01/30/08 Added FormulaErrorAppearance
             ''
             If Me.ShouldSerializeFormulaErrorAppearance() Then
-                Utils.SerializeProperty(info, "FormulaErrorAppearance", Me.formulaErrorAppearanceHolder)
+                Utils.SerializeProperty(info, "FormulaErrorAppearance", Me._formulaErrorAppearanceHolder)
             End If
             ' CDS CalcManager 7/26/11
             ' Moved up the ShouldSerialize and Serialization code for the Formula and FormulaErrorValue since
@@ -1135,7 +1135,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' CDS CalcManager 6/23/11 
             If Me.ShouldSerializeFormulaErrorValue() Then
-                Utils.SerializeObjectProperty(info, "FormulaErrorValue", Me.formulaErrorValue)
+                Utils.SerializeObjectProperty(info, "FormulaErrorValue", Me._formulaErrorValue)
             End If
 #End Region
 
@@ -1159,14 +1159,14 @@ Namespace Infragistics.Win.UltraWinGrid
             ' SSP 12/6/06 BR18156 BR18160
             '
             If Me.ShouldSerializeMergedCellAppearance() Then
-                Utils.SerializeProperty(info, "MergedCellAppearance", Me.MergedCellAppearanceHolder)
+                Utils.SerializeProperty(info, "MergedCellAppearance", Me._mergedCellAppearanceHolder)
             End If
 
             ' SSP 8/21/06 BR14354
             ' Serialize the SupportDataErrorInfo property.
             '
             If Me.ShouldSerializeSupportDataErrorInfo Then
-                Utils.SerializeProperty(info, "SupportDataErrorInfo", Me.supportDataErrorInfo)
+                Utils.SerializeProperty(info, "SupportDataErrorInfo", Me._supportDataErrorInfo)
             End If
 
             ' MRS 8/4/08 - Excel-style Filtering
@@ -1196,16 +1196,16 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' JM MD 01-08-10 - TFS26455 - Added Filter-specific Cell and Operator Appearances.
             If Me.ShouldSerializeFilterCellAppearance Then
-                Utils.SerializeProperty(info, "FilterCellAppearance", Me.filterCellAppearanceHolder)
+                Utils.SerializeProperty(info, "FilterCellAppearance", Me._filterCellAppearanceHolder)
             End If
 
             If Me.ShouldSerializeFilterOperatorAppearance Then
-                Utils.SerializeProperty(info, "FilterOperatorAppearance", Me.filterOperatorAppearanceHolder)
+                Utils.SerializeProperty(info, "FilterOperatorAppearance", Me._filterOperatorAppearanceHolder)
             End If
 
             ' JM MD 10-26-10 - TFS52952
             If Me.ShouldSerializeFilterComparisonType() Then
-                Utils.SerializeProperty(info, "FilterComparisonType", Me.filterComparisonType)
+                Utils.SerializeProperty(info, "FilterComparisonType", Me._filterComparisonType)
             End If
 
             'JM TFS78022 9/29/11 - serialize MinLength and MaxLength
@@ -1228,7 +1228,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             ' This is written whenever it is not None, with no ShouldSerialize check.
-            If Me.XsdSuppliedConstraints <> XsdConstraintInfo.None Then
+            If Me.XsdSuppliedConstraints <> XsdConstraintFlags.None Then
                 Utils.SerializeProperty(info, "XsdSuppliedConstraints", Me.XsdSuppliedConstraints)
             End If
 

@@ -30,7 +30,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Cleared after Reset, so the column is not attached to any band while it is rebuilt,
             ' whatever Reset leaves here.
-            Me.band = Nothing
+            Me._band = Nothing
 
             ' Entries are applied in stored order. Where two names feed the same setting (FieldLen
             ' and MaxLength, MinDate and MinValue, MaxDate and MaxValue, Case and CharacterCasing,
@@ -47,15 +47,15 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' Most entries pass the current value as the fallback. An entry that
                         ' cannot be read then keeps the value Reset gave it, not a zero or
                         ' Nothing.
-                        Me.sortIndicator = CType(Utils.DeserializeProperty(entry, GetType(SortIndicator), Me.sortIndicator), SortIndicator)
-                    Case "CellAppearanceHolder"
+                        Me._sortIndicator = CType(Utils.DeserializeProperty(entry, GetType(SortIndicator), Me._sortIndicator), SortIndicator)
+                    Case "_cellAppearanceHolder"
                         ' Appearance holders fall back to Nothing, not the current holder, so an
                         ' unreadable entry leaves no appearance holder at all.
-                        Me.cellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
-                    Case "CellButtonAppearanceHolder"
-                        Me.cellButtonAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._cellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                    Case "_cellButtonAppearanceHolder"
+                        Me._cellButtonAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "Format"
-                        Me.format = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me.format), System.String)
+                        Me._format = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me._format), System.String)
                     Case "CellActivation"
                         ' Assigned through the property rather than the field, so any logic in the
                         ' setter also runs during load.
@@ -70,10 +70,10 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' value to act as the fallback, and the result is turned back, so only
                     ' characterCasing is ever stored.
                     Case "Case"
-                        Dim newCase As [Case] = CType(Utils.DeserializeProperty(entry, GetType([Case]), GridUtils.CharacterCasingToCase(Me.characterCasing)), [Case])
-                        Me.characterCasing = GridUtils.CaseToCharacterCasing(newCase)
+                        Dim newCase As [Case] = CType(Utils.DeserializeProperty(entry, GetType([Case]), GridUtils.CharacterCasingToCase(Me._characterCasing)), [Case])
+                        Me._characterCasing = GridUtils.CaseToCharacterCasing(newCase)
                     Case "CharacterCasing"
-                        Me.characterCasing = CType(Utils.DeserializeProperty(entry, GetType(CharacterCasing), Me.characterCasing), CharacterCasing)
+                        Me._characterCasing = CType(Utils.DeserializeProperty(entry, GetType(CharacterCasing), Me._characterCasing), CharacterCasing)
                     Case "CellMultiLine"
                         Me.CellMultiLine = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.CellMultiLine), DefaultableBoolean)
                     Case "ColSpan"
@@ -92,19 +92,19 @@ Namespace Infragistics.Win.UltraWinGrid
                                 ' Backward compatibility - if the type isn't found directly, then
                                 ' map the known System.Drawing types by their names.
                                 '
-                                Me.dataType = Type.GetType(dataTypeString)
+                                Me._dataType = Type.GetType(dataTypeString)
                                 ' Type.GetType with a name that has no assembly qualifier only
                                 ' looks in the calling assembly and mscorlib. The System.Drawing
                                 ' types are therefore matched by name. Any other unresolved name
                                 ' leaves dataType as Nothing.
-                                If Me.dataType Is Nothing Then
+                                If Me._dataType Is Nothing Then
 
                                     If dataTypeString = "System.Drawing.Color" Then
-                                        Me.dataType = GetType(System.Drawing.Color)
+                                        Me._dataType = GetType(System.Drawing.Color)
                                     ElseIf dataTypeString = "System.Drawing.Image" Then
-                                        Me.dataType = GetType(System.Drawing.Image)
+                                        Me._dataType = GetType(System.Drawing.Image)
                                     ElseIf dataTypeString = "System.Drawing.Bitmap" Then
-                                        Me.dataType = GetType(System.Drawing.Bitmap)
+                                        Me._dataType = GetType(System.Drawing.Bitmap)
                                     End If
                                 End If
                             End If
@@ -113,10 +113,10 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "DataType2"
                         ' Holds a Type object instead of a name. Nothing is ignored, so a failed
                         ' read keeps whatever DataType set.
-                        Dim dataType2 As Type = CType(Utils.DeserializeProperty(entry, GetType(System.Type), Me.dataType), Type)
+                        Dim dataType2 As Type = CType(Utils.DeserializeProperty(entry, GetType(System.Type), Me._dataType), Type)
                         If dataType2 IsNot Nothing Then
                             If Not Me.IsBound Then
-                                Me.dataType = dataType2
+                                Me._dataType = dataType2
                             End If
                         End If
                     ' Older name for MaxLength; both set the same property.
@@ -125,7 +125,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "MaxLength"
                         Me.MaxLength = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me.MaxLength), Integer)
                     Case "Header"
-                        Me.header = CType(Utils.DeserializeProperty(entry, GetType(ColumnHeader), Nothing), ColumnHeader)
+                        Me._header = CType(Utils.DeserializeProperty(entry, GetType(ColumnHeader), Nothing), ColumnHeader)
                     Case "Hidden"
                         Me.Hidden = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.Hidden), Boolean)
                     Case "HiddenWhenGroupBy"
@@ -133,7 +133,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "Key"
                         Me.Key = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me.Key), System.String)
                     Case "Level"
-                        Me.level = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me.level), Integer)
+                        Me._level = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me._level), Integer)
                     Case "LockedWidth"
                         Me.LockedWidth = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.LockedWidth), Boolean)
                     Case "MaskClipMode"
@@ -165,7 +165,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "Style"
                         Me.Style = CType(Utils.DeserializeProperty(entry, GetType(ColumnStyle), Me.Style), ColumnStyle)
                     Case "TabStop"
-                        Me.tabStop = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.tabStop), Boolean)
+                        Me._tabStop = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._tabStop), Boolean)
                     ' The tag has its own name constant and reader, because its stored form is
                     ' handled by DeserializeTag rather than a typed read.
                     Case TagSerializationName
@@ -174,60 +174,60 @@ Namespace Infragistics.Win.UltraWinGrid
                         Me.ValueList = CType(Utils.DeserializeProperty(entry, GetType(ValueList), Nothing), ValueList)
                     ' Only the control's name is restored here, not the control itself.
                     Case "ValueListControl"
-                        Me.valueListControlName = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me.valueListControlName), System.String)
+                        Me._valueListControlName = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me._valueListControlName), System.String)
                     ' Kept as an id alongside ValueList, not as a reference.
-                    Case "ValueListId"
-                        Me.valueListId = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me.valueListId), Integer)
+                    Case "_valueListId"
+                        Me._valueListId = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me._valueListId), Integer)
                     Case "VertScrollBar"
                         Me.VertScrollBar = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.VertScrollBar), Boolean)
                     Case "Width"
                         Me.Width = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me.Width), Integer)
                     Case "AllowGroupBy"
-                        Me.allowGroupBy = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.allowGroupBy), DefaultableBoolean)
+                        Me._allowGroupBy = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._allowGroupBy), DefaultableBoolean)
                     Case "UnboundRelativePosition"
-                        Me.unboundRelativePosition = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me.unboundRelativePosition), Integer)
+                        Me._unboundRelativePosition = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me._unboundRelativePosition), Integer)
                     ' Sets the bound flag directly. DataType and DataType2 entries read before
                     ' this one do not see it.
                     Case "IsBound"
-                        Me.bound = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.bound), Boolean)
+                        Me._bound = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._bound), Boolean)
                     ' The misspelling is the stored entry name. Correcting it would stop existing
                     ' layouts from restoring the mask literals appearance.
                     Case "MaskListeralsAppearanceHolder"
-                        Me.maskLiteralsAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._maskLiteralsAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "MinValue"
                         Me.MinValue = Utils.DeserializeObjectProperty(entry)
                     Case "MaxValue"
                         Me.MaxValue = Utils.DeserializeObjectProperty(entry)
                     Case "AllowRowFiltering"
-                        Me.allowRowFiltering = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.allowRowFiltering), DefaultableBoolean)
+                        Me._allowRowFiltering = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._allowRowFiltering), DefaultableBoolean)
                     Case "AllowRowSummaries"
-                        Me.allowRowSummaries = CType(Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), Me.allowRowSummaries), AllowRowSummaries)
-                    Case "EditorControlName"
-                        Me.editorControlName = CType(Utils.DeserializeProperty(entry, GetType(String), Me.editorControlName), String)
+                        Me._allowRowSummaries = CType(Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), Me._allowRowSummaries), AllowRowSummaries)
+                    Case "_editorControlName"
+                        Me._editorControlName = CType(Utils.DeserializeProperty(entry, GetType(String), Me._editorControlName), String)
                     Case "RowLayoutColumnInfo"
 
-                        Me.rowLayoutColumnInfo = CType(Utils.DeserializeProperty(entry, GetType(RowLayoutColumnInfo), Nothing), RowLayoutColumnInfo)
+                        Me._rowLayoutColumnInfo = CType(Utils.DeserializeProperty(entry, GetType(RowLayoutColumnInfo), Nothing), RowLayoutColumnInfo)
 
                     Case "AutoSizeMode"
                         Me.autoSizeMode = CType(Utils.DeserializeProperty(entry, GetType(ColumnAutoSizeMode), Me.autoSizeMode), ColumnAutoSizeMode)
                     Case "NullText"
-                        Me.nullText = CType(Utils.DeserializeProperty(entry, GetType(String), Me.nullText), String)
+                        Me._nullText = CType(Utils.DeserializeProperty(entry, GetType(String), Me._nullText), String)
                     Case "CellDisplayStyle"
                         Me.cellDisplayStyle = CType(Utils.DeserializeProperty(entry, GetType(CellDisplayStyle), Me.cellDisplayStyle), CellDisplayStyle)
                     ' The stored name differs from the field it sets, defaultAddRowCellValue.
                     Case "DefaultCellValue"
                         ' Read as an untyped object, so the value keeps whatever type it was saved
                         ' with.
-                        Me.defaultAddRowCellValue = Utils.DeserializeObjectProperty(entry)
+                        Me._defaultAddRowCellValue = Utils.DeserializeObjectProperty(entry)
                     Case "UseEditorMaskSettings"
-                        Me.useEditorMaskSettings = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.useEditorMaskSettings), Boolean)
+                        Me._useEditorMaskSettings = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._useEditorMaskSettings), Boolean)
                     Case "ShowInkButton"
                         ' Falls back to the backing field but assigns through the property.
                         Me.ShowInkButton = CType(Utils.DeserializeProperty(entry, GetType(ShowInkButton), Me._showInkButton), ShowInkButton)
                     Case "ShowCalculatingText"
                         Me.ShowCalculatingText = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._showCalculatingText), DefaultableBoolean)
                     Case "FormulaErrorAppearance"
-                        Me.formulaErrorAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._formulaErrorAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "Formula"
                         ' Assigned through the property, so any setter logic for the formula runs
                         ' while other entries may not yet be applied.
@@ -235,35 +235,35 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "FormulaErrorValue"
                         ' Untyped object; no type check is made against the column's data type
                         ' here.
-                        Me.formulaErrorValue = Utils.DeserializeObjectProperty(entry)
+                        Me._formulaErrorValue = Utils.DeserializeObjectProperty(entry)
                     Case "MergedCellContentArea"
-                        Me.mergedCellContentArea = CType(Utils.DeserializeProperty(entry, GetType(MergedCellContentArea), Me.mergedCellContentArea), MergedCellContentArea)
+                        Me._mergedCellContentArea = CType(Utils.DeserializeProperty(entry, GetType(MergedCellContentArea), Me._mergedCellContentArea), MergedCellContentArea)
                     Case "MergedCellStyle"
-                        Me.mergedCellStyle = CType(Utils.DeserializeProperty(entry, GetType(MergedCellStyle), Me.mergedCellStyle), MergedCellStyle)
+                        Me._mergedCellStyle = CType(Utils.DeserializeProperty(entry, GetType(MergedCellStyle), Me._mergedCellStyle), MergedCellStyle)
                     Case "MergedCellEvaluationType"
-                        Me.mergedCellEvaluationType = CType(Utils.DeserializeProperty(entry, GetType(MergedCellEvaluationType), Me.mergedCellEvaluationType), MergedCellEvaluationType)
+                        Me._mergedCellEvaluationType = CType(Utils.DeserializeProperty(entry, GetType(MergedCellEvaluationType), Me._mergedCellEvaluationType), MergedCellEvaluationType)
                     Case "MergedCellAppearance"
-                        Me.mergedCellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._mergedCellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
 
                     Case "SupportDataErrorInfo"
-                        Me.supportDataErrorInfo = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me.supportDataErrorInfo), DefaultableBoolean)
+                        Me._supportDataErrorInfo = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._supportDataErrorInfo), DefaultableBoolean)
 
                     Case "FilterEvaluationTrigger"
-                        Me.filterEvaluationTrigger = CType(Utils.DeserializeProperty(entry, GetType(FilterEvaluationTrigger), Me.filterEvaluationTrigger), FilterEvaluationTrigger)
+                        Me._filterEvaluationTrigger = CType(Utils.DeserializeProperty(entry, GetType(FilterEvaluationTrigger), Me._filterEvaluationTrigger), FilterEvaluationTrigger)
                     Case "FilterOperandStyle"
-                        Me.filterOperandStyle = CType(Utils.DeserializeProperty(entry, GetType(FilterOperandStyle), Me.filterOperandStyle), FilterOperandStyle)
+                        Me._filterOperandStyle = CType(Utils.DeserializeProperty(entry, GetType(FilterOperandStyle), Me._filterOperandStyle), FilterOperandStyle)
                     Case "FilterOperatorDefaultValue"
-                        Me.filterOperatorDefaultValue = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorDefaultValue), Me.filterOperatorDefaultValue), FilterOperatorDefaultValue)
+                        Me._filterOperatorDefaultValue = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorDefaultValue), Me._filterOperatorDefaultValue), FilterOperatorDefaultValue)
                     Case "FilterOperatorDropDownItems"
-                        Me.filterOperatorDropDownItems = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorDropDownItems), Me.filterOperatorDropDownItems), FilterOperatorDropDownItems)
+                        Me._filterOperatorDropDownItems = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorDropDownItems), Me._filterOperatorDropDownItems), FilterOperatorDropDownItems)
                     Case "FilterOperatorLocation"
-                        Me.filterOperatorLocation = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorLocation), Me.filterOperatorLocation), FilterOperatorLocation)
+                        Me._filterOperatorLocation = CType(Utils.DeserializeProperty(entry, GetType(FilterOperatorLocation), Me._filterOperatorLocation), FilterOperatorLocation)
                     Case "FilterCellAppearance"
-                        Me.filterCellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._filterCellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "FilterOperatorAppearance"
-                        Me.filterOperatorAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
+                        Me._filterOperatorAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "FilterComparisonType"
-                        Me.filterComparisonType = CType(Utils.DeserializeProperty(entry, GetType(FilterComparisonType), Me.filterComparisonType), FilterComparisonType)
+                        Me._filterComparisonType = CType(Utils.DeserializeProperty(entry, GetType(FilterComparisonType), Me._filterComparisonType), FilterComparisonType)
                     Case "MinLength"
                         ' Unlike the other entries, the fallback is the fixed -1, not the current
                         ' MinLength.
@@ -301,34 +301,24 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' Private data members...
         '
-        Protected propertyDescriptor As PropertyDescriptor = Nothing
 
         ''' <summary>
         ''' Display order within the band; 0 is the first column.
         ''' </summary>
-        Friend index As Integer = 0               ' Determines how columns are displayed (0 is first)...
         Private _width As Integer = 0             ' # of characters wide
         ''' <summary>
         ''' Tells an explicitly set width apart from the default 0 in _width.
         ''' </summary>
-        Private hasWidthSet As Boolean = False    ' used to check whether width has explicitly been set by the user
-        Private level As Integer = 0              ' Level in band structure
-        Private comparer As ColumnComparer = Nothing
-        Private groupByEvaluator As Object = Nothing
+        Private _hasWidthSet As Boolean = False    ' used to check whether width has explicitly been set by the user
 
-        Private format As String = Nothing        ' .NET format string
-        Private formatInfo As IFormatInfo = Nothing
 
         ' Activation is initialized to AllowEdit.
         '
-        Private activation As Activation = Activation.AllowEdit
 
-        Private characterCasing As CharacterCasing = CharacterCasing.Normal
 
         ''' <summary>
         ''' String unless the stored data or binding says otherwise.
         ''' </summary>
-        Private dataType As Type = GetType(System.String)
 
         ''' <summary>
         ''' All three mask modes start as Raw.
@@ -337,19 +327,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Private _maskDataMode As UltraWinMaskedEdit.MaskMode = UltraWinMaskedEdit.MaskMode.Raw ' Determines the value returned by the Text property and how characters entered into the edit box are interpreted.
         Private _maskDisplayMode As UltraWinMaskedEdit.MaskMode = UltraWinMaskedEdit.MaskMode.Raw ' Determines whether literal characters appear in the Value property.
 
-        Private parsedMask As MaskInfo = Nothing
 
-        Private tabStop As Boolean = True
-        Private sortIndicator As SortIndicator = Infragistics.Win.UltraWinGrid.SortIndicator.None
-        Private isGroupByColumn As Boolean = False
 
-        Private tempIsGroupByColumn As Boolean = False
 
         ' Version of the group-by hierarchy.
         '
-        Private groupByHierarchyVersion As Integer = 0
 
-        Private allowGroupBy As DefaultableBoolean = DefaultableBoolean.Default
 
         ''' <summary>
         ''' Default prompt character for masked input.
@@ -365,160 +348,94 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private _colSpan As Integer = 1            ' Horizontal (column) span
         'Helper fields for drag rearrange
-        Private widthDuringDrag As Integer = 0
-        Private relativeOrigin As Integer = 0
         ' Tracks if width was explicitly set by the user thru the designer or programatically.
         '
 
         ''' <summary>
         ''' Set by the IsBound entry when a layout is loaded.
         ''' </summary>
-        Private bound As Boolean = False                ' True if bound to a DataSource.
-        Private firstItemInLevel As Boolean = False     ' Set to true only for an item in the column collection which is the first visible column in that level
-        Private lastItemInLevel As Boolean = False      ' Set to true only for an item in the column collection which is the last visible column in that level
 
         ' Collections
 
-        Private maskLiteralsAppearanceHolder As AppearanceHolder = Nothing
 
-        Private group As UltraGridGroup = Nothing
-        Private header As ColumnHeader = Nothing
 
         ' Column Syncronization
         ' 
-        Private prevLinkedColumn As UltraGridColumn = Nothing
-        Private nextLinkedColumn As UltraGridColumn = Nothing
         Private isSynchronized As Boolean = False       ' True if the column's scrollbar and other attributes are maintained with another column.
         Private synchronizedWidth As Integer = 0        ' Width if another column is syncronized with this one (with ProportionalResize).
 
-        Private valueListId As Integer = 0
 
-        Private unboundRelativePosition As Integer = 0           ' For unbound columns
 
         ''' <summary>
         ''' -1 means not sorted; 0 and up is the position among the sort columns.
         ''' </summary>
-        Private sortIndex As Integer = -1               '-1 indicates the column is not being sorted on.
-        Private groupId As Integer = 0                  'this is the id generated by the columnrow collection when a column is assigned to a group
         ''' <summary>
         ''' -1 means the column is in no group.
         ''' </summary>
-        Private indexInGroup As Integer = -1            'this is the index of the column you can use with this.Group.Columns
 
-        Private cachedCardLabelSize As System.Drawing.Size = System.Drawing.Size.Empty
 
-        Private cachedCellWidthDefault As Integer = 0
 
-        Private nullText As String = Nothing
 
         ' Default filter row cell allow row filtering.
         ' 
-        Private allowRowFiltering As DefaultableBoolean = DefaultableBoolean.Default
 
-        Private allowRowSummaries As AllowRowSummaries = Infragistics.Win.UltraWinGrid.AllowRowSummaries.Default
 
-        Private editorOwnerInfo As _EditorOwnerInfo = Nothing
-        Private embeddableEditor As EmbeddableEditorBase = Nothing
-        Private editorControl As Control = Nothing
-        Private lastEmbeddableEditor As EmbeddableEditorBase = Nothing
-        Private defaultEditorWithCombo As EmbeddableEditorBase = Nothing
         ''' <summary>
         ''' Starts True, so the default editor is built on first use rather than here.
         ''' </summary>
-        Private defaultEditorDirtyFlag As Boolean = True
         Private verifyEditorVersionNumber As Integer = 0
 
         ' Name of the column's editor control.
         '
-        Private editorControlName As String = Nothing
 
-        Private cellChildElementsCacheVersion As Int32 = 0
 
-        Private rowLayoutColumnInfo As RowLayoutColumnInfo = Nothing
 
         ' Cache whether an image cell exists, instead of iterating 
         ' the rows collection all the time
         ' 
-        Private shouldCheckForImageCellValue As Boolean = True
 
-        Private cachedIsChaptered As Boolean = False
 
-        Private useEditorMaskSettings As Boolean = False
 
         ' Formulas
-        Private formulaHolder As FormulaHolder = Nothing
-        Private formulaErrorValue As Object = Nothing
-        Private formulaErrorAppearanceHolder As AppearanceHolder = Nothing
 
         ' GroupBy Row Extras
-        Private groupByComparer As GroupByColumnComparer = Nothing
 
-        Private inValueListSet As Boolean = False
 
         ' Merged Cell
-        Private mergedCellAppearanceHolder As AppearanceHolder = Nothing
-        Private mergedCellStyle As MergedCellStyle = Infragistics.Win.UltraWinGrid.MergedCellStyle.Default
-        Private mergedCellEvaluationType As MergedCellEvaluationType = Infragistics.Win.UltraWinGrid.MergedCellEvaluationType.Default
-        Private mergedCellContentArea As MergedCellContentArea = Infragistics.Win.UltraWinGrid.MergedCellContentArea.Default
-        Private mergedCellEvaluator As IMergedCellEvaluator = Nothing
 
-        Private supportDataErrorInfo As DefaultableBoolean = DefaultableBoolean.Default
 
         ' Filtering
-        Private filterEvaluationTrigger As FilterEvaluationTrigger = Infragistics.Win.UltraWinGrid.FilterEvaluationTrigger.Default
-        Private filterOperandStyle As FilterOperandStyle = Infragistics.Win.UltraWinGrid.FilterOperandStyle.Default
-        Private filterOperatorDefaultValue As FilterOperatorDefaultValue = Infragistics.Win.UltraWinGrid.FilterOperatorDefaultValue.Default
-        Private filterOperatorDropDownItems As FilterOperatorDropDownItems = Infragistics.Win.UltraWinGrid.FilterOperatorDropDownItems.Default
-        Private filterOperatorLocation As FilterOperatorLocation = Infragistics.Win.UltraWinGrid.FilterOperatorLocation.Default
-        Private filterCellAppearanceHolder As AppearanceHolder = Nothing
-        Private filterOperatorAppearanceHolder As AppearanceHolder = Nothing
 
         ' For the filter embeddable editors we use a specialized editor owner info
         ' that does not return value based owner settings, format settings etc...
         ' 
-        Private filterOperandEditorOwnerInfo As EmbeddableEditorOwnerWithGridColumnInfo = Nothing
-        Private filterOperatorEditorOwnerInfo As EmbeddableEditorOwnerWithGridColumnInfo = Nothing
 
         ' Caching defaults
-        Private cachedDefaultFilterOperatorDefaultValue As FilterOperatorDefaultValue? = Infragistics.Win.UltraWinGrid.FilterOperatorDefaultValue.Default
-        Private cachedDefaultFilterOperatorDropDownItems As FilterOperatorDropDownItems? = Infragistics.Win.UltraWinGrid.FilterOperatorDropDownItems.Default
-        Private cachedDefaultFilterOperandStyle As FilterOperandStyle? = Infragistics.Win.UltraWinGrid.FilterOperandStyle.Default
-        Private cachedDefaultFilterOperatorLocation As FilterOperatorLocation? = Infragistics.Win.UltraWinGrid.FilterOperatorLocation.Default
 
-        Private filterComparisonType As FilterComparisonType = Infragistics.Win.UltraWinGrid.FilterComparisonType.Default
 
         ' Version number of the FilterConditions collection.
         ' 
-        Private verifiedFilterRowCacheVersion As Integer = -1
 
         ' Utility fields for caching values calculated by GetDataColumn.
         ' 
 
-        Private valueConstraint As ValueConstraint = Nothing
 
         ''' <summary>
         ''' 0 means no XSD constraint flags are set.
         ''' </summary>
         Private _xsdSuppliedConstraints As XsdConstraintFlags = 0
 
-        Private verifiedColumnHeaderHeightVersionNumber As Int32 = 0
 
         ' Enhanced Column Sorting
 
         ' Cached elements' appearances.
         ' 
         ' --------------------------------------------------------------------------------------------
-        Private cellAppearanceCacheSequence As Int32 = 0
         ''' <summary>
         ''' Sequence numbers for the two appearance caches.
         ''' </summary>
-        Private selectedCellAppearanceCacheSequence As Int32 = 0
-        Private cellAppearanceCache As CellAppearanceCacheEntry = Nothing
-        Private selectedCellAppearanceCache As SelectedCellAppearanceCacheEntry = Nothing
         ' --------------------------------------------------------------------------------------------
 
-        Private verifiedGrandVersion_CellDisplayStyle As Int32 = 0
-        Private cachedColumnCellDisplayStyle As CellDisplayStyle = Infragistics.Win.UltraWinGrid.CellDisplayStyle.Default
 
 #End Region 'Private Vars
 

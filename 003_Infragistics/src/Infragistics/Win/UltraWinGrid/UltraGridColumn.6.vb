@@ -22,8 +22,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' CopyState overwrites the bound and chaptered flags, so they are saved before the
             ' call and can be restored below.
-            Dim tmpBound As Boolean = Me.bound
-            Dim tmpCachedIsChaptered As Boolean = Me.cachedIsChaptered
+            Dim tmpBound As Boolean = Me._bound
+            Dim tmpCachedIsChaptered As Boolean = Me._cachedIsChaptered
             Me.CopyState(source)
 
             ' When we are cloning the columns into summary rows or print or export 
@@ -33,8 +33,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Display, print and export layouts keep their own bound and chaptered state
                 ' instead of taking the source's.
                 If Me.Band.Layout.IsDisplayLayout OrElse Me.Band.Layout.IsPrintLayout OrElse Me.Band.Layout.IsExportLayout Then
-                    Me.bound = tmpBound
-                    Me.cachedIsChaptered = tmpCachedIsChaptered
+                    Me._bound = tmpBound
+                    Me._cachedIsChaptered = tmpCachedIsChaptered
                 End If
             End If
 
@@ -57,66 +57,66 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Copy the formatInfo too.
             '
-            Me.formatInfo = source.formatInfo
+            Me._formatInfo = source.formatInfo
 
             ' Copy the Formula property.
             '
             Me.Formula = source.Formula
-            Me.formulaErrorValue = source.formulaErrorValue
+            Me._formulaErrorValue = source.formulaErrorValue
 
             Me.synchronizedWidth = 0
 
             ' Copy the appearances.
             '
-            If Not source.cellAppearanceHolder Is Nothing AndAlso source.cellAppearanceHolder.HasAppearance Then
+            If Not source._cellAppearanceHolder Is Nothing AndAlso source._cellAppearanceHolder.HasAppearance Then
                 ' The getter is read before the holder is used on the next line. That line does
                 ' not check the holder for Nothing, although the ElseIf branch allows it to be
                 ' Nothing. The same pattern repeats for each appearance below.
                 Dim app As AppearanceBase = Me.CellAppearance
-                Me.cellAppearanceHolder.InitializeFrom(source.cellAppearanceHolder)
-            ElseIf Not Me.cellAppearanceHolder Is Nothing AndAlso Me.cellAppearanceHolder.HasAppearance Then
-                Me.cellAppearanceHolder.Reset()
+                Me._cellAppearanceHolder.InitializeFrom(source._cellAppearanceHolder)
+            ElseIf Not Me._cellAppearanceHolder Is Nothing AndAlso Me._cellAppearanceHolder.HasAppearance Then
+                Me._cellAppearanceHolder.Reset()
             End If
 
-            If Not source.cellButtonAppearanceHolder Is Nothing AndAlso source.cellButtonAppearanceHolder.HasAppearance Then
+            If Not source._cellButtonAppearanceHolder Is Nothing AndAlso source._cellButtonAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.CellButtonAppearance
-                Me.cellButtonAppearanceHolder.InitializeFrom(source.cellButtonAppearanceHolder)
-            ElseIf Not Me.cellButtonAppearanceHolder Is Nothing AndAlso Me.cellButtonAppearanceHolder.HasAppearance Then
-                Me.cellButtonAppearanceHolder.Reset()
+                Me._cellButtonAppearanceHolder.InitializeFrom(source._cellButtonAppearanceHolder)
+            ElseIf Not Me._cellButtonAppearanceHolder Is Nothing AndAlso Me._cellButtonAppearanceHolder.HasAppearance Then
+                Me._cellButtonAppearanceHolder.Reset()
             End If
 
-            If Not source.maskLiteralsAppearanceHolder Is Nothing AndAlso source.maskLiteralsAppearanceHolder.HasAppearance Then
+            If Not source._maskLiteralsAppearanceHolder Is Nothing AndAlso source._maskLiteralsAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.MaskLiteralsAppearance
-                Me.maskLiteralsAppearanceHolder.InitializeFrom(source.maskLiteralsAppearanceHolder)
-            ElseIf Not Me.maskLiteralsAppearanceHolder Is Nothing AndAlso Me.maskLiteralsAppearanceHolder.HasAppearance Then
-                Me.maskLiteralsAppearanceHolder.Reset()
+                Me._maskLiteralsAppearanceHolder.InitializeFrom(source._maskLiteralsAppearanceHolder)
+            ElseIf Not Me._maskLiteralsAppearanceHolder Is Nothing AndAlso Me._maskLiteralsAppearanceHolder.HasAppearance Then
+                Me._maskLiteralsAppearanceHolder.Reset()
             End If
 
-            If Not source.formulaErrorAppearanceHolder Is Nothing AndAlso source.formulaErrorAppearanceHolder.HasAppearance Then
+            If Not source._formulaErrorAppearanceHolder Is Nothing AndAlso source._formulaErrorAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.FormulaErrorAppearance
-                Me.formulaErrorAppearanceHolder.InitializeFrom(source.formulaErrorAppearanceHolder)
-            ElseIf Not Me.formulaErrorAppearanceHolder Is Nothing AndAlso Me.formulaErrorAppearanceHolder.HasAppearance Then
-                Me.formulaErrorAppearanceHolder.Reset()
+                Me._formulaErrorAppearanceHolder.InitializeFrom(source._formulaErrorAppearanceHolder)
+            ElseIf Not Me._formulaErrorAppearanceHolder Is Nothing AndAlso Me._formulaErrorAppearanceHolder.HasAppearance Then
+                Me._formulaErrorAppearanceHolder.Reset()
             End If
 
-            If Not source.mergedCellAppearanceHolder Is Nothing AndAlso source.mergedCellAppearanceHolder.HasAppearance Then
+            If Not source._mergedCellAppearanceHolder Is Nothing AndAlso source._mergedCellAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.MergedCellAppearance
-                Me.mergedCellAppearanceHolder.InitializeFrom(source.mergedCellAppearanceHolder)
-            ElseIf Not Me.mergedCellAppearanceHolder Is Nothing AndAlso Me.mergedCellAppearanceHolder.HasAppearance Then
-                Me.mergedCellAppearanceHolder.Reset()
+                Me._mergedCellAppearanceHolder.InitializeFrom(source._mergedCellAppearanceHolder)
+            ElseIf Not Me._mergedCellAppearanceHolder Is Nothing AndAlso Me._mergedCellAppearanceHolder.HasAppearance Then
+                Me._mergedCellAppearanceHolder.Reset()
             End If
 
-            If Not source.filterCellAppearanceHolder Is Nothing AndAlso source.filterCellAppearanceHolder.HasAppearance Then
+            If Not source._filterCellAppearanceHolder Is Nothing AndAlso source._filterCellAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.FilterCellAppearance
-                Me.filterCellAppearanceHolder.InitializeFrom(source.filterCellAppearanceHolder)
-            ElseIf Not Me.filterCellAppearanceHolder Is Nothing AndAlso Me.filterCellAppearanceHolder.HasAppearance Then
-                Me.filterCellAppearanceHolder.Reset()
+                Me._filterCellAppearanceHolder.InitializeFrom(source._filterCellAppearanceHolder)
+            ElseIf Not Me._filterCellAppearanceHolder Is Nothing AndAlso Me._filterCellAppearanceHolder.HasAppearance Then
+                Me._filterCellAppearanceHolder.Reset()
             End If
-            If Not source.filterOperatorAppearanceHolder Is Nothing AndAlso source.filterOperatorAppearanceHolder.HasAppearance Then
+            If Not source._filterOperatorAppearanceHolder Is Nothing AndAlso source._filterOperatorAppearanceHolder.HasAppearance Then
                 Dim app As AppearanceBase = Me.FilterOperatorAppearance
-                Me.filterOperatorAppearanceHolder.InitializeFrom(source.filterOperatorAppearanceHolder)
-            ElseIf Not Me.filterOperatorAppearanceHolder Is Nothing AndAlso Me.filterOperatorAppearanceHolder.HasAppearance Then
-                Me.filterOperatorAppearanceHolder.Reset()
+                Me._filterOperatorAppearanceHolder.InitializeFrom(source._filterOperatorAppearanceHolder)
+            ElseIf Not Me._filterOperatorAppearanceHolder Is Nothing AndAlso Me._filterOperatorAppearanceHolder.HasAppearance Then
+                Me._filterOperatorAppearanceHolder.Reset()
             End If
 
             ' The header copies only the categories requested in propCat.
@@ -129,8 +129,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 If source.ValueList Is Nothing Then
                     ' With no list object, the id and control name are copied so the list can
                     ' still be found later. Dropdowns and combos are always shared by reference.
-                    valueListId = source.valueListId
-                    valueListControlName = source.valueListControlName
+                    _valueListId = source._valueListId
+                    _valueListControlName = source._valueListControlName
                     Me.ValueList = Nothing
                 ElseIf TypeOf source.ValueList Is UltraDropDown Then
                     Me.ValueList = source.ValueList
@@ -155,7 +155,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
             End If
 
-            Me.maskInputString = source.MaskInput
+            Me._maskInputString = source.MaskInput
             ' The mask string was just replaced, so the cached parsed mask is cleared and will be
             ' reparsed from the new string.
             Me.ClearCachedParsedMask()
@@ -168,7 +168,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Copy the embeddable editor
             '
-            Me.embeddableEditor = source.embeddableEditor
+            Me._embeddableEditor = source._embeddableEditor
 
             ' Copy the editor control reference
             '
@@ -176,11 +176,11 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Copy the editor control name
             '
-            Me.editorControlName = source.editorControlName
+            Me._editorControlName = source._editorControlName
 
-            Me.defaultAddRowCellValue = source.defaultAddRowCellValue
+            Me._defaultAddRowCellValue = source._defaultAddRowCellValue
 
-            Me.useEditorMaskSettings = source.useEditorMaskSettings
+            Me._useEditorMaskSettings = source.useEditorMaskSettings
 
             ' Copy the constraint object
             '
@@ -190,7 +190,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' Force a rebuild of the defaultEditor in the column
             '
-            Me.defaultEditorDirtyFlag = True
+            Me._defaultEditorDirtyFlag = True
 
             ' Bump the editor version so that cached editors get verified again.
             '
@@ -265,7 +265,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Me._style = source.Style
             Me._autoSizeEdit = source.AutoSizeEdit
 
-            Me.activation = source.CellActivation
+            Me._activation = source.CellActivation
             Me.CharacterCasing = source.CharacterCasing
 
             Me._maskClipMode = source.MaskClipMode
@@ -292,32 +292,32 @@ Namespace Infragistics.Win.UltraWinGrid
 
             Me._vertScrollBar = source.VertScrollBar
 
-            Me.bound = source.IsBound
-            Me.cachedIsChaptered = source.cachedIsChaptered
+            Me._bound = source.IsBound
+            Me._cachedIsChaptered = source._cachedIsChaptered
 
 
             ' This compares the old group-by state with the source's, so it must run before
             ' InternalSetIsGroupByColumn replaces it. The versions are bumped only when the state
             ' actually changes and the column belongs to a band.
-            If Me.isGroupByColumn <> source.isGroupByColumn AndAlso Not Me.Band Is Nothing Then
+            If Me._isGroupByColumn <> source._isGroupByColumn AndAlso Not Me.Band Is Nothing Then
                 ' Bump the group-by versions of all the bands.
                 '
                 Me.BumpGroupByHierarchyVersion()
             End If
 
-            Me.InternalSetIsGroupByColumn(source.isGroupByColumn)
-            Me.allowGroupBy = source.allowGroupBy
+            Me.InternalSetIsGroupByColumn(source._isGroupByColumn)
+            Me._allowGroupBy = source._allowGroupBy
 
             ' Copy the evaluators and comparers.
             ' 
-            Me.groupByEvaluator = source.groupByEvaluator
-            Me.comparer = source.comparer
-            Me.groupByComparer = source.groupByComparer
-            Me.nullText = source.nullText
+            Me._groupByEvaluator = source.groupByEvaluator
+            Me._comparer = source._comparer
+            Me._groupByComparer = source.groupByComparer
+            Me._nullText = source.nullText
 
-            Me.allowRowFiltering = source.allowRowFiltering
+            Me._allowRowFiltering = source._allowRowFiltering
 
-            Me.allowRowSummaries = source.allowRowSummaries
+            Me._allowRowSummaries = source._allowRowSummaries
 
             Me._autoSizeMode = source._autoSizeMode
 
@@ -327,20 +327,20 @@ Namespace Infragistics.Win.UltraWinGrid
 
             Me.showCalculatingText = source.showCalculatingText
 
-            Me.mergedCellContentArea = source.mergedCellContentArea
+            Me._mergedCellContentArea = source.mergedCellContentArea
 
-            Me.mergedCellEvaluator = source.mergedCellEvaluator
-            Me.mergedCellStyle = source.mergedCellStyle
-            Me.mergedCellEvaluationType = source.mergedCellEvaluationType
+            Me._mergedCellEvaluator = source.mergedCellEvaluator
+            Me._mergedCellStyle = source.mergedCellStyle
+            Me._mergedCellEvaluationType = source.mergedCellEvaluationType
 
-            Me.supportDataErrorInfo = source.supportDataErrorInfo
+            Me._supportDataErrorInfo = source.supportDataErrorInfo
 
-            Me.filterEvaluationTrigger = source.filterEvaluationTrigger
-            Me.filterOperandStyle = source.filterOperandStyle
-            Me.filterOperatorDefaultValue = source.filterOperatorDefaultValue
-            Me.filterOperatorDropDownItems = source.filterOperatorDropDownItems
-            Me.filterOperatorLocation = source.filterOperatorLocation
-            Me.filterComparisonType = source.filterComparisonType
+            Me._filterEvaluationTrigger = source.filterEvaluationTrigger
+            Me._filterOperandStyle = source.filterOperandStyle
+            Me._filterOperatorDefaultValue = source.filterOperatorDefaultValue
+            Me._filterOperatorDropDownItems = source.filterOperatorDropDownItems
+            Me._filterOperatorLocation = source.filterOperatorLocation
+            Me._filterComparisonType = source.filterComparisonType
 
             Me.groupByMode = source.groupByMode
 
@@ -434,10 +434,10 @@ Namespace Infragistics.Win.UltraWinGrid
 #Region "GetDefaultEditorWithCombo"
 
         Friend Function GetDefaultEditorWithCombo() As EditorWithCombo
-            If Nothing Is Me.defaultEditorWithCombo Then
-                Me.defaultEditorWithCombo = New EditorWithCombo()
+            If Nothing Is Me._defaultEditorWithCombo Then
+                Me._defaultEditorWithCombo = New EditorWithCombo()
             End If
-            Return Me.defaultEditorWithCombo
+            Return Me._defaultEditorWithCombo
         End Function
 
 #End Region 'GetDefaultEditorWithCombo
@@ -534,13 +534,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub DirtyDefaultEditor()
             ' The flag and version bump make the Editor getter and any cached editors resolve
             ' again. Clearing the last editor drops its reference right away.
-            Me.defaultEditorDirtyFlag = True
+            Me._defaultEditorDirtyFlag = True
             Me.verifyEditorVersionNumber += 1
 
 
             ' Release the reference to the last editor.
             '
-            Me.lastEmbeddableEditor = Nothing
+            Me._lastEmbeddableEditor = Nothing
 
             ' Layout-level caches are invalidated only when a layout is attached.
             If Not Nothing Is Me.Layout Then
@@ -591,13 +591,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Property Editor() As Infragistics.Win.EmbeddableEditorBase
             Get
                 ' We already know about this editor so just return it
-                If Not (Me.embeddableEditor Is Nothing) Then
-                    Return Me.embeddableEditor
+                If Not (Me._embeddableEditor Is Nothing) Then
+                    Return Me._embeddableEditor
                 End If
 
                 ' Must be a default editor, with or without an editorControl
-                If (Not Nothing Is Me.lastEmbeddableEditor) AndAlso Not Me.defaultEditorDirtyFlag Then
-                    Return Me.lastEmbeddableEditor
+                If (Not Nothing Is Me._lastEmbeddableEditor) AndAlso Not Me._defaultEditorDirtyFlag Then
+                    Return Me._lastEmbeddableEditor
                 End If
 
                 ' Do we have an editorControl?
@@ -607,18 +607,18 @@ Namespace Infragistics.Win.UltraWinGrid
                 If (Not controlEditor Is Nothing) AndAlso Me.IsEditorAppropriate(controlEditor.Editor) Then
                     ' An editor control is used only if its editor can render this column's data
                     ' type. Otherwise the default editor is used and the control is ignored.
-                    Me.lastEmbeddableEditor = controlEditor.Editor
+                    Me._lastEmbeddableEditor = controlEditor.Editor
                 Else
                     ' Pass null row because we don't have any row context here.
                     ' 
-                    Me.lastEmbeddableEditor = Me.GetDefaultEditor(Nothing)
+                    Me._lastEmbeddableEditor = Me.GetDefaultEditor(Nothing)
                 End If
-                Me.defaultEditorDirtyFlag = False
+                Me._defaultEditorDirtyFlag = False
 
-                Return Me.lastEmbeddableEditor
+                Return Me._lastEmbeddableEditor
             End Get
             Set(ByVal Value As Infragistics.Win.EmbeddableEditorBase)
-                If Not Me.embeddableEditor Is Value Then
+                If Not Me._embeddableEditor Is Value Then
                     ' Make sure the editor is appropriate!
                     If (Not Nothing Is Value) AndAlso (Not Me.IsEditorAppropriate(Value)) Then
                         ' Validation runs before any state changes. An unsuitable editor leaves
@@ -649,7 +649,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     End If
 
                     ' Hold a reference to the editor
-                    Me.embeddableEditor = Value
+                    Me._embeddableEditor = Value
 
                     ' Dirty the cached default editor
                     Me.DirtyDefaultEditor()
@@ -673,20 +673,20 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
 
                 ' Do we need to find it
-                If Nothing Is Me._editorControl AndAlso Not Nothing Is Me.editorControlName Then
+                If Nothing Is Me._editorControl AndAlso Not Nothing Is Me._editorControlName Then
                     ' If in design mode, then return null.
                     If Me.IsInDesigner Then
                         Return Nothing
                     End If
 
-                    Dim ctrl As Control = Me.FindEditorControlOnForm(Me.editorControlName, Nothing)
+                    Dim ctrl As Control = Me.FindEditorControlOnForm(Me._editorControlName, Nothing)
                     If TypeOf ctrl Is IProvidesEmbeddableEditor AndAlso Me.IsEditorAppropriate(DirectCast(ctrl, IProvidesEmbeddableEditor).Editor) Then
                         Me.InternalSetEditorControl(ctrl)
                     End If
 
                     ' The name is cleared after one lookup whether or not a control was found, so
                     ' a missing control is not searched for again.
-                    Me.editorControlName = Nothing
+                    Me._editorControlName = Nothing
                 End If
 
                 Return Me._editorControl
@@ -837,7 +837,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Property InternalEditor() As EmbeddableEditorBase
             Get
-                Return Me.embeddableEditor
+                Return Me._embeddableEditor
             End Get
         End Property
 
@@ -1276,30 +1276,30 @@ Namespace Infragistics.Win.UltraWinGrid
             Else
                 ' The column-level result is cached per GrandVerifyVersion. A cell's own setting
                 ' is never cached, because it can differ from cell to cell.
-                If Me.Layout.GrandVerifyVersion = Me.verifiedGrandVersion_CellDisplayStyle Then
-                    Return cachedColumnCellDisplayStyle
+                If Me.Layout.GrandVerifyVersion = Me._verifiedGrandVersion_CellDisplayStyle Then
+                    Return _cachedColumnCellDisplayStyle
                 End If
 
-                verifiedGrandVersion_CellDisplayStyle = Me.Layout.GrandVerifyVersion
+                _verifiedGrandVersion_CellDisplayStyle = Me.Layout.GrandVerifyVersion
 
                 If Not Infragistics.Win.UltraWinGrid.CellDisplayStyle.Default = Me._cellDisplayStyle Then
-                    Me.cachedColumnCellDisplayStyle = Me._cellDisplayStyle
-                    Return Me.cachedColumnCellDisplayStyle
+                    Me._cachedColumnCellDisplayStyle = Me._cellDisplayStyle
+                    Return Me._cachedColumnCellDisplayStyle
                 Else
                     ' Lookup order is band override, then layout override, then FullEditing. Each
                     ' override counts only when it has a value of its own.
                     Dim overrd As UltraGridOverride = If(Me._band.HasOverride, Me._band.Override, Nothing)
                     If Not Nothing Is overrd AndAlso overrd.ShouldSerializeCellDisplayStyle() Then
-                        Me.cachedColumnCellDisplayStyle = overrd.CellDisplayStyle
-                        Return Me.cachedColumnCellDisplayStyle
+                        Me._cachedColumnCellDisplayStyle = overrd.CellDisplayStyle
+                        Return Me._cachedColumnCellDisplayStyle
                     Else
                         overrd = If(Me._band.Layout.HasOverride, Me._band.Layout.Override, Nothing)
                         If Not Nothing Is overrd AndAlso overrd.ShouldSerializeCellDisplayStyle() Then
-                            Me.cachedColumnCellDisplayStyle = overrd.CellDisplayStyle
-                            Return Me.cachedColumnCellDisplayStyle
+                            Me._cachedColumnCellDisplayStyle = overrd.CellDisplayStyle
+                            Return Me._cachedColumnCellDisplayStyle
                         Else
-                            Me.cachedColumnCellDisplayStyle = Infragistics.Win.UltraWinGrid.CellDisplayStyle.FullEditing
-                            Return Me.cachedColumnCellDisplayStyle
+                            Me._cachedColumnCellDisplayStyle = Infragistics.Win.UltraWinGrid.CellDisplayStyle.FullEditing
+                            Return Me._cachedColumnCellDisplayStyle
                         End If
                     End If
                 End If

@@ -17,7 +17,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
 #Region "Private Variables"
 
-        Private defaultAddRowCellValue As Object
 
         ' Merged cell look and feel.
         ' 
@@ -32,13 +31,13 @@ Namespace Infragistics.Win.UltraWinGrid
         <TypeConverter(GetType(Infragistics.Shared.PrimitiveTypeConverter)), Editor(GetType(Infragistics.Shared.PrimitiveTypeUITypeEditor), GetType(UITypeEditor))> _
         Public Property DefaultCellValue() As Object
             Get
-                Return Me.defaultAddRowCellValue
+                Return Me._defaultAddRowCellValue
             End Get
             Set(ByVal value As Object)
                 ' This is a reference comparison. Assigning an equal value that was boxed
                 ' separately, such as a second boxed 5, still counts as a change: it clears the
                 ' XSD flags and raises the notification again.
-                If Me.defaultAddRowCellValue IsNot value Then
+                If Me._defaultAddRowCellValue IsNot value Then
                     ' The runtime type of the value must equal DataType exactly, so a derived type
                     ' or a value that would only convert is rejected. For example, a boxed Int32
                     ' on an Int64 column throws. Nothing skips this check and clears the default.
@@ -46,7 +45,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         Throw New ArgumentException(SR.GetString("LER_ArgumentException_16"), "DefaultCellValue")
                     End If
 
-                    Me.defaultAddRowCellValue = value
+                    Me._defaultAddRowCellValue = value
 
                     ' An explicit assignment means the default no longer comes from the schema, so
                     ' the XSD-supplied DefaultValue flag is dropped. It is dropped even when the
@@ -76,7 +75,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Nothing is the unset state, and any non-null default is persisted.
         ''' </summary>
         Protected Function ShouldSerializeDefaultCellValue() As Boolean
-            Return Me.defaultAddRowCellValue IsNot Nothing
+            Return Me._defaultAddRowCellValue IsNot Nothing
         End Function
 
         ''' <summary>
@@ -458,39 +457,39 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' SubObjectPropChangeHandler, so edits to the returned appearance surface as
                 ' column property changes. Reading alone creates the holder, but
                 ' HasFormulaErrorAppearance stays False until an appearance exists.
-                If Me.formulaErrorAppearanceHolder Is Nothing Then
-                    Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Me._formulaErrorAppearanceHolder Is Nothing Then
+                    Me._formulaErrorAppearanceHolder = New AppearanceHolder()
+                    AddHandler Me._formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The collection is reassigned on every read, so the appearance resolves against
                 ' the Appearances collection of the current layout. It is skipped while the column
                 ' has no layout.
                 If Not Me.Layout Is Nothing Then
-                    Me.formulaErrorAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._formulaErrorAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
 
-                Return Me.formulaErrorAppearanceHolder.Appearance
+                Return Me._formulaErrorAppearanceHolder.Appearance
             End Get
             Set(ByVal value As AppearanceBase)
                 ' The setter does nothing only when a holder exists, already holds an appearance,
                 ' and is given that same instance. In every other case the setter assigns the
                 ' value and notifies.
-                If Me.formulaErrorAppearanceHolder Is Nothing OrElse _
-                      Not Me.formulaErrorAppearanceHolder.HasAppearance OrElse value IsNot Me.formulaErrorAppearanceHolder.Appearance Then
+                If Me._formulaErrorAppearanceHolder Is Nothing OrElse _
+                      Not Me._formulaErrorAppearanceHolder.HasAppearance OrElse value IsNot Me._formulaErrorAppearanceHolder.Appearance Then
 
-                    If Me.formulaErrorAppearanceHolder Is Nothing Then
-                        Me.formulaErrorAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.formulaErrorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    If Me._formulaErrorAppearanceHolder Is Nothing Then
+                        Me._formulaErrorAppearanceHolder = New AppearanceHolder()
+                        AddHandler Me._formulaErrorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.Layout Is Nothing Then
-                        Me.formulaErrorAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._formulaErrorAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
 
                     ' The collection is set before the appearance is assigned, so the assigned
                     ' value is handled against the current layout's Appearances collection.
-                    Me.formulaErrorAppearanceHolder.Appearance = value
+                    Me._formulaErrorAppearanceHolder.Appearance = value
                     Me.NotifyPropChange(PropertyIds.FormulaErrorAppearance)
                 End If
             End Set
@@ -500,14 +499,14 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly Property HasFormulaErrorAppearance() As Boolean
             Get
                 ' Does not create the holder, so this can be checked without allocating anything.
-                Return Not Me.formulaErrorAppearanceHolder Is Nothing AndAlso Me.formulaErrorAppearanceHolder.HasAppearance
+                Return Not Me._formulaErrorAppearanceHolder Is Nothing AndAlso Me._formulaErrorAppearanceHolder.HasAppearance
             End Get
         End Property
 
         Protected Function ShouldSerializeFormulaErrorAppearance() As Boolean
             ' Persisted only when an appearance exists and the holder itself reports something to
             ' serialize.
-            Return Me.HasFormulaErrorAppearance AndAlso Me.formulaErrorAppearanceHolder.ShouldSerialize()
+            Return Me.HasFormulaErrorAppearance AndAlso Me._formulaErrorAppearanceHolder.ShouldSerialize()
         End Function
 
         ''' <summary>
@@ -517,7 +516,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Notifies only when an appearance was held. Resetting a column that never had one
             ' raises no change.
             If Me.HasFormulaErrorAppearance Then
-                Me.formulaErrorAppearanceHolder.Reset()
+                Me._formulaErrorAppearanceHolder.Reset()
                 Me.NotifyPropChange(PropertyIds.FormulaErrorAppearance)
             End If
         End Sub
@@ -551,29 +550,29 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The holder is created lazily and hooked to SubObjectPropChangeHandler, like the
                 ' other appearance holders. The layout's Appearances collection is reattached on
                 ' every read.
-                If Nothing Is Me.mergedCellAppearanceHolder Then
-                    Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Nothing Is Me._mergedCellAppearanceHolder Then
+                    Me._mergedCellAppearanceHolder = New AppearanceHolder()
+                    AddHandler Me._mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 If Not (Me.Layout Is Nothing) Then
-                    Me.mergedCellAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._mergedCellAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
-                Return Me.mergedCellAppearanceHolder.Appearance
+                Return Me._mergedCellAppearanceHolder.Appearance
             End Get
             Set(ByVal value As AppearanceBase)
                 ' Assigning the instance already held is a no-op. Any other value, including
                 ' Nothing, replaces the appearance and notifies.
-                If Nothing Is Me.mergedCellAppearanceHolder _
-                            OrElse Not Me.mergedCellAppearanceHolder.HasAppearance _
-                            OrElse Not value Is Me.mergedCellAppearanceHolder.Appearance Then
-                    If Nothing Is Me.mergedCellAppearanceHolder Then
-                        Me.mergedCellAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.mergedCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Nothing Is Me._mergedCellAppearanceHolder _
+                            OrElse Not Me._mergedCellAppearanceHolder.HasAppearance _
+                            OrElse Not value Is Me._mergedCellAppearanceHolder.Appearance Then
+                    If Nothing Is Me._mergedCellAppearanceHolder Then
+                        Me._mergedCellAppearanceHolder = New AppearanceHolder()
+                        AddHandler Me._mergedCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     If Not Me.Layout Is Nothing Then
-                        Me.mergedCellAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._mergedCellAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
-                    Me.mergedCellAppearanceHolder.Appearance = value
+                    Me._mergedCellAppearanceHolder.Appearance = value
                     Me.NotifyPropChange(PropertyIds.MergedCellAppearance)
                 End If
             End Set
@@ -582,12 +581,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly Property HasMergedCellAppearance() As Boolean
             Get
                 ' Does not create the holder.
-                Return (Not Me.mergedCellAppearanceHolder Is Nothing AndAlso Me.mergedCellAppearanceHolder.HasAppearance)
+                Return (Not Me._mergedCellAppearanceHolder Is Nothing AndAlso Me._mergedCellAppearanceHolder.HasAppearance)
             End Get
         End Property
 
         Protected Function ShouldSerializeMergedCellAppearance() As Boolean
-            Return Me.HasMergedCellAppearance AndAlso Me.mergedCellAppearanceHolder.ShouldSerialize()
+            Return Me.HasMergedCellAppearance AndAlso Me._mergedCellAppearanceHolder.ShouldSerialize()
         End Function
 
         ''' <summary>
@@ -595,10 +594,10 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Public Sub ResetMergedCellAppearance()
             ' Does nothing when the holder was never created.
-            If Me.mergedCellAppearanceHolder Is Nothing Then
+            If Me._mergedCellAppearanceHolder Is Nothing Then
                 Return
             End If
-            Me.mergedCellAppearanceHolder.Reset()
+            Me._mergedCellAppearanceHolder.Reset()
         End Sub
 
 #End Region ' MergedCellAppearance
@@ -1129,7 +1128,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' read, or the field may hold a value left over from an earlier state.
                 Me.VerifyFilterRowRelatedCache()
 
-                Return Me.cachedDefaultFilterOperandStyle
+                Return Me._cachedDefaultFilterOperandStyle
             End Get
         End Property
 
@@ -1247,32 +1246,32 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The holder is created on first read and hooked to SubObjectPropChangeHandler.
                 ' The layout's Appearances collection is reattached on each read while a layout
                 ' exists.
-                If Me.filterCellAppearanceHolder Is Nothing Then
-                    Me.filterCellAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Me._filterCellAppearanceHolder Is Nothing Then
+                    Me._filterCellAppearanceHolder = New AppearanceHolder()
+                    AddHandler Me._filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
-                    Me.filterCellAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._filterCellAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
 
-                Return Me.filterCellAppearanceHolder.Appearance
+                Return Me._filterCellAppearanceHolder.Appearance
             End Get
             Set(ByVal value As AppearanceBase)
                 ' Skipped only when the same instance is already held.
-                If Me.filterCellAppearanceHolder Is Nothing OrElse _
-                      Not Me.filterCellAppearanceHolder.HasAppearance OrElse value IsNot Me.filterCellAppearanceHolder.Appearance Then
+                If Me._filterCellAppearanceHolder Is Nothing OrElse _
+                      Not Me._filterCellAppearanceHolder.HasAppearance OrElse value IsNot Me._filterCellAppearanceHolder.Appearance Then
 
-                    If Me.filterCellAppearanceHolder Is Nothing Then
-                        Me.filterCellAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.filterCellAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    If Me._filterCellAppearanceHolder Is Nothing Then
+                        Me._filterCellAppearanceHolder = New AppearanceHolder()
+                        AddHandler Me._filterCellAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.Layout Is Nothing Then
-                        Me.filterCellAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._filterCellAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
 
-                    Me.filterCellAppearanceHolder.Appearance = value
+                    Me._filterCellAppearanceHolder.Appearance = value
                     Me.NotifyPropChange(PropertyIds.FilterCellAppearance)
                 End If
             End Set
@@ -1281,12 +1280,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly Property HasFilterCellAppearance() As Boolean
             Get
                 ' Does not create the holder.
-                Return Not Me.filterCellAppearanceHolder Is Nothing AndAlso Me.filterCellAppearanceHolder.HasAppearance
+                Return Not Me._filterCellAppearanceHolder Is Nothing AndAlso Me._filterCellAppearanceHolder.HasAppearance
             End Get
         End Property
 
         Protected Function ShouldSerializeFilterCellAppearance() As Boolean
-            Return Me.HasFilterCellAppearance AndAlso Me.filterCellAppearanceHolder.ShouldSerialize()
+            Return Me.HasFilterCellAppearance AndAlso Me._filterCellAppearanceHolder.ShouldSerialize()
         End Function
 
         ''' <summary>
@@ -1294,8 +1293,8 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Public Sub ResetFilterCellAppearance()
             ' Does nothing when the holder was never created.
-            If Not Me.filterCellAppearanceHolder Is Nothing Then
-                Me.filterCellAppearanceHolder.Reset()
+            If Not Me._filterCellAppearanceHolder Is Nothing Then
+                Me._filterCellAppearanceHolder.Reset()
             End If
         End Sub
 
@@ -1309,32 +1308,32 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The holder is created on first read and hooked to SubObjectPropChangeHandler.
                 ' The layout's Appearances collection is reattached on each read while a layout
                 ' exists.
-                If Me.filterOperatorAppearanceHolder Is Nothing Then
-                    Me.filterOperatorAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.filterOperatorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                If Me._filterOperatorAppearanceHolder Is Nothing Then
+                    Me._filterOperatorAppearanceHolder = New AppearanceHolder()
+                    AddHandler Me._filterOperatorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.Layout Is Nothing Then
-                    Me.filterOperatorAppearanceHolder.Collection = Me.Layout.Appearances
+                    Me._filterOperatorAppearanceHolder.Collection = Me.Layout.Appearances
                 End If
 
-                Return Me.filterOperatorAppearanceHolder.Appearance
+                Return Me._filterOperatorAppearanceHolder.Appearance
             End Get
             Set(ByVal value As AppearanceBase)
                 ' Skipped only when the same instance is already held.
-                If Me.filterOperatorAppearanceHolder Is Nothing OrElse _
-                      Not Me.filterOperatorAppearanceHolder.HasAppearance OrElse value IsNot Me.filterOperatorAppearanceHolder.Appearance Then
+                If Me._filterOperatorAppearanceHolder Is Nothing OrElse _
+                      Not Me._filterOperatorAppearanceHolder.HasAppearance OrElse value IsNot Me._filterOperatorAppearanceHolder.Appearance Then
 
-                    If Me.filterOperatorAppearanceHolder Is Nothing Then
-                        Me.filterOperatorAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.filterOperatorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    If Me._filterOperatorAppearanceHolder Is Nothing Then
+                        Me._filterOperatorAppearanceHolder = New AppearanceHolder()
+                        AddHandler Me._filterOperatorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.Layout Is Nothing Then
-                        Me.filterOperatorAppearanceHolder.Collection = Me.Layout.Appearances
+                        Me._filterOperatorAppearanceHolder.Collection = Me.Layout.Appearances
                     End If
 
-                    Me.filterOperatorAppearanceHolder.Appearance = value
+                    Me._filterOperatorAppearanceHolder.Appearance = value
                     Me.NotifyPropChange(PropertyIds.FilterOperatorAppearance)
                 End If
             End Set
@@ -1343,12 +1342,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend ReadOnly Property HasFilterOperatorAppearance() As Boolean
             Get
                 ' Does not create the holder.
-                Return Not Me.filterOperatorAppearanceHolder Is Nothing AndAlso Me.filterOperatorAppearanceHolder.HasAppearance
+                Return Not Me._filterOperatorAppearanceHolder Is Nothing AndAlso Me._filterOperatorAppearanceHolder.HasAppearance
             End Get
         End Property
 
         Protected Function ShouldSerializeFilterOperatorAppearance() As Boolean
-            Return Me.HasFilterOperatorAppearance AndAlso Me.filterOperatorAppearanceHolder.ShouldSerialize()
+            Return Me.HasFilterOperatorAppearance AndAlso Me._filterOperatorAppearanceHolder.ShouldSerialize()
         End Function
 
         ''' <summary>
@@ -1356,8 +1355,8 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Public Sub ResetFilterOperatorAppearance()
             ' Does nothing when the holder was never created.
-            If Not Me.filterOperatorAppearanceHolder Is Nothing Then
-                Me.filterOperatorAppearanceHolder.Reset()
+            If Not Me._filterOperatorAppearanceHolder Is Nothing Then
+                Me._filterOperatorAppearanceHolder.Reset()
             End If
         End Sub
 

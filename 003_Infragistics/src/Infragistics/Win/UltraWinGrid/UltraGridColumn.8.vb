@@ -26,18 +26,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		' Private variables
 
-		Private m_filterOperandEditorOwnerInfo As FilterOperandEmbeddableEditorOwnerInfo
-		Private m_filterOperatorEditorOwnerInfo As FilterOperatorEmbeddableEditorOwnerInfo
 
 		' Resolved default values of the filter row related properties.
 		'
 
-		Private m_filterComparisonType As FilterComparisonType
 
-		Private m_xsdSuppliedConstraints As XsdConstraintFlags
 
-		Private m_groupByMode As GroupByMode
-		Private m_sortComparisonType As SortComparisonType
 
 		Private Shared ReadOnly MinColWidthSetting As Integer = 10
 
@@ -69,7 +63,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				End If
 
 				Me.VerifyFilterRowRelatedCache()
-				Return Me.cachedDefaultFilterOperatorLocation
+				Return Me._cachedDefaultFilterOperatorLocation
 			End Get
 		End Property
 
@@ -79,13 +73,13 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Friend ReadOnly Property FilterOperatorEditor() As EmbeddableEditorBase
 			Get
-				Return Me.m_band.Layout.GetFilterOperatorEditor(Me)
+				Return Me._band.Layout.GetFilterOperatorEditor(Me)
 			End Get
 		End Property
 
 		Friend ReadOnly Property FilterOperandEditor() As EmbeddableEditorBase
 			Get
-				Return Me.m_band.Layout.GetFilterOperandEditor(Me)
+				Return Me._band.Layout.GetFilterOperandEditor(Me)
 			End Get
 		End Property
 
@@ -111,7 +105,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				End If
 
 				Me.VerifyFilterRowRelatedCache()
-				Return Me.cachedDefaultFilterOperatorDropDownItems
+				Return Me._cachedDefaultFilterOperatorDropDownItems
 			End Get
 		End Property
 
@@ -138,7 +132,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				End If
 
 				Me.VerifyFilterRowRelatedCache()
-				Return Me.cachedDefaultFilterOperatorDefaultValue
+				Return Me._cachedDefaultFilterOperatorDefaultValue
 			End Get
 		End Property
 
@@ -156,39 +150,39 @@ Namespace Infragistics.Win.UltraWinGrid
 			' cache them under the column so they don't have to be recalculated
 			' each time they are needed.
 			'
-			If Me.verifiedFilterRowCacheVersion <> Me.verifyEditorVersionNumber Then
+			If Me._verifiedFilterRowCacheVersion <> Me.verifyEditorVersionNumber Then
 				' The version must be stamped before the Resolved properties are read further
 				' down. Those properties call back into this method, and stamping first turns
 				' those calls into no-ops instead of endless recursion.
-				Me.verifiedFilterRowCacheVersion = Me.verifyEditorVersionNumber
+				Me._verifiedFilterRowCacheVersion = Me.verifyEditorVersionNumber
 
 				' Reset on every rebuild, because Hidden is only assigned conditionally at the end
 				' and would otherwise survive a rebuild in which it no longer applies.
-				Me.cachedDefaultFilterOperatorLocation = Win.UltraWinGrid.FilterOperatorLocation.WithOperand
+				Me._cachedDefaultFilterOperatorLocation = Win.UltraWinGrid.FilterOperatorLocation.WithOperand
 
 				Dim type As Type = Me.DataType
 				' Numeric and DateTime columns share the ordering operators. Only the operand
 				' style differs between them.
 				If Me.IsColumnNumeric OrElse GetType(DateTime) Is type Then
 
-					Me.cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.Equals
+					Me._cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.Equals
 					If GetType(DateTime) Is type Then
-						Me.cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.DateTimePicker
+						Me._cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.DateTimePicker
 					Else
-						Me.cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.MaskedEdit
+						Me._cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.MaskedEdit
 					End If
 
-					Me.cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.Equals Or Win.UltraWinGrid.FilterOperatorDropDownItems.NotEquals Or Win.UltraWinGrid.FilterOperatorDropDownItems.LessThan Or Win.UltraWinGrid.FilterOperatorDropDownItems.LessThanOrEqualTo Or Win.UltraWinGrid.FilterOperatorDropDownItems.GreaterThan Or Win.UltraWinGrid.FilterOperatorDropDownItems.GreaterThanOrEqualTo
+					Me._cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.Equals Or Win.UltraWinGrid.FilterOperatorDropDownItems.NotEquals Or Win.UltraWinGrid.FilterOperatorDropDownItems.LessThan Or Win.UltraWinGrid.FilterOperatorDropDownItems.LessThanOrEqualTo Or Win.UltraWinGrid.FilterOperatorDropDownItems.GreaterThan Or Win.UltraWinGrid.FilterOperatorDropDownItems.GreaterThanOrEqualTo
 				ElseIf GetType(Boolean) Is type Then
 
-					Me.cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.Equals
-					Me.cachedDefaultFilterOperandStyle = Infragistics.Win.UltraWinGrid.FilterOperandStyle.UseColumnEditor
-					Me.cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.Equals
+					Me._cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.Equals
+					Me._cachedDefaultFilterOperandStyle = Infragistics.Win.UltraWinGrid.FilterOperandStyle.UseColumnEditor
+					Me._cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.Equals
 				Else
 
-					Me.cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.StartsWith
-					Me.cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.Combo
-					Me.cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.All
+					Me._cachedDefaultFilterOperatorDefaultValue = Win.UltraWinGrid.FilterOperatorDefaultValue.StartsWith
+					Me._cachedDefaultFilterOperandStyle = UltraWinGrid.FilterOperandStyle.Combo
+					Me._cachedDefaultFilterOperatorDropDownItems = Win.UltraWinGrid.FilterOperatorDropDownItems.All
 				End If
 
 				' Make sure the operator that is selected by default is among the drop down items.
@@ -197,7 +191,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' OR-ing in the operator for the resolved default value keeps the preselected
 				' operator selectable. This holds even when the default was set explicitly on the
 				' column, band or layout.
-				Me.cachedDefaultFilterOperatorDropDownItems = Me.cachedDefaultFilterOperatorDropDownItems Or coreDef
+				Me._cachedDefaultFilterOperatorDropDownItems = Me._cachedDefaultFilterOperatorDropDownItems Or coreDef
 
 				' Counts the set bits of the resolved drop-down items, whichever level supplied
 				' them. For example, Equals Or NotEquals gives 2 bits and keeps the location
@@ -215,7 +209,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' becomes Hidden. An explicit location on the column, band or layout still wins,
 				' because FilterOperatorLocationResolved checks those before this cache.
 				If bitCount <= 1 Then
-					Me.cachedDefaultFilterOperatorLocation = Win.UltraWinGrid.FilterOperatorLocation.Hidden
+					Me._cachedDefaultFilterOperatorLocation = Win.UltraWinGrid.FilterOperatorLocation.Hidden
 				End If
 
 			End If
@@ -257,21 +251,21 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Friend ReadOnly Property FilterOperandEditorOwnerInfo() As FilterOperandEmbeddableEditorOwnerInfo
 			Get
-				If Me.m_filterOperandEditorOwnerInfo Is Nothing Then
-					Me.m_filterOperandEditorOwnerInfo = New FilterOperandEmbeddableEditorOwnerInfo(Me)
+				If Me._filterOperandEditorOwnerInfo Is Nothing Then
+					Me._filterOperandEditorOwnerInfo = New FilterOperandEmbeddableEditorOwnerInfo(Me)
 				End If
 
-				Return Me.m_filterOperandEditorOwnerInfo
+				Return Me._filterOperandEditorOwnerInfo
 			End Get
 		End Property
 
 		Friend ReadOnly Property FilterOperatorEditorOwnerInfo() As FilterOperatorEmbeddableEditorOwnerInfo
 			Get
-				If Me.m_filterOperatorEditorOwnerInfo Is Nothing Then
-					Me.m_filterOperatorEditorOwnerInfo = New FilterOperatorEmbeddableEditorOwnerInfo(Me)
+				If Me._filterOperatorEditorOwnerInfo Is Nothing Then
+					Me._filterOperatorEditorOwnerInfo = New FilterOperatorEmbeddableEditorOwnerInfo(Me)
 				End If
 
-				Return Me.m_filterOperatorEditorOwnerInfo
+				Return Me._filterOperatorEditorOwnerInfo
 			End Get
 		End Property
 
@@ -282,12 +276,12 @@ Namespace Infragistics.Win.UltraWinGrid
 		<LocalizedCategory("LC_Behavior")> _
 		Public Property FilterComparisonType() As FilterComparisonType
 			Get
-				Return Me.m_filterComparisonType
+				Return Me._filterComparisonType
 			End Get
 			Set(ByVal value As FilterComparisonType)
-				If value <> Me.m_filterComparisonType Then
+				If value <> Me._filterComparisonType Then
 					GridUtils.ValidateEnum("FilterComparisonType", GetType(FilterComparisonType), value)
-					Me.m_filterComparisonType = value
+					Me._filterComparisonType = value
 
 					Me.NotifyPropChange(PropertyIds.FilterComparisonType, Nothing)
 				End If
@@ -295,7 +289,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		End Property
 
 		Protected Friend Function ShouldSerializeFilterComparisonType() As Boolean
-			Return Win.UltraWinGrid.FilterComparisonType.Default <> Me.m_filterComparisonType
+			Return Win.UltraWinGrid.FilterComparisonType.Default <> Me._filterComparisonType
 		End Function
 
 		Public Sub ResetFilterComparisonType()
@@ -311,12 +305,12 @@ Namespace Infragistics.Win.UltraWinGrid
 			Get
 				Dim type As FilterComparisonType = Me.FilterComparisonType
 				If 0 = CInt(type) Then
-					If Me.m_band.HasOverride Then
-						type = Me.m_band.Override.FilterComparisonType
+					If Me._band.HasOverride Then
+						type = Me._band.Override.FilterComparisonType
 					End If
 
-					If 0 = CInt(type) AndAlso Me.m_band.Layout.HasOverride Then
-						type = Me.m_band.Layout.Override.FilterComparisonType
+					If 0 = CInt(type) AndAlso Me._band.Layout.HasOverride Then
+						type = Me._band.Layout.Override.FilterComparisonType
 					End If
 				End If
 
@@ -334,11 +328,11 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' </summary>
 		Friend ReadOnly Property Constraint() As ValueConstraint
 			Get
-				If Nothing Is Me.valueConstraint Then
-					Me.valueConstraint = New ValueConstraint
+				If Nothing Is Me._valueConstraint Then
+					Me._valueConstraint = New ValueConstraint
 				End If
 
-				Return Me.valueConstraint
+				Return Me._valueConstraint
 			End Get
 		End Property
 
@@ -350,7 +344,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' Unbound columns always use the constraint's value. Bound columns prefer an
 				' explicitly set constraint, then the data column's MaxLength, and return 0 when
 				' there is no data column.
-				If bound = False Then
+				If _bound = False Then
 					Return Me.Constraint.MaxLength
 				Else
 					' If the developer set the constraint on the column object, use that,
@@ -549,10 +543,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Friend Property XsdSuppliedConstraints() As XsdConstraintFlags
 			Get
-				Return Me.m_xsdSuppliedConstraints
+				Return Me._xsdSuppliedConstraints
 			End Get
 			Set(ByVal value As XsdConstraintFlags)
-				Me.m_xsdSuppliedConstraints = value
+				Me._xsdSuppliedConstraints = value
 			End Set
 		End Property
 
@@ -562,19 +556,19 @@ Namespace Infragistics.Win.UltraWinGrid
 		<Category("Behavior")> _
 		Public Property GroupByMode() As GroupByMode
 			Get
-				Return Me.m_groupByMode
+				Return Me._groupByMode
 			End Get
 			Set(ByVal value As GroupByMode)
 				If Me.GroupByMode <> value Then
 					GridUtils.ValidateEnum(GetType(GroupByMode), value)
-					Me.m_groupByMode = value
+					Me._groupByMode = value
 					Me.NotifyPropChange(PropertyIds.GroupByMode)
 				End If
 			End Set
 		End Property
 
 		Protected Friend Function ShouldSerializeGroupByMode() As Boolean
-			Return Win.UltraWinGrid.GroupByMode.Default <> Me.m_groupByMode
+			Return Win.UltraWinGrid.GroupByMode.Default <> Me._groupByMode
 		End Function
 
 		Public Sub ResetGroupByMode()
@@ -620,7 +614,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 				' Each link is checked because a column may be detached from a band, layout or
 				' grid while the designer queries it.
-				If Me.m_band IsNot Nothing AndAlso Me.m_band.Layout IsNot Nothing AndAlso Me.m_band.Layout.Grid IsNot Nothing Then
+				If Me._band IsNot Nothing AndAlso Me._band.Layout IsNot Nothing AndAlso Me._band.Layout.Grid IsNot Nothing Then
 					Dim designInfo As Infragistics.Win.UltraWinGrid.Design.IGridDesignInfo = Me.Band.Layout.Grid
 
 					If Not designInfo Is Nothing AndAlso designInfo.DesignMode Then
@@ -638,19 +632,19 @@ Namespace Infragistics.Win.UltraWinGrid
 		<Category("Behavior")> _
 		Public Property SortComparisonType() As SortComparisonType
 			Get
-				Return Me.m_sortComparisonType
+				Return Me._sortComparisonType
 			End Get
 			Set(ByVal value As SortComparisonType)
 				If Me.SortComparisonType <> value Then
 					GridUtils.ValidateEnum(GetType(SortComparisonType), value)
-					Me.m_sortComparisonType = value
+					Me._sortComparisonType = value
 					Me.NotifyPropChange(PropertyIds.SortComparisonType)
 				End If
 			End Set
 		End Property
 
 		Protected Friend Function ShouldSerializeSortComparisonType() As Boolean
-			Return Win.UltraWinGrid.SortComparisonType.Default <> Me.m_sortComparisonType
+			Return Win.UltraWinGrid.SortComparisonType.Default <> Me._sortComparisonType
 		End Function
 
 		Public Sub ResetSortComparisonType()
@@ -786,18 +780,18 @@ Namespace Infragistics.Win.UltraWinGrid
 					Dim ctor As ConstructorInfo
 					' -1 means the column is not sorted, or not in a group, and selects a shorter
 					' overload.
-					Dim sortIndex As Integer = If(column.Band IsNot Nothing, column.Band.SortedColumns.IndexOf(column), -1)
 					Dim groupIndex As Integer = If(column.Group IsNot Nothing, column.Group.Columns.IndexOf(column), -1)
+					Dim sortIndex As Integer = If(column.Band IsNot Nothing AndAlso column.Band.SortedColumns IsNot Nothing, column.Band.SortedColumns.IndexOf(column), -1)
 					Dim unboundPosition As Integer = column.UnboundRelativePosition
-					Dim valueListId As Object = Nothing
+					Dim _valueListId As Object = Nothing
 					Dim columnValueList As IValueList = column.ValueList
 
 					' Only ValueList, by InternalID, and UltraDropDown, by Name, are persisted.
 					' Any other IValueList leaves valueListId Nothing.
 					If TypeOf columnValueList Is ValueList Then
-						valueListId = CType(columnValueList, ValueList).InternalID
+						_valueListId = CType(columnValueList, ValueList).InternalID
 					ElseIf TypeOf columnValueList Is UltraDropDown Then
-						valueListId = CType(columnValueList, UltraDropDown).Name
+						_valueListId = CType(columnValueList, UltraDropDown).Name
 					End If
 
 					If groupIndex >= 0 AndAlso sortIndex >= 0 Then
@@ -806,7 +800,7 @@ Namespace Infragistics.Win.UltraWinGrid
 						ctor = GetType(UltraGridColumn).GetConstructor(New Type() {GetType(String), GetType(Integer), GetType(Object), GetType(Integer), GetType(Integer), GetType(Integer)})
 					ElseIf sortIndex >= 0 Then
 						ctor = GetType(UltraGridColumn).GetConstructor(New Type() {GetType(String), GetType(Integer), GetType(Object), GetType(Integer), GetType(SortIndicator), GetType(Boolean)})
-					ElseIf valueListId IsNot Nothing Then
+					ElseIf _valueListId IsNot Nothing Then
 						ctor = GetType(UltraGridColumn).GetConstructor(New Type() {GetType(String), GetType(Integer), GetType(Object)})
 					ElseIf unboundPosition >= 0 Then
 						ctor = GetType(UltraGridColumn).GetConstructor(New Type() {GetType(String), GetType(Integer)})
@@ -820,19 +814,19 @@ Namespace Infragistics.Win.UltraWinGrid
 						If groupIndex >= 0 AndAlso sortIndex >= 0 Then
 							' Passing False as isComplete tells the designer serializer to also
 							' write the column's remaining properties after the constructor call.
-							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, valueListId, column.Group.InternalID, groupIndex, column.Level, sortIndex, column.SortIndicator, column.isGroupByColumn}, False)
+							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, _valueListId, column.Group.InternalID, groupIndex, column.Level, sortIndex, column.SortIndicator, column._isGroupByColumn}, False)
 						End If
 
 						If groupIndex >= 0 Then
-							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, valueListId, column.Group.InternalID, groupIndex, column.Level}, False)
+							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, _valueListId, column.Group.InternalID, groupIndex, column.Level}, False)
 						End If
 
 						If sortIndex >= 0 Then
-							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, valueListId, sortIndex, column.SortIndicator, column.isGroupByColumn}, False)
+							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, _valueListId, sortIndex, column.SortIndicator, column._isGroupByColumn}, False)
 						End If
 
-						If valueListId IsNot Nothing Then
-							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, valueListId}, False)
+						If _valueListId IsNot Nothing Then
+							Return New InstanceDescriptor(ctor, New Object() {column.Key, unboundPosition, _valueListId}, False)
 						End If
 
 						If unboundPosition >= 0 Then
@@ -852,7 +846,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 				' Properties are filtered only when the column belongs to an UltraDropDownBase
 				' grid. Every other grid gets the full set.
-				If props IsNot Nothing AndAlso column IsNot Nothing AndAlso column.m_band IsNot Nothing AndAlso column.m_band.Layout IsNot Nothing AndAlso TypeOf column.m_band.Layout.Grid Is UltraDropDownBase Then
+				If props IsNot Nothing AndAlso column IsNot Nothing AndAlso column._band IsNot Nothing AndAlso column._band.Layout IsNot Nothing AndAlso TypeOf column._band.Layout.Grid Is UltraDropDownBase Then
 					Dim count As Integer = 0
 					Dim i As Integer
 					' The first pass counts survivors so the second can fill an exactly sized

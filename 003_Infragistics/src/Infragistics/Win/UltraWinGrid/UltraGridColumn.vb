@@ -185,9 +185,6 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Private _dataType As System.Type = GetType(System.String)
 
-		Private _maskClipMode As MaskMode = MaskMode.Raw
-		Private _maskDataMode As MaskMode = MaskMode.Raw
-		Private _maskDisplayMode As MaskMode = MaskMode.Raw
 
 		Private _parsedMask As ParsedMask = Nothing
 
@@ -211,15 +208,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
 		Private _allowGroupBy As DefaultableBoolean = DefaultableBoolean.Default
 
-		Private _promptChar As Char = DEFAULT_PROMPT_CHAR
 
-		Private _padChar As Char = DEFAULT_PAD_CHAR
 
 		Private _minWidth As Integer = 0
 
 		Private _maxWidth As Integer = 0
 
-		Private _colSpan As Short = 1
 
 		Private _widthDuringDrag As Integer = 0
 
@@ -352,7 +346,6 @@ Namespace Infragistics.Win.UltraWinGrid
 		' Exposes the data column's value constraint.
 		' 
 		Private _valueConstraint As ValueConstraint = Nothing
-		Private _xsdSuppliedConstraints As XsdConstraintFlags = CType(0, XsdConstraintFlags)
 
 		Private _verifiedColumnHeaderHeightVersionNumber As Integer = 0
 

@@ -328,6 +328,12 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        Private ReadOnly Property ISelectableItem_IsTabStop() As Boolean Implements ISelectableItem.IsTabStop
+            Get
+                Return Me.IsTabStop
+            End Get
+        End Property
+
 
 #End Region
 
@@ -401,7 +407,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If appHolder Is Nothing Then
 
                     appHolder = New AppearanceHolder()
-                    AddHandler appHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler appHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     Me.appearanceHolder = appHolder
                 End If
@@ -423,7 +429,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If appHolder Is Nothing Then
 
                         appHolder = New AppearanceHolder()
-                        AddHandler appHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler appHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                         Me.appearanceHolder = appHolder
                     End If
@@ -709,7 +715,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If Me.appearanceHolder IsNot Nothing Then
                 ' The handler is removed before the reset, so any notification the reset raises no
                 ' longer reaches this object.
-                RemoveHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.appearanceHolder.Reset()
                 Me.appearanceHolder = Nothing
             End If

@@ -86,7 +86,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' element must sit inside a card area.
             Dim cardBand As UltraGridBand = Me.Band
 
-            borderStyle = cardBand.BorderStyleHeaderResolved
+            Me.cardLabelBorderStyle = cardBand.BorderStyleHeaderResolved
             Dim rectInside As Rectangle = Me.RectInsideBorders
             ' The current children are held in childElementsLocal so the image, buttons, sort
             ' arrow and text element can be reused from it. Any child not added again in this pass

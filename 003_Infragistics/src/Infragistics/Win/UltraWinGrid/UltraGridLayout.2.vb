@@ -455,7 +455,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The cursor is filled only from an UltraCombo's own appearance, and only when
                 ' that appearance set one. For other grids the Cursor flag stays pending for the
                 ' caller.
-                Dim combo As UltraCombo = TryCast(Me.grid, UltraCombo)
+                Dim combo As UltraCombo = TryCast(Me._grid, UltraCombo)
                 If Not combo Is Nothing AndAlso combo.HasAppearance Then
                     If combo.Appearance.Data.HasPropertyBeenSet(AppearancePropFlags.Cursor) Then
                         appData.Cursor = combo.Appearance.Data.Cursor
@@ -625,9 +625,9 @@ Namespace Infragistics.Win.UltraWinGrid
 
             Me.InitAppearanceHolders()   ' 10/21/2008 - Optimization
 
-            If Not (Me.valuelists Is Nothing) Then
+            If Not (Me._valuelists Is Nothing) Then
                 ' Value lists are initialized against this layout's appearances collection.
-                Me.valuelists.InitAppearances(Me._appearances)
+                Me._valuelists.InitAppearances(Me._appearances)
             End If
 
             If Not (Me._colScrollRegions Is Nothing) Then
@@ -647,8 +647,8 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             '10/21/2008 - Optimization
-            If Not scrollbarLook Is Nothing Then
-                scrollbarLook.InitializeAppearances(Appearances)
+            If Not _scrollbarLook Is Nothing Then
+                _scrollbarLook.InitializeAppearances(Appearances)
             End If
         End Sub
 
@@ -657,28 +657,28 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' call finds nothing to dispose twice.
         ''' </summary>
         Private Sub DisposeCachedEditors()
-            If Not Me.editorWithMask Is Nothing Then
+            If Not Me._editorWithMask Is Nothing Then
                 ' The mask editor's handlers are removed before it is disposed, so it keeps no
                 ' reference to this layout's methods.
-                RemoveHandler Me.editorWithMask.InvalidChar, AddressOf OnMaskEditControlInvalidChar
-                RemoveHandler Me.editorWithMask.InvalidOperation, AddressOf OnMaskEditControlInvalidOperation
-                Me.editorWithMask.Dispose()
-                Me.editorWithMask = Nothing
+                RemoveHandler Me._editorWithMask.InvalidChar, AddressOf OnMaskEditControlInvalidChar
+                RemoveHandler Me._editorWithMask.InvalidOperation, AddressOf OnMaskEditControlInvalidOperation
+                Me._editorWithMask.Dispose()
+                Me._editorWithMask = Nothing
             End If
 
-            If Not Me.editorWithText Is Nothing Then
-                Me.editorWithText.Dispose()
-                Me.editorWithText = Nothing
+            If Not Me._editorWithText Is Nothing Then
+                Me._editorWithText.Dispose()
+                Me._editorWithText = Nothing
             End If
 
-            If Not Me.colorPickerEditor Is Nothing Then
-                Me.colorPickerEditor.Dispose()
-                Me.colorPickerEditor = Nothing
+            If Not Me._colorPickerEditor Is Nothing Then
+                Me._colorPickerEditor.Dispose()
+                Me._colorPickerEditor = Nothing
             End If
 
-            If Not Me.checkEditor Is Nothing Then
-                Me.checkEditor.Dispose()
-                Me.checkEditor = Nothing
+            If Not Me._checkEditor Is Nothing Then
+                Me._checkEditor.Dispose()
+                Me._checkEditor = Nothing
             End If
 
             If Not Me.checkEditorTriState Is Nothing Then
@@ -686,9 +686,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.checkEditorTriState = Nothing
             End If
 
-            If Not Me.dateTimeEditor Is Nothing Then
-                Me.dateTimeEditor.Dispose()
-                Me.dateTimeEditor = Nothing
+            If Not Me._dateTimeEditor Is Nothing Then
+                Me._dateTimeEditor.Dispose()
+                Me._dateTimeEditor = Nothing
             End If
 
             ' Dispose the image renderer. Just to be safe, not necessary though.
@@ -718,21 +718,21 @@ Namespace Infragistics.Win.UltraWinGrid
             If Me.overrideObj IsNot Nothing Then
                 ' RemoveHandler matches on target and method, so a new delegate instance removes
                 ' the one added earlier.
-                RemoveHandler Me.overrideObj.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.overrideObj.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.overrideObj.Dispose()
                 Me.overrideObj = Nothing
             End If
 
             If Not (Me._colScrollRegions Is Nothing) Then
 
-                RemoveHandler Me._colScrollRegions.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me._colScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me._colScrollRegions.Dispose()
                 Me._colScrollRegions = Nothing
             End If
 
             If Not (Me._rowScrollRegions Is Nothing) Then
-                RemoveHandler Me._rowScrollRegions.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me._rowScrollRegions.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me._rowScrollRegions.Dispose()
                 Me._rowScrollRegions = Nothing
@@ -744,7 +744,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' skipped.
                 For index As LayoutAppearanceIndex = LayoutAppearanceIndex.Default To CType(Me._appearanceHolders.Length - 1, LayoutAppearanceIndex)
                     If Me._appearanceHolders(index) IsNot Nothing Then
-                        RemoveHandler Me._appearanceHolders(index).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        RemoveHandler Me._appearanceHolders(index).SubObjectPropChanged, Me.SubObjectPropChangeHandler
                         Me._appearanceHolders(index).Reset()
                         Me._appearanceHolders(index) = Nothing
                     End If
@@ -752,8 +752,8 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             '10/21/2008 - Optimization
-            If Not scrollbarLook Is Nothing Then
-                scrollbarLook.Dispose()
+            If Not _scrollbarLook Is Nothing Then
+                _scrollbarLook.Dispose()
             End If
 
 
@@ -762,19 +762,19 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.element = Nothing
             End If
 
-            If autoSizeCursor IsNot Nothing Then
-                autoSizeCursor.Dispose()
-                autoSizeCursor = Nothing
+            If _autoSizeCursor IsNot Nothing Then
+                _autoSizeCursor.Dispose()
+                _autoSizeCursor = Nothing
             End If
 
-            If lineUpCursor IsNot Nothing Then
-                lineUpCursor.Dispose()
-                lineUpCursor = Nothing
+            If _lineUpCursor IsNot Nothing Then
+                _lineUpCursor.Dispose()
+                _lineUpCursor = Nothing
             End If
 
-            If lineDownCursor IsNot Nothing Then
-                lineDownCursor.Dispose()
-                lineDownCursor = Nothing
+            If _lineDownCursor IsNot Nothing Then
+                _lineDownCursor.Dispose()
+                _lineDownCursor = Nothing
             End If
 
 
@@ -783,9 +783,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 sigmaImageFromResource = Nothing
             End If
 
-            If Not Me.filterDropDownButtonImageFromResource Is Nothing Then
-                Me.filterDropDownButtonImageFromResource.Dispose()
-                Me.filterDropDownButtonImageFromResource = Nothing
+            If Not Me._filterDropDownButtonImageFromResource Is Nothing Then
+                Me._filterDropDownButtonImageFromResource.Dispose()
+                Me._filterDropDownButtonImageFromResource = Nothing
             End If
 
             If Not Me.defaultActiveFilterDropDownButtonImage Is Nothing Then
@@ -796,20 +796,20 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.ClearFilterRowCache()
 
             ' Both fixed header image fields are cleared whether or not an image was present.
-            If Not Me.fixedHeaderOnImageFromResource Is Nothing Then
-                Me.fixedHeaderOnImageFromResource.Dispose()
+            If Not Me._fixedHeaderOnImageFromResource Is Nothing Then
+                Me._fixedHeaderOnImageFromResource.Dispose()
             End If
-            Me.fixedHeaderOnImageFromResource = Nothing
+            Me._fixedHeaderOnImageFromResource = Nothing
 
-            If Not Me.fixedHeaderOffImageFromResource Is Nothing Then
-                Me.fixedHeaderOffImageFromResource.Dispose()
+            If Not Me._fixedHeaderOffImageFromResource Is Nothing Then
+                Me._fixedHeaderOffImageFromResource.Dispose()
             End If
-            Me.fixedHeaderOffImageFromResource = Nothing
+            Me._fixedHeaderOffImageFromResource = Nothing
 
 
-            If Not dataErrorImageFromResource Is Nothing Then
-                dataErrorImageFromResource.Dispose()
-                dataErrorImageFromResource = Nothing
+            If Not _dataErrorImageFromResource Is Nothing Then
+                _dataErrorImageFromResource.Dispose()
+                _dataErrorImageFromResource = Nothing
             End If
 
             ' Cached editors are disposed before the appearances collection, the rows and the
@@ -821,15 +821,15 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me._appearances = Nothing
             End If
 
-            If Not Me.rows Is Nothing Then
-                Me.rows.Dispose()
+            If Not Me._rows Is Nothing Then
+                Me._rows.Dispose()
             End If
 
             ' rows is cleared whether or not it was allocated.
-            Me.rows = Nothing
+            Me._rows = Nothing
 
             If Not (Me._bands Is Nothing) Then
-                RemoveHandler Me._bands.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me._bands.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me._bands.Dispose()
                 Me._bands = Nothing
@@ -841,7 +841,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub InitGrid(ByVal grid As UltraGridBase)
             ' The grid is stored before ClearViewStyle, which refreshes cached grid property
             ' values.
-            Me.grid = grid
+            Me._grid = grid
 
             ' 4/23/03 - Cached Property Support
             ' Added code to cache certain grid property values for performance reasons.
@@ -855,8 +855,8 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub UpdateUIElementRect()
             ' Without a grid, nothing is resized. The element first takes the grid's client area,
             ' and the scroll regions then check against that new size.
-            If Not Me.grid Is Nothing Then
-                Me.UIElement.Rect = Me.grid.ClientRectangle
+            If Not Me._grid Is Nothing Then
+                Me.UIElement.Rect = Me._grid.ClientRectangle
                 Me.RowScrollRegions.CheckIfSizeChanged()
                 Me.ColScrollRegions.CheckIfSizeChanged()
             End If
@@ -899,12 +899,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' 10/17/03 UWG2758 UWG2296
                 '
-                Me._synchronizedColListsDirty = True
+                Me.synchronizedColListsDirty = True
             End If
 
             ' Before the grid's first draw the element tree is not dirtied, though the row and
             ' column flags above are still set.
-            If Not (Me.grid Is Nothing) AndAlso Not (Me.grid.FirstDraw) Then
+            If Not (Me._grid Is Nothing) AndAlso Not (Me._grid.FirstDraw) Then
                 Me.UIElement.DirtyChildElements(fInvalidate)
             End If
         End Sub
@@ -928,7 +928,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Friend Sub DirtyComboArea()
             ' Applies only when the grid is an UltraCombo; otherwise nothing happens.
-            Dim combo As UltraCombo = TryCast(Me.grid, UltraCombo)
+            Dim combo As UltraCombo = TryCast(Me._grid, UltraCombo)
             If Not combo Is Nothing Then
                 Dim uie As UIElement = combo.UIElement
                 If Not uie Is Nothing Then
@@ -958,7 +958,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.RowScrollRegions.DirtyAllVisibleRows()
             End If
 
-            If Not (Me.grid Is Nothing) AndAlso Not (Me.grid.FirstDraw) Then
+            If Not (Me._grid Is Nothing) AndAlso Not (Me._grid.FirstDraw) Then
                 ' 8/3/01
                 ' use dataareaelement if possible. If an element is not 
                 ' scrolling in the specified direction, its metrics dont change
@@ -1094,7 +1094,7 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Private Function InProgress(ByVal eventId As [Enum]) As Boolean
             ' Returns False when there is no grid.
-            Return Not Me.grid Is Nothing AndAlso Me.grid.IsEventInProgress(eventId)
+            Return Not Me._grid Is Nothing AndAlso Me._grid.IsEventInProgress(eventId)
         End Function
 
         ''' <summary>
@@ -1104,12 +1104,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub ValidateSynchronizedColLists()
             ' 4/1/05 BR03250
             '
-            If TypeOf Me.grid Is UltraGrid Then
-                If Not Me._synchronizedColListsDirty OrElse Me.InProgress(Infragistics.Win.UltraWinGrid.GridEventIds.InitializeLayout) Then
+            If TypeOf Me._grid Is UltraGrid Then
+                If Not Me.synchronizedColListsDirty OrElse Me.InProgress(Infragistics.Win.UltraWinGrid.GridEventIds.InitializeLayout) Then
                     Return
                 End If
             Else
-                If Not Me._synchronizedColListsDirty OrElse Me.InProgress(DropDownEventIds.InitializeLayout) Then
+                If Not Me.synchronizedColListsDirty OrElse Me.InProgress(DropDownEventIds.InitializeLayout) Then
                     Return
                 End If
             End If
@@ -1117,7 +1117,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim viewStyleObj As ViewStyleBase = Me.ViewStyleImpl
 
             ' The flag is cleared before the rebuild, and also when _bands is Nothing.
-            Me._synchronizedColListsDirty = False
+            Me.synchronizedColListsDirty = False
 
             ' 9/19/01 UWG470
             ' The bands collection could be null when the grid is being

@@ -20,40 +20,23 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' ViewStyle
         '
-        Private viewStyle_ As ViewStyle
 
         ' ViewStyleBand
         '
-        Private viewStyleBand_ As ViewStyleBand
 
         ' Borderstyle
         '
-        Private borderStyle_ As UIElementBorderStyle
 
         ' InterBandSpacing
         '
-        Private interBandSpacing_ As Integer
 
         Private appearanceHolders_ As AppearanceHolder()
 
-        Private grid_ As UltraGridBase
-        Private bands_ As BandsCollection
-        Private rows_ As RowsCollection
-        Private colScrollRegions_ As ColScrollRegionsCollection
-        Private rowScrollRegions_ As RowScrollRegionsCollection
-        Private valuelists_ As ValueListsCollection
-        Private appearances_ As AppearancesCollection
 
-        Private viewStyleImpl_ As ViewStyleBase
 
-        Private initializingAllSubItems As Boolean
 
-        Private loadedBandsApplied_ As Boolean
 
-        Private addNewBox_ As AddNewBox
-        Private groupByBox_ As GroupByBox
 
-        Private extractDataStructureOnly_ As Boolean
 
 #End Region ' Private Variables
 
@@ -69,7 +52,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' The handler is attached only when a holder is created, so each slot subscribes
                 ' once.
                 AddHandler Me.appearanceHolders_(index).SubObjectPropChanged, _
-                    New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    Me.SubObjectPropChangeHandler
             End If
 
             ' Collection is assigned again on every read, so the holder always resolves against
@@ -84,7 +67,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.AppearanceHolders(index) = New AppearanceHolder()
 
                 AddHandler Me.appearanceHolders_(index).SubObjectPropChanged, _
-                    New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    Me.SubObjectPropChangeHandler
             End If
 
             ' Only a different instance is stored and reported. Assigning the current appearance
@@ -106,14 +89,14 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' False whenever there is no grid, and also for a layout that is not the grid's
                 ' DisplayLayout.
-                Return ((Me.grid_ IsNot Nothing) AndAlso (Me Is Me.grid_.DisplayLayout))
+                Return ((Me._grid IsNot Nothing) AndAlso (Me Is Me._grid.DisplayLayout))
             End Get
         End Property
 
         <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public ReadOnly Property IsPrintLayout() As Boolean
             Get
-                Return Me.grid_ IsNot Nothing AndAlso Me Is Me.grid_.PrintLayout
+                Return Me._grid IsNot Nothing AndAlso Me Is Me._grid.PrintLayout
             End Get
         End Property
 
@@ -203,7 +186,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' We can get a flurry of notifications when layout or one of its child
             ' properties is reset. So indicate the start of this process.
             '
-            Me.initializingAllSubItems = True
+            Me._initializingAllSubItems = True
 
             Me.ResetGroupByBox()
             Me.ResetAddNewBox()
@@ -247,34 +230,34 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.ResetNewColumnLoadStyle()
             Me.ResetNewBandLoadStyle()
 
-            Me.initializingAllSubItems = False
+            Me._initializingAllSubItems = False
         End Sub
 
         <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
          Public ReadOnly Property ColScrollRegions() As ColScrollRegionsCollection
 
             Get
-                If Me.colScrollRegions_ Is Nothing Then
-                    Me.colScrollRegions_ = New ColScrollRegionsCollection(Me)
+                If Me._colScrollRegions Is Nothing Then
+                    Me._colScrollRegions = New ColScrollRegionsCollection(Me)
 
-                    AddHandler Me.colScrollRegions_.SubObjectPropChanged, _
-                            New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._colScrollRegions.SubObjectPropChanged, _
+                            Me.SubObjectPropChangeHandler
                 End If
 
                 ' Ensure that there is at least one range
                 '
-                If Me.colScrollRegions_.Count < 1 AndAlso Not Me.grid_ Is Nothing Then
+                If Me._colScrollRegions.Count < 1 AndAlso Not Me._grid Is Nothing Then
 
                     ' Check to make sure we don't get into recursive loop. If the grid
                     ' is being initialized, then don't try to intialize it here.
                     ' Instead wait for Initialize to be called.
                     '
-                    If Me.grid_.InInitializeLayout OrElse Not Me.grid_.Initializing Then
-                        Me.colScrollRegions_.InitFirstRegion()
+                    If Me._grid.InInitializeLayout OrElse Not Me._grid.Initializing Then
+                        Me._colScrollRegions.InitFirstRegion()
                     End If
                 End If
 
-                Return Me.colScrollRegions_
+                Return Me._colScrollRegions
             End Get
         End Property
 
@@ -284,19 +267,19 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Friend ReadOnly Property ColScrollRegionsAllocated() As Boolean
             Get
-                Return Not (Nothing Is Me.colScrollRegions_)
+                Return Not (Nothing Is Me._colScrollRegions)
             End Get
         End Property
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Protected Function ShouldSerializeColScrollRegions() As Boolean
             ' Reads the field, so checking for serialization never creates the collection.
-            Return ((Not Me.colScrollRegions_ Is Nothing) AndAlso Me.colScrollRegions_.ShouldSerialize)
+            Return ((Not Me._colScrollRegions Is Nothing) AndAlso Me._colScrollRegions.ShouldSerialize)
         End Function
 
         Public Sub ResetColScrollRegions()
-            If Not Me.colScrollRegions_ Is Nothing Then
-                Me.colScrollRegions_.Reset()
+            If Not Me._colScrollRegions Is Nothing Then
+                Me._colScrollRegions.Reset()
             End If
         End Sub
 
@@ -304,16 +287,16 @@ Namespace Infragistics.Win.UltraWinGrid
         Public ReadOnly Property RowScrollRegions() As RowScrollRegionsCollection
 
             Get
-                If Me.rowScrollRegions_ Is Nothing Then
-                    Me.rowScrollRegions_ = New RowScrollRegionsCollection(Me)
+                If Me._rowScrollRegions Is Nothing Then
+                    Me._rowScrollRegions = New RowScrollRegionsCollection(Me)
 
-                    AddHandler Me.rowScrollRegions_.SubObjectPropChanged, _
-                            New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._rowScrollRegions.SubObjectPropChanged, _
+                            Me.SubObjectPropChangeHandler
                 End If
 
                 ' Ensure that there is at least one range
                 '
-                If Me.rowScrollRegions_.Count < 1 AndAlso Not Me.grid_ Is Nothing Then
+                If Me._rowScrollRegions.Count < 1 AndAlso Not Me._grid Is Nothing Then
 
                     ' Check to make sure we don't get into recursive loop. If the row
                     ' is being initialized, then don't try to intialize it here.
@@ -323,23 +306,23 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' check if we are inside a call to InitializeLayout so we know
                     ' we are not initializing some other rows.
                     ' 
-                    If Me.grid_.InInitializeLayout OrElse Not Me.grid_.Initializing Then
-                        Me.rowScrollRegions_.InitFirstRegion()
+                    If Me._grid.InInitializeLayout OrElse Not Me._grid.Initializing Then
+                        Me._rowScrollRegions.InitFirstRegion()
                     End If
                 End If
 
-                Return Me.rowScrollRegions_
+                Return Me._rowScrollRegions
             End Get
         End Property
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Protected Function ShouldSerializeRowScrollRegions() As Boolean
-            Return ((Not Me.rowScrollRegions_ Is Nothing) AndAlso Me.rowScrollRegions_.ShouldSerialize)
+            Return ((Not Me._rowScrollRegions Is Nothing) AndAlso Me._rowScrollRegions.ShouldSerialize)
         End Function
 
         Public Sub ResetRowScrollRegions()
-            If Not Me.rowScrollRegions_ Is Nothing Then
-                Me.rowScrollRegions_.Reset()
+            If Not Me._rowScrollRegions Is Nothing Then
+                Me._rowScrollRegions.Reset()
             End If
         End Sub
 
@@ -390,15 +373,15 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Appearance"), LocalizedDescription("LD_UltraGridLayout_P_Appearances"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property Appearances() As AppearancesCollection
             Get
-                If Me.appearances_ Is Nothing Then
-                    Me.appearances_ = New AppearancesCollection(Me)
+                If Me._appearances Is Nothing Then
+                    Me._appearances = New AppearancesCollection(Me)
 
-                    AddHandler Me.appearances_.SubObjectPropChanged, _
-                                New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._appearances.SubObjectPropChanged, _
+                                Me.SubObjectPropChangeHandler
 
                 End If
 
-                Return Me.appearances_
+                Return Me._appearances
             End Get
         End Property
 
@@ -406,7 +389,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Function ShouldSerializeAppearances() As Boolean
 
             ' An allocated but empty collection is not serialized.
-            If Not Me.appearances_ Is Nothing AndAlso Me.appearances_.Count > 0 Then
+            If Not Me._appearances Is Nothing AndAlso Me._appearances.Count > 0 Then
                 Return True
             End If
 
@@ -432,8 +415,8 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Public Sub ResetAppearances()
-            If Not Me.appearances_ Is Nothing Then
-                Me.appearances_.Clear()
+            If Not Me._appearances Is Nothing Then
+                Me._appearances.Clear()
 
                 ' Notify prop change so that other grids using the same layout
                 ' pick up the reset appearances collection.
@@ -470,20 +453,20 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedDescription("LD_UltraGridLayout_P_Bands"), LocalizedCategory("LC_Data"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
         Public ReadOnly Property Bands() As BandsCollection
             Get
-                If Me.bands_ Is Nothing Then
-                    Me.bands_ = New BandsCollection(Me)
+                If Me._bands Is Nothing Then
+                    Me._bands = New BandsCollection(Me)
 
-                    AddHandler Me.bands_.SubObjectPropChanged, _
-                                New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._bands.SubObjectPropChanged, _
+                                Me.SubObjectPropChangeHandler
                     'Add the band zero object into the band collection so the
                     'the user can set props on the band before a datasource
                     'is set and data is loaded
-                    Me.bands_.InternalAdd(Nothing, Nothing, Nothing)
+                    Me._bands.InternalAdd(Nothing, Nothing, Nothing)
                 End If
 
                 Me.EnsureDataSourceAttached()
 
-                Return Me.bands_
+                Return Me._bands
             End Get
         End Property
 
@@ -506,9 +489,9 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' true as soon as band zero already has a binding manager, and once it is true
                     ' this method does nothing further.
                     Me.dataSourceAttachedAtLeastOnce = _
-                        (Not Me.bands_ Is Nothing AndAlso _
-                            Me.bands_.Count > 0 AndAlso _
-                            Not Me.bands_(0).BindingManager Is Nothing)
+                        (Not Me._bands Is Nothing AndAlso _
+                            Me._bands.Count > 0 AndAlso _
+                            Not Me._bands(0).BindingManager Is Nothing)
 
 
                     ' Check whether any band is bound to a data source prior to calling
@@ -516,12 +499,12 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' before calling VerifyDataSourceAttached so that we don't get into an
                     ' infinite recursion.
                     ' 
-                    If Not Me.dataSourceAttachedAtLeastOnce AndAlso Not Me.grid_ Is Nothing _
-                        AndAlso Not Me.grid_.Initializing AndAlso Not Me.Disposed _
-                        AndAlso Not Me.grid_.DataSource Is Nothing AndAlso Not Me.grid_.BindingContext Is Nothing _
+                    If Not Me.dataSourceAttachedAtLeastOnce AndAlso Not Me._grid Is Nothing _
+                        AndAlso Not Me._grid.Initializing AndAlso Not Me.Disposed _
+                        AndAlso Not Me._grid.DataSource Is Nothing AndAlso Not Me._grid.BindingContext Is Nothing _
                         AndAlso 1 = Me.Bands.Count AndAlso Nothing Is Me.Bands(0).BindingManager Then
 
-                        Me.grid_.VerifyDataSourceAttached()
+                        Me._grid.VerifyDataSourceAttached()
                         Me.dataSourceAttachedAtLeastOnce = True
                     End If
 
@@ -534,13 +517,13 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private ReadOnly Property LoadedBandsApplied() As Boolean
             Get
-                Return Me.loadedBandsApplied_
+                Return Me._loadedBandsApplied
             End Get
         End Property
 
 
         Friend Sub ApplyLoadedBands()
-            Me.inApplyLoadedBands = True
+            Me._inApplyLoadedBands = True
 
             Try
                 ' Check if there is a binding manager if we are not in design mode or if
@@ -561,7 +544,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 If Me.Bands.Count > 0 Then
 
-                    Me.loadedBandsApplied_ = True
+                    Me._loadedBandsApplied = True
 
                     ' Call this if the first band collection is different than the one 
                     ' that's attached to the layout.
@@ -587,15 +570,15 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' structure does not raise it. The rows are dirtied so their elements are
                     ' rebuilt with the new widths.
                     If Me.Bands(0).Columns.Count > 0 Then
-                        If Me.grid_.InitializeLayoutFired = False Then
-                            Me.grid_.FireInitializeLayout(New Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs(Me))
+                        If Me._grid.InitializeLayoutFired = False Then
+                            Me._grid.FireInitializeLayout(New Infragistics.Win.UltraWinGrid.InitializeLayoutEventArgs(Me))
                         End If
 
-                        If Not Me.rows_ Is Nothing Then
+                        If Not Me._rows Is Nothing Then
                             ' Force grid to regenerate ColumnUIElements because width of elements
                             ' may be different after VerifyBindingLists is called.
                             '
-                            Me.rows_.DirtyRows()
+                            Me._rows.DirtyRows()
                         End If
 
                     End If
@@ -614,7 +597,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Finally
                 ' Cleared in the Finally, so the early exits and any exception also leave the flag
                 ' false.
-                Me.inApplyLoadedBands = False
+                Me._inApplyLoadedBands = False
             End Try
         End Sub
 
@@ -624,13 +607,13 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Protected Function ShouldSerializeBands() As Boolean
-            If Not Me.bands_ Is Nothing Then
+            If Not Me._bands Is Nothing Then
 
-                If Me.bands_.Count > 0 AndAlso Me.AlwaysSerializeBandsAndColumns Then
+                If Me._bands.Count > 0 AndAlso Me.AlwaysSerializeBandsAndColumns Then
                     Return True
                 End If
 
-                For Each bandTmp As UltraGridBand In Me.bands_
+                For Each bandTmp As UltraGridBand In Me._bands
                     If bandTmp.ShouldSerialize Then
                         Return True
                     End If
@@ -654,19 +637,19 @@ Namespace Infragistics.Win.UltraWinGrid
                 If ( _
                         ( _
                             Me.GetType() Is GetType(UltraGridLayout) AndAlso _
-                            Not Me.bands_ Is Nothing AndAlso _
+                            Not Me._bands Is Nothing AndAlso _
                             Me.loadedBands.Count <= 0 _
                         ) OrElse _
                         ( _
-                            Not Me.grid_ Is Nothing AndAlso Not Me.grid_.Initializing AndAlso _
-                            Me.grid_.DesignMode AndAlso _
+                            Not Me._grid Is Nothing AndAlso Not Me._grid.Initializing AndAlso _
+                            Me._grid.DesignMode AndAlso _
                             ( _
                                 Not Me.Grid.BindingManager Is Nothing OrElse _
                                 Me.loadedBands.Count <= 0 _
                             ) AndAlso _
                             ( _
-                                Not Me.grid_.InternalInSet_ListManager AndAlso _
-                                Me.grid_.IsSerializing _
+                                Not Me._grid.InternalInSet_ListManager AndAlso _
+                                Me._grid.IsSerializing _
                             ) _
                         ) _
                     ) Then
@@ -711,9 +694,9 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         Public Sub ResetBands()
-            If Not Me.bands_ Is Nothing Then
+            If Not Me._bands Is Nothing Then
                 Dim bandTmp As UltraGridBand
-                For Each bandTmp In Me.bands_
+                For Each bandTmp In Me._bands
                     bandTmp.Reset()
                 Next
             End If
@@ -724,7 +707,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Try
                 ' The flag tells ListManagerUpdated to build only bands and columns. It is cleared
                 ' in the Finally, so it is also cleared on both early exits.
-                Me.extractDataStructureOnly_ = True
+                Me._extractDataStructureOnly = True
 
                 Dim _grid As UltraGridBase = Me.Grid
                 If _grid Is Nothing Then
@@ -741,18 +724,18 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' The rows produced by the structure pass are cleared and unbound, so only the
                 ' schema stays behind.
-                If Not Me.rows_ Is Nothing Then
-                    Me.rows_.InternalClearHelper()
-                    Me.rows_.UnBind()
+                If Not Me._rows Is Nothing Then
+                    Me._rows.InternalClearHelper()
+                    Me._rows.UnBind()
                 End If
             Finally
-                Me.extractDataStructureOnly_ = False
+                Me._extractDataStructureOnly = False
             End Try
         End Sub
 
         Friend ReadOnly Property ExtractDataStructureOnly() As Boolean
             Get
-                Return Me.extractDataStructureOnly_
+                Return Me._extractDataStructureOnly
             End Get
         End Property
 
@@ -763,7 +746,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Private Sub ListManagerUpdated(ByVal bindingManager As BindingManagerBase)
-            If Me.grid_ Is Nothing Then
+            If Me._grid Is Nothing Then
                 Return
             End If
 
@@ -778,31 +761,31 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' if the new listmanager is null, then remove the rows
                 ' collection object and exit.
                 If bindingManager Is Nothing Then
-                    If Not Me.grid_ Is Nothing Then
-                        Me.grid_.ClearActiveRow()
+                    If Not Me._grid Is Nothing Then
+                        Me._grid.ClearActiveRow()
                     End If
 
-                    If Not Me.rows_ Is Nothing Then
-                        Me.rows_.InternalClearHelper()
-                        Me.rows_.UnBind()
-                        Me.rows_.Dispose()
+                    If Not Me._rows Is Nothing Then
+                        Me._rows.InternalClearHelper()
+                        Me._rows.UnBind()
+                        Me._rows.Dispose()
 
-                        Me.rows_ = Nothing
+                        Me._rows = Nothing
                     End If
 
-                    If Not Me.bands_ Is Nothing Then
-                        Me.bands_.Dispose()
-                        Me.bands_ = Nothing
+                    If Not Me._bands Is Nothing Then
+                        Me._bands.Dispose()
+                        Me._bands = Nothing
                     End If
                     ' The scroll region properties are touched only when their collections already
                     ' exist. Calling them otherwise would allocate a collection and could create
                     ' its first region.
-                    If Not Me.colScrollRegions_ Is Nothing Then
+                    If Not Me._colScrollRegions Is Nothing Then
                         Me.synchronizedColListsDirty = True
                         Me.ColScrollRegions.DirtyMetrics(True)
                     End If
 
-                    If Not Me.rowScrollRegions_ Is Nothing Then
+                    If Not Me._rowScrollRegions Is Nothing Then
                         Me.RowScrollRegions.DirtyAllVisibleRows(True)
                     End If
 
@@ -823,7 +806,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     bandsToConsumeArray = Me.Bands.ClearAllButBandZero()
                 End If
 
-                Dim dataMember As String = Me.grid_.DataMember
+                Dim dataMember As String = Me._grid.DataMember
 
                 ' Take into acount the one-to-one case. In one-to-one cases
                 ' verify the data members and adjust the grid's datamember
@@ -866,7 +849,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     End If
                 End If
 
-                Me.bands_(0).InitListManager(bindingManager, dataMember, bandsToConsumeArray)
+                Me._bands(0).InitListManager(bindingManager, dataMember, bandsToConsumeArray)
 
                 ' In extract-only mode the saved band settings are not applied. They are
                 ' discarded, so a later bind cannot apply them.
@@ -884,11 +867,11 @@ Namespace Infragistics.Win.UltraWinGrid
             ' shown clears it. After the first application, every later rebind can reach this
             ' point. InitializeLayout still fires only once.
             If Me.LoadedBandsApplied Then
-                If Not Me.grid_.InitializeLayoutFired Then
-                    Me.grid_.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
+                If Not Me._grid.InitializeLayoutFired Then
+                    Me._grid.FireInitializeLayout(New InitializeLayoutEventArgs(Me))
                 End If
 
-                Dim udc As UltraCombo = TryCast(Me.grid_, UltraCombo)
+                Dim udc As UltraCombo = TryCast(Me._grid, UltraCombo)
 
                 If Not udc Is Nothing Then
                     udc.InternalDataSourceInitialized()
@@ -904,7 +887,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private ReadOnly Property ISelectionStrategyProvider_SelectionStrategyCell() As SelectionStrategyBase Implements ISelectionStrategyProvider.SelectionStrategyCell
             Get
-                Dim _grid As UltraGrid = TryCast(Me.grid_, UltraGrid)
+                Dim _grid As UltraGrid = TryCast(Me._grid, UltraGrid)
 
                 If Nothing Is _grid Then
                     Return Nothing
@@ -934,7 +917,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private ReadOnly Property ISelectionStrategyProvider_SelectionStrategyRow() As SelectionStrategyBase Implements ISelectionStrategyProvider.SelectionStrategyRow
             Get
-                Dim _grid As UltraGrid = TryCast(Me.grid_, UltraGrid)
+                Dim _grid As UltraGrid = TryCast(Me._grid, UltraGrid)
 
                 If Nothing Is _grid Then
                     Return Nothing
@@ -965,7 +948,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private ReadOnly Property ISelectionStrategyProvider_SelectionStrategyGroupByRow() As SelectionStrategyBase Implements ISelectionStrategyProvider.SelectionStrategyGroupByRow
             Get
-                Dim _grid As UltraGrid = TryCast(Me.grid_, UltraGrid)
+                Dim _grid As UltraGrid = TryCast(Me._grid, UltraGrid)
 
                 If Nothing Is _grid Then
                     Return Nothing
@@ -995,7 +978,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Private ReadOnly Property ISelectionStrategyProvider_SelectionStrategyColumn() As SelectionStrategyBase Implements ISelectionStrategyProvider.SelectionStrategyColumn
             Get
-                Dim _grid As UltraGrid = TryCast(Me.grid_, UltraGrid)
+                Dim _grid As UltraGrid = TryCast(Me._grid, UltraGrid)
 
                 If Nothing Is _grid Then
                     Return Nothing
@@ -1022,35 +1005,35 @@ Namespace Infragistics.Win.UltraWinGrid
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False), EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public ReadOnly Property Rows() As RowsCollection
             Get
-                If Me.rows_ Is Nothing Then
+                If Me._rows Is Nothing Then
 
                     ' The new collection is stored before Initialize runs. Any Rows access made
                     ' during initialization, for example through Me.Bands and
                     ' EnsureDataSourceAttached, gets this same instance instead of creating a
                     ' second one.
-                    Me.rows_ = RowsCollection.CreateEmptyRowsCollection()
+                    Me._rows = RowsCollection.CreateEmptyRowsCollection()
 
                     ' The rows collection will always have a band. The RowsCollection is based completely off the
                     ' band that created it.
-                    Me.rows_.Initialize(Me.Bands(0), Nothing, Nothing)
+                    Me._rows.Initialize(Me.Bands(0), Nothing, Nothing)
 
                     ' Call DirtyRows instead of calling verify bindings as we need to do extract
                     ' related table. Also we need to call Initialize regardless to do any post 
                     ' initialization.
                     '
-                    Me.rows_.DirtyRows()
+                    Me._rows.DirtyRows()
 
                     ' This is like an Initialized event for the RowsCollection.
-                    Me.rows_.FireInitializeRowsCollection()
+                    Me._rows.FireInitializeRowsCollection()
                 End If
 
-                Return Me.rows_
+                Return Me._rows
             End Get
         End Property
 
         Friend ReadOnly Property IsRowsCollectionAllocated() As Boolean
             Get
-                Return Not (Nothing Is Me.rows_)
+                Return Not (Nothing Is Me._rows)
             End Get
         End Property
 
@@ -1058,9 +1041,9 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' Disposes the rows and drops the reference. The next Rows access builds a new collection.
         ''' </summary>
         Friend Sub DisposeRows()
-            If Not Me.rows_ Is Nothing Then
-                Me.rows_.Dispose()
-                Me.rows_ = Nothing
+            If Not Me._rows Is Nothing Then
+                Me._rows.Dispose()
+                Me._rows = Nothing
             End If
         End Sub
 
@@ -1072,29 +1055,29 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Built once and cached. A grid other than UltraGrid always gets the single-band
                 ' style. With an UltraGrid, MultiBand picks horizontal, vertical or group-by from
                 ' ViewStyleBand, and any other view style picks single or single group-by.
-                If Me.viewStyleImpl_ Is Nothing Then
-                    If Me.grid_ Is Nothing OrElse TypeOf Me.grid_ Is UltraGrid Then
-                        If Me.viewStyle_ = ViewStyle.MultiBand Then
-                            If Me.viewStyleBand_ = ViewStyleBand.Horizontal Then
-                                Me.viewStyleImpl_ = New ViewStyleHorizontal(Me)
-                            ElseIf Me.viewStyleBand_ = ViewStyleBand.Vertical Then
-                                Me.viewStyleImpl_ = New ViewStyleVertical(Me)
+                If Me._viewStyleImpl Is Nothing Then
+                    If Me._grid Is Nothing OrElse TypeOf Me._grid Is UltraGrid Then
+                        If Me._viewStyle = ViewStyle.MultiBand Then
+                            If Me._viewStyleBand = ViewStyleBand.Horizontal Then
+                                Me._viewStyleImpl = New ViewStyleHorizontal(Me)
+                            ElseIf Me._viewStyleBand = ViewStyleBand.Vertical Then
+                                Me._viewStyleImpl = New ViewStyleVertical(Me)
                             Else
-                                Me.viewStyleImpl_ = New ViewStyleOutlookGroupBy(Me)
+                                Me._viewStyleImpl = New ViewStyleOutlookGroupBy(Me)
                             End If
                         Else
                             If Me.ViewStyleBand = ViewStyleBand.OutlookGroupBy Then
-                                Me.viewStyleImpl_ = New ViewStyleOutlookGroupBySingle(Me)
+                                Me._viewStyleImpl = New ViewStyleOutlookGroupBySingle(Me)
                             Else
-                                Me.viewStyleImpl_ = New ViewStyleSingle(Me)
+                                Me._viewStyleImpl = New ViewStyleSingle(Me)
                             End If
                         End If
                     Else
-                        Me.viewStyleImpl_ = New ViewStyleSingle(Me)
+                        Me._viewStyleImpl = New ViewStyleSingle(Me)
                     End If
                 End If
 
-                Return Me.viewStyleImpl_
+                Return Me._viewStyleImpl
             End Get
         End Property
 
@@ -1108,7 +1091,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me.overrideObj = New UltraGridOverride(Me)
 
                     AddHandler Me.overrideObj.SubObjectPropChanged, _
-                        New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.overrideObj
@@ -1148,48 +1131,48 @@ Namespace Infragistics.Win.UltraWinGrid
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Content), LocalizedDescription("LD_UltraGridLayout_P_ValueLists"), LocalizedCategory("LC_Data")> _
         Public ReadOnly Property ValueLists() As ValueListsCollection
             Get
-                If Me.valuelists_ Is Nothing Then
+                If Me._valuelists Is Nothing Then
                     ' The value lists resolve their appearances through this layout's Appearances
                     ' collection.
-                    Me.valuelists_ = New ValueListsCollection(Me.Appearances)
+                    Me._valuelists = New ValueListsCollection(Me.Appearances)
 
-                    AddHandler Me.valuelists_.SubObjectPropChanged, _
-                                New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._valuelists.SubObjectPropChanged, _
+                                Me.SubObjectPropChangeHandler
                 End If
 
-                Return Me.valuelists_
+                Return Me._valuelists
             End Get
         End Property
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Protected Function ShouldSerializeValueLists() As Boolean
-            Return Me.HasValueLists AndAlso Me.valuelists_.Count > 0
+            Return Me.HasValueLists AndAlso Me._valuelists.Count > 0
         End Function
 
         Public Sub ResetValueLists()
-            If Not Me.valuelists_ Is Nothing Then
-                Me.valuelists_.Clear()
+            If Not Me._valuelists Is Nothing Then
+                Me._valuelists.Clear()
             End If
 
         End Sub
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
         Public ReadOnly Property HasValueLists() As Boolean
             Get
-                Return Not (Nothing Is Me.valuelists_)
+                Return Not (Nothing Is Me._valuelists)
             End Get
         End Property
 
         <LocalizedCategory("LC_Display"), LocalizedDescription("LD_UltraGridLayout_P_GroupByBox"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property GroupByBox() As GroupByBox
             Get
-                If Me.groupByBox_ Is Nothing Then
-                    Me.groupByBox_ = New GroupByBox(Me)
+                If Me._groupByBox Is Nothing Then
+                    Me._groupByBox = New GroupByBox(Me)
 
-                    AddHandler Me.groupByBox_.SubObjectPropChanged, _
-                        New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._groupByBox.SubObjectPropChanged, _
+                        Me.SubObjectPropChangeHandler
                 End If
 
-                Return Me.groupByBox_
+                Return Me._groupByBox
             End Get
         End Property
 
@@ -1208,7 +1191,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend ReadOnly Property HasGroupByBox() As Boolean
             Get
-                Return Not (Nothing Is Me.groupByBox_)
+                Return Not (Nothing Is Me._groupByBox)
             End Get
         End Property
 
@@ -1217,44 +1200,44 @@ Namespace Infragistics.Win.UltraWinGrid
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Content), LocalizedDescription("LD_UltraGridLayout_P_AddNewBox"), LocalizedCategory("LC_Display")> _
         Public ReadOnly Property AddNewBox() As AddNewBox
             Get
-                If Me.addNewBox_ Is Nothing Then
-                    Me.addNewBox_ = New AddNewBox(Me)
+                If Me._addNewBox Is Nothing Then
+                    Me._addNewBox = New AddNewBox(Me)
 
-                    AddHandler Me.addNewBox_.SubObjectPropChanged, _
-                                New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me._addNewBox.SubObjectPropChanged, _
+                                Me.SubObjectPropChangeHandler
                 End If
 
-                Return Me.addNewBox_
+                Return Me._addNewBox
             End Get
         End Property
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
         Public ReadOnly Property HasAddNewBox() As Boolean
             Get
-                Return Not (Nothing Is Me.addNewBox_)
+                Return Not (Nothing Is Me._addNewBox)
             End Get
         End Property
 
         Protected Function ShouldSerializeAddNewBox() As Boolean
             ' Reads the field, so the check never creates the box.
-            Return Me.HasAddNewBox AndAlso Me.addNewBox_.ShouldSerialize
+            Return Me.HasAddNewBox AndAlso Me._addNewBox.ShouldSerialize
         End Function
 
         Public Sub ResetAddNewBox()
             If Me.HasAddNewBox Then
-                Me.addNewBox_.Reset()
+                Me._addNewBox.Reset()
             End If
         End Sub
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
         Public ReadOnly Property Grid() As UltraGridBase
             Get
-                Return Me.grid_
+                Return Me._grid
             End Get
         End Property
 
         Friend ReadOnly Property BorderStyleResolved() As UIElementBorderStyle
             Get
                 ' Default resolves to Solid on the print layout and to InsetSoft everywhere else.
-                If Me.borderStyle_ = UIElementBorderStyle.Default Then
+                If Me._borderStyle = UIElementBorderStyle.Default Then
 
                     If Me.IsPrintLayout = True Then
                         Return UIElementBorderStyle.Solid
@@ -1263,27 +1246,27 @@ Namespace Infragistics.Win.UltraWinGrid
                     Return UIElementBorderStyle.InsetSoft
                 End If
 
-                Return Me.borderStyle_
+                Return Me._borderStyle
             End Get
         End Property
 
         <LocalizedDescription("LD_UltraGridLayout_P_BorderStyle"), LocalizedCategory("LC_Display")> _
         Public Property BorderStyle() As UIElementBorderStyle
             Get
-                Return Me.borderStyle_
+                Return Me._borderStyle
             End Get
             Set(ByVal Value As UIElementBorderStyle)
                 ' The value is compared before it is validated, so assigning the current value
                 ' never throws. Any value that is not a defined UIElementBorderStyle throws
                 ' ArgumentException.
-                If Value <> Me.borderStyle_ Then
+                If Value <> Me._borderStyle Then
                     'Only defined UIElementBorderStyle values are valid
                     If Not System.Enum.IsDefined(GetType(UIElementBorderStyle), Value) Then
                         Throw New ArgumentException(SR.GetString("LE_ArgumentException_163"))
                     End If
 
 
-                    Me.borderStyle_ = Value
+                    Me._borderStyle = Value
                     Me.NotifyPropChange(PropertyIds.BorderStyle, Nothing)
 
                 End If
@@ -1291,7 +1274,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Protected Function ShouldSerializeBorderStyle() As Boolean
-            Return Me.borderStyle_ <> UIElementBorderStyle.Default
+            Return Me._borderStyle <> UIElementBorderStyle.Default
         End Function
 
         Public Sub ResetBorderStyle()
@@ -1303,16 +1286,16 @@ Namespace Infragistics.Win.UltraWinGrid
         <LocalizedCategory("LC_Display"), LocalizedDescription("LD_UltraGridLayout_P_InterBandSpacing")> _
         Public Property InterBandSpacing() As Integer
             Get
-                Return Me.interBandSpacing_
+                Return Me._interBandSpacing
             End Get
             Set(ByVal Value As Integer)
-                If Value <> Me.interBandSpacing_ Then
+                If Value <> Me._interBandSpacing Then
                     ' Negative spacing throws. Zero is allowed.
                     If Value < 0 Then
                         Throw New ArgumentOutOfRangeException(SR.GetString("LE_ArgumentOutOfRangeException_163"), SR.GetString("LE_ArgumentOutOfRangeException_332"))
                     End If
 
-                    Me.interBandSpacing_ = Value
+                    Me._interBandSpacing = Value
 
                     Me.NotifyPropChange(PropertyIds.InterBandSpacing, Nothing)
                 End If
@@ -1322,7 +1305,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Function ShouldSerializeInterBandSpacing() As Boolean
             ' 5 is the default spacing. ShouldSerializeInterBandSpacing and ResetInterBandSpacing
             ' must keep using the same value.
-            Return Me.interBandSpacing_ <> 5
+            Return Me._interBandSpacing <> 5
         End Function
 
         Public Sub ResetInterBandSpacing()

@@ -6,8 +6,6 @@ Namespace Infragistics.Win.UltraWinGrid
         Inherits Infragistics.Shared.KeyedSubObjectBase
         Implements ICloneable, ISelectionStrategyProvider, System.Runtime.Serialization.ISerializable, IImageListProvider, ISupportPresets
 
-        Private grid As UltraGridBase
-        Private bands As BandsCollection
         Private cellChildElementsCacheVersionNumber As Integer
 
 #Region "CardSpacingDefault"
@@ -82,7 +80,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' Unlike the fixed defaults here, this one comes from the owning grid, so grid
                 ' must be set when no override is present.
-                Return Me.grid.HeaderClickActionDefault
+                Return Me._grid.HeaderClickActionDefault
             End Get
         End Property
 
@@ -376,7 +374,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' Only an UltraGrid shows cell tips by default. Every other grid type derived from
                 ' UltraGridBase hides them.
-                If TypeOf Me.grid Is UltraGrid Then
+                If TypeOf Me._grid Is UltraGrid Then
                     Return TipStyle.Show
                 Else
                     Return TipStyle.Hide
@@ -471,7 +469,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Sub BumpSummariesVersion()
             ' With no bands, nothing is bumped. Entries that are Nothing and bands without
             ' summaries are skipped, so Summaries is only read where HasSummaries is true.
-            For i As Integer = 0 To Me.bands.Count - 1
+            For i As Integer = 0 To Me._bands.Count - 1
                 Dim band As UltraGridBand = Me.bands(i)
 
                 ' The Nothing check must come before HasSummaries. AndAlso short-circuits, so

@@ -439,7 +439,7 @@ CheckNextColumn:
 
                 column = row.Band.GetFirstVisibleCol(Nothing, False)
             Else
-                Dim viewStyle As ViewStyleBase = Me.viewStyleImpl
+                Dim viewStyle As ViewStyleBase = Me._viewStyleImpl
                 ' With no view style, the last row cannot be found, so the result is Nothing.
                 If Nothing Is viewStyle Then
                     Return Nothing
@@ -552,7 +552,7 @@ CheckNextColumn:
             If first Then
                 row = Me._grid.Rows.GetFirstVisibleRow()
             Else
-                Dim viewStyle As ViewStyleBase = Me.viewStyleImpl
+                Dim viewStyle As ViewStyleBase = Me._viewStyleImpl
                 If Nothing Is viewStyle Then
                     Return Nothing
                 End If
@@ -592,7 +592,7 @@ CheckNextColumn:
 
             End If
 
-            Dim viewStyle As ViewStyleBase = Me.viewStyleImpl
+            Dim viewStyle As ViewStyleBase = Me._viewStyleImpl
             If viewStyle Is Nothing Then
                 Return Nothing
             End If
@@ -707,8 +707,8 @@ CheckNextColumn:
                         haveSibling = row.HasPrevSibling(spanBands, False, IncludeRowTypes.SpecialRows)
 
                         If haveSibling Then
-                            Dim siblingRow As UltraGridRow = Nothing
-                            siblingRow = row.GetSibling(SiblingRow.Previous, spanBands, False, IncludeRowTypes.SpecialRows)
+                            Dim prevSiblingRow As UltraGridRow = Nothing
+                            prevSiblingRow = row.GetSibling(SiblingRow.Previous, spanBands, False, IncludeRowTypes.SpecialRows)
 
                             ' SSP 12/9/03 UWG2773
                             ' If spanBands is true and the previous sibling is expanded, find its
@@ -716,15 +716,15 @@ CheckNextColumn:
                             ' row to newRow.
                             '
                             ' --------------------------------------------------------------
-                            If spanBands AndAlso Not siblingRow Is Nothing Then
-                                If siblingRow.IsExpanded Then
-                                    newrow = viewStyle.GetLastDescendantRow(siblingRow)
+                            If spanBands AndAlso Not prevSiblingRow Is Nothing Then
+                                If prevSiblingRow.IsExpanded Then
+                                    newrow = viewStyle.GetLastDescendantRow(prevSiblingRow)
                                 End If
                                 If newrow Is Nothing Then
-                                    newrow = siblingRow
+                                    newrow = prevSiblingRow
                                 End If
                             Else
-                                newrow = siblingRow
+                                newrow = prevSiblingRow
                             End If
                             ' --------------------------------------------------------------
 

@@ -51,9 +51,11 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim editor As New EditorWithCombo()
                     editor.ButtonDisplayStyle = Infragistics.Win.ButtonDisplayStyle.Never
 
+#If INFRAGISTICS_EDITORS Then
                     Dim button As New Infragistics.Win.UltraWinEditors.EditorButton()
                     button.Width = 18
                     editor.ButtonsRight.Add(button)
+#End If
                     Me.filterOperatorEditor_WithOperand = editor
                 End If
 
@@ -284,7 +286,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' </summary>
         Friend Sub InternalResetFilterOperatorsValueList()
             If Me._filterOperatorValueListAll IsNot Nothing Then
-                RemoveHandler _filterOperatorValueListAll.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                RemoveHandler _filterOperatorValueListAll.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 Me._filterOperatorValueListAll.Dispose()
                 Me._filterOperatorValueListAll = Nothing
@@ -375,7 +377,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me.LoadFilterOperatorValueList(Me._filterOperatorValueListAll, FilterOperatorDropDownItems.All)
                     ' The handler is hooked only after the list is filled, so loading it does not
                     ' reach SubObjectPropChangeHandler.
-                    AddHandler _filterOperatorValueListAll.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler _filterOperatorValueListAll.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._filterOperatorValueListAll

@@ -20,7 +20,7 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Const SUMMARY_FOOTER_SHADE_AMOUNT As Integer = 20
         Private Const LastLayoutAppearanceIndex As Integer = 3
 
-        Private appearanceHolders() As AppearanceHolder = Nothing
+        Private _appearanceHolders() As AppearanceHolder = Nothing
         Private _grid As UltraGridBase = Nothing
 
         Private overrideObj As UltraGridOverride = Nothing
@@ -28,14 +28,12 @@ Namespace Infragistics.Win.UltraWinGrid
         Private _bands As BandsCollection = Nothing
         Private loadedBands As BandsSerializer = Nothing
 
-        Private rows As RowsCollection = Nothing
+        Private _rows As RowsCollection = Nothing
         Private bandCardViewVersion As Integer = 0
 
-        Private colScrollRegions As ColScrollRegionsCollection = Nothing
-        Private rowScrollRegions As RowScrollRegionsCollection = Nothing
 
-        Private valuelists As ValueListsCollection = Nothing
-        Private appearances As AppearancesCollection = Nothing
+        Private _valuelists As ValueListsCollection = Nothing
+        Private _appearances As AppearancesCollection = Nothing
 
         Private selectionStrategyCell As SelectionStrategyBase = Nothing
         Private selectionStrategyRow As SelectionStrategyBase = Nothing
@@ -44,38 +42,38 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private element As UltraGridUIElement = Nothing
 
-        Private scrollbars As Scrollbars
+        Friend _scrollbars As Scrollbars
 
         Private _autoFitStyle As AutoFitStyle = Infragistics.Win.UltraWinGrid.AutoFitStyle.None
 
-        Private viewStyleImpl As ViewStyleBase = Nothing
-        Private viewStyle As ViewStyle
-        Private viewStyleBand As ViewStyleBand
+        Private _viewStyleImpl As ViewStyleBase = Nothing
+        Friend _viewStyle As ViewStyle
+        Friend _viewStyleBand As ViewStyleBand
 
         Private _borderStyle As UIElementBorderStyle
-        Private interBandSpacing As Integer
+        Private _interBandSpacing As Integer
 
-        Private maxColScrollRegions As Integer
-        Private maxRowScrollRegions As Integer
+        Friend _maxColScrollRegions As Integer
+        Friend _maxRowScrollRegions As Integer
 
         Private snaking As Boolean = False
-        Private rowConnectorColor As Color
-        Private rowConnectorStyle As RowConnectorStyle
-        Private tabNavigation As TabNavigation
+        Friend _rowConnectorColor As Color
+        Friend _rowConnectorStyle As RowConnectorStyle
+        Friend _tabNavigation As TabNavigation
 
         Private _borderStyleCaption As UIElementBorderStyle
         Private cachedFontHeight As Integer = 0
         Private cachedBaseFontHeight As Integer = 0
-        Private bandsOverallExtent As Int32
+        Private _bandsOverallExtent As Int32
         Private _initializingAllSubItems As Boolean = False
         Private _scrollingColumns As Boolean = False
         Private scrollColIntoViewPending As Boolean = False
-        Private loadedBandsApplied As Boolean = False
+        Private _loadedBandsApplied As Boolean = False
 
         Private _addNewBox As AddNewBox = Nothing
         Private _groupByBox As Infragistics.Win.UltraWinGrid.GroupByBox = Nothing
 
-        Private synchronizedColListsDirty As Boolean = True
+        Friend synchronizedColListsDirty As Boolean = True
 
         ' Caption enhancements
         ' This is used as a flag to indicate that the min thumb width needs to
@@ -87,11 +85,9 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' next read of CachedCaptionHeight.
         ''' </summary>
         Private _cachedCaptionHeight As Int32
-        Private gettingFirstCell As Boolean = False
-        Private togglingByKybd As Boolean = False
         Private _ignoreDataSourePositionChange As Boolean = False
 
-        Private scrollableRowCountVersion As Integer = 0
+        Private _scrollableRowCountVersion As Integer = 0
 
         Private _scrollbarLook As Infragistics.Win.UltraWinScrollBar.ScrollBarLook = Nothing
 
@@ -100,22 +96,22 @@ Namespace Infragistics.Win.UltraWinGrid
         Private _lineUpCursor As System.Windows.Forms.Cursor = Nothing
         Private _lineDownCursor As System.Windows.Forms.Cursor = Nothing
 
-        Private cellChildElementsCacheVersion As Integer = 0
+        Private _cellChildElementsCacheVersion As Integer = 0
         Private _scrollStyle As ScrollStyle = Infragistics.Win.UltraWinGrid.ScrollStyle.Deferred
 
         ' Added ability to skip firing of BeforeRowActivate/AfterRowActivate
         ' events while in CellDataError
         ' 
         Private dontFireCellChangeEvent As Boolean = False
-        Private maxBandDepth As Integer = Infragistics.Win.UltraWinGrid.UltraGridBand.MAX_BAND_DEPTH
+        Private _maxBandDepth As Integer = Infragistics.Win.UltraWinGrid.UltraGridBand.MAX_BAND_DEPTH
         Private maxBandDepthCurrentlyEnforced As Integer = Infragistics.Win.UltraWinGrid.UltraGridBand.MAX_BAND_DEPTH
         Private _editorWithMask As EditorWithMask = Nothing
         Private _editorWithText As EditorWithText = Nothing
         Private _colorPickerEditor As ColorPickerEditor = Nothing
         Private _checkEditor As CheckEditor = Nothing
-        Private checkEditorTriState As CheckEditor = Nothing
+        Friend checkEditorTriState As CheckEditor = Nothing
         Private _dateTimeEditor As DateTimeEditor = Nothing
-        Private imageRenderer As EmbeddableImageRenderer = Nothing
+        Friend imageRenderer As EmbeddableImageRenderer = Nothing
 
         ' BR35460 - Declare a reference to the element being edited
         '           that will be used to create a link to it's
@@ -129,7 +125,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ' BR35460 - Added flags to be used to get around invalid references
         '           to the cell or row being edited
         '
-        Private cancellingEditOperationFlag As Boolean = False
+        Friend cancellingEditOperationFlag As Boolean = False
         Private forceExitEditOperationFlag As Boolean = False
 
         Private lastHookedEditor As EmbeddableEditorBase = Nothing
@@ -196,11 +192,11 @@ Namespace Infragistics.Win.UltraWinGrid
         ' from the editor.
         Private embeddableEditor_SelectionChangedEventHandler As EventHandler = Nothing
 
-        Private priorityScrolling As Boolean = False
+        Private _priorityScrolling As Boolean = False
 
         'Added filter images
-        Private filterDropDownButtonImage As Image = Nothing
-        Private filterDropDownButtonImageActive As Image = Nothing
+        Private _filterDropDownButtonImage As Image = Nothing
+        Private _filterDropDownButtonImageActive As Image = Nothing
         Private defaultActiveFilterDropDownButtonImage As Image = Nothing
 
 
@@ -211,11 +207,11 @@ Namespace Infragistics.Win.UltraWinGrid
         ' inadvertently render the wrong image when generating an image
         ' from the Grid.
         '
-        Private filterDropDownButtonImageFromResource As Image = Nothing
+        Private _filterDropDownButtonImageFromResource As Image = Nothing
         Private sigmaImageFromResource As Image = Nothing
 
-        Private cardExpansionImage As Image = Nothing
-        Private cardExpansionImageInverse As Image = Nothing
+        Private _cardExpansionImage As Image = Nothing
+        Private _cardExpansionImageInverse As Image = Nothing
 
         Private rowFiltersVersionNumber As Integer = 0
 
@@ -259,18 +255,18 @@ Namespace Infragistics.Win.UltraWinGrid
         ' BR17823
         ' Added a way to retain correct appearance settings when loading a layout.
         ' 
-        Private retainRowPropertyCategories As RowPropertyCategories = RowPropertyCategories.None
+        Private _retainRowPropertyCategories As RowPropertyCategories = RowPropertyCategories.None
 
         ' Row Layout Functionality
         ' Added rowLayoutVersion to indicate row layout version.
         '
-        Private rowLayoutVersion As Int32 = 0
+        Private _rowLayoutVersion As Int32 = 0
 
         ' Implemented print and export functionality.
         ' Added IsExportLayout so we have an easy way to tell if the layout is the
         ' export layout.
         '
-        Private isExportLayout As Boolean = False
+        Private _isExportLayout As Boolean = False
 
         ' BR00333
         ' This flag adds the ability to control when a cell can enter
@@ -278,23 +274,23 @@ Namespace Infragistics.Win.UltraWinGrid
         ' method and will be cleared once the UltraGridBase has cleared out
         ' the ActiveCellInternal reference.
         '
-        Private cellGoingIntoEditMode As UltraGridCell = Nothing
+        Private _cellGoingIntoEditMode As UltraGridCell = Nothing
 
         Friend goingIntoEditModeByMouse As Boolean = False
 
-        Private useFixedHeaders As Boolean = False
-        Private fixedHeaderOnImage As System.Drawing.Image = Nothing
-        Private fixedHeaderOffImage As System.Drawing.Image = Nothing
-        Private fixedHeaderOnImageFromResource As System.Drawing.Image = Nothing
-        Private fixedHeaderOffImageFromResource As System.Drawing.Image = Nothing
-        Private fixedRowOnImage As System.Drawing.Image = Nothing
-        Private fixedRowOffImage As System.Drawing.Image = Nothing
+        Private _useFixedHeaders As Boolean = False
+        Private _fixedHeaderOnImage As System.Drawing.Image = Nothing
+        Private _fixedHeaderOffImage As System.Drawing.Image = Nothing
+        Private _fixedHeaderOnImageFromResource As System.Drawing.Image = Nothing
+        Private _fixedHeaderOffImageFromResource As System.Drawing.Image = Nothing
+        Private _fixedRowOnImage As System.Drawing.Image = Nothing
+        Private _fixedRowOffImage As System.Drawing.Image = Nothing
 
         ' BR32574
         ' Added a property to control the amount of space between each tick mark of the 
         ' columnScroll bar
         ' 
-        Private columnScrollbarSmallChange As Int32 = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
+        Private _columnScrollbarSmallChange As Int32 = ColScrollRegion.HORIZONTAL_SCROLLBAR_SMALL_CHANGE
 
         ' BR33102
         Private _useScrollWindow As UseScrollWindow = Infragistics.Win.UltraWinGrid.UseScrollWindow.Both
@@ -313,36 +309,36 @@ Namespace Infragistics.Win.UltraWinGrid
         '  prevented, by incrementing the GrandVerifyVersion in the UltraGridBase 
         '  AdjustScrollbars function.
         '  
-        Private grandVerifyVersion As Int32 = 0
+        Private _grandVerifyVersion As Int32 = 0
 
-        Private extractDataStructureOnly As Boolean = False
+        Private _extractDataStructureOnly As Boolean = False
 
         Private _loadStyle As LoadStyle = Infragistics.Win.UltraWinGrid.LoadStyle.PreloadRows
 
         'Added for Excel calculations
-        Private calcReference As GridReference = Nothing
+        Private _calcReference As GridReference = Nothing
 
         Private calcManagerNotificationsSuspended_Counter As Integer = 0
 
-        Private storedCellValuesRow As UltraGridRow = Nothing
+        Private _storedCellValuesRow As UltraGridRow = Nothing
         Private storedCellValues As Hashtable = Nothing
 
-        Private dataErrorImageFromResource As Image = Nothing
+        Private _dataErrorImageFromResource As Image = Nothing
 
         ' FixedRowsCollections version to bump indicating that the 
         ' FixedRowsCollection needs to be regenerated for all the bands.
         '
-        Private fixedRowsCollectionsVersion As Integer = 0
+        Private _fixedRowsCollectionsVersion As Integer = 0
 
         ' filter components.
         '
         Private filterOperatorEditor_AboveOperand As EmbeddableEditorBase = Nothing
         Private filterOperatorEditor_WithOperand As EmbeddableEditorBase = Nothing
-        Private filterOperatorValueListAll As ValueList = Nothing
+        Private _filterOperatorValueListAll As ValueList = Nothing
         Private filterRowComboEditor As EditorWithCombo = Nothing
         Private filterRowTextEditor As EditorWithText = Nothing
-        Private filterClearButtonImageFromResource As Image = Nothing
-        Private filterRowSelectorImageFromResource As Image = Nothing
+        Private _filterClearButtonImageFromResource As Image = Nothing
+        Private _filterRowSelectorImageFromResource As Image = Nothing
         Private filterRowCache() As Object = Nothing
         Private Const FILTER_ROW_CACHE_STEP As Integer = 6
 
@@ -353,7 +349,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ' BR31252
         ' Added a flag to track when we're applying the Loaded Bands. 
-        Private inApplyLoadedBands As Boolean = False
+        Private _inApplyLoadedBands As Boolean = False
 
         ' TFS25214
         ' When IsScrolling flag is set to true, we don't want to do any dirtying of 
@@ -367,10 +363,10 @@ Namespace Infragistics.Win.UltraWinGrid
         ' the caption gets clipped. To invalidate the cached caption height we need
         ' to track when the cell line sizes are changed.
         ' 
-        Private columnHeaderHeightVersionNumber As Int32 = 0
+        Private _columnHeaderHeightVersionNumber As Int32 = 0
 
         ' Enhanced Grid Card View
-        Private captionVisible As DefaultableBoolean = DefaultableBoolean.Default
+        Private _captionVisible As DefaultableBoolean = DefaultableBoolean.Default
 
         ' A flag which is true only when we're drawing the grid, together with
         ' a sequence number that is bumped every time the flag is initialized.
@@ -468,6 +464,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' for the life of the layout. The Windows Forms Cursor reads the stream in its
                     ' constructor, which is why the stream can be closed right after.
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "AutoSize.cur")
+                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    If stream Is Nothing Then Return System.Windows.Forms.Cursors.SizeWE
                     Me._autoSizeCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
                 End If
@@ -479,6 +477,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._rowAutoSizeCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "RowAutoSize.cur")
+                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    If stream Is Nothing Then Return System.Windows.Forms.Cursors.SizeNS
                     Me._rowAutoSizeCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
                 End If
@@ -490,6 +490,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._lineDownCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "LineDown.cur")
+                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    If stream Is Nothing Then Return System.Windows.Forms.Cursors.Default
                     Me._lineDownCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
                 End If
@@ -501,6 +503,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._lineUpCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "LineUp.cur")
+                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    If stream Is Nothing Then Return System.Windows.Forms.Cursors.Default
                     Me._lineUpCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
                 End If

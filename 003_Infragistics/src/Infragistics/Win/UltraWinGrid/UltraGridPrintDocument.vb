@@ -83,7 +83,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' <summary>
         ''' Gets/sets the grid that is associated with the print document.
         ''' </summary>
-        <DefaultValue(Nothing), _
+        <DefaultValue(CType(Nothing, Object)), _
         LocalizedDescription("LD_UltraGridPrintDocument_P_Grid"), _
         LocalizedCategory("LC_Behavior")> _
         Public Property Grid() As UltraGrid

@@ -605,7 +605,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         Friend Sub SetWidthDuringDrag(ByVal nNewWidth As Integer)
-            Me.widthDuringDrag = nNewWidth
+            Me._widthDuringDrag = nNewWidth
         End Sub
 
         Friend Function GetActualWidth() As Integer
@@ -619,8 +619,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' A positive drag width overrides the stored width while a resize drag is in progress,
             ' unless the caller asks to ignore it.
-            If Me.widthDuringDrag > 0 AndAlso Not bIgnoreDraggingWidth Then
-                Return Me.widthDuringDrag
+            If Me._widthDuringDrag > 0 AndAlso Not bIgnoreDraggingWidth Then
+                Return Me._widthDuringDrag
             End If
 
             Return Me.Width
@@ -695,9 +695,9 @@ Namespace Infragistics.Win.UltraWinGrid
             ' header is cloned and re-pointed, so the clone shares neither with this column.
             Dim column As UltraGridColumn = CType(MyBase.MemberwiseClone(), UltraGridColumn)
 
-            column.editorOwnerInfo = Nothing
-            column.filterOperandEditorOwnerInfo = Nothing
-            column.filterOperatorEditorOwnerInfo = Nothing
+            column._editorOwnerInfo = Nothing
+            column._filterOperandEditorOwnerInfo = Nothing
+            column._filterOperatorEditorOwnerInfo = Nothing
 
             column._header = Me.Header.Clone()
             column._header.InitColumn(column)
@@ -1154,12 +1154,12 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Unlinking first keeps a column in at most one list. existing must not be Nothing.
             Me.RemoveFromLinkedList()
 
-            Me.prevLinkedColumn = existing
-            Me.nextLinkedColumn = existing.nextLinkedColumn
-            existing.nextLinkedColumn = Me
+            Me._prevLinkedColumn = existing
+            Me._nextLinkedColumn = existing._nextLinkedColumn
+            existing._nextLinkedColumn = Me
 
-            If Not Me.nextLinkedColumn Is Nothing Then
-                Me.nextLinkedColumn.prevLinkedColumn = Me
+            If Not Me._nextLinkedColumn Is Nothing Then
+                Me._nextLinkedColumn._prevLinkedColumn = Me
             End If
         End Sub
 
@@ -1173,27 +1173,27 @@ Namespace Infragistics.Win.UltraWinGrid
         Private Sub RemoveFromLinkedList()
             ' Splices the neighbors together before clearing this column's links, so the remaining
             ' list stays connected.
-            If Not Me.nextLinkedColumn Is Nothing Then
-                Me.nextLinkedColumn.prevLinkedColumn = Me.prevLinkedColumn
+            If Not Me._nextLinkedColumn Is Nothing Then
+                Me._nextLinkedColumn._prevLinkedColumn = Me._prevLinkedColumn
             End If
 
-            If Not Me.prevLinkedColumn Is Nothing Then
-                Me.prevLinkedColumn.nextLinkedColumn = Me.nextLinkedColumn
+            If Not Me._prevLinkedColumn Is Nothing Then
+                Me._prevLinkedColumn._nextLinkedColumn = Me._nextLinkedColumn
             End If
 
-            Me.nextLinkedColumn = Nothing
-            Me.prevLinkedColumn = Nothing
+            Me._nextLinkedColumn = Nothing
+            Me._prevLinkedColumn = Nothing
         End Sub
 
         Friend ReadOnly Property NextLinkedListItem() As UltraGridColumn
             Get
-                Return Me.nextLinkedColumn
+                Return Me._nextLinkedColumn
             End Get
         End Property
 
         Friend ReadOnly Property PrevLinkedListItem() As UltraGridColumn
             Get
-                Return Me.prevLinkedColumn
+                Return Me._prevLinkedColumn
             End Get
         End Property
 

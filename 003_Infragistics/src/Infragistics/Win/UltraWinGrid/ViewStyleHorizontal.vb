@@ -1038,7 +1038,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
     ' context object used internally to optimize and simplify
     ' row orientation process
-    Friend Structure VisibleRowFetchRowContext
+    Public Structure VisibleRowFetchRowContext
 
         ' the row scroll region we will be filling with stuff
         Friend rowScrollRegion As RowScrollRegion

@@ -64,7 +64,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 				' The existing element, which is Nothing on the first call, is passed in for
 				' reuse. The result is cast with DirectCast, so any other element type throws
 				' here.
-				editorWithMaskEmbeddableElement = DirectCast(Me.MaskedEdit.MaskEditor.GetEmbeddableElement(Me, Me.MaskedEdit.EditorOwnerInfo, Me.MaskedEdit, True, True, True, editorWithMaskEmbeddableElement), Infragistics.Win.UltraWinMaskedEdit.EditorWithMaskEmbeddableUIElement)
+				editorWithMaskEmbeddableElement = DirectCast(Me.MaskedEdit.MaskEditor.GetEmbeddableElement(Me, Me.MaskedEdit.EditorOwnerInfo, Me.MaskedEdit, True, True, True, editorWithMaskEmbeddableElement), Infragistics.Win.EditorWithMaskEmbeddableUIElement)
 
 				Me.MaskedEdit.MaskEditor.EnterEditMode(editorWithMaskEmbeddableElement)
 			End If

@@ -129,7 +129,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
         Private _appearanceHolder As AppearanceHolder = Nothing
         Private _maskLiteralsAppearanceHolder As AppearanceHolder = Nothing
         Private _promptCharacterAppearanceHolder As AppearanceHolder = Nothing
-        Private _eventManager As Infragistics.Win.EventManager = Nothing
+        Private _eventManager As Infragistics.Win.UltraWinMaskedEdit.EventManager = Nothing
 
         Private _cultureInfo As System.Globalization.CultureInfo = Nothing
 
@@ -1303,10 +1303,10 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
         ''' </summary>
         <Browsable(False), _
         DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-        Public ReadOnly Property EventManager() As Infragistics.Win.EventManager
+        Public ReadOnly Property EventManager() As Infragistics.Win.UltraWinMaskedEdit.EventManager
             Get
                 If Me._eventManager Is Nothing Then
-                    Me._eventManager = New Infragistics.Win.EventManager(Me)
+                    Me._eventManager = New Infragistics.Win.UltraWinMaskedEdit.EventManager(Me)
                 End If
 
                 Return Me._eventManager
@@ -2345,7 +2345,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
         ''' </summary>
         <Browsable(False), _
                 DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-        Public ReadOnly Property KeyActionMappings() As Infragistics.Win.KeyActionMappings
+        Public ReadOnly Property KeyActionMappings() As Infragistics.Win.UltraWinMaskedEdit.KeyActionMappings
             Get
                 Return Me.MaskEditor.KeyActionMappings
             End Get

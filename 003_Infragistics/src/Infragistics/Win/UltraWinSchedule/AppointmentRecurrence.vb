@@ -1446,7 +1446,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         ' If all weekdays selected and occurrence falls on weekend day, increment 
                         ' occurrence and continue with next loop iterance.
                         If Me.PatternDaysOfWeek = RecurrencePatternDaysOfWeek.AllWeekdays AndAlso _
-                            (occurrence.DayOfWeek = DayOfWeek.Saturday OrElse occurrence.DayOfWeek = DayOfWeek.Sunday) Then
+                            (occurrence.DayOfWeek = System.DayOfWeek.Saturday OrElse occurrence.DayOfWeek = System.DayOfWeek.Sunday) Then
                             occurrence = occurrence.Add(occurrenceIntervalTs)
                             Continue While
                         End If
@@ -1498,7 +1498,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Dim occurrenceIntervalTs As New TimeSpan(Me.PatternInterval * 7, 0, 0, 0)
 
                     ' Walk back from occurrence to sunday.
-                    While Not occurrence.DayOfWeek = DayOfWeek.Sunday
+                    While Not occurrence.DayOfWeek = System.DayOfWeek.Sunday
                         occurrence = occurrence.AddDays(-1)
                     End While
 
@@ -1516,7 +1516,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                             Do While i <= 64
 
                                 ' Get day of week specified by daysOfWeek variable.
-                                Dim dayOfWeek As DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(CType(i, RecurrencePatternDaysOfWeek))
+                                Dim dayOfWeek As System.DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(CType(i, RecurrencePatternDaysOfWeek))
 
                                 ' Calculate the user date.
                                 Dim userDate As DateTime
@@ -1808,7 +1808,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         ' If all weekdays selected and occurrence falls on weekend day, increment 
                         ' occurrence and continue with next loop iterance.
                         If Me.PatternDaysOfWeek = RecurrencePatternDaysOfWeek.AllWeekdays AndAlso _
-                            (occurrence.DayOfWeek = DayOfWeek.Saturday OrElse occurrence.DayOfWeek = DayOfWeek.Sunday) Then
+                            (occurrence.DayOfWeek = System.DayOfWeek.Saturday OrElse occurrence.DayOfWeek = System.DayOfWeek.Sunday) Then
                             occurrence = occurrence.Add(occurrenceIntervalTs)
                             Continue While
                         End If
@@ -1876,7 +1876,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Dim occurrenceIntervalTs As New TimeSpan(Me.PatternInterval * 7, 0, 0, 0)
 
                     ' Walk back from occurrence to sunday.
-                    While Not occurrence.DayOfWeek = DayOfWeek.Sunday
+                    While Not occurrence.DayOfWeek = System.DayOfWeek.Sunday
                         occurrence = occurrence.AddDays(-1)
                     End While
 
@@ -1894,7 +1894,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                             Do While i <= 64
 
                                 ' Get day of week specified by daysOfWeek variable.
-                                Dim dayOfWeek As DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(CType(i, RecurrencePatternDaysOfWeek))
+                                Dim dayOfWeek As System.DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(CType(i, RecurrencePatternDaysOfWeek))
 
                                 ' Calculate the user date.
                                 Dim userDate As DateTime
@@ -2427,7 +2427,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 #Region "GetRecurrencePatternDaysOfWeekFromDayOfWeek"
 
         Public Shared Function GetRecurrencePatternDaysOfWeekFromDayOfWeek( _
-            ByVal dayOfWeek As DayOfWeek) As RecurrencePatternDaysOfWeek
+            ByVal dayOfWeek As System.DayOfWeek) As RecurrencePatternDaysOfWeek
 
             Dim dayOfWeekInt As Integer = CType(dayOfWeek, Integer)
             Dim daysOfWeekInt As Integer = CType(Math.Pow(2, dayOfWeekInt), Integer)
@@ -2440,25 +2440,25 @@ Namespace Infragistics.Win.UltraWinSchedule
 #Region "GetDayOfWeekFromRecurrencePatternDaysOfWeek"
 
         Friend Shared Function GetDayOfWeekFromRecurrencePatternDaysOfWeek( _
-            ByVal daysOfWeek As RecurrencePatternDaysOfWeek) As DayOfWeek
+            ByVal daysOfWeek As RecurrencePatternDaysOfWeek) As System.DayOfWeek
             Select Case daysOfWeek
                 Case RecurrencePatternDaysOfWeek.Sunday
-                    Return DayOfWeek.Sunday
+                    Return System.DayOfWeek.Sunday
                 Case RecurrencePatternDaysOfWeek.Monday
-                    Return DayOfWeek.Monday
+                    Return System.DayOfWeek.Monday
                 Case RecurrencePatternDaysOfWeek.Tuesday
-                    Return DayOfWeek.Tuesday
+                    Return System.DayOfWeek.Tuesday
                 Case RecurrencePatternDaysOfWeek.Wednesday
-                    Return DayOfWeek.Wednesday
+                    Return System.DayOfWeek.Wednesday
                 Case RecurrencePatternDaysOfWeek.Thursday
-                    Return DayOfWeek.Thursday
+                    Return System.DayOfWeek.Thursday
                 Case RecurrencePatternDaysOfWeek.Friday
-                    Return DayOfWeek.Friday
+                    Return System.DayOfWeek.Friday
                 Case RecurrencePatternDaysOfWeek.Saturday
-                    Return DayOfWeek.Saturday
+                    Return System.DayOfWeek.Saturday
             End Select
 
-            Return DayOfWeek.Sunday
+            Return System.DayOfWeek.Sunday
 
         End Function
 
@@ -2616,7 +2616,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     (daysOfWeek <> RecurrencePatternDaysOfWeek.AllWeekendDays) Then
 
                     ' Get day of week.
-                    Dim dayOfWeek As DayOfWeek = _
+                    Dim dayOfWeek As System.DayOfWeek = _
                         AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(daysOfWeek)
 
                     ' Loop from first to last day.
@@ -2668,7 +2668,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                             ' the day occurrence counter when the current day of month
                             ' is not a weekend day (Sunday or Saturday).
                             If daysOfWeek = RecurrencePatternDaysOfWeek.AllWeekdays Then
-                                If date_.DayOfWeek = DayOfWeek.Saturday OrElse date_.DayOfWeek = DayOfWeek.Sunday Then
+                                If date_.DayOfWeek = System.DayOfWeek.Saturday OrElse date_.DayOfWeek = System.DayOfWeek.Sunday Then
                                     exit_ = True
                                 End If
                             End If
@@ -2677,7 +2677,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                             ' the day occurrence counter when the current day of month
                             ' is a weekend day (Sunday or Saturday).
                             If daysOfWeek = RecurrencePatternDaysOfWeek.AllWeekendDays Then
-                                If date_.DayOfWeek <> DayOfWeek.Saturday AndAlso date_.DayOfWeek <> DayOfWeek.Sunday Then
+                                If date_.DayOfWeek <> System.DayOfWeek.Saturday AndAlso date_.DayOfWeek <> System.DayOfWeek.Sunday Then
                                     exit_ = True
                                 End If
                             End If
@@ -2723,12 +2723,12 @@ Namespace Infragistics.Win.UltraWinSchedule
                         date_ = New DateTime(initialDate.Year, initialDate.Month, i)
 
                         If daysOfWeek = RecurrencePatternDaysOfWeek.AllWeekendDays Then
-                            If date_.DayOfWeek = DayOfWeek.Sunday OrElse date_.DayOfWeek = DayOfWeek.Saturday Then
+                            If date_.DayOfWeek = System.DayOfWeek.Sunday OrElse date_.DayOfWeek = System.DayOfWeek.Saturday Then
                                 Return date_
                             End If
 
                         Else
-                            If date_.DayOfWeek <> DayOfWeek.Sunday AndAlso date_.DayOfWeek <> DayOfWeek.Saturday Then
+                            If date_.DayOfWeek <> System.DayOfWeek.Sunday AndAlso date_.DayOfWeek <> System.DayOfWeek.Saturday Then
                                 Return date_
                             End If
                         End If
@@ -2746,7 +2746,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                         ' Set date to day count in loop.
                         date_ = New DateTime(initialDate.Year, initialDate.Month, j)
-                        Dim dayOfWeek As DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(daysOfWeek)
+                        Dim dayOfWeek As System.DayOfWeek = AppointmentRecurrence.GetDayOfWeekFromRecurrencePatternDaysOfWeek(daysOfWeek)
 
                         ' Return date when occurrence equals pattern occurrence.
                         If date_.DayOfWeek = dayOfWeek Then

@@ -20,7 +20,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 	''' <seealso cref="Week"/>
 	''' <seealso cref="Month"/>
 	<Serializable()> _
-	Public Class Day
+	Partial Public Class Day
 		Inherits Infragistics.Shared.SubObjectBase
 		Implements System.Runtime.Serialization.ISerializable
         Implements Infragistics.Shared.ISelectableItem
@@ -950,7 +950,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' The holder is created on first read, and its change event is hooked so that
 					' edits to the appearance reach OnSubObjectPropChanged.
 					Me.dayAppearance = New AppearanceHolder
-					AddHandler Me.dayAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.dayAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' The collection is reassigned on every read, so a holder created while
@@ -972,7 +972,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				If Me.dayAppearance Is Nothing Then
 					Me.dayAppearance = New AppearanceHolder
-					AddHandler Me.dayAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.dayAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarLook Is Nothing Then
@@ -1000,7 +1000,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' Same lazy creation and event hook as Appearance, kept separate so the header
 					' has its own settings.
 					Me.dayHeaderAppearance = New AppearanceHolder
-					AddHandler Me.dayHeaderAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.dayHeaderAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarLook Is Nothing Then
@@ -1020,7 +1020,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				If Me.dayHeaderAppearance Is Nothing Then
 					Me.dayHeaderAppearance = New AppearanceHolder
-					AddHandler Me.dayHeaderAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.dayHeaderAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarLook Is Nothing Then

@@ -38,7 +38,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' that depends on the day, IsWorkDay's default, is settled after the loop.
             For Each entry In info
                 Select Case entry.Name
-                    Case DayOfWeek.serializeTag ' Tag
+                    Case DayOfWeek._serializeTag ' Tag
                         DeserializeTag(entry)
                         Exit Select
                     Case DayOfWeek.serializeLongDesc ' LongDescription
@@ -159,7 +159,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' under the old key hit Case Else and fall back to their defaults. This class uses
         ''' "DayOfTheWeek" while DayOfWeekLook uses "DayOfWeek"; each must stay as it is.
         ''' </summary>
-        Private Const serializeTag As String = "Tag"
+        Private Const _serializeTag As String = "Tag"
         Private Const serializeLongDesc As String = "LongDescription"
         Private Const serializeShortDesc As String = "ShortDescription"
         Private Const serializeDayOfWeek As String = "DayOfTheWeek"
@@ -676,7 +676,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me._appearance = DirectCast(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Me._appearance), AppearanceHolder)
                     Case DayOfWeekLook.serializeHeaderAppearance
                         Me._headerAppearance = DirectCast(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Me._headerAppearance), AppearanceHolder)
-                    Case DayOfWeekLook.serializeTag
+                    Case DayOfWeekLook._serializeTag
                         Me.DeserializeTag(entry)
                     ' Entries with an unknown name do not stop deserialization. They are skipped
                     ' and their values are not applied.
@@ -692,7 +692,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         End Sub
 
-        Private Const serializeTag As String = "Tag"
+        Private Const _serializeTag As String = "Tag"
         Private Const serializeAppearance As String = "Appearance"
         Private Const serializeHeaderAppearance As String = "HeaderAppearance"
         Private Const serializeDayOfWeek As String = "DayOfWeek"

@@ -41,7 +41,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         '
         ' Serialization constants
         '
-        Private Const serializeTag As String = "Tag"
+        Private Const _serializeTag As String = "Tag"
         Private Const serializeEnabled As String = "Enabled"
         Private Const serializeDayNumber As String = "DayNumber"
 
@@ -215,7 +215,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Select Case entry.Name
                     '	Tag
                     '
-                    Case DayOfYear.serializeTag
+                    Case DayOfYear._serializeTag
                         ' Load the localized text
                         '
                         Me.DeserializeTag(entry)

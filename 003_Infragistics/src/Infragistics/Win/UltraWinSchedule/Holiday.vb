@@ -144,7 +144,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             If Not Me.appearanceHolder Is Nothing Then
                 ' The deserialized holder has no subscribers, so the handler is reattached here.
                 ' Without it, appearance changes would not propagate.
-                AddHandler Me.appearanceHolder.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
         End Sub
 
@@ -168,7 +168,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
                     AddHandler Me.appearanceHolder.SubObjectPropChanged, _
-                      New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                      Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.CalendarInfo Is Nothing Then
@@ -186,7 +186,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.appearanceHolder = New AppearanceHolder()
 
                         AddHandler Me.appearanceHolder.SubObjectPropChanged, _
-                          New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                          Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me.CalendarInfo Is Nothing Then
@@ -808,7 +808,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Friend Function AddHolidayHelper(ByVal Holiday As Holiday) As Integer
             ' Subscribing lets a later StartDate change on this holiday bump the collection
             ' version. The bump forces a re-sort and a rebuild of any subset.
-            AddHandler Holiday.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+            AddHandler Holiday.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             ' The returned value is the position at which InternalAdd appended the holiday. That
             ' position can differ from the holiday's index once the collection is re-sorted.
@@ -834,7 +834,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' Clear raises no BeforeHolidayRemoved or AfterHolidayRemoved events, and it does not
             ' change the selection.
             For i As Integer = 0 To Me.Count - 1
-                RemoveHandler Me(i).SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me(i).Dispose()
             Next i
 
@@ -873,7 +873,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             If Not value.Disposed AndAlso value.Selected Then
                 value.Selected = False
             End If
-            RemoveHandler value.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+            RemoveHandler value.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             ' remove the item before disposing
             Me.InternalRemove(value)

@@ -30,7 +30,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		Inherits SubObjectBase
 		Implements ISerializable
 
-		Private Const serializeTag As String = "Tag"
+		Private Const _serializeTag As String = "Tag"
 		Private Const serializeAppearance As String = "Appearance"
 		Private Const serializeDayAppearance As String = "DayAppearance"
 		Private Const serializeHeaderAppearance As String = "HeaderAppearance"
@@ -75,7 +75,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 						Me._dayAppearance = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Me._dayAppearance), AppearanceHolder)
 					Case MonthLook.serializeHeaderAppearance
 						Me._headerAppearance = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Me._headerAppearance), AppearanceHolder)
-					Case serializeTag
+					Case _serializeTag
 						Me.DeserializeTag(entry)
 					Case Else
 						Dim sb As New StringBuilder
@@ -158,7 +158,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' This lets changes made inside the appearance reach OnSubObjectPropChanged.
 				If Me._appearance Is Nothing Then
 					Me._appearance = New AppearanceHolder
-					AddHandler Me._appearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' The collection is assigned again on every read, so a holder made before the
@@ -179,7 +179,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					If Me._appearance Is Nothing Then
 						Me._appearance = New AppearanceHolder
-						AddHandler Me._appearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me._appearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.CalendarLook Is Nothing Then
@@ -223,7 +223,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Get
 				If Me._dayAppearance Is Nothing Then
 					Me._dayAppearance = New AppearanceHolder
-					AddHandler Me._dayAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._dayAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarLook Is Nothing Then
@@ -239,7 +239,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					If Me._dayAppearance Is Nothing Then
 						Me._dayAppearance = New AppearanceHolder
-						AddHandler Me._dayAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me._dayAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.CalendarLook Is Nothing Then
@@ -279,7 +279,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Get
 				If Me._headerAppearance Is Nothing Then
 					Me._headerAppearance = New AppearanceHolder
-					AddHandler Me._headerAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._headerAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarLook Is Nothing Then
@@ -294,7 +294,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					If Me._headerAppearance Is Nothing Then
 						Me._headerAppearance = New AppearanceHolder
-						AddHandler Me._headerAppearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me._headerAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.CalendarLook Is Nothing Then
@@ -393,7 +393,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' InitCalendarLook hands the collection its owner later.
 				If Me._daysOfMonth Is Nothing Then
 					Me._daysOfMonth = New DaysOfMonthLookCollection(Me.CalendarLook)
-					AddHandler Me._daysOfMonth.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._daysOfMonth.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._daysOfMonth
@@ -478,7 +478,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		Implements ISerializable
 
 		Private Const enabledDefault As Boolean = True
-		Private Const serializeTag As String = "Tag"
+		Private Const _serializeTag As String = "Tag"
 		Private Const serializeEnabled As String = "Enabled"
 		Private Const serializeLongDesc As String = "LongDescription"
 		Private Const serializeShortDesc As String = "ShortDescription"
@@ -537,7 +537,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				Dim monthVal As Integer
 				' Entries with unknown names are ignored here without any error.
 				Select Case entry.Name
-					Case MonthOfYear.serializeTag
+					Case MonthOfYear._serializeTag
 						Me.DeserializeTag(entry)
 					Case MonthOfYear.serializeEnabled
 						Me._enabled = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me._enabled), Boolean)

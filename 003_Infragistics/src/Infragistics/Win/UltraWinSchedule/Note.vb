@@ -85,7 +85,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		#Region "Serialization related"
 
 		Private Const serializeAppearance As String = "Appearance"
-		Private Const serializeTag As String = "Tag"
+		Private Const _serializeTag As String = "Tag"
 		Private Const serializeDescription As String = "Description"
 		Private Const serializeLocked As String = "Locked"
 		Private Const serializeVisible As String = "Visible"
@@ -124,7 +124,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Case serializeAppearance
 						Me.appearanceHolderValue = CType(Utils.DeserializeProperty(e, GetType(AppearanceHolder), Me.appearanceHolderValue), AppearanceHolder)
 
-					Case serializeTag
+					Case _serializeTag
 						Me.DeserializeTag(e)
 
 					Case serializeDescription
@@ -195,7 +195,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 		Private Sub IDeserializationCallback_OnDeserialization(ByVal sender As Object) Implements IDeserializationCallback.OnDeserialization
 			If Not Me.appearanceHolderValue Is Nothing Then
-				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 		End Sub
 
@@ -245,7 +245,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Get
 				If Me.appearanceHolderValue Is Nothing Then
 					Me.appearanceHolderValue = New AppearanceHolder
-					AddHandler Me.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+					AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.CalendarInfo Is Nothing Then
@@ -258,7 +258,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If Me.appearanceHolderValue Is Nothing OrElse Not Me.appearanceHolderValue.HasAppearance OrElse Value IsNot Me.appearanceHolderValue.Appearance Then
 					If Me.appearanceHolderValue Is Nothing Then
 						Me.appearanceHolderValue = New AppearanceHolder
-						AddHandler Me.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+						AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.CalendarInfo Is Nothing Then
@@ -574,7 +574,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 			If Not Me.appearanceHolderValue Is Nothing Then
 				newNote.appearanceHolderValue = Me.appearanceHolderValue.Clone()
-				AddHandler newNote.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf newNote.SubObjectPropChangeHandler)
+				AddHandler newNote.appearanceHolderValue.SubObjectPropChanged, newNote.SubObjectPropChangeHandler
 			End If
 
 			newNote.lockedValue = Me.Locked
@@ -689,7 +689,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 								If index >= 0 Then
 									Me.ownerValue = calInfo.Owners(index)
 									Me.ownerKeyValue = Me.ownerValue.Key
-									AddHandler Me.ownerValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+									AddHandler Me.ownerValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 									Return Me.ownerValue
 								End If
 							End If
@@ -717,7 +717,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		Friend Sub InternalSetOwner(ByVal newOwner As Owner)
 			If newOwner IsNot Me.ownerValue Then
 				If Me.ownerValue IsNot Nothing Then
-					RemoveHandler Me.ownerValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+					RemoveHandler Me.ownerValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If newOwner Is Nothing OrElse newOwner.IsUnassigned Then
@@ -728,7 +728,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				Me.ownerKeyValue = newOwner.Key
 				Me.ownerValue = newOwner
-				AddHandler Me.ownerValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				AddHandler Me.ownerValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 		End Sub
 
@@ -840,7 +840,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Me.ownersCollectionVersion = 0
 
 			If Me.ownerValue IsNot Nothing Then
-				RemoveHandler Me.ownerValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				RemoveHandler Me.ownerValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.ownerValue = Nothing
 			End If
 		End Sub
@@ -1022,14 +1022,14 @@ Namespace Infragistics.Win.UltraWinSchedule
 			End If
 
 			If Me.appearanceHolderValue IsNot Nothing Then
-				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If source.appearanceHolderValue Is Nothing Then
 				Me.appearanceHolderValue = source.appearanceHolderValue
 			Else
 				Me.appearanceHolderValue = source.appearanceHolderValue.Clone()
-				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				AddHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			Me.dateValue = source.Date
@@ -1043,7 +1043,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Me.ownersCollectionVersion = 0
 
 			If Me.ownerValue IsNot Nothing Then
-				RemoveHandler Me.ownerValue.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				RemoveHandler Me.ownerValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.ownerValue = Nothing
 			End If
 

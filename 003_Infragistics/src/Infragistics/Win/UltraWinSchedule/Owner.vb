@@ -287,7 +287,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.headerAppearanceHolder Is Nothing Then
                     Me.headerAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -301,7 +301,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.headerAppearanceHolder Is Nothing Then
                         Me.headerAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -628,7 +628,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.nonWorkingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.nonWorkingHourTimeSlotAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -642,7 +642,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.nonWorkingHourTimeSlotAppearanceHolder Is Nothing Then
                         Me.nonWorkingHourTimeSlotAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -692,7 +692,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.selectedTimeSlotAppearanceHolder Is Nothing Then
                     Me.selectedTimeSlotAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -706,7 +706,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.selectedTimeSlotAppearanceHolder Is Nothing Then
                         Me.selectedTimeSlotAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -756,7 +756,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.dayAppearanceHolder Is Nothing Then
                     Me.dayAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -770,7 +770,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.dayAppearanceHolder Is Nothing Then
                         Me.dayAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -820,7 +820,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.alternateMonthDayAppearanceHolder Is Nothing Then
                     Me.alternateMonthDayAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -834,7 +834,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.alternateMonthDayAppearanceHolder Is Nothing Then
                         Me.alternateMonthDayAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -923,7 +923,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.workingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.workingHourTimeSlotAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me._calendarInfo Is Nothing Then
@@ -937,7 +937,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.workingHourTimeSlotAppearanceHolder Is Nothing Then
                         Me.workingHourTimeSlotAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     If Not Me._calendarInfo Is Nothing Then
@@ -1291,32 +1291,32 @@ Namespace Infragistics.Win.UltraWinSchedule
             If Not Me._calendarInfo Is Nothing Then
                 If Not Me.alternateMonthDayAppearanceHolder Is Nothing Then
                     Me.alternateMonthDayAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.alternateMonthDayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.headerAppearanceHolder Is Nothing Then
                     Me.headerAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.headerAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.dayAppearanceHolder Is Nothing Then
                     Me.dayAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.dayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.nonWorkingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.nonWorkingHourTimeSlotAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.selectedTimeSlotAppearanceHolder Is Nothing Then
                     Me.selectedTimeSlotAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.workingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.workingHourTimeSlotAppearanceHolder.Collection = Me._calendarInfo.Appearances
-                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
             End If
         End Sub

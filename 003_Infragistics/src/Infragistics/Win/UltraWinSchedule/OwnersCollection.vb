@@ -10,7 +10,7 @@ Namespace Infragistics.Win.UltraWinSchedule
     ''' visibility.
     ''' </summary>
     <Serializable()> _
-    Public Class OwnersCollection
+    Partial Public Class OwnersCollection
         Inherits Infragistics.Shared.KeyedSubObjectsCollectionBase
         Implements ISerializable, IDeserializationCallback
 
@@ -206,7 +206,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Me._unassignedOwner = New Owner("{unassigned_owner}")
                     Me._unassignedOwner.Name = SR.GetString("UnassignedOwner_DefaultName")
                     Me._unassignedOwner.InitCalendarInfo(Me.calendarInfo)
-                    AddHandler Me._unassignedOwner.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me._unassignedOwner.SubObjectPropChanged, SubObjectPropChangeHandler
                 End If
                 Return Me._unassignedOwner
             End Get
@@ -345,7 +345,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' Never wipe out this special 'Unassigned owner
                 If Not owner.IsUnassigned Then
                     Me.InternalRemove(owner)
-                    RemoveHandler owner.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler owner.SubObjectPropChanged, SubObjectPropChangeHandler
 
                     If removeFromDataSource Then
                         If Not Me.calendarInfo Is Nothing Then
@@ -465,7 +465,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End If
 
             Me.InternalRemove(owner)
-            RemoveHandler owner.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+            RemoveHandler owner.SubObjectPropChanged, SubObjectPropChangeHandler
 
             Me.BumpVersion()
         End Sub
@@ -507,7 +507,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' The UnassignedOwner getter has already attached this handler, and attaching it again
             ' would deliver each of its changes twice.
             If owner IsNot Me._unassignedOwner Then
-                AddHandler owner.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler owner.SubObjectPropChanged, SubObjectPropChangeHandler
             End If
 
             owner.InitCalendarInfo(Me.calendarInfo)
@@ -619,7 +619,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             '
             bindings.WireDataSource(False)
 
-            Dim owners As ComponentModel.IList = bindingList
+            Dim owners As System.Collections.IList = bindingList
 
             Try
                 owners.RemoveAt(listIndex)

@@ -659,7 +659,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Me.OldDateRanges.Push(dr)
 
             ' unwire propertyChanged
-            RemoveHandler dr.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler dr.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Me.InternalRemove(dr)
         End Sub
@@ -691,7 +691,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' unwire all property changed eventhandlers and put DateRange's in internal Removed collection
             Dim dr As DateRange
             For Each dr In Me
-                RemoveHandler dr.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler dr.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.OldDateRanges.Push(dr)
             Next
 
@@ -723,7 +723,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End If
             ' wire before internalInsertItem is called
 
-            AddHandler dr.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler dr.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.internalInsertItem(dr)
         End Sub
 

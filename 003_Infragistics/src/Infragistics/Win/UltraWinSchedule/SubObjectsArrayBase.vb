@@ -109,7 +109,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Serialization"
         'ICollectionBase
-        Private Const serializeTag As String = "Tag"
+        Private Const _serializeTag As String = "Tag"
         Private Const serializeCount As String = "Count"
         Private Const serializeArrayBase As String = "ArrayBase"
         Private Const serializeItem As String = "ArrayItem"
@@ -209,7 +209,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         '
         ' Returns the item at the given index
         '
-        Protected Function GetItem(ByVal index As Integer, ByVal create As Boolean) As SubObjectBase
+        Protected Overloads Function GetItem(ByVal index As Integer, ByVal create As Boolean) As SubObjectBase
 
             ' This converts external numbering to a List position. With ArrayBase 1, day 31 maps
             ' to position 30.
@@ -241,7 +241,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     ' Hooked in the PropChangeHandler here instead of doing it in the SubObjectsCollectionBase.Add.
                     '
-                    AddHandler item.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler item.SubObjectPropChanged, SubObjectPropChangeHandler
                 End If
             End If
 
@@ -399,7 +399,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     Select Case entry.Name
 
-                        Case serializeTag
+                        Case _serializeTag
                             ' Load the localized text
                             '
                             Me.DeserializeTag(entry)

@@ -126,11 +126,11 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 		Private Sub PrivateReset()
 			If Me.HasNonWorkingHourAppearance Then
-				RemoveHandler Me.nonWorkingHourAppearanceHolder.Appearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.nonWorkingHourAppearanceHolder.Appearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.nonWorkingHourAppearanceHolder = Nothing
 			End If
 			If Me.HasWorkingHourAppearance Then
-				RemoveHandler Me.workingHourAppearanceHolder.Appearance.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.workingHourAppearanceHolder.Appearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.workingHourAppearanceHolder = Nothing
 			End If
 		End Sub
@@ -215,7 +215,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' HasNonWorkingHourAppearance to test without creating a holder.
 				If Me.nonWorkingHourAppearanceHolder Is Nothing Then
 					Me.nonWorkingHourAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.nonWorkingHourAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.nonWorkingHourAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not Me.DayView Is Nothing Then
 					Me.nonWorkingHourAppearanceHolder.Collection = Me.DayView.Appearances
@@ -230,7 +230,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					If Me.nonWorkingHourAppearanceHolder Is Nothing Then
 						Me.nonWorkingHourAppearanceHolder = New AppearanceHolder()
-						AddHandler Me.nonWorkingHourAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.nonWorkingHourAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.DayView Is Nothing Then
@@ -277,7 +277,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' rebinds it to the owner's Appearances.
 				If Me.selectedAppearanceHolder Is Nothing Then
 					Me.selectedAppearanceHolder = New AppearanceHolder()
-					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not Me.DayView Is Nothing Then
 					Me.selectedAppearanceHolder.Collection = Me.DayView.Appearances
@@ -289,7 +289,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If (Me.selectedAppearanceHolder Is Nothing) OrElse Not Me.selectedAppearanceHolder.HasAppearance OrElse Value IsNot Me.selectedAppearanceHolder.Appearance Then
 					If Me.selectedAppearanceHolder Is Nothing Then
 						Me.selectedAppearanceHolder = New AppearanceHolder()
-						AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.DayView Is Nothing Then
@@ -344,7 +344,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If Me.workingHourAppearanceHolder Is Nothing Then
 					Me.workingHourAppearanceHolder = New AppearanceHolder()
 
-					AddHandler Me.workingHourAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.workingHourAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not Me.DayView Is Nothing Then
 					Me.workingHourAppearanceHolder.Collection = Me.DayView.Appearances
@@ -357,7 +357,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					If Me.workingHourAppearanceHolder Is Nothing Then
 						Me.workingHourAppearanceHolder = New AppearanceHolder()
-						AddHandler Me.workingHourAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.workingHourAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					If Not Me.DayView Is Nothing Then

@@ -18,38 +18,21 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Member Variables"
 
-        Private _minimumHeadingAreaHeight As Integer
 
 
         ' The day view needs to support 24 hour times, so the index is an Integer.
-        Private _firstVisibleTimeSlotIndex As Integer
 
 
-        Private _timeSlotHeight As Integer
-
-        Private _timeSlotScrollBar As ScrollBarInfo
-        Private _reminderImage As Image
-        Private _moreItemsUpImage As Image
-        Private _moreItemsDownImage As Image
-
-        Private _dragCursor As Cursor
-        Private _dragPlusCursor As Cursor
-
-        Private _showMoreItemsUpIndicator As Boolean
-        Private _showMoreItemsDownIndicator As Boolean
-
-        Private _doubleClickReceived As Boolean
 
 
-        Private _dayHeaderHeightMinimum As Integer
 
-        Private _ownerHeaderHeight As Integer
 
-        Private _needColumnGroupScrollbar As Boolean
 
-        Private _minimumTimeSlotHeight As Integer
 
-        Private _showDayHeader As Boolean
+
+
+
+
 
 #End Region
 
@@ -270,15 +253,15 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 ' This uses the stored field directly, so the clamp in the property getter is not
                 ' applied here.
-                Dim firstVisibleTimeSlotIndex As Integer = Me._firstVisibleTimeSlotIndex
+                Dim _firstVisibleTimeSlotIndex As Integer = Me._firstVisibleTimeSlotIndex
 
                 ' The first descriptor may be partly scrolled off. Its visible slots are counted
                 ' as one descriptor and taken off the total before the remaining full descriptors
                 ' are counted.
-                If firstVisibleTimeSlotIndex < timeSlotsInFirstHour Then
+                If _firstVisibleTimeSlotIndex < timeSlotsInFirstHour Then
 
                     count += 1 ' First TimeSlotDescriptorUIElement
-                    totalVisible -= timeSlotsInFirstHour - firstVisibleTimeSlotIndex
+                    totalVisible -= timeSlotsInFirstHour - _firstVisibleTimeSlotIndex
 
                 ElseIf firstVisibleTimeSlot.StartTime.Minute <> 0 Then
 
@@ -962,7 +945,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             Get
 
-                Select Case Me.groupingStyle
+                Select Case Me._groupingStyle
 
                     Case Infragistics.Win.UltraWinSchedule.DayViewGroupingStyle.DateWithinOwner
                         ' When no owners are visible, a default owner is used for 
@@ -988,7 +971,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 ' Without grouping there is no need to go through the Owners collection.
                 '
-                If Me.groupingStyle = DayViewGroupingStyle.NoGrouping Then
+                If Me._groupingStyle = DayViewGroupingStyle.NoGrouping Then
                     Return 1
                 End If
 
@@ -1051,7 +1034,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 End If
 
-                ' If the timeSlotHeight was changed, then the metrics are invalid.
+                ' If the _timeSlotHeight was changed, then the metrics are invalid.
                 If wasInvalidated Then
                     ' Only a changed height dirties the descriptor metrics and the day header
                     ' height.
@@ -1442,11 +1425,11 @@ Namespace Infragistics.Win.UltraWinSchedule
             If TypeOf item Is SelectableTimeSlot Then
                 ' With grouping on, time slots and appointments can join the selection only when
                 ' they belong to the active owner. Days and holidays are always allowed.
-                Return DirectCast(item, SelectableTimeSlot).Owner Is Me.activeOwner OrElse Me.groupingStyle = DayViewGroupingStyle.NoGrouping
+                Return DirectCast(item, SelectableTimeSlot).Owner Is Me._activeOwner OrElse Me._groupingStyle = DayViewGroupingStyle.NoGrouping
             ElseIf TypeOf item Is VisibleDay Then
                 Return True
             ElseIf TypeOf item Is Appointment Then
-                Return DirectCast(item, Appointment).Owner Is Me.activeOwner OrElse Me.groupingStyle = DayViewGroupingStyle.NoGrouping
+                Return DirectCast(item, Appointment).Owner Is Me._activeOwner OrElse Me._groupingStyle = DayViewGroupingStyle.NoGrouping
             ElseIf TypeOf item Is Holiday Then
                 ' Selection of holidays with the mouse and arrow keys is supported.
                 Return True

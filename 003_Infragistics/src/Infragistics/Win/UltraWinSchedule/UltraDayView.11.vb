@@ -78,7 +78,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				' When grouped, a point outside the day area selects nothing. When ungrouped, it
 				' clamps to the first or last visible day.
-				If Me.GroupingStyle <> GroupingStyles.None Then
+				If Me.GroupingStyle <> DayViewGroupingStyle.None Then
 					If point.X < dayArea.Rect.Left OrElse point.X > dayArea.Rect.Right Then
 						Return Nothing
 					End If
@@ -96,13 +96,13 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Dim dayUIElement As Infragistics.Win.UltraWinSchedule.DayView.DayUIElement = TryCast(dayArea.ChildElements(index), Infragistics.Win.UltraWinSchedule.DayView.DayUIElement)
 					If dayUIElement IsNot Nothing AndAlso dayUIElement.IsXCoordinateInElement(point.X) Then
 						' When grouped, only days of the active owner can be selected.
-						If Me.GroupingStyle = GroupingStyles.None OrElse dayUIElement.Owner Is Me.ActiveOwner Then
+						If Me.GroupingStyle = DayViewGroupingStyle.None OrElse dayUIElement.Owner Is Me.ActiveOwner Then
 							Return Me.VisibleDays(dayUIElement.Date)
 						End If
 					End If
 				Next index
 				' An ungrouped point between day elements falls back to the last visible day.
-				If Me.GroupingStyle <> GroupingStyles.None Then
+				If Me.GroupingStyle <> DayViewGroupingStyle.None Then
 					Return Nothing
 				End If
 				Return Me.VisibleDays.LastVisibleDay
@@ -166,12 +166,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 					End If
 				End If
 
-				Me.appointmentDragData = New AppointmentDragData(Me, TryCast(item, Appointment), dragStartDateTime, dragEndDateTime, dragOwner)
+				Me._appointmentDragData = New AppointmentDragData(Me, TryCast(item, Appointment), dragStartDateTime, dragEndDateTime, dragOwner)
 				' The starting slot and date are stored so later moves can tell whether the
 				' pointer changed slot or day.
-				Me.appointmentDragData.LastTimeSlot = nearestTimeSlotElement
+				Me._appointmentDragData.LastTimeSlot = nearestTimeSlotElement
 				If dayAtPoint IsNot Nothing Then
-					Me.appointmentDragData.LastAllDayEventAreaDragDate = dayAtPoint.Date
+					Me._appointmentDragData.LastAllDayEventAreaDragDate = dayAtPoint.Date
 				End If
 				Return True
 			End If
@@ -184,18 +184,18 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Function
 		Sub OnDragMove(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnDragMove
 			If debugging Then
-				Debug.WriteLine("UltraDayView.OnDragMove " + msginfo.X.ToString() + "x" + msginfo.Y.ToString() + ": " + appointmentDragData.ToString() + _
+				Debug.WriteLine("UltraDayView.OnDragMove " + msginfo.X.ToString() + "x" + msginfo.Y.ToString() + ": " + _appointmentDragData.ToString() + _
 								 Infragistics.Win.Utilities.GetMouseButtonStateDescription(msginfo.MsgWParam))
 			End If
 
-			If Not Me.appointmentDragData Is Nothing Then
+			If Not Me._appointmentDragData Is Nothing Then
 				Me.DragAppointments(msginfo)
 				' Records that at least one move happened during this drag.
 				appointmentsWereDragged = True
 			End If
 		End Sub
 		Sub OnDragEnd(ByVal cancelled As Boolean) Implements ISelectionManager.OnDragEnd
-			If Not appointmentDragData Is Nothing Then
+			If Not _appointmentDragData Is Nothing Then
 				If cancelled Then
 					' A cancelled drag puts every dragged appointment back where it was.
 					RestoreAppointmentsToPreDragPositions()
@@ -204,10 +204,10 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' a different calendar...so update active calendar reference if necessary to avoid
 					' discrepancy of calendar owner of selected day
 					'
-					If Me.GroupingStyle <> GroupingStyles.None AndAlso _
-						Not Me.appointmentDragData.PrimaryAppointment Is Nothing AndAlso _
-						Not Me.appointmentDragData.PrimaryAppointment.Owner Is Me._activeOwner Then
-						Me.ActiveOwner = Me.appointmentDragData.PrimaryAppointment.Owner
+					If Me.GroupingStyle <> DayViewGroupingStyle.None AndAlso _
+						Not Me._appointmentDragData.PrimaryAppointment Is Nothing AndAlso _
+						Not Me._appointmentDragData.PrimaryAppointment.Owner Is Me._activeOwner Then
+						Me.ActiveOwner = Me._appointmentDragData.PrimaryAppointment.Owner
 					End If
 
 
@@ -215,7 +215,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				' Drag data is cleared before AppointmentsDragComplete fires, so a handler sees no
 				' drag in progress.
-				Me.appointmentDragData = Nothing
+				Me._appointmentDragData = Nothing
 
 				Cursor.Current = Cursors.Default
 
@@ -243,7 +243,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 						Return False
 					End If
 
-					If Me._groupingStyle <> GroupingStyles.None Then
+					If Me._groupingStyle <> DayViewGroupingStyle.None Then
 						If Not selectedTimeSlot.Owner Is Me.ActiveOwner Then
 							' we must preserve the selection of multiple time slots when the
 							' GroupingStyle is None...otherwise, block the selection
@@ -662,7 +662,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					' if displaying in the All Day Event area, don't display the time information..
 					'
-					Dim displayAppointmentInAllDayEventArea As Boolean = DisplayAppointmentInAllDayEventArea(appointment)
+					Dim displayAppointmentInAllDayEventArea As Boolean = Me.DisplayAppointmentInAllDayEventArea(appointment)
 
 					Dim printAndAppointmentCompletelyHidden As Boolean = False
 
@@ -762,8 +762,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Me.ResolveAppointmentAppearance(appointment, appearance, requestedProps)
 
 					' Adjust font to fit editor (~12pts)
-					Dim appointmentEditor As EmbeddableEditorBase = EditorInfoProvider.GetEditor(appointment)
-					Dim element As EmbeddableUIElementBase = If(appointmentEditor IsNot Nothing, appointmentEditor.ElementBeingEdited, Nothing)
+					Dim _appointmentEditor As EmbeddableEditorBase = EditorInfoProvider.GetEditor(appointment)
+					Dim element As EmbeddableUIElementBase = If(_appointmentEditor IsNot Nothing, _appointmentEditor.ElementBeingEdited, Nothing)
 					Me.InPlaceApptEditManager.EnsureFontFitsInEditor(appearance, element)
 				Else ' all-day event
 
@@ -937,16 +937,16 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				' Explicit set
 				'
-				If Me.appointmentEditor IsNot Nothing Then
-					Return Me.appointmentEditor
+				If Me._appointmentEditor IsNot Nothing Then
+					Return Me._appointmentEditor
 				End If
 
 				' Check for editor control
 				'
-				If Me.appointmentEditorControl IsNot Nothing Then
+				If Me._appointmentEditorControl IsNot Nothing Then
 					' Check for provider interface implementation
 					'
-					Dim provider As IProvidesEmbeddableEditor = TryCast(Me.appointmentEditorControl, IProvidesEmbeddableEditor)
+					Dim provider As IProvidesEmbeddableEditor = TryCast(Me._appointmentEditorControl, IProvidesEmbeddableEditor)
 					' A set editor control is expected to implement IProvidesEmbeddableEditor.
 					Return provider.Editor
 				End If
@@ -1096,19 +1096,19 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 							' Add the appointment to the collection.
 							'
-							If Me.autoCreatedAppointment IsNot Nothing AndAlso _
-								Me.autoCreatedAppointment Is appointment Then
+							If Me._autoCreatedAppointment IsNot Nothing AndAlso _
+								Me._autoCreatedAppointment Is appointment Then
 								' If the collection rejects the new appointment, Return leaves the
 								' Try early. Finally still disposes the temporary appointment,
-								' because autoCreatedAppointment was not cleared, and
+								' because _autoCreatedAppointment was not cleared, and
 								' AfterAppointmentEdited is not fired.
-								Dim newAppt As Appointment = Me.CalendarInfo.Appointments.Add(Me.autoCreatedAppointment)
+								Dim newAppt As Appointment = Me.CalendarInfo.Appointments.Add(Me._autoCreatedAppointment)
 								If newAppt Is Nothing Then
 									Return
 								End If
 								' Clearing the reference before Finally runs keeps the appointment
 								' just added to the collection from being disposed there.
-								Me.autoCreatedAppointment = Nothing
+								Me._autoCreatedAppointment = Nothing
 							End If
 							Dim e2 As AppointmentEventArgs = New AppointmentEventArgs(appointment)
 							FireEvent(DayViewEventIds.AfterAppointmentEdited, e2)
@@ -1120,21 +1120,21 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Finally
 				'Reset the temporary appointment
 				'
-				If Me.autoCreatedAppointment IsNot Nothing Then
+				If Me._autoCreatedAppointment IsNot Nothing Then
 					' Captured before Dispose below, because the range is rebuilt from these
 					' values after the temporary appointment is gone.
-					Dim oldApptStartDateTime As System.DateTime = Me.autoCreatedAppointment.StartDateTime
-					Dim oldApptEndDateTime As System.DateTime = Me.autoCreatedAppointment.EndDateTime
+					Dim oldApptStartDateTime As System.DateTime = Me._autoCreatedAppointment.StartDateTime
+					Dim oldApptEndDateTime As System.DateTime = Me._autoCreatedAppointment.EndDateTime
 					Dim tempApptDisplayedInAllDayArea As Boolean = False
 					' A temporary all-day appointment never covered time slots, so instead of
 					' restoring a slot selection, the all-day area layout is marked dirty.
-					If DisplayAppointmentInAllDayEventArea(Me.autoCreatedAppointment) Then
+					If DisplayAppointmentInAllDayEventArea(Me._autoCreatedAppointment) Then
 						tempApptDisplayedInAllDayArea = True
 						Me.AllDayEventManager.Dirty = True
 						Me.ControlUIElement.DirtyChildElements(True)
 					End If
-					Me.autoCreatedAppointment.Dispose()
-					Me.autoCreatedAppointment = Nothing
+					Me._autoCreatedAppointment.Dispose()
+					Me._autoCreatedAppointment = Nothing
 
 					If Not tempApptDisplayedInAllDayArea Then
 						' The end is moved back one second so the range ends inside the last slot

@@ -35,23 +35,23 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 ' Handlers are removed before the scroll bar is disposed, so no scroll events
                 ' reach this control during or after its disposal.
-                If Not Me.timeSlotScrollBar Is Nothing Then
-                    RemoveHandler Me.timeSlotScrollBar.Scroll, AddressOf Me.ScrollHandler
-                    RemoveHandler Me.timeSlotScrollBar.ValueChanged, AddressOf Me.ScrollValueChangedHandler
-                    Me.timeSlotScrollBar.Dispose()
-                    Me.timeSlotScrollBar = Nothing
+                If Not Me._timeSlotScrollBar Is Nothing Then
+                    RemoveHandler Me._timeSlotScrollBar.Scroll, Me.ScrollHandler
+                    RemoveHandler Me._timeSlotScrollBar.ValueChanged, Me.ScrollValueChangedHandler
+                    Me._timeSlotScrollBar.Dispose()
+                    Me._timeSlotScrollBar = Nothing
                 End If
 
-                If Not columnGroupScrollBar Is Nothing Then
-                    RemoveHandler columnGroupScrollBar.Scroll, AddressOf Me.OnColumnGroupScroll
-                    RemoveHandler columnGroupScrollBar.ValueChanged, AddressOf Me.OnColumnGroupScrollValueChanged
-                    columnGroupScrollBar.Dispose()
-                    columnGroupScrollBar = Nothing
+                If Not _columnGroupScrollBar Is Nothing Then
+                    RemoveHandler _columnGroupScrollBar.Scroll, AddressOf Me.OnColumnGroupScroll
+                    RemoveHandler _columnGroupScrollBar.ValueChanged, AddressOf Me.OnColumnGroupScrollValueChanged
+                    _columnGroupScrollBar.Dispose()
+                    _columnGroupScrollBar = Nothing
                 End If
 
-                If Not Me.reminderImage Is Nothing Then
-                    reminderImage.Dispose()
-                    reminderImage = Nothing
+                If Not Me._reminderImage Is Nothing Then
+                    _reminderImage.Dispose()
+                    _reminderImage = Nothing
                 End If
 
                 If Me._dragCursor IsNot Nothing Then
@@ -83,49 +83,49 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' reset. Resetting it afterwards therefore cannot call back into a control that is
                 ' being torn down.
                 If appearanceHolder IsNot Nothing Then
-                    RemoveHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     appearanceHolder.Reset()
                     appearanceHolder = Nothing
                 End If
 
                 If allDayEventAreaAppearanceHolder IsNot Nothing Then
-                    RemoveHandler allDayEventAreaAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler allDayEventAreaAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     allDayEventAreaAppearanceHolder.Reset()
                     allDayEventAreaAppearanceHolder = Nothing
                 End If
 
                 If editAppearanceHolder IsNot Nothing Then
-                    RemoveHandler editAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler editAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     editAppearanceHolder.Reset()
                     editAppearanceHolder = Nothing
                 End If
 
                 If nonWorkingHourTimeSlotAppearanceHolder IsNot Nothing Then
-                    RemoveHandler nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     nonWorkingHourTimeSlotAppearanceHolder.Reset()
                     nonWorkingHourTimeSlotAppearanceHolder = Nothing
                 End If
 
                 If selectedTimeSlotAppearanceHolder IsNot Nothing Then
-                    RemoveHandler selectedTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler selectedTimeSlotAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     selectedTimeSlotAppearanceHolder.Reset()
                     selectedTimeSlotAppearanceHolder = Nothing
                 End If
 
                 If selectedVisibleDayAppearanceHolder IsNot Nothing Then
-                    RemoveHandler selectedVisibleDayAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler selectedVisibleDayAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     selectedVisibleDayAppearanceHolder.Reset()
                     selectedVisibleDayAppearanceHolder = Nothing
                 End If
 
                 If workingHourTimeSlotAppearanceHolder IsNot Nothing Then
-                    RemoveHandler workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     workingHourTimeSlotAppearanceHolder.Reset()
                     workingHourTimeSlotAppearanceHolder = Nothing
                 End If
 
                 If timeSlotDescriptorAppearanceHolder IsNot Nothing Then
-                    RemoveHandler timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    RemoveHandler timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
                     timeSlotDescriptorAppearanceHolder.Reset()
                     timeSlotDescriptorAppearanceHolder = Nothing
                 End If
@@ -138,17 +138,17 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Me.defaultEditor = Nothing
                 End If
 
-                If Me.appointmentEditor IsNot Nothing Then
-                    Me.HookEditorEvents(Me.appointmentEditor, True)
-                    Me.appointmentEditor.Dispose()
-                    Me.appointmentEditor = Nothing
+                If Me._appointmentEditor IsNot Nothing Then
+                    Me.HookEditorEvents(Me._appointmentEditor, True)
+                    Me._appointmentEditor.Dispose()
+                    Me._appointmentEditor = Nothing
                 End If
 
-                If Me.appointmentEditorControl IsNot Nothing Then
-                    Dim editorProvider As IProvidesEmbeddableEditor = TryCast(Me.appointmentEditorControl, IProvidesEmbeddableEditor)
+                If Me._appointmentEditorControl IsNot Nothing Then
+                    Dim editorProvider As IProvidesEmbeddableEditor = TryCast(Me._appointmentEditorControl, IProvidesEmbeddableEditor)
                     Me.HookEditorEvents(editorProvider.Editor, True)
-                    DirectCast(Me.appointmentEditorControl, Component).Dispose()
-                    Me.appointmentEditorControl = Nothing
+                    DirectCast(Me._appointmentEditorControl, Component).Dispose()
+                    Me._appointmentEditorControl = Nothing
                 End If
 
                 If Me.currentTimeIndicatorTimer IsNot Nothing Then
@@ -277,7 +277,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' Ctrl during an appointment drag switches it to copy mode. Key down checks the Ctrl
             ' modifier, so any key pressed while Ctrl is held re-enters copy mode. Key up only
             ' leaves it when the Ctrl key itself is released.
-            If Not Me.appointmentDragData Is Nothing AndAlso _
+            If Not Me._appointmentDragData Is Nothing AndAlso _
                 e.Control Then
 
                 ' Handle the ctrl key for dragging so the user can 
@@ -339,7 +339,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             ' This is the release of Ctrl, which returns the drag to move mode and the plain drag
             ' cursor.
-            If Not Me.appointmentDragData Is Nothing AndAlso _
+            If Not Me._appointmentDragData Is Nothing AndAlso _
                 e.KeyCode = Keys.ControlKey Then
 
                 ' Handle the ctrl key for dragging so the user can 
@@ -656,7 +656,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.allDayEventAreaAppearanceHolder Is Nothing Then
                     Me.allDayEventAreaAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.allDayEventAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.allDayEventAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The collection is reassigned on every read so the holder always follows the
@@ -671,7 +671,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If Me.allDayEventAreaAppearanceHolder Is Nothing OrElse Not Me.allDayEventAreaAppearanceHolder.HasAppearance OrElse value IsNot Me.allDayEventAreaAppearanceHolder.Appearance Then
                     If Me.allDayEventAreaAppearanceHolder Is Nothing Then
                         Me.allDayEventAreaAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.allDayEventAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.allDayEventAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.allDayEventAreaAppearanceHolder.Collection = Me.Appearances
@@ -801,7 +801,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 '
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.appearanceHolder.Collection = Me.Appearances
@@ -814,7 +814,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If Me.appearanceHolder Is Nothing OrElse Not Me.appearanceHolder.HasAppearance OrElse Value IsNot Me.appearanceHolder.Appearance Then
                     If Me.appearanceHolder Is Nothing Then
                         Me.appearanceHolder = New AppearanceHolder()
-                        AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.appearanceHolder.Collection = Me.Appearances
@@ -1111,7 +1111,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public ReadOnly Property IsDraggingAppointments() As Boolean
             Get
                 ' This is true from the start of a drag until its drag data is cleared.
-                Return Not Me.appointmentDragData Is Nothing
+                Return Not Me._appointmentDragData Is Nothing
             End Get
 
         End Property
@@ -1135,7 +1135,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 '
                 If Me.editAppearanceHolder Is Nothing Then
                     Me.editAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.editAppearanceHolder.Collection = Me.Appearances
@@ -1148,7 +1148,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If Me.editAppearanceHolder Is Nothing OrElse Not Me.editAppearanceHolder.HasAppearance OrElse Value IsNot Me.editAppearanceHolder.Appearance Then
                     If Me.editAppearanceHolder Is Nothing Then
                         Me.editAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.editAppearanceHolder.Collection = Me.Appearances
@@ -1235,14 +1235,14 @@ Namespace Infragistics.Win.UltraWinSchedule
                     state = state Or UltraDayViewState.SelectingTimeSlots
                 End If
 
-                If Me.appointmentDragData IsNot Nothing Then
+                If Me._appointmentDragData IsNot Nothing Then
                     state = state Or UltraDayViewState.DraggingAppointments
                 End If
 
-                If Me.selectedTimeSlotRange IsNot Nothing Then
+                If Me._selectedTimeSlotRange IsNot Nothing Then
                     ' A range whose start or end date is DateTime.MinValue counts as no time slot
                     ' selection, so the flag is only set for a range with real dates.
-                    If Me.selectedTimeSlotRange.StartDateTime.Date > DateTime.MinValue AndAlso Me.selectedTimeSlotRange.EndDateTime.Date > DateTime.MinValue Then
+                    If Me._selectedTimeSlotRange.StartDateTime.Date > DateTime.MinValue AndAlso Me._selectedTimeSlotRange.EndDateTime.Date > DateTime.MinValue Then
                         state = state Or UltraDayViewState.TimeSlotSelected
                     End If
                 End If

@@ -22,30 +22,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Private Variables"
 
-        ''' <summary>
-        ''' Default for MinimumColumnWidth. The getter still raises reads to the colour bar width
-        ''' plus 2 when that is larger.
-        ''' </summary>
-        Private Const DefaultMinimumColumnWidth As Int32 = 20
 
-        Private _inViewColumns As InViewColumnsCollection
-        Private _preferredInViewColumnCount As Int32
-        Private _preferredInViewGroupCount As Int32
-        Private _preferredColumnWidth As Int32
 
-        Private _idleTimeBarColor As Color
 
-        Private _timeSlots As TimeSlotsCollection
-        Private _visibleDays As VisibleDaysCollection
-        Private _selectedVisibleDays As VisibleDaysCollection
-        Private _keyActionMappings As UltraDayViewKeyActionMappings
-        Private _hideTimeSlotDescriptorArea As Boolean
-        Private _scrollbarVisible As Boolean
-        Private _minimumVisibleTimeSlots As Int32
-        Private _maximumVisibleDays As Int32
-        Private _groupingStyle As DayViewGroupingStyle
-        Private _minimumColumnWidth As Int32
-        Private _showOwnerHeader As DefaultableBoolean
 
 #End Region ' Private Variables
 
@@ -539,7 +518,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     End If
 
                     Me._maximumVisibleDays = value
-                    ' Reset the visibleDays limit
+                    ' Reset the _visibleDays limit
                     Me.ReloadVisibleDays(True, True)
                     ' The column count is VisibleDays.Count times the owner count, so the column
                     ' and group scrollbar is dirtied after the days are reloaded.
@@ -711,7 +690,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 If Me.nonWorkingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.nonWorkingHourTimeSlotAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The holder is pointed at the control's current Appearances collection on every
@@ -919,7 +898,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' on first read.
                 If Me.selectedVisibleDayAppearanceHolder Is Nothing Then
                     Me.selectedVisibleDayAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.selectedVisibleDayAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.selectedVisibleDayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.selectedVisibleDayAppearanceHolder.Collection = Me.Appearances
@@ -933,7 +912,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.selectedVisibleDayAppearanceHolder Is Nothing Then
                         Me.selectedVisibleDayAppearanceHolder = New AppearanceHolder
-                        AddHandler selectedVisibleDayAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler selectedVisibleDayAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.selectedVisibleDayAppearanceHolder.Collection = Me.Appearances
@@ -991,7 +970,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' on first read.
                 If Me.selectedTimeSlotAppearanceHolder Is Nothing Then
                     Me.selectedTimeSlotAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.selectedTimeSlotAppearanceHolder.Collection = Me.Appearances
@@ -1005,7 +984,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.selectedTimeSlotAppearanceHolder Is Nothing Then
                         Me.selectedTimeSlotAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.selectedTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.selectedTimeSlotAppearanceHolder.Collection = Me.Appearances
@@ -1185,7 +1164,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' on first read.
                 If Me.timeSlotDescriptorAppearanceHolder Is Nothing Then
                     Me.timeSlotDescriptorAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.timeSlotDescriptorAppearanceHolder.Collection = Me.Appearances
@@ -1199,7 +1178,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.timeSlotDescriptorAppearanceHolder Is Nothing Then
                         Me.timeSlotDescriptorAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.timeSlotDescriptorAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.timeSlotDescriptorAppearanceHolder.Collection = Me.Appearances
@@ -1317,7 +1296,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.mainElement.VerifyChildElements(True)
                     End If
 
-                    AddHandler Me._timeSlots.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._timeSlots.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._timeSlots
@@ -1357,7 +1336,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' calendar's active day, so the column count starts at one day per owner.
                 If Me._visibleDays Is Nothing Then
                     Me._visibleDays = New VisibleDaysCollection(Me)
-                    AddHandler Me._visibleDays.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._visibleDays.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     ' make the active day be the first one when nothing is added
                     '

@@ -33,15 +33,6 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Member Variables"
 
-        Private _appointmentEditor As EmbeddableEditorBase
-        Private _appointmentEditorControl As System.Windows.Forms.Control
-        Private _additionalTimeZoneLabel As String
-        Private _currentTimeZoneLabel As String
-        Private _additionalTimeZoneVisible As Boolean
-        Private _appointmentShadowVisible As DefaultableBoolean
-        Private _additionalTimeZoneUtcOffset As System.TimeSpan
-        Private _currentTimeIndicatorVisible As DefaultableBoolean
-        Private _dayTextFormat As String
 
 #End Region 'Member Variables
 
@@ -60,7 +51,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' one.
                 If Me.workingHourTimeSlotAppearanceHolder Is Nothing Then
                     Me.workingHourTimeSlotAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 ' The collection is reassigned on every read rather than only at creation, so the
                 ' holder always resolves against the control's current Appearances.
@@ -76,7 +67,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.workingHourTimeSlotAppearanceHolder Is Nothing Then
                         Me.workingHourTimeSlotAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.workingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.workingHourTimeSlotAppearanceHolder.Collection = Me.Appearances
                     Me.workingHourTimeSlotAppearanceHolder.Appearance = value
@@ -775,7 +766,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                             ' keep these appts so that if cancel button is clicked
                             ' these appts can be removed
-                            Me.autoCreatedAppointment = appt
+                            Me._autoCreatedAppointment = appt
 
                             Me.InPlaceApptEditManager.StartEdit( _
                                 appt, _
@@ -783,9 +774,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                             ' If StartEdit did not enter edit mode, the auto-created appointment
                             ' is disposed at once. It is not left in the calendar.
-                            If Not Me.IsInEditMode AndAlso Not Me.autoCreatedAppointment Is Nothing Then
-                                Me.autoCreatedAppointment.Dispose()
-                                Me.autoCreatedAppointment = Nothing
+                            If Not Me.IsInEditMode AndAlso Not Me._autoCreatedAppointment Is Nothing Then
+                                Me._autoCreatedAppointment.Dispose()
+                                Me._autoCreatedAppointment = Nothing
                             End If
                             ' This returns True once editing was attempted on a visible day,
                             ' whether or not edit mode was entered.

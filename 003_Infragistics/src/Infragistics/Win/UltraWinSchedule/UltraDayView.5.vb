@@ -20,7 +20,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		''' </summary>
 		''' <param name="point">Point of the time slot desired.</param>
 		''' <returns>The TimeSlot or null located at the provided point.</returns>
-		Public Function GetTimeSlotFromPoint(ByVal point As Point) As TimeSlot
+		Public Overloads Function GetTimeSlotFromPoint(ByVal point As Point) As TimeSlot
 			Dim timeSlotElem As TimeSlotUIElement = Nothing
 			Dim dayViewElement As UltraDayViewUIElement = Me.UIElement
 
@@ -483,8 +483,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 				Return
 			End If
 
-			If Me.timeSlotScrollBar IsNot Nothing Then
-				Me.timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
+			If Me._timeSlotScrollBar IsNot Nothing Then
+				Me._timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
 			End If
 
 			' Rebuild the layout so the new look's appearances take effect.
@@ -694,8 +694,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Case PropertyIds.ScrollBarLook
 						' Only a replaced ScrollBarLook is pushed to the time slot scrollbar. This
 						' case never dirties the child elements.
-						If e.PropChangeInfo.Trigger Is Nothing AndAlso Not Me.timeSlotScrollBar Is Nothing Then
-							Me.timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
+						If e.PropChangeInfo.Trigger Is Nothing AndAlso Not Me._timeSlotScrollBar Is Nothing Then
+							Me._timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
 						End If
 						Exit Select
 					Case Else
@@ -897,17 +897,17 @@ Namespace Infragistics.Win.UltraWinSchedule
 		Friend Sub ConfigureTimeSlotScrollBar()
 			If Me.NeedTimeSlotScrollBar Then
 
-				If Me.timeSlotScrollBar Is Nothing Then
+				If Me._timeSlotScrollBar Is Nothing Then
 
-					Me.timeSlotScrollBar = New ScrollBarInfo(Me, _
+					Me._timeSlotScrollBar = New ScrollBarInfo(Me, _
 															 Orientation.Vertical, _
 															 Me.Appearances)
-					Me.timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
+					Me._timeSlotScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
 
-					AddHandler Me.timeSlotScrollBar.Scroll, ScrollHandler
-					AddHandler Me.timeSlotScrollBar.ValueChanged, ScrollValueChangedHandler
+					AddHandler Me._timeSlotScrollBar.Scroll, ScrollHandler
+					AddHandler Me._timeSlotScrollBar.ValueChanged, ScrollValueChangedHandler
 
-					Me.timeSlotScrollBar.SmallChange = 1
+					Me._timeSlotScrollBar.SmallChange = 1
 					' A new scrollbar is flagged so its metrics are set up in this same call.
 					Me.ResetTimeSlotScrollbarMetrics()
 
@@ -916,7 +916,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If Me._resetTimeSlotScrollBarMetrics Then
 					' We don't want to include first hour for determining the page size.
 					Dim largeChange As Integer = Me.TotalVisibleTimeSlots
-					Me.timeSlotScrollBar.LargeChange = largeChange
+					Me._timeSlotScrollBar.LargeChange = largeChange
 
 					' Set the maximum of the scroll bar equal to the largest
 					' value for the first visible time slot index
@@ -925,7 +925,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' The maximum is the largest allowed first visible index, not the slot count.
 					Dim maximum As Integer = Me.LargestAllowableFirstVisibleTimeSlotIndex
 
-					Me.timeSlotScrollBar.Initialize(0, maximum, smallChange, Me.timeSlotScrollBar.LargeChange)
+					Me._timeSlotScrollBar.Initialize(0, maximum, smallChange, Me._timeSlotScrollBar.LargeChange)
 
 					' When the user resizes the control so that more time slots can fit into the control or when a different
 					' time slot interval has been selected then less time slots are available to view and the 
@@ -936,19 +936,19 @@ Namespace Infragistics.Win.UltraWinSchedule
 						Me.FirstVisibleTimeSlotIndex = Me.LargestAllowableFirstVisibleTimeSlotIndex
 					End If
 
-					Me.timeSlotScrollBar.Value = Me.FirstVisibleTimeSlotIndex
+					Me._timeSlotScrollBar.Value = Me.FirstVisibleTimeSlotIndex
 					Me._resetTimeSlotScrollBarMetrics = False
 				End If
 			Else
-				If Not Me.timeSlotScrollBar Is Nothing Then
+				If Not Me._timeSlotScrollBar Is Nothing Then
 					' Handlers are detached before disposal, so a disposed scrollbar cannot call
 					' back into this control.
-					RemoveHandler Me.timeSlotScrollBar.Scroll, ScrollHandler
-					RemoveHandler Me.timeSlotScrollBar.ValueChanged, ScrollValueChangedHandler
+					RemoveHandler Me._timeSlotScrollBar.Scroll, ScrollHandler
+					RemoveHandler Me._timeSlotScrollBar.ValueChanged, ScrollValueChangedHandler
 
-					' set the timeSlotScrollBar to null
-					Me.timeSlotScrollBar.Dispose()
-					Me.timeSlotScrollBar = Nothing
+					' set the _timeSlotScrollBar to null
+					Me._timeSlotScrollBar.Dispose()
+					Me._timeSlotScrollBar = Nothing
 				End If
 			End If
 		End Sub
@@ -960,17 +960,17 @@ Namespace Infragistics.Win.UltraWinSchedule
 		Friend Sub ConfigureColumnGroupScrollBar()
 			If Me.NeedColumnGroupScrollBar Then
 
-				If Me.columnGroupScrollBar Is Nothing Then
+				If Me._columnGroupScrollBar Is Nothing Then
 
-					Me.columnGroupScrollBar = New ScrollBarInfo(Me, _
+					Me._columnGroupScrollBar = New ScrollBarInfo(Me, _
 																Orientation.Horizontal, _
 																Me.Appearances)
-					Me.columnGroupScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
+					Me._columnGroupScrollBar.ScrollBarLook = Me.CalendarLook.ScrollBarLook
 
-					AddHandler Me.columnGroupScrollBar.Scroll, AddressOf OnColumnGroupScroll
-					AddHandler Me.columnGroupScrollBar.ValueChanged, AddressOf OnColumnGroupScrollValueChanged
+					AddHandler Me._columnGroupScrollBar.Scroll, AddressOf OnColumnGroupScroll
+					AddHandler Me._columnGroupScrollBar.ValueChanged, AddressOf OnColumnGroupScrollValueChanged
 
-					Me.columnGroupScrollBar.SmallChange = 1
+					Me._columnGroupScrollBar.SmallChange = 1
 					Me.ResetColumnGroupScrollbarMetrics()
 				End If
 
@@ -1002,21 +1002,21 @@ Namespace Infragistics.Win.UltraWinSchedule
 							Exit Select
 					End Select
 
-					Me.columnGroupScrollBar.Initialize(0, maximum, 1, largeChange)
-					Me.columnGroupScrollBar.Value = value
+					Me._columnGroupScrollBar.Initialize(0, maximum, 1, largeChange)
+					Me._columnGroupScrollBar.Value = value
 
 					Me._resetColumnGroupScrollBarMetrics = False
 				End If
 			Else
-				If Not Me.columnGroupScrollBar Is Nothing Then
+				If Not Me._columnGroupScrollBar Is Nothing Then
 					' RemoveHandler with AddressOf matches the delegate added above by target and
 					' method.
-					RemoveHandler Me.columnGroupScrollBar.Scroll, AddressOf OnColumnGroupScroll
-					RemoveHandler Me.columnGroupScrollBar.ValueChanged, AddressOf OnColumnGroupScrollValueChanged
+					RemoveHandler Me._columnGroupScrollBar.Scroll, AddressOf OnColumnGroupScroll
+					RemoveHandler Me._columnGroupScrollBar.ValueChanged, AddressOf OnColumnGroupScrollValueChanged
 
-					' set the columnGroupScrollBar to null
-					Me.columnGroupScrollBar.Dispose()
-					Me.columnGroupScrollBar = Nothing
+					' set the _columnGroupScrollBar to null
+					Me._columnGroupScrollBar.Dispose()
+					Me._columnGroupScrollBar = Nothing
 				End If
 			End If
 		End Sub

@@ -26,11 +26,9 @@ Partial Public Class UltraDayView
 
 	' A reference for tracking appointments being dragged.
 	'
-	Private appointmentDragData As AppointmentDragData
 
 	' Used to track the selected time slot for the control
 	'
-	Private selectedTimeSlotRange As SelectedTimeSlotRange
 
 	' Used to display the tooltips for AllDayEvents
 	'
@@ -276,7 +274,7 @@ Partial Public Class UltraDayView
 	Friend Sub DisplayAppointmentToolTip(ByVal appointment As Appointment, ByVal displayRect As Rectangle)
 		' Don't show the tooltip while appointments are being dragged.
 		'
-		If Not Me.appointmentDragData Is Nothing Then
+		If Not Me._appointmentDragData Is Nothing Then
 			Return
 		End If
 
@@ -791,16 +789,16 @@ Partial Public Class UltraDayView
 	' collection is released so that it gets recreated, for example when the FormatInfo changes.
 	' 
 	Private Sub DirtyTimeSlots(ByVal recreateTimeSlotsCollection As Boolean)
-		If Me.timeSlotsField IsNot Nothing Then
+		If Me._timeSlots IsNot Nothing Then
 			If recreateTimeSlotsCollection Then
 				' The handler is removed before the collection is released, so the old collection
 				' no longer calls into this control.
-				RemoveHandler Me.timeSlotsField.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
-				Me.timeSlotsField = Nothing
+				RemoveHandler Me._timeSlots.SubObjectPropChanged, SubObjectPropChangeHandler
+				Me._timeSlots = Nothing
 
 				' The additional time zone collection is dropped together with the main one so
 				' both are rebuilt from the same settings.
-				Me.timeSlotsAdditionalTimeZone = Nothing
+				Me._timeSlotsAdditionalTimeZone = Nothing
 			End If
 		End If
 
@@ -863,8 +861,8 @@ Partial Public Class UltraDayView
 		' Remove any selected time slot ranges.
 		'
 		If clearTimeSlotSelections Then
-			If Not Me.selectedTimeSlotRange Is Nothing Then
-				Me.selectedTimeSlotRange = Nothing
+			If Not Me._selectedTimeSlotRange Is Nothing Then
+				Me._selectedTimeSlotRange = Nothing
 
 				If repaint Then
 					Me.InvalidateDayArea(False)
@@ -1075,14 +1073,14 @@ Partial Public Class UltraDayView
 
 		' Don't allow dragging into a locked owner.
 		' 
-		If Me.groupingStyle <> DayViewGroupingStyle.None AndAlso _
+		If Me._groupingStyle <> DayViewGroupingStyle.None AndAlso _
 			Not dayElement.Owner Is Nothing AndAlso dayElement.Owner.Locked Then
 			Return
 		End If
 
 		' Set the flag to false so subsequent drags don't get blocked.
 		'
-		Me.appointmentDragData.ReceivedInitialTimeSlotDrag = False
+		Me._appointmentDragData.ReceivedInitialTimeSlotDrag = False
 
 		' Holds the actual appointment from the selected appointments.
 		'
@@ -1096,8 +1094,8 @@ Partial Public Class UltraDayView
 
 		' If the appointments are still over the same date, only their owner may change.
 		'
-		If Me.appointmentDragData.LastAllDayEventAreaDragDate.Date = dayElement.Date Then
-			If Me.groupingStyle <> DayViewGroupingStyle.None Then
+		If Me._appointmentDragData.LastAllDayEventAreaDragDate.Date = dayElement.Date Then
+			If Me._groupingStyle <> DayViewGroupingStyle.None Then
 				args = New CancelableAppointmentsEventArgs(Me.CalendarInfo.SelectedAppointments.SelectedAppointmentsArray)
 				Me.FireEvent(DayViewEventIds.BeforeAppointmentsMoved, args)
 				' The handler can cancel the move or end the drag state, and either stops it here.
@@ -1143,7 +1141,7 @@ Partial Public Class UltraDayView
 			' When the appointments are dragged back onto the date, owner and range they
 			' came from, they get their original values back.
 			'
-			Dim restoreOriginal As Boolean = (dropDate = Me.appointmentDragData.OriginStartDateTime AndAlso dayElement.Owner Is Me.appointmentDragData.OriginOwner AndAlso UltraCalendarInfo.ForceLatestTimeOfDay(dropDate) = Me.appointmentDragData.OriginEndDateTime)
+			Dim restoreOriginal As Boolean = (dropDate = Me._appointmentDragData.OriginStartDateTime AndAlso dayElement.Owner Is Me._appointmentDragData.OriginOwner AndAlso UltraCalendarInfo.ForceLatestTimeOfDay(dropDate) = Me._appointmentDragData.OriginEndDateTime)
 
 			Dim displayInAllDayEventArea As Boolean
 			Dim dayOffset As TimeSpan
@@ -1162,7 +1160,7 @@ Partial Public Class UltraDayView
 					Continue For
 				End If
 
-				movementInfo = Me.appointmentDragData.GetAppointmentInfo(appt)
+				movementInfo = Me._appointmentDragData.GetAppointmentInfo(appt)
 
 				If restoreOriginal Then
 					appt.StartDateTime = movementInfo.OriginalStartDateTime
@@ -1174,7 +1172,7 @@ Partial Public Class UltraDayView
 				Else
 					' If we are switching between owners, then set the owner accordingly.
 					'
-					If Me.groupingStyle <> DayViewGroupingStyle.None Then
+					If Me._groupingStyle <> DayViewGroupingStyle.None Then
 						appt.Owner = dayElement.Owner
 					End If
 
@@ -1184,7 +1182,7 @@ Partial Public Class UltraDayView
 						' Move the appointment by whole days, keeping its distance in days
 						' from the appointment the drag started with.
 						'
-						dayOffset = Me.appointmentDragData.OriginStartDateTime.Date.Subtract(movementInfo.OriginalStartDateTime.Date)
+						dayOffset = Me._appointmentDragData.OriginStartDateTime.Date.Subtract(movementInfo.OriginalStartDateTime.Date)
 						newStartDate = dropDate.Subtract(dayOffset)
 						' The shift is measured from the current start date, not the original one.
 						' Repeated drag messages over the same day therefore give a zero offset
@@ -1203,7 +1201,7 @@ Partial Public Class UltraDayView
 							appt.AllDayEvent = True
 							' Here newStart has no time of day. It is the drop date minus whole
 							' days, so the new all-day event starts at midnight.
-							originDayOffset = Me.appointmentDragData.OriginStartDateTime.Date.Subtract(movementInfo.OriginalStartDateTime.Date)
+							originDayOffset = Me._appointmentDragData.OriginStartDateTime.Date.Subtract(movementInfo.OriginalStartDateTime.Date)
 							newStart = dropDate.Subtract(originDayOffset)
 						End If
 
@@ -1243,11 +1241,11 @@ Partial Public Class UltraDayView
 
 		' Store the date into the reference.
 		'
-		Me.appointmentDragData.LastAllDayEventAreaDragDate = dayElement.Date
+		Me._appointmentDragData.LastAllDayEventAreaDragDate = dayElement.Date
 
 		' Setup helper reference.
 		'
-		Dim lastDragDayElement As DayView.DayUIElement = TryCast(Me.appointmentDragData.LastTimeSlot.GetAncestor(GetType(DayView.DayUIElement)), DayView.DayUIElement)
+		Dim lastDragDayElement As DayView.DayUIElement = TryCast(Me._appointmentDragData.LastTimeSlot.GetAncestor(GetType(DayView.DayUIElement)), DayView.DayUIElement)
 
 		If lastDragDayElement.Date <> dayElement.Date Then
 			Dim timeSlotElement As DayView.TimeSlotUIElement = Nothing
@@ -1264,8 +1262,8 @@ Partial Public Class UltraDayView
 				' Use the timeslotIndex of the last timeslot so that the appointment is
 				' placed at the time the mouse is currently over.
 				'
-				If Not timeSlotElement Is Nothing AndAlso timeSlotElement.TimeSlotIndex = Me.appointmentDragData.LastTimeSlot.TimeSlotIndex Then
-					Me.appointmentDragData.LastTimeSlot = timeSlotElement
+				If Not timeSlotElement Is Nothing AndAlso timeSlotElement.TimeSlotIndex = Me._appointmentDragData.LastTimeSlot.TimeSlotIndex Then
+					Me._appointmentDragData.LastTimeSlot = timeSlotElement
 					Exit For
 				End If
 			Next i
@@ -1317,7 +1315,7 @@ Partial Public Class UltraDayView
 
 	Private Function GetOwnerIndex(ByVal owner As Owner) As Integer
 		' Without grouping every owner maps to index 0.
-		If DayViewGroupingStyle.None = Me.groupingStyle Then
+		If DayViewGroupingStyle.None = Me._groupingStyle Then
 			Return 0
 		End If
 

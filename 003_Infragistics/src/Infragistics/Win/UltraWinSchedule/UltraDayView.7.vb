@@ -695,7 +695,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' The index is set one below the target column because the increment after this
                 ' block adds one. With 6 logical columns: no grouping gives 4 and then 5. With 3
                 ' owners, 6 - 4 = 2 and then 3. With 3 visible days, 6 - 4 = 2 and then 3.
-                Select Case Me.groupingStyle
+                Select Case Me._groupingStyle
                     Case DayViewGroupingStyle.NoGrouping
                         ' Next day of next logical owner
                         currentColumnIndex = Me.LogicalColumnCount - 2
@@ -712,7 +712,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Dim newDate As Date = Me.GetDateAtLogicalColumn(currentColumnIndex)
             ' The owner changes only when columns are grouped. Without grouping, the active owner
             ' is kept.
-            If Me.groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
+            If Me._groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
                 Me.ActiveOwner = newOwner
             End If
             Me.EnsureColumnInView(newDate, Me.ActiveOwner, False)
@@ -749,7 +749,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' The index is set one above the target because the decrement after this block
                 ' subtracts one. No grouping lands on 0. With 3 owners it lands on 2. With 3
                 ' visible days it lands on 2.
-                Select Case Me.groupingStyle
+                Select Case Me._groupingStyle
                     Case DayViewGroupingStyle.NoGrouping
                         ' Previous day of prev logical owner
                         currentColumnIndex = 1
@@ -764,7 +764,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             currentColumnIndex -= 1
             Dim newOwner As Owner = Me.GetOwnerAtLogicalColumn(currentColumnIndex)
             Dim newDate As Date = Me.GetDateAtLogicalColumn(currentColumnIndex)
-            If Me.groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
+            If Me._groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
                 Me.ActiveOwner = newOwner
             End If
             Me.EnsureColumnInView(newDate, Me.ActiveOwner, False)
@@ -796,7 +796,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Return False
                 End If
 
-                Select Case Me.groupingStyle
+                Select Case Me._groupingStyle
                     Case DayViewGroupingStyle.NoGrouping
                         ' Next day of next logical owner
                         currentColumnIndex = Me.LogicalColumnCount - 2
@@ -815,7 +815,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' range.
             Dim days As Integer = newDate.Subtract(dateToFind).Days
 
-            If Me.groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
+            If Me._groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso newOwner IsNot currentActiveOwner Then
                 Me.ActiveOwner = newOwner
             End If
 

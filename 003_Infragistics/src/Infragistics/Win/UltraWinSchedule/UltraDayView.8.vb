@@ -32,8 +32,6 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Private Variables"
 		' Area scrolling
-		Private _groupScrollPosition As Integer
-		Private _columnScrollPosition As Integer
 
 		' SelectedTimeSlotRange member variables
 
@@ -80,7 +78,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 					' Well...the calendar was scrolled back
 					'
-					Select Case Me.groupingStyle
+					Select Case Me._groupingStyle
 
 						Case DayViewGroupingStyle.NoGrouping
 							' Each value is the column that the decrement below steps back from,
@@ -108,7 +106,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' that case the range is unchanged and no selection event fires.
 			dayOffset = targetDate.Subtract(sourceDate).Days
 
-			If Me.groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso _
+			If Me._groupingStyle <> DayViewGroupingStyle.NoGrouping AndAlso _
 				newActiveOwner IsNot sourceOwner Then
 				' The owner only changes with grouping; without grouping, every column shows the
 				' same owner.
@@ -187,13 +185,13 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' Verify that the duplicated appointment state matches the state
 			' of the control key.
 			'
-			If Me.appointmentDragData IsNot Nothing Then
+			If Me._appointmentDragData IsNot Nothing Then
 
 				If down Then
 
 					' If we already have duplicated appointments, get outta here.
 					'
-					If Me.appointmentDragData.DuplicatedAppointments.Count > 0 Then
+					If Me._appointmentDragData.DuplicatedAppointments.Count > 0 Then
 						Return
 					End If
 
@@ -215,7 +213,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 							' The values recorded when the drag began are written onto the copy,
 							' so it sits where the original was. Without a matching record, the
 							' copy keeps the values it was cloned with.
-							For Each o As Object In Me.appointmentDragData.HoldAppointmentInfo
+							For Each o As Object In Me._appointmentDragData.HoldAppointmentInfo
 								info = CType(o, AppointmentInfo)
 
 								If info.Appt.IsSameAppointment(appt) Then
@@ -229,7 +227,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 							' Each copy goes into both lists, so the release branch removes
 							' exactly these from Appointments.
-							Me.appointmentDragData.DuplicatedAppointments.Add(newAppt)
+							Me._appointmentDragData.DuplicatedAppointments.Add(newAppt)
 							Me.CalendarInfo.Appointments.Add(newAppt)
 						End If
 					Next
@@ -238,7 +236,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' If duplicated appointment collection is empty
 					' do nothing.
 					'
-					If Me.appointmentDragData.DuplicatedAppointments.Count < 1 Then
+					If Me._appointmentDragData.DuplicatedAppointments.Count < 1 Then
 						Return
 					End If
 
@@ -246,12 +244,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 					' the appointments collection.
 					'
 					Dim oAppt As Object
-					For Each oAppt In Me.appointmentDragData.DuplicatedAppointments
+					For Each oAppt In Me._appointmentDragData.DuplicatedAppointments
 						Me.CalendarInfo.Appointments.Remove(CType(oAppt, Appointment))
 					Next
 
 					' Clearing the list lets the next Ctrl press create fresh copies.
-					Me.appointmentDragData.DuplicatedAppointments.Clear()
+					Me._appointmentDragData.DuplicatedAppointments.Clear()
 				End If
 
 			End If
@@ -401,7 +399,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Sub
 
 		''' <summary>
-		''' This requires appointmentDragData from the current drag. Copies are removed first. Then
+		''' This requires _appointmentDragData from the current drag. Copies are removed first. Then
 		''' each unlocked selected appointment gets back the start, end, all-day flag and owner
 		''' recorded when the drag began; locked ones are left as they are.
 		''' </summary>
@@ -423,7 +421,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				appt = TryCast(obj, Appointment)
 
 				If Not appt.LockedResolved Then
-					info = Me.appointmentDragData.GetAppointmentInfo(appt)
+					info = Me._appointmentDragData.GetAppointmentInfo(appt)
 
 					appt.StartDateTime = info.OriginalStartDateTime
 					appt.EndDateTime = info.OriginalEndDateTime
@@ -497,7 +495,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' grouping style is 'NoGrouping', simply get the DayAreaUIElement
 			' root.
 			'
-			If Me.groupingStyle <> DayViewGroupingStyle.NoGrouping Then
+			If Me._groupingStyle <> DayViewGroupingStyle.NoGrouping Then
 				' Grouped layouts nest days inside group elements. Nothing is returned while no
 				' MainUIElement exists.
 				Dim mainUIElem As DayView.MainUIElement = TryCast(Me.ControlUIElement.GetDescendant(GetType(DayView.MainUIElement)), DayView.MainUIElement)
@@ -515,7 +513,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 						' With DateWithinOwner each group is one owner, so the owner picks the
 						' group. Otherwise each group is one date, matched against targetDate as
 						' passed, time part included, unlike the day match below.
-						If groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
+						If _groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
 							' Added owner to filter properly
 							If Not groupElem.FirstColumnOwner Is owner Then
 								Continue For
@@ -550,7 +548,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				' The owner is checked only for OwnerWithinDate, where one group holds a day
 				' element per owner.
-				If Not dayElem Is Nothing AndAlso (Me.groupingStyle <> DayViewGroupingStyle.OwnerWithinDate OrElse _
+				If Not dayElem Is Nothing AndAlso (Me._groupingStyle <> DayViewGroupingStyle.OwnerWithinDate OrElse _
 					dayElem.Owner Is owner) Then
 					If dayElem.Date = targetDate.Date Then
 
@@ -624,7 +622,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				' Determine what position to use based on the grouping styles.
 				'
-				Select Case Me.groupingStyle
+				Select Case Me._groupingStyle
 
 					' With no grouping or with DateWithinOwner, days scroll by column; with
 					' OwnerWithinDate each date is a group, so the group position is used. The
@@ -678,7 +676,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 						End If
 
 					Else
-						If Me.groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
+						If Me._groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
 							Me.GroupScrollPosition += 1
 						Else
 							Me.ColumnScrollPosition += 1
@@ -698,7 +696,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 						End If
 
 					Else
-						If Me.groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
+						If Me._groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
 							Me.GroupScrollPosition -= 1
 						Else
 							Me.ColumnScrollPosition -= 1

@@ -16,10 +16,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region " Member Variables "
 
-        Private timeSlotInterval As TimeSlotInterval
-        Private _columnGroupScrollBar As ScrollBarInfo
 
-        Private _autoCreatedAppointment As Appointment
 
         ''' <summary>
         ''' Used by HeadingAreaHeight in place of the actual all-day area height when the minimum
@@ -416,12 +413,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             ' Bold-ize the day heading if grouping style is OwnerWithinDate.
             '
-            If Me.groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
+            If Me._groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
                 If 0 <> (requestedProps And AppearancePropFlags.FontBold) AndAlso Not appearance.HasPropertyBeenSet(AppearancePropFlags.FontBold) Then
                     appearance.FontData.Bold = DefaultableBoolean.True
                     requestedProps = requestedProps And Not (AppearancePropFlags.FontBold)
                 End If
-            ElseIf Me.groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
+            ElseIf Me._groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
                 ' Remove the FontBold. The header element control will handle making it Bold.
                 requestedProps = requestedProps And Not AppearancePropFlags.FontBold
             End If
@@ -504,12 +501,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             ' Bold-ize the owner heading if grouping style is DateWithinOwner.
             '
-            If Me.groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
+            If Me._groupingStyle = DayViewGroupingStyle.DateWithinOwner Then
                 If 0 <> (requestedProps And AppearancePropFlags.FontBold) AndAlso Not appearance.HasPropertyBeenSet(AppearancePropFlags.FontBold) Then
                     appearance.FontData.Bold = DefaultableBoolean.True
                     requestedProps = requestedProps And Not (AppearancePropFlags.FontBold)
                 End If
-            ElseIf Me.groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
+            ElseIf Me._groupingStyle = DayViewGroupingStyle.OwnerWithinDate Then
                 ' Remove the FontBold. The header element control will handle making it Bold.
                 requestedProps = requestedProps And Not AppearancePropFlags.FontBold
             End If
@@ -590,7 +587,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 ' Returns False whenever grouping is disabled or there is no active owner.
                 ' Otherwise it returns the active owner's Locked value.
-                If DayViewGroupingStyle.Disabled = Me.groupingStyle Then
+                If DayViewGroupingStyle.Disabled = Me._groupingStyle Then
                     Return False
                 End If
 
@@ -866,7 +863,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 ' Integer division truncates, so an interval that does not divide 60 evenly gives
                 ' a rounded-down count. A zero value would throw.
-                Return 60 \ CInt(Me.timeSlotInterval)
+                Return 60 \ CInt(Me._timeSlotInterval)
             End Get
         End Property
 

@@ -55,28 +55,28 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private firstVisibleDaySelected As VisibleDay
         Private lastVisibleDaySelected As VisibleDay
 
-        Private groupScrollPosition As Integer
-        Private columnScrollPosition As Integer
+        Private _groupScrollPosition As Integer
+        Private _columnScrollPosition As Integer
 
         ' 7/25/06 - UWS406
-        Private activeOwner As Owner
+        Private _activeOwner As Owner
 
-        Private inViewColumns As InViewColumnsCollection
+        Private _inViewColumns As InViewColumnsCollection
 
         ' 10/6/06 - UWS496
-        Private preferredInViewColumnCount As Integer
+        Private _preferredInViewColumnCount As Integer
 
         ' 1/18/07 - BR19537
-        Private preferredInViewGroupCount As Integer
+        Private _preferredInViewGroupCount As Integer
 
 
         ' 2/12/04 UWS411
         '
-        Private preferredColumnWidth As Integer
+        Private _preferredColumnWidth As Integer
 
         ' 6/1/04 UWS479
         ' 
-        Private minimumHeadingAreaHeight As Integer
+        Private _minimumHeadingAreaHeight As Integer
 
         ''' <summary>
         ''' Being Shared and ReadOnly, this holds one value for every UltraDayView. Only a Shared
@@ -85,7 +85,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private Shared ReadOnly defaultShowEditorButtons As ShowEditorButtons
 
         Private mainElement As Infragistics.Win.UltraWinSchedule.DayView.UltraDayViewUIElement = Nothing
-        Private borderStyle As UIElementBorderStyle = UIElementBorderStyle.Default
+        Private _borderStyle As UIElementBorderStyle = UIElementBorderStyle.Default
         Private appearanceHolder As AppearanceHolder = Nothing
         Private allDayEventAreaAppearanceHolder As AppearanceHolder = Nothing
         Private editAppearanceHolder As AppearanceHolder = Nothing
@@ -94,33 +94,33 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private selectedVisibleDayAppearanceHolder As AppearanceHolder = Nothing
         Private selectedTimeSlotAppearanceHolder As AppearanceHolder = Nothing
         Private timeSlotDescriptorAppearanceHolder As AppearanceHolder = Nothing
-        Private idleTimeBarColor As System.Drawing.Color = System.Drawing.Color.White
-        Private timeSlots As TimeSlotsCollection = Nothing
-        Private firstVisibleTimeSlotIndex As Integer = 0
+        Private _idleTimeBarColor As System.Drawing.Color = System.Drawing.Color.White
+        Private _timeSlots As TimeSlotsCollection = Nothing
+        Private _firstVisibleTimeSlotIndex As Integer = 0
         Private _timeSlotInterval As TimeSlotInterval = Infragistics.Win.UltraWinSchedule.TimeSlotInterval.FifteenMinutes
-        Private timeSlotHeight As Integer = 0
+        Private _timeSlotHeight As Integer = 0
         Private timeSlotHeightDirty As Boolean = True
         Private inTimeSlotHeight_get As Boolean = False
         Private _timeSlotDescriptorAreaMetrics As TimeSlotDescriptorAreaMetrics = Nothing
         Private dayHeaderHeightDirty As Boolean = True
-        Private visibleDays As VisibleDaysCollection = Nothing
-        Private selectedVisibleDays As VisibleDaysCollection = Nothing
-        Private timeSlotScrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo = Nothing
-        Private resetTimeSlotScrollBarMetrics As Boolean = True
-        Private resetColumnGroupScrollBarMetrics As Boolean = True
-        Private columnGroupScrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo = Nothing
+        Private _visibleDays As VisibleDaysCollection = Nothing
+        Private _selectedVisibleDays As VisibleDaysCollection = Nothing
+        Private _timeSlotScrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo = Nothing
+        Private _resetTimeSlotScrollBarMetrics As Boolean = True
+        Private _resetColumnGroupScrollBarMetrics As Boolean = True
+        Private _columnGroupScrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo = Nothing
         Private _calendarInfoChangedEventHandler As CalendarInfoChangedEventHandler = Nothing
         Private _calendarLookChangedEventHandler As CalendarLookChangedEventHandler = Nothing
-        Private reminderImage As System.Drawing.Image = Nothing
-        Private moreItemsUpImage As System.Drawing.Image = Nothing
-        Private moreItemsDownImage As System.Drawing.Image = Nothing
-        Private dragCursor As System.Windows.Forms.Cursor = Nothing
-        Private dragPlusCursor As System.Windows.Forms.Cursor = Nothing
-        Private showMoreItemsUpIndicator As Boolean = False
-        Private showMoreItemsDownIndicator As Boolean = False
-        Private autoAppointmentDialog As Boolean = True
-        Private autoAppointmentCreate As Boolean = False
-        Private autoCreatedAppointment As Appointment = Nothing
+        Private _reminderImage As System.Drawing.Image = Nothing
+        Private _moreItemsUpImage As System.Drawing.Image = Nothing
+        Private _moreItemsDownImage As System.Drawing.Image = Nothing
+        Private _dragCursor As System.Windows.Forms.Cursor = Nothing
+        Private _dragPlusCursor As System.Windows.Forms.Cursor = Nothing
+        Private _showMoreItemsUpIndicator As Boolean = False
+        Private _showMoreItemsDownIndicator As Boolean = False
+        Private _autoAppointmentDialog As Boolean = True
+        Private _autoAppointmentCreate As Boolean = False
+        Private _autoCreatedAppointment As Appointment = Nothing
         Private _eventManager As DayViewEventManager = Nothing
         Private _allDayEventManager As AllDayEventManager = Nothing
         Private apptResizeData As AppointmentResizeData = Nothing
@@ -134,18 +134,18 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private holidayPivot As Holiday = Nothing
         Private selectAppointmentReceived As Boolean = False
         Private appointmentsWereDragged As Boolean = False
-        Private doubleClickReceived As Boolean = False
+        Private _doubleClickReceived As Boolean = False
         Private _toolTip As ToolTip = Nothing
         Private _inPlaceApptEditManager As InPlaceApptEditManager = Nothing
-        Private keyActionMappings As UltraDayViewKeyActionMappings = Nothing
+        Private _keyActionMappings As UltraDayViewKeyActionMappings = Nothing
         Private selectedDaysChangeTriggeredInternally As Boolean = False
-        Private hideTimeSlotDescriptorArea As Boolean = False
-        Private scrollbarVisible As Boolean = True
+        Private _hideTimeSlotDescriptorArea As Boolean = False
+        Private _scrollbarVisible As Boolean = True
         Private initializing As Boolean = False
-        Private minimumVisibleTimeSlots As Integer = 0
+        Private _minimumVisibleTimeSlots As Integer = 0
         Private isInitializingComponent As Boolean = False
         Private defaultEditor As EmbeddableEditorBase = Nothing
-        Private embeddableEditorOwner As UltraScheduleControlBaseEmbeddableEditorOwner = Nothing
+        Private _embeddableEditorOwner As UltraScheduleControlBaseEmbeddableEditorOwner = Nothing
         Friend editModeActivity As IEditableActivity = Nothing
         ''' <summary>
         ''' This is evaluated once, at construction, from the local clock. Nothing shown here moves
@@ -153,8 +153,8 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' </summary>
         Friend childElementsPositioningDate As DateTime = DateTime.Today
         Friend activityEnteringEditMode As IEditableActivity = Nothing
-        Private appointmentEditor As EmbeddableEditorBase = Nothing
-        Private appointmentEditorControl As System.Windows.Forms.Control = Nothing
+        Private _appointmentEditor As EmbeddableEditorBase = Nothing
+        Private _appointmentEditorControl As System.Windows.Forms.Control = Nothing
         Private appointmentEditorControlName As String = Nothing
         ''' <summary>
         ''' Shared fields are initialized before any instance is built, so this copy picks up
@@ -163,38 +163,38 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private _showEditorButtons As ShowEditorButtons = defaultShowEditorButtons
         Private isInBeforeExitEditMode As Boolean = False
         Private calculatedTimeSlotHeight As Integer = 0
-        Private additionalTimeZoneLabel As String = String.Empty
-        Private currentTimeZoneLabel As String = String.Empty
-        Private additionalTimeZoneVisible As Boolean = False
-        Private appointmentShadowVisible As DefaultableBoolean = DefaultableBoolean.Default
-        Private additionalTimeZoneUtcOffset As TimeSpan = TimeSpan.Zero
+        Private _additionalTimeZoneLabel As String = String.Empty
+        Private _currentTimeZoneLabel As String = String.Empty
+        Private _additionalTimeZoneVisible As Boolean = False
+        Private _appointmentShadowVisible As DefaultableBoolean = DefaultableBoolean.Default
+        Private _additionalTimeZoneUtcOffset As TimeSpan = TimeSpan.Zero
         Private currentTimeIndicatorTimer As System.Windows.Forms.Timer = Nothing
-        Private currentTimeIndicatorVisible As DefaultableBoolean = DefaultableBoolean.Default
-        Private dayTextFormat As String = String.Empty
-        Private dayHeaderHeightMinimum As Integer = 0
-        Private ownerHeaderHeight As Integer = 0
+        Private _currentTimeIndicatorVisible As DefaultableBoolean = DefaultableBoolean.Default
+        Private _dayTextFormat As String = String.Empty
+        Private _dayHeaderHeightMinimum As Integer = 0
+        Private _ownerHeaderHeight As Integer = 0
         Private ownerHeaderHeightVersion As Integer = 0
-        Private maximumVisibleDays As Integer = 0
+        Private _maximumVisibleDays As Integer = 0
         Private _timeSlotDescriptorLabelStyle As TimeSlotDescriptorLabelStyle = Infragistics.Win.UltraWinSchedule.TimeSlotDescriptorLabelStyle.Default
-        Private allowColumnResizing As DefaultableBoolean = DefaultableBoolean.Default
-        Private columnScrolling As DayViewColumnScrolling = DayViewColumnScrolling.Default
-        Private groupingStyle As DayViewGroupingStyle = DayViewGroupingStyle.NoGrouping
-        Private minimumColumnWidth As Integer = DefaultMinimumColumnWidth
-        Private showOwnerHeader As DefaultableBoolean = DefaultableBoolean.Default
-        Private needColumnGroupScrollbar As Boolean = False
-        Private minimumTimeSlotHeight As Integer = 0
-        Private showDayHeader As Boolean = True
+        Private _allowColumnResizing As DefaultableBoolean = DefaultableBoolean.Default
+        Private _columnScrolling As DayViewColumnScrolling = DayViewColumnScrolling.Default
+        Private _groupingStyle As DayViewGroupingStyle = DayViewGroupingStyle.NoGrouping
+        Private _minimumColumnWidth As Integer = DefaultMinimumColumnWidth
+        Private _showOwnerHeader As DefaultableBoolean = DefaultableBoolean.Default
+        Private _needColumnGroupScrollbar As Boolean = False
+        Private _minimumTimeSlotHeight As Integer = 0
+        Private _showDayHeader As Boolean = True
         Friend allDayEventResizeInfo As Infragistics.Win.UltraWinSchedule.DayView.AllDayEventResizeInfo = Nothing
-        Private timeSlotsAdditionalTimeZone As TimeSlotsCollection = Nothing
-        Private scrollHandler As System.Windows.Forms.ScrollEventHandler = Nothing
-        Private scrollValueChangedHandler As System.EventHandler = Nothing
+        Private _timeSlotsAdditionalTimeZone As TimeSlotsCollection = Nothing
+        Private _scrollHandler As System.Windows.Forms.ScrollEventHandler = Nothing
+        Private _scrollValueChangedHandler As System.EventHandler = Nothing
 
 #End Region ' Private Vars
 
 #Region "Constants"
 
         ''' <summary>
-        ''' The minimumColumnWidth initializer uses this value. Because a Const is fixed at compile
+        ''' The _minimumColumnWidth initializer uses this value. Because a Const is fixed at compile
         ''' time, declaring it after that field is fine.
         ''' </summary>
         Private Const DefaultMinimumColumnWidth As Integer = 20

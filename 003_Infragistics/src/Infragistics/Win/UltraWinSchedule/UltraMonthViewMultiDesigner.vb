@@ -21,7 +21,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Dim monthViewMulti As UltraMonthViewMulti = TryCast(Me.Control, UltraMonthViewMulti)
 
                 If monthViewMulti IsNot Nothing Then
-                    If monthViewMulti.ResizeMode = Mode.None Then
+                    If monthViewMulti.ResizeMode = ResizeMode.None Then
                         ' When ResizeMode is None, only the left and top sizing handles are
                         ' removed; every other rule the base designer returns is kept.
                         Return MyBase.SelectionRules And Not System.Windows.Forms.Design.SelectionRules.LeftSizeable And Not System.Windows.Forms.Design.SelectionRules.TopSizeable

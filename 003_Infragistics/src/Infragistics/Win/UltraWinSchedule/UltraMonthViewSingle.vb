@@ -3652,7 +3652,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         Friend Function GetVisibleDayOfWeekCount() As Integer
             Dim count As Integer = 0
-            Dim daysOfWeek As Infragistics.Win.UltraWinSchedule.DaysOfWeek = Me.CalendarInfo.DaysOfWeek
+            Dim daysOfWeek As Infragistics.Win.UltraWinSchedule.DaysOfWeekCollection = Me.CalendarInfo.DaysOfWeek
             Dim dayOfWeek As Infragistics.Win.UltraWinSchedule.DayOfWeek
             For Each dayOfWeek In daysOfWeek
                 'Only count visible days of the week

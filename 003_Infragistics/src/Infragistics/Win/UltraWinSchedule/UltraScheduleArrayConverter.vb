@@ -465,7 +465,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <summary>
         ''' Non-activity elements return False. For activities, the owner decides.
         ''' </summary>
-        Protected Overloads Overrides Function OnEditorBeforeEnterEditMode(ByVal editor As Infragistics.Win.EmbeddableEditorBase, ByVal element As Infragistics.Win.EmbeddableUIElementBase) As Boolean
+        Public Overloads Overrides Function OnEditorBeforeEnterEditMode(ByVal editor As Infragistics.Win.EmbeddableEditorBase, ByVal element As Infragistics.Win.EmbeddableUIElementBase) As Boolean
             Dim activity As IEditableActivity = TryCast(element.OwnerContext, IEditableActivity)
 
             If (activity Is Nothing) Then

@@ -194,7 +194,7 @@ Public Class DaysOfYearCollection
     End Property
 
 
-    Public Function Exists(ByVal month As Integer, ByVal day As Integer) As Boolean
+    Public Overloads Function Exists(ByVal month As Integer, ByVal day As Integer) As Boolean
         ' Passing False means checking for a day never creates it. Exists only reports entries
         ' already in place.
         Return (Not Nothing Is Me.GetItem(UltraCalendarLook.DayOfYearIndexFromMonthAndDay(month, day), False))
@@ -325,7 +325,7 @@ Public Class DaysOfYearLookCollection
         End Get
     End Property
 
-    Public Function Exists(ByVal month As Integer, ByVal day As Integer) As Boolean
+    Public Overloads Function Exists(ByVal month As Integer, ByVal day As Integer) As Boolean
         ' False keeps the lookup from creating the entry it is checking for.
         Return (Not Nothing Is Me.GetItem(UltraCalendarLook.DayOfYearIndexFromMonthAndDay(month, day), False))
     End Function

@@ -80,7 +80,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     ' Hookup the PropChange eventhandler.
                     '
-                    AddHandler subObject.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler subObject.SubObjectPropChanged, SubObjectPropChangeHandler
                 End If
             Next i
 

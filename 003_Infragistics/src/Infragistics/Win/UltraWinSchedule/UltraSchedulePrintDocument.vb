@@ -2149,7 +2149,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				appearanceHolder = New AppearanceHolder
 				' SubObjectPropChangeHandler is inherited from the base class. It routes into
 				' OnSubObjectPropChanged.
-				AddHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 		End Sub
 		''' <summary>
@@ -2652,7 +2652,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		''' </summary>
 		Private Sub DisposeAppearanceHolder(ByRef appearanceHolder As AppearanceHolder)
 			If appearanceHolder IsNot Nothing Then
-				RemoveHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				RemoveHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 				appearanceHolder.Reset()
 				appearanceHolder = Nothing
 			End If
@@ -3527,7 +3527,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' the result is Nothing, the field stays empty.
 				appearanceHolder = newHolder
 				If Nothing IsNot appearanceHolder Then
-					AddHandler appearanceHolder.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+					AddHandler appearanceHolder.SubObjectPropChanged, SubObjectPropChangeHandler
 				End If
 			End If
 		End Sub

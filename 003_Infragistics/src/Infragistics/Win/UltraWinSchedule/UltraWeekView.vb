@@ -2188,7 +2188,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Day in the calendar</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetDayFromPoint(ByVal point As System.Drawing.Point) As Day
+        Public Overloads Function GetDayFromPoint(ByVal point As System.Drawing.Point) As Day
             Return Me.GetDayFromPoint(point.X, point.Y)
         End Function
 
@@ -2213,7 +2213,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Appointment in the calendar</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetAppointmentFromPoint(ByVal point As System.Drawing.Point) As Appointment
+        Public Overloads Function GetAppointmentFromPoint(ByVal point As System.Drawing.Point) As Appointment
             Return Me.GetAppointmentFromPoint(point.X, point.Y)
         End Function
 
@@ -2245,7 +2245,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Holiday in the calendar</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetHolidayFromPoint(ByVal point As System.Drawing.Point) As Holiday
+        Public Overloads Function GetHolidayFromPoint(ByVal point As System.Drawing.Point) As Holiday
             Return Me.GetHolidayFromPoint(point.X, point.Y)
         End Function
 
@@ -2277,7 +2277,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Note in the calendar</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetNoteFromPoint(ByVal point As System.Drawing.Point) As Note
+        Public Overloads Function GetNoteFromPoint(ByVal point As System.Drawing.Point) As Note
             Return Me.GetNoteFromPoint(point.X, point.Y)
         End Function
 
@@ -2375,7 +2375,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Day of the week</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetDayOfWeekFromPoint(ByVal point As Point) As Infragistics.Win.UltraWinSchedule.DayOfWeek
+        Public Overloads Function GetDayOfWeekFromPoint(ByVal point As Point) As Infragistics.Win.UltraWinSchedule.DayOfWeek
             Return Me.GetDayOfWeekFromPoint(point.X, point.Y)
         End Function
 
@@ -2396,7 +2396,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <remarks>
         ''' <p class="body">Returns the <b>Week in the calendar</b> from the specified point</p>
         ''' </remarks>
-        Public Function GetWeekFromPoint(ByVal point As Point) As Week
+        Public Overloads Function GetWeekFromPoint(ByVal point As Point) As Week
             Return Me.GetWeekFromPoint(point.X, point.Y)
         End Function
 

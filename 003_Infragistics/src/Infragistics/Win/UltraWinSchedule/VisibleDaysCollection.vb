@@ -90,7 +90,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' hook into the event so the notifications bubble upwards
 			' to the collection.
 			'
-			AddHandler visibleDayItem.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+			AddHandler visibleDayItem.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Me.InternalAdd(visibleDayItem)
 
@@ -105,7 +105,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			For i = 0 To Me.Count - 1
 				' A new delegate for the same target and method compares equal, so this unhooks
 				' the handler that Add attached.
-				RemoveHandler Me.Item(i).SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				RemoveHandler Me.Item(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Next i
 
 			Me.InternalClear()
@@ -125,7 +125,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 			' unhook from the prop change event.
 			'
-			RemoveHandler value.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+			RemoveHandler value.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			' the actual remove operation.
 			'

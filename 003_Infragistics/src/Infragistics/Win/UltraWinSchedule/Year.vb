@@ -140,7 +140,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				For i = Me.lastWeekInYear + 1 To 54
 					Dim w As Week = Me.weeks(i - 1)
 					If Not w Is Nothing Then
-						RemoveHandler w.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						RemoveHandler w.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 						Me.weeks(i - 1) = Nothing
 					End If
 				Next i
@@ -275,7 +275,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				'12/11/02 UWC28 - Initialize XXX
 				'Added the InitializeXXX events to the UltraCalendarInfo object
-				AddHandler months(month - 1).SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler months(month - 1).SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 
 			'12/11/02 UWC28 - Initialize XXX
@@ -333,7 +333,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 				'12/11/02 UWC28 - Initialize XXX
 				'Added the InitializeXXX events to the UltraCalendarInfo object
-				AddHandler weeks(week - 1).SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+				AddHandler weeks(week - 1).SubObjectPropChanged, SubObjectPropChangeHandler
 			End If
 
 			'12/11/02 UWC28 - Initialize XXX
@@ -470,7 +470,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If Not Me.months(i) Is Nothing Then
 					Me.months(i).InitCalendarInfo(owningCalendarInfo, Me)
 
-					AddHandler Me.months(i).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.months(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 			Next i
 
@@ -479,7 +479,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				If Not Me.weeks(i) Is Nothing Then
 					Me.weeks(i).InitCalendarInfo(owningCalendarInfo, Me)
 
-					AddHandler Me.weeks(i).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.weeks(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 			Next i
 

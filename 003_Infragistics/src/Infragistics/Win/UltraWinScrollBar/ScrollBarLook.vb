@@ -264,51 +264,51 @@ Namespace Infragistics.Win.UltraWinScrollBar
         Private Sub ISerializable_OnDeserialization(ByVal sender As Object) Implements System.Runtime.Serialization.IDeserializationCallback.OnDeserialization
 
             If Me.appearanceHolder IsNot Nothing Then
-                AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.appearanceHorizontalHolder IsNot Nothing Then
-                AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.appearanceVerticalHolder IsNot Nothing Then
-                AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.buttonAppearanceHolder IsNot Nothing Then
-                AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.buttonAppearanceHorizontalHolder IsNot Nothing Then
-                AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.buttonAppearanceVerticalHolder IsNot Nothing Then
-                AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.thumbAppearanceHolder IsNot Nothing Then
-                AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.thumbAppearanceHorizontalHolder IsNot Nothing Then
-                AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.thumbAppearanceVerticalHolder IsNot Nothing Then
-                AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.trackAppearanceHolder IsNot Nothing Then
-                AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.trackAppearanceHorizontalHolder IsNot Nothing Then
-                AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.trackAppearanceVerticalHolder IsNot Nothing Then
-                AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' Give derrived class the oppportunity to deserialize 
@@ -343,6 +343,10 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
             End Set
         End Property
+
+        Public Function ShouldSerializeMinMaxButtonsVisible() As Boolean
+            Return Me.minMaxButtonsVisibleValue <> ScrollBarLook.minMaxButtonsVisibleDefault
+        End Function
 
         <EditorBrowsable(EditorBrowsableState.Never)> _
         Public Sub ResetMinMaxButtonsVisible()
@@ -411,7 +415,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 ' The collection is reassigned on every read, so the holder always points at the
                 ' collection this object currently uses. This holds even for holders created
@@ -429,7 +433,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.appearanceHolder Is Nothing Then
                         Me.appearanceHolder = New AppearanceHolder()
-                        AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     ' The collection is set before the appearance, so the holder takes the
                     ' appearance in the context of this object's collection.
@@ -485,7 +489,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.appearanceHorizontalHolder Is Nothing Then
                     Me.appearanceHorizontalHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.appearanceHorizontalHolder.Collection = Me.appearances
                 Return Me.appearanceHorizontalHolder.Appearance
@@ -497,7 +501,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.appearanceHorizontalHolder Is Nothing Then
                         Me.appearanceHorizontalHolder = New AppearanceHolder()
-                        AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.appearanceHorizontalHolder.Collection = Me.appearances
                     Me.appearanceHorizontalHolder.Appearance = value
@@ -534,7 +538,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.appearanceVerticalHolder Is Nothing Then
                     Me.appearanceVerticalHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.appearanceVerticalHolder.Collection = Me.appearances
                 Return Me.appearanceVerticalHolder.Appearance
@@ -546,7 +550,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.appearanceVerticalHolder Is Nothing Then
                         Me.appearanceVerticalHolder = New AppearanceHolder()
-                        AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.appearanceVerticalHolder.Collection = Me.appearances
                     Me.appearanceVerticalHolder.Appearance = value
@@ -589,7 +593,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.buttonAppearanceHolder Is Nothing Then
                     Me.buttonAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.buttonAppearanceHolder.Collection = Me.appearances
                 Return Me.buttonAppearanceHolder.Appearance
@@ -601,7 +605,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.buttonAppearanceHolder Is Nothing Then
                         Me.buttonAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.buttonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.buttonAppearanceHolder.Collection = Me.appearances
                     Me.buttonAppearanceHolder.Appearance = value
@@ -637,7 +641,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.buttonAppearanceHorizontalHolder Is Nothing Then
                     Me.buttonAppearanceHorizontalHolder = New AppearanceHolder()
-                    AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.buttonAppearanceHorizontalHolder.Collection = Me.appearances
                 Return Me.buttonAppearanceHorizontalHolder.Appearance
@@ -649,7 +653,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.buttonAppearanceHorizontalHolder Is Nothing Then
                         Me.buttonAppearanceHorizontalHolder = New AppearanceHolder()
-                        AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.buttonAppearanceHorizontalHolder.Collection = Me.appearances
                     Me.buttonAppearanceHorizontalHolder.Appearance = value
@@ -687,7 +691,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.buttonAppearanceVerticalHolder Is Nothing Then
                     Me.buttonAppearanceVerticalHolder = New AppearanceHolder()
-                    AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.buttonAppearanceVerticalHolder.Collection = Me.appearances
                 Return Me.buttonAppearanceVerticalHolder.Appearance
@@ -699,7 +703,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.buttonAppearanceVerticalHolder Is Nothing Then
                         Me.buttonAppearanceVerticalHolder = New AppearanceHolder()
-                        AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.buttonAppearanceVerticalHolder.Collection = Me.appearances
                     Me.buttonAppearanceVerticalHolder.Appearance = value
@@ -740,7 +744,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.thumbAppearanceHolder Is Nothing Then
                     Me.thumbAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.thumbAppearanceHolder.Collection = Me.appearances
                 Return Me.thumbAppearanceHolder.Appearance
@@ -752,7 +756,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.thumbAppearanceHolder Is Nothing Then
                         Me.thumbAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.thumbAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.thumbAppearanceHolder.Collection = Me.appearances
                     Me.thumbAppearanceHolder.Appearance = value
@@ -788,7 +792,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.thumbAppearanceHorizontalHolder Is Nothing Then
                     Me.thumbAppearanceHorizontalHolder = New AppearanceHolder()
-                    AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.thumbAppearanceHorizontalHolder.Collection = Me.appearances
                 Return Me.thumbAppearanceHorizontalHolder.Appearance
@@ -800,7 +804,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.thumbAppearanceHorizontalHolder Is Nothing Then
                         Me.thumbAppearanceHorizontalHolder = New AppearanceHolder()
-                        AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.thumbAppearanceHorizontalHolder.Collection = Me.appearances
                     Me.thumbAppearanceHorizontalHolder.Appearance = value
@@ -837,7 +841,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.thumbAppearanceVerticalHolder Is Nothing Then
                     Me.thumbAppearanceVerticalHolder = New AppearanceHolder()
-                    AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.thumbAppearanceVerticalHolder.Collection = Me.appearances
                 Return Me.thumbAppearanceVerticalHolder.Appearance
@@ -849,7 +853,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.thumbAppearanceVerticalHolder Is Nothing Then
                         Me.thumbAppearanceVerticalHolder = New AppearanceHolder()
-                        AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.thumbAppearanceVerticalHolder.Collection = Me.appearances
                     Me.thumbAppearanceVerticalHolder.Appearance = value
@@ -889,7 +893,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.trackAppearanceHolder Is Nothing Then
                     Me.trackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.trackAppearanceHolder.Collection = Me.appearances
                 Return Me.trackAppearanceHolder.Appearance
@@ -901,7 +905,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.trackAppearanceHolder Is Nothing Then
                         Me.trackAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.trackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.trackAppearanceHolder.Collection = Me.appearances
                     Me.trackAppearanceHolder.Appearance = value
@@ -937,7 +941,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.trackAppearanceHorizontalHolder Is Nothing Then
                     Me.trackAppearanceHorizontalHolder = New AppearanceHolder()
-                    AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.trackAppearanceHorizontalHolder.Collection = Me.appearances
                 Return Me.trackAppearanceHorizontalHolder.Appearance
@@ -949,7 +953,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.trackAppearanceHorizontalHolder Is Nothing Then
                         Me.trackAppearanceHorizontalHolder = New AppearanceHolder()
-                        AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.trackAppearanceHorizontalHolder.Collection = Me.appearances
                     Me.trackAppearanceHorizontalHolder.Appearance = value
@@ -985,7 +989,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Get
                 If Me.trackAppearanceVerticalHolder Is Nothing Then
                     Me.trackAppearanceVerticalHolder = New AppearanceHolder()
-                    AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Me.trackAppearanceVerticalHolder.Collection = Me.appearances
                 Return Me.trackAppearanceVerticalHolder.Appearance
@@ -997,7 +1001,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
                     If Me.trackAppearanceVerticalHolder Is Nothing Then
                         Me.trackAppearanceVerticalHolder = New AppearanceHolder()
-                        AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.trackAppearanceVerticalHolder.Collection = Me.appearances
                     Me.trackAppearanceVerticalHolder.Appearance = value
@@ -1219,7 +1223,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             If Me.HasAppearance Then
                 ' The handler is removed before Reset, so any change raised by the reset no longer
                 ' reaches this object while it is being disposed.
-                RemoveHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.appearanceHolder.Reset()
                 Me.appearanceHolder = Nothing
             End If
@@ -1227,7 +1231,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasAppearanceHorizontal Then
-                RemoveHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.appearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.appearanceHorizontalHolder.Reset()
                 Me.appearanceHorizontalHolder = Nothing
             End If
@@ -1235,7 +1239,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasAppearanceVertical Then
-                RemoveHandler Me.appearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.appearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.appearanceVerticalHolder.Reset()
                 Me.appearanceVerticalHolder = Nothing
             End If
@@ -1243,7 +1247,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasButtonAppearance Then
-                RemoveHandler Me.buttonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.buttonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.buttonAppearanceHolder.Reset()
                 Me.buttonAppearanceHolder = Nothing
             End If
@@ -1251,7 +1255,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasButtonAppearanceHorizontal Then
-                RemoveHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.buttonAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.buttonAppearanceHorizontalHolder.Reset()
                 Me.buttonAppearanceHorizontalHolder = Nothing
             End If
@@ -1259,7 +1263,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasButtonAppearanceVertical Then
-                RemoveHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.buttonAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.buttonAppearanceVerticalHolder.Reset()
                 Me.buttonAppearanceVerticalHolder = Nothing
             End If
@@ -1267,7 +1271,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasThumbAppearance Then
-                RemoveHandler Me.thumbAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.thumbAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.thumbAppearanceHolder.Reset()
                 Me.thumbAppearanceHolder = Nothing
             End If
@@ -1275,7 +1279,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasThumbAppearanceHorizontal Then
-                RemoveHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.thumbAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.thumbAppearanceHorizontalHolder.Reset()
                 Me.thumbAppearanceHorizontalHolder = Nothing
             End If
@@ -1283,7 +1287,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasThumbAppearanceVertical Then
-                RemoveHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.thumbAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.thumbAppearanceVerticalHolder.Reset()
                 Me.thumbAppearanceVerticalHolder = Nothing
             End If
@@ -1291,7 +1295,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasTrackAppearance Then
-                RemoveHandler Me.trackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.trackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.trackAppearanceHolder.Reset()
                 Me.trackAppearanceHolder = Nothing
             End If
@@ -1299,7 +1303,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasTrackAppearanceHorizontal Then
-                RemoveHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.trackAppearanceHorizontalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.trackAppearanceHorizontalHolder.Reset()
                 Me.trackAppearanceHorizontalHolder = Nothing
             End If
@@ -1307,7 +1311,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' unhook the PCEH
             '
             If Me.HasTrackAppearanceVertical Then
-                RemoveHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.trackAppearanceVerticalHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.trackAppearanceVerticalHolder.Reset()
                 Me.trackAppearanceVerticalHolder = Nothing
             End If
@@ -1399,7 +1403,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             '// if there is a ButtonAppearanceCallback hooked up,
             '// then call it and that is all we will do
             If Not Me.ButtonAppearanceCallback Is Nothing Then
-                Me.ButtonAppearanceCallback(appearance, requestedProps)
+                Me.ButtonAppearanceCallback.Invoke(appearance, requestedProps)
                 Return
             End If
 
@@ -1431,7 +1435,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             '// if there is a ScrollThumbAppearanceCallback hooked up,
             '// then call it and that is all we will do
             If Not Me.ThumbAppearanceCallback Is Nothing Then
-                Me.ThumbAppearanceCallback(appearance, requestedProps)
+                Me.ThumbAppearanceCallback.Invoke(appearance, requestedProps)
                 Return
             End If
 
@@ -1450,7 +1454,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 
             '// Button Appearance
             If Not Me.ButtonAppearanceCallback Is Nothing Then
-                Me.ButtonAppearanceCallback(appearance, requestedProps)
+                Me.ButtonAppearanceCallback.Invoke(appearance, requestedProps)
             End If
 
             If (Me.HasButtonAppearanceHorizontal AndAlso CInt(orientation) = System.Windows.Forms.Orientation.Horizontal) Then
@@ -1483,7 +1487,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             '// if there is a TrackAppearanceCallback hooked up,
             '// then call it and that is all we will do
             If Not Me.TrackAppearanceCallback Is Nothing Then
-                Me.TrackAppearanceCallback(appearance, requestedProps)
+                Me.TrackAppearanceCallback.Invoke(appearance, requestedProps)
                 Return
             End If
 
@@ -1577,7 +1581,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' When an AppearanceCallback is set, it alone fills the data. No stored appearance and
             ' none of the system defaults below are applied.
             If Not Me.AppearanceCallback Is Nothing Then
-                Me.AppearanceCallback(appearance, requestedProps)
+                Me.AppearanceCallback.Invoke(appearance, requestedProps)
                 Return
             End If
 

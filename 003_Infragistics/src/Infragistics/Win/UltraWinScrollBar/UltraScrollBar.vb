@@ -102,6 +102,11 @@ Namespace Infragistics.Win.UltraWinScrollBar
 		Private _caretManager As CaretManager
 
 		' Initializing a scrollbar
+		Public Sub New()
+			Me.license = Infragistics.Win.Misc.Utilities.ValidateLicense(GetType(UltraScrollBar), Me)
+			Me.InitUserPreferenceChanged()
+		End Sub
+
 		Public Sub New(ByVal owner As UltraControlBase, ByVal orientation As Orientation)
 			Me.New()
 
@@ -812,6 +817,14 @@ Namespace Infragistics.Win.UltraWinScrollBar
 				Me.NotifyPropChange(ScrollBarPropertyIds.NonAutoSize)
 			End Set
 		End Property
+
+		Protected Function ShouldSerializeAutoSize() As Boolean
+			Return Me._autoSize <> autoSizeDefault
+		End Function
+
+		Protected Function ShouldSerializeUseDefaultContextMenu() As Boolean
+			Return Me._useDefaultContextMenu <> useDefaultContextMenuDefault
+		End Function
 
 		''' <summary>
 		''' Determines if this property should be serialized.

@@ -24,8 +24,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 #If Not DEBUG Then
         <System.Diagnostics.DebuggerHidden()> _
-#End If
         Friend Sub New(ByVal toolbarsManager As UltraToolbarsManager)
+#Else
+        Friend Sub New(ByVal toolbarsManager As UltraToolbarsManager)
+#End If
 
 			MyBase.New()
 

@@ -663,7 +663,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 #Region "All"
 
-    Public Overrides WriteOnly Property All() As Object()
+    Public Overrides Property All() As Object()
+        Get
+            Return MyBase.All
+        End Get
       Set(ByVal value As Object())
         ' Bulk assignment is not supported on this collection.
         Throw New NotSupportedException()

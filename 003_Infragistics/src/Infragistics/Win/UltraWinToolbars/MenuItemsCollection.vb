@@ -25,7 +25,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 		' Needed to override the All property since it is a new property
 		' and there is only one way to add items so this should not be used.
 		'
-		Public Overrides WriteOnly Property All() As Object()
+		Public Overrides Property All() As Object()
+			Get
+				Return MyBase.All
+			End Get
 			Set(Value As Object())
 				' Bulk assignment is refused. Items enter only through Add and InternalAdd, which
 				' attach the change handler.
@@ -190,7 +193,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			' The handler is attached before the item is added and the change is announced
 			' afterwards. InternalRemove detaches it again.
-			AddHandler menuItem.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			AddHandler menuItem.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Dim retVal As Integer = MyBase.InternalAdd(menuItem)
 
 			Me.NotifyPropChange(PropertyIds.MenuItems)
@@ -210,7 +213,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			MyBase.InternalRemove(CType(menuItem, Infragistics.Shared.IKeyedSubObject))
 
-			RemoveHandler menuItem.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			RemoveHandler menuItem.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Me.NotifyPropChange(PropertyIds.MenuItems)
 		End Sub
@@ -220,7 +223,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			' Each item is detached and disposed before the collection is cleared.
 			For Each menuItem In Me
-				RemoveHandler menuItem.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler menuItem.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				menuItem.Dispose()
 			Next menuItem
 

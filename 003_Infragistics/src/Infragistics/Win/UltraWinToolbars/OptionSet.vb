@@ -256,7 +256,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' Created on first use. The SubObjectPropChanged handler is attached exactly once.
                 If Me.toolsValue Is Nothing Then
                     Me.toolsValue = New ToolsCollection(Me)
-                    AddHandler Me.toolsValue.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me.toolsValue.SubObjectPropChanged, SubObjectPropChangeHandler
                 End If
 
                 Return Me.toolsValue

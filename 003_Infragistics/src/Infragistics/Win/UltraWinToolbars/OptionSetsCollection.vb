@@ -91,7 +91,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 		End Sub
 #End Region       ' ISerializable Impl
 
-		Public Overrides WriteOnly Property All As Object()
+		Public Overrides Property All As Object()
+			Get
+				Return MyBase.All
+			End Get
 			Set(ByVal Value As Object())
 				' Replacing the whole contents at once is refused, so every set has to come in
 				' through Add, which hooks its change handler and notifies listeners.
@@ -294,7 +297,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					optionSet.Initialize(Me)
 
 					' hook subobject prop change notifications
-					AddHandler optionSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler optionSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 			Next
 
@@ -309,7 +312,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 		Friend Overloads Function InternalAdd(ByVal optionSet As OptionSet) As Integer
 			' Every set added here forwards its own property changes as a change of the whole
 			' collection.
-			AddHandler optionSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			AddHandler optionSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Dim index As Integer = MyBase.InternalAdd(optionSet)
 
@@ -342,7 +345,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Next
 
 			' unhook subobject prop change notifications
-			RemoveHandler optionSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			RemoveHandler optionSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			' Clear passes False here and raises one notification itself once all sets are gone.
 			If notifyListeners Then
@@ -359,7 +362,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			' itself is emptied.
 			For Each optionSet In Me
 				' unhook subobject prop change notifications
-				RemoveHandler optionSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler optionSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				optionSet.Dispose()
 			Next

@@ -154,7 +154,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' this tool's handler, which reports them as PopupAppearance.
             If Not Me.serializedPopupAppearanceHolder Is Nothing Then
                 Me.ExtraSharedProps.popupAppearanceHolder = Me.serializedPopupAppearanceHolder
-                AddHandler Me.ExtraSharedProps.popupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.ExtraSharedProps.popupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 ' Clearing the field keeps a later Initialize from reapplying the same holder.
                 Me.serializedPopupAppearanceHolder = Nothing
@@ -359,7 +359,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Get
                     If Me.popupAppearanceHolder Is Nothing Then
                         Me.popupAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.popupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.popupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     ' The collection is reassigned on every read, so a tool added to a manager
@@ -377,7 +377,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     If Me.popupAppearanceHolder Is Nothing OrElse Not Me.popupAppearanceHolder.HasAppearance OrElse Value IsNot Me.popupAppearanceHolder.Appearance Then
                         If Me.popupAppearanceHolder Is Nothing Then
                             Me.popupAppearanceHolder = New AppearanceHolder()
-                            AddHandler Me.popupAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                            AddHandler Me.popupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                         End If
 
                         If Not Me.owningTool.ToolbarsManager Is Nothing Then

@@ -245,7 +245,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 		Friend Sub InternalSetMenuSettings(settings As MenuSettings, initializeOwner As Boolean)
 			If Not Me.ExtraSharedProps._settings Is Nothing Then
-				RemoveHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			Me.ExtraSharedProps._settings = settings
@@ -254,7 +254,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			' so their changes do not reach this tool.
 			If initializeOwner Then
 				Me.ExtraSharedProps._settings.Initialize(Me)
-				AddHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 		End Sub
 
@@ -708,7 +708,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If Not Me._tools Is Nothing AndAlso Not Me.initialized Then
 				Me.initialized = True
 				Me._tools.Initialize(Me)
-				AddHandler Me._tools.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me._tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me._tools.BumpVersion()
 			End If
 
@@ -723,7 +723,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If Not Me.serializedSettings Is Nothing Then
 				Me.ExtraSharedProps._settings = Me.serializedSettings
 				Me.ExtraSharedProps._settings.Initialize(Me)
-				AddHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me.ExtraSharedProps._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.serializedSettings = Nothing
 			End If
 

@@ -18,7 +18,7 @@ Imports Infragistics.Shared.Serialization
 Namespace Infragistics.Win.UltraWinToolbars
 Partial Public MustInherit Class PopupToolBase
     Inherits Infragistics.Win.UltraWinToolbars.ToolBase
-    Implements Infragistics.Win.UltraWinToolbars.IPopupItem
+    Implements IPopupItem
 
 #Region "Private Private Members"
 
@@ -893,7 +893,7 @@ Partial Public MustInherit Class PopupToolBase
 
         Dim ownerControl As Control = Nothing
         Dim point As New Point()
-        Dim dropDownPosition As DropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.LeftOfExclusionRect
+        Dim dropDownPosition As DropDownPosition = Infragistics.Win.DropDownPosition.LeftOfExclusionRect
         ' Screen coordinates, since the popup is positioned on the screen and not within the
         ' control.
         Dim exclusionRect As Rectangle = control.RectangleToScreen(uie.Rect)
@@ -910,16 +910,16 @@ Partial Public MustInherit Class PopupToolBase
             ownerControl = Me.OwningMenuInternal.MenuAgent.PopupControl
             If alignRight Then
                 point = New Point(exclusionRect.Left, exclusionRect.Top)
-                dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.LeftOfExclusionRect
+                dropDownPosition = Infragistics.Win.DropDownPosition.LeftOfExclusionRect
             Else
                 point = New Point(exclusionRect.Right, exclusionRect.Top)
-                dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.RightOfExclusionRect
+                dropDownPosition = Infragistics.Win.DropDownPosition.RightOfExclusionRect
             End If
         Else
             Dim isOffice2000Style As Boolean = Me.ToolbarsManager.Style = ToolbarStyle.Office2000
 
             If TypeOf Me Is TaskPaneToolbarMenuTool Then
-                dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.BelowExclusionRect
+                dropDownPosition = Infragistics.Win.DropDownPosition.BelowExclusionRect
                 If isOffice2000Style Then
                     ' The task pane menu lines up its right edge with the tool's. A tool right of
                     ' 300 and a drop-down 120 wide give x = 180.
@@ -931,10 +931,10 @@ Partial Public MustInherit Class PopupToolBase
                 End If
             ElseIf Me.IsVertical Then
                 If alignRight Then
-                    dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.LeftOfExclusionRect
+                    dropDownPosition = Infragistics.Win.DropDownPosition.LeftOfExclusionRect
                     point = New Point(exclusionRect.X, exclusionRect.Top)
                 Else
-                    dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.RightOfExclusionRect
+                    dropDownPosition = Infragistics.Win.DropDownPosition.RightOfExclusionRect
                     If isOffice2000Style Then
                         point = New Point(exclusionRect.Right, exclusionRect.Top)
                     Else
@@ -944,7 +944,7 @@ Partial Public MustInherit Class PopupToolBase
                     End If
                 End If
             Else
-                dropDownPosition = Infragistics.Win.UltraWinToolbars.DropDownPosition.BelowExclusionRect
+                dropDownPosition = Infragistics.Win.DropDownPosition.BelowExclusionRect
                 If alignRight Then
                     If isOffice2000Style Then
                         point = New Point(exclusionRect.Right, exclusionRect.Bottom)
@@ -1090,7 +1090,7 @@ Partial Public MustInherit Class PopupToolBase
         End If
 
         ' Without an exclusion rect the popup opens to the right of the given point.
-        Me.ToolbarsManager.ShowPopupHelper(Me, screenPoint, Rectangle.Empty, Infragistics.Win.UltraWinToolbars.DropDownPosition.RightOfExclusionRect, Nothing, Nothing)
+        Me.ToolbarsManager.ShowPopupHelper(Me, screenPoint, Rectangle.Empty, Infragistics.Win.DropDownPosition.RightOfExclusionRect, Nothing, Nothing)
     End Sub
 
     Public Sub ShowPopup(ByVal screenPoint As Point, ByVal owner As System.Windows.Forms.Control)
@@ -1098,12 +1098,12 @@ Partial Public MustInherit Class PopupToolBase
             Throw New InvalidOperationException(SR.GetString("LE_V2_Exception_43"))
         End If
 
-        Me.ToolbarsManager.ShowPopupHelper(Me, screenPoint, Rectangle.Empty, Infragistics.Win.UltraWinToolbars.DropDownPosition.RightOfExclusionRect, Nothing, owner)
+        Me.ToolbarsManager.ShowPopupHelper(Me, screenPoint, Rectangle.Empty, Infragistics.Win.DropDownPosition.RightOfExclusionRect, Nothing, owner)
     End Sub
 
     Public Sub ShowPopup(ByVal screenPoint As Point, _
         ByVal exclusionRect As Rectangle, _
-        ByVal dropdownPosition As Infragistics.Win.UltraWinToolbars.DropDownPosition)
+        ByVal dropdownPosition As Infragistics.Win.DropDownPosition)
 
         If Me.ToolbarsManager Is Nothing Then
             Throw New InvalidOperationException(SR.GetString("LE_V2_Exception_43"))
@@ -1114,7 +1114,7 @@ Partial Public MustInherit Class PopupToolBase
 
     Public Sub ShowPopup(ByVal screenPoint As Point, _
         ByVal exclusionRect As Rectangle, _
-        ByVal dropdownPosition As Infragistics.Win.UltraWinToolbars.DropDownPosition, _
+        ByVal dropdownPosition As Infragistics.Win.DropDownPosition, _
         ByVal owner As System.Windows.Forms.Control)
 
         If Me.ToolbarsManager Is Nothing Then

@@ -449,7 +449,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 					' Get the size of the dropdown arrow.
 					'
-					Dim dropdownArrowBitmap As Bitmap = Me.ToolbarsManager.GetArrowBitmap(ArrowUIElement.ArrowOrientation.Down, Me.PopupTool.ArrowSize)
+					Dim dropdownArrowBitmap As Bitmap = DirectCast(Me.ToolbarsManager.GetArrowBitmap(ArrowUIElement.ArrowOrientation.Down, Me.PopupTool.ArrowSize), Bitmap)
 					arrowSize = dropdownArrowBitmap.Size
 
 					dropArrowButtonRect = border

@@ -399,12 +399,12 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Get
 				' A floating toolbar always gets a medium arrow, whatever the large-image setting.
 				If Not Me.Toolbar Is Nothing AndAlso Me.Toolbar.DockedPosition = DockedPosition.Floating Then
-					Return Win.ArrowUIElement.ArrowSize.Medium
+					Return ArrowUIElement.ArrowSize.Medium
 				Else
 					If Me.UseLargeImagesOnToolbarResolved Then
-						Return Win.ArrowUIElement.ArrowSize.ExtraLarge
+						Return ArrowUIElement.ArrowSize.ExtraLarge
 					Else
-						Return Win.ArrowUIElement.ArrowSize.Small
+						Return ArrowUIElement.ArrowSize.Small
 					End If
 				End If
 			End Get

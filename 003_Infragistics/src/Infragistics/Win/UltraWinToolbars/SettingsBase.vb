@@ -165,7 +165,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				' need to test for a value should use HasAppearance instead.
 				If Me.appearanceHolder Is Nothing Then
 					Me.appearanceHolder = New AppearanceHolder
-					AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				' The collection is reassigned on every read because the owner, and so the
 				' manager, can change after the holder was created.
@@ -181,7 +181,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Me.appearanceHolder Is Nothing OrElse Not Me.appearanceHolder.HasAppearance OrElse Not value Is Me.appearanceHolder.Appearance Then
 					If Me.appearanceHolder Is Nothing Then
 						Me.appearanceHolder = New AppearanceHolder
-						AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					If Not Me.ToolbarsManager Is Nothing Then
 						Me.appearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -224,7 +224,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Get
 				If Me.editAppearanceHolder Is Nothing Then
 					Me.editAppearanceHolder = New AppearanceHolder
-					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If (Not Me.ToolbarsManager Is Nothing) Then
 					Me.editAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -235,7 +235,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Me.editAppearanceHolder Is Nothing OrElse Not Me.editAppearanceHolder.HasAppearance OrElse Not value Is Me.editAppearanceHolder.Appearance Then
 					If Me.editAppearanceHolder Is Nothing Then
 						Me.editAppearanceHolder = New AppearanceHolder
-						AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					If (Not Me.ToolbarsManager Is Nothing) Then
 						Me.editAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -307,7 +307,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Get
 				If Me.hotTrackAppearanceHolder Is Nothing Then
 					Me.hotTrackAppearanceHolder = New AppearanceHolder
-					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not Me.ToolbarsManager Is Nothing Then
 					Me.hotTrackAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -318,7 +318,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Me.hotTrackAppearanceHolder Is Nothing OrElse Not Me.hotTrackAppearanceHolder.HasAppearance OrElse Not value Is Me.hotTrackAppearanceHolder.Appearance Then
 					If Me.hotTrackAppearanceHolder Is Nothing Then
 						Me.hotTrackAppearanceHolder = New AppearanceHolder
-						AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					If Not Me.ToolbarsManager Is Nothing Then
 						Me.hotTrackAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -357,7 +357,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Get
 				If Me.pressedAppearanceHolder Is Nothing Then
 					Me.pressedAppearanceHolder = New AppearanceHolder
-					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If (Not Me.ToolbarsManager Is Nothing) Then
 					Me.pressedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -368,7 +368,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Me.pressedAppearanceHolder Is Nothing OrElse Not Me.pressedAppearanceHolder.HasAppearance OrElse Not value Is Me.pressedAppearanceHolder.Appearance Then
 					If Me.pressedAppearanceHolder Is Nothing Then
 						Me.pressedAppearanceHolder = New AppearanceHolder
-						AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					If Not Me.ToolbarsManager Is Nothing Then
 						Me.pressedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -407,7 +407,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Get
 				If Me.toolAppearanceHolder Is Nothing Then
 					Me.toolAppearanceHolder = New AppearanceHolder
-					AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If (Not Me.ToolbarsManager Is Nothing) Then
 					Me.toolAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -418,7 +418,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Me.toolAppearanceHolder Is Nothing OrElse Not Me.toolAppearanceHolder.HasAppearance OrElse Not value Is Me.toolAppearanceHolder.Appearance Then
 					If Me.toolAppearanceHolder Is Nothing Then
 						Me.toolAppearanceHolder = New AppearanceHolder
-						AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					If Not Me.ToolbarsManager Is Nothing Then
 						Me.toolAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
@@ -542,27 +542,27 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 				If Not Me.appearanceHolder Is Nothing Then
 					Me.appearanceHolder.Collection = Me.ToolbarsManager.Appearances
-					AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.editAppearanceHolder Is Nothing Then
 					Me.editAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
-					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.hotTrackAppearanceHolder Is Nothing Then
 					Me.hotTrackAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
-					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.pressedAppearanceHolder Is Nothing Then
 					Me.pressedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
-					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.toolAppearanceHolder Is Nothing Then
 					Me.toolAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
-					AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 			End If

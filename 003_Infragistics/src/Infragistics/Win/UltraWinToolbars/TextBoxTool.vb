@@ -386,15 +386,15 @@ Namespace Infragistics.Win.UltraWinToolbars
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
 		Public Property SelectionLength() As Integer
 			Get
-				Return Me.Editor.SelectionLength
+				Return DirectCast(Me.Editor, EditorWithText).SelectionLength
 			End Get
 			Set(ByVal Value As Integer)
 				' Check to see if the value is indeed different than the current value.
 				'
-				If Value <> Me.Editor.SelectionLength Then
+				If Value <> DirectCast(Me.Editor, EditorWithText).SelectionLength Then
 					' Notifies only on a real change. The value lives in the editor, not in this
 					' tool.
-					Me.Editor.SelectionLength = Value
+					DirectCast(Me.Editor, EditorWithText).SelectionLength = Value
 					Me.NotifyPropChange(PropertyIds.SelectionLength)
 				End If
 			End Set
@@ -410,15 +410,15 @@ Namespace Infragistics.Win.UltraWinToolbars
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
 		Public Property SelectionStart() As Integer
 			Get
-				Return Me.Editor.SelectionStart
+				Return DirectCast(Me.Editor, EditorWithText).SelectionStart
 			End Get
 			Set(ByVal Value As Integer)
 				' Check to see if the value is indeed different than the current value.
 				'
-				If Value <> Me.Editor.SelectionStart Then
+				If Value <> DirectCast(Me.Editor, EditorWithText).SelectionStart Then
 					' Notifies only on a real change. The value lives in the editor, not in this
 					' tool.
-					Me.Editor.SelectionStart = Value
+					DirectCast(Me.Editor, EditorWithText).SelectionStart = Value
 					Me.NotifyPropChange(PropertyIds.SelectionStart)
 				End If
 			End Set
@@ -434,14 +434,14 @@ Namespace Infragistics.Win.UltraWinToolbars
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
 		Public Property SelectedText() As String
 			Get
-				Return Me.Editor.SelectedText
+				Return DirectCast(Me.Editor, EditorWithText).SelectedText
 			End Get
 			Set(ByVal Value As String)
 				' Only set SelectedText if it's different than current value. Otherwise it
 				' causes an extra value changed event to be fired when control exits edit mode.
 				'
-				If Not String.Equals(Me.Editor.SelectedText, Value) Then
-					Me.Editor.SelectedText = Value
+				If Not String.Equals(DirectCast(Me.Editor, EditorWithText).SelectedText, Value) Then
+					DirectCast(Me.Editor, EditorWithText).SelectedText = Value
 					Me.NotifyPropChange(PropertyIds.SelectedText)
 				End If
 			End Set
@@ -1218,7 +1218,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					' Assigning the holder field skips the EditAppearance getter, which is what
 					' normally hooks SubObjectPropChanged. Without this line, edits to a loaded
 					' appearance would go unreported.
-					AddHandler Me.ExtraSharedProps.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.ExtraSharedProps.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				' Clearing the buffer makes later Initialize calls skip the copy and leave current
@@ -1446,7 +1446,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					If (Me.editAppearanceHolder Is Nothing) Then
 						Me.editAppearanceHolder = New AppearanceHolder
 
-						AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					' Initialize appearance collection.
@@ -1467,7 +1467,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 						If (Me.editAppearanceHolder Is Nothing) Then
 							Me.editAppearanceHolder = New AppearanceHolder
 
-							AddHandler Me.editAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 						End If
 
 						' Initialize appearance collection.

@@ -137,7 +137,10 @@ Namespace Infragistics.Win.UltraWinToolbars
         ''' <summary>
         ''' Bulk assignment is always refused; toolbars enter only through the add methods.
         ''' </summary>
-        Public Overrides WriteOnly Property All() As Object()
+        Public Overrides Property All() As Object()
+            Get
+                Return MyBase.All
+            End Get
             Set(ByVal Value As Object())
                 Throw New NotSupportedException()
             End Set
@@ -265,7 +268,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Me.ToolbarsManager.DestroyFloatingWindowForToolbar(toolbar)
                 Me.ToolbarsManager.DestroyPagerControlForToolbar(toolbar)
 
-                RemoveHandler toolbar.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler toolbar.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Next
 
@@ -338,7 +341,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     toolbar.IsHiddenByMdiMerge = True
                 End If
 
-                AddHandler toolbar.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler toolbar.SubObjectPropChanged, SubObjectPropChangeHandler
             Next
 
         End Sub
@@ -385,7 +388,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
             ' InternalRemove detaches this handler after the base remove, so keep the attach and
             ' the detach paired.
-            AddHandler toolbar.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler toolbar.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Dim result As Integer = MyBase.InternalAdd(toolbar)
 
@@ -432,7 +435,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.ToolbarsManager.DestroyPagerControlForToolbar(toolbar)
 
             MyBase.InternalRemove(toolbar)
-            RemoveHandler toolbar.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler toolbar.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             ' Clears the tearaway tool's link so it no longer points at the removed toolbar.
             Dim tearawayToolOwner As TearawayToolBase = TryCast(toolbar.TearawayToolOwner, TearawayToolBase)
@@ -463,7 +466,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Protected Overrides Sub OnDispose()
 
             For Each toolbar As UltraToolbar In Me
-                RemoveHandler toolbar.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler toolbar.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 toolbar.Dispose()
             Next
 

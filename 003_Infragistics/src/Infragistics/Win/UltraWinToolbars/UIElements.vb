@@ -311,7 +311,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			If allItemsFit Then
 				For Each obj As Object In elements
-					CType(Me.ChildElements, ArrayList).Add(obj)
+					Me.ChildElements.Add(CType(obj, UIElement))
 				Next
 			Else
 				' Not all items fit, so leave room for the scroll down item
@@ -556,11 +556,11 @@ Namespace Infragistics.Win.UltraWinToolbars
 						End If
 
 						If Me.MenuItem.DrawAsPressed AndAlso Not Me.MenuItem.MenuAgent.ShowAddRemoveCheckColumn Then
-							imageElement.BorderStyle = UIElementBorderStyle.InsetSoft
+							imageElement.SetBorderStyle(UIElementBorderStyle.InsetSoft)
 						ElseIf Me.MenuItem.DrawAsActive AndAlso Not Me.MenuItem.MenuAgent.ShowAddRemoveCheckColumn Then
-							imageElement.BorderStyle = UIElementBorderStyle.RaisedSoft
+							imageElement.SetBorderStyle(UIElementBorderStyle.RaisedSoft)
 						Else
-							imageElement.BorderStyle = UIElementBorderStyle.None
+							imageElement.SetBorderStyle(UIElementBorderStyle.None)
 						End If
 
 						imageElement.Scaled = Me.ToolbarsManager.ShouldScaleImage(menuImage.Size, Me.MenuItem.MenuAgent.ImageBaseSize)

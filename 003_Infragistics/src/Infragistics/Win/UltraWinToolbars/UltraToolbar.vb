@@ -1877,7 +1877,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Get
                 If Me.toolbarSettings Is Nothing Then
                     Me.toolbarSettings = New ToolbarSettings(DirectCast(Me, Object))
-                    AddHandler Me.toolbarSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.toolbarSettings
@@ -1991,7 +1991,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Get
                 If Me.m_tools Is Nothing Then
                     Me.m_tools = New ToolsCollection(DirectCast(Me, IToolsCollectionOwner))
-                    AddHandler Me.m_tools.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me.m_tools
@@ -2821,12 +2821,12 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.InternalSetParentCollection(toolbars)
 
             If Not Me.m_tools Is Nothing Then
-                AddHandler Me.m_tools.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.m_tools.Initialize(DirectCast(Me, IToolsCollectionOwner))
             End If
 
             If Not Me.toolbarSettings Is Nothing Then
-                AddHandler Me.toolbarSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.toolbarSettings.Initialize(Me)
             End If
         End Sub
@@ -2904,7 +2904,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         Friend Overridable Sub InternalSetToolbarSettings(ByVal settings As ToolbarSettings)
             If Not (Me.toolbarSettings Is Nothing) Then
-                RemoveHandler Me.toolbarSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
             Me.toolbarSettings = settings
         End Sub
@@ -2933,7 +2933,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             If Not Me.m_underlyingToolbar Is Nothing Then
                 ' Removing the handlers goes through ToolbarsManager, so the manager must still be
                 ' reachable when the underlying toolbar changes.
-                RemoveHandler Me.m_underlyingToolbar.SubObjectPropChanged, AddressOf Me.ToolbarsManager.ChildToolbarPropChangeHandler
+                RemoveHandler Me.m_underlyingToolbar.SubObjectPropChanged, Me.ToolbarsManager.ChildToolbarPropChangeHandler
                 RemoveHandler Me.m_underlyingToolbar.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.OnUnderlyingToolbarPropChanged)
 
                 If Me.toolbarSettings Is Me.m_underlyingToolbar.toolbarSettings Then
@@ -2948,7 +2948,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.m_underlyingToolbar = underlyingToolbar
 
             If Not Me.m_underlyingToolbar Is Nothing Then
-                AddHandler Me.m_underlyingToolbar.SubObjectPropChanged, AddressOf Me.ToolbarsManager.ChildToolbarPropChangeHandler
+                AddHandler Me.m_underlyingToolbar.SubObjectPropChanged, Me.ToolbarsManager.ChildToolbarPropChangeHandler
                 AddHandler Me.m_underlyingToolbar.SubObjectPropChanged, New SubObjectPropChangeEventHandler(AddressOf Me.OnUnderlyingToolbarPropChanged)
             Else
                 If Me.m_isMdiMergeToolbar Then

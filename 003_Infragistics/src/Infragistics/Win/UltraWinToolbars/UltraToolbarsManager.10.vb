@@ -103,7 +103,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
             ' Compared directly with Default rather than through a ShouldSerialize method, so an
             ' absent entry stands for Default.
-            If Me._rightAlignedMenus <> Infragistics.Win.UltraWinToolbars.RightAlignedMenus.Default Then
+            If Me._rightAlignedMenus <> DefaultableBoolean.Default Then
                 Infragistics.Shared.Serialization.Utils.SerializeProperty(info, "RightAlignedMenus", Me._rightAlignedMenus)
             End If
 
@@ -764,7 +764,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.cachedMdiChildWindowState = FormWindowState.Normal
 
             If Me.systemMenu IsNot Nothing Then
-                Me.systemMenu = Nothing
+                Me._systemMenu = Nothing
 
                 ' Only an active tool that comes from the system menu is cleared, because that
                 ' menu is being released.

@@ -21,19 +21,11 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 #Region "Member Vars"
 
-        Private m_mdiMergeable As Boolean
 
-        Private m_appearances As AppearancesCollection
 
-        Private m_tools As RootToolsCollection
-        Private m_mergedTools As MergedToolsCollection
-        Private m_toolbars As ToolbarsCollection
 
-        Private m_optionSets As OptionSetsCollection
 
-        Private m_dockWithinContainer As Control
 
-        Private m_mdiParentManager As UltraToolbarsManager
         Private m_activeMdiChildManager As UltraToolbarsManager
 
 #End Region ' Member Vars
@@ -67,10 +59,10 @@ Namespace Infragistics.Win.UltraWinToolbars
             AddHandler editor.ValueChanged, AddressOf OnEditor_ValueChanged
 
             If editor.SupportsDropDown Then
-                AddHandler editor.BeforeDropDown, AddressOf OnEditor_BeforeDropDown
-                AddHandler editor.AfterDropDown, AddressOf OnEditor_AfterDropdown
-                AddHandler editor.AfterCloseUp, AddressOf OnEditor_AfterCloseup
-                AddHandler editor.SelectionChanged, AddressOf OnEditor_SelectionChanged
+                AddHandler DirectCast(editor, EditorWithText).BeforeDropDown, AddressOf OnEditor_BeforeDropDown
+                AddHandler DirectCast(editor, EditorWithText).AfterDropDown, AddressOf OnEditor_AfterDropdown
+                AddHandler DirectCast(editor, EditorWithText).AfterCloseUp, AddressOf OnEditor_AfterCloseup
+                AddHandler DirectCast(editor, EditorWithText).SelectionChanged, AddressOf OnEditor_SelectionChanged
             End If
 
         End Sub
@@ -252,9 +244,9 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' Initialize the merged tools after loading.
             '
             Dim mergedTool As ToolBase
-            If Not Me.m_mergedTools Is Nothing Then
+            If Not Me._mergedTools Is Nothing Then
                 Dim mergedPopupTool As PopupMenuTool
-                For Each mergedTool In Me.m_mergedTools
+                For Each mergedTool In Me._mergedTools
                     mergedPopupTool = TryCast(mergedTool, PopupMenuTool)
                     If Not mergedPopupTool Is Nothing Then
                         mergedPopupTool.HookupToolsSharedProps()
@@ -295,16 +287,16 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private Sub InitializeDockWithinContainer(ByVal newDockWithinContainer As Control)
             ' If the controls are the same then this method is being called when it should not be
             '
-            If Me.m_dockWithinContainer Is newDockWithinContainer Then
+            If Me._dockWithinContainer Is newDockWithinContainer Then
                 Return
             End If
 
-            Me.m_dockWithinContainer = newDockWithinContainer
+            Me._dockWithinContainer = newDockWithinContainer
 
             ' Register the newly set container as a docking area parent because
             ' the toolbars can be docked inside that container.
             ' 
-            UltraWinDock.DockingAreaManager.RegisterDockingAreaParent(Me.m_dockWithinContainer)
+            UltraWinDock.DockingAreaManager.RegisterDockingAreaParent(Me._dockWithinContainer)
 
             Me.HookComponentChangeService()
 
@@ -347,14 +339,14 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private Sub InitializeFrom(ByVal uts As UltraToolbarsStreamer)
             ' Unhook/hook the SubObjectPropChanged handler.
             '
-            If Not Me.m_appearances Is Nothing Then
-                RemoveHandler Me.m_appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Not Me._appearances Is Nothing Then
+                RemoveHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.m_appearances = uts.appearances
+            Me._appearances = uts.appearances
             If Not uts.appearances Is Nothing Then
-                Me.m_appearances.Initialize(Me)
+                Me._appearances.Initialize(Me)
 
-                AddHandler Me.m_appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If (Not Me.appearanceHolder Is Nothing) Then
@@ -381,65 +373,65 @@ Namespace Infragistics.Win.UltraWinToolbars
                 AddHandler Me.dockAreaVerticalAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            Me.alwaysShowFullMenus = uts.alwaysShowFullMenus
-            Me.floatingToolbarFadeDelay = uts.floatingToolbarFadeDelay
-            Me.imageTransparentColor = uts.imageTransparentColor
-            Me.lockToolbars = uts.lockToolbars
-            Me.m_mdiMergeable = uts.mdiMergeable
-            Me.menuAnimationStyle = uts.menuAnimationStyle
+            Me._alwaysShowFullMenus = uts.alwaysShowFullMenus
+            Me._floatingToolbarFadeDelay = uts.floatingToolbarFadeDelay
+            Me._imageTransparentColor = uts.imageTransparentColor
+            Me._lockToolbars = uts.lockToolbars
+            Me._mdiMergeable = uts.mdiMergeable
+            Me._menuAnimationStyle = uts.menuAnimationStyle
 
             If Not Me.menuSettings Is Nothing Then
                 RemoveHandler Me.menuSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.menuSettings = uts.menuSettings
+            Me._menuSettings = uts.menuSettings
             If Not (uts.menuSettings Is Nothing) Then
                 AddHandler Me.menuSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            If Not Me.m_mergedTools Is Nothing Then
-                RemoveHandler Me.m_mergedTools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Not Me._mergedTools Is Nothing Then
+                RemoveHandler Me._mergedTools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.m_mergedTools = uts.mergedTools
+            Me._mergedTools = uts.mergedTools
             If Not (uts.mergedTools Is Nothing) Then
-                AddHandler Me.m_mergedTools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler Me._mergedTools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            If (Not Me.m_optionSets Is Nothing) Then
-                RemoveHandler Me.m_optionSets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If (Not Me._optionSets Is Nothing) Then
+                RemoveHandler Me._optionSets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.m_optionSets = uts.optionSets
+            Me._optionSets = uts.optionSets
             If Not uts.optionSets Is Nothing Then
-                AddHandler Me.m_optionSets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler Me._optionSets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            Me.rightAlignedMenus = uts.rightAlignedMenus
-            Me.showFontNamesInFont = uts.showFontNamesInFont
-            Me.showFullMenusDelay = uts.showFullMenusDelay
-            Me.showMenuShadows = uts.showMenuShadows
-            Me.showQuickCustomizeButton = uts.showQuickCustomizeButton
-            Me.showShortcutsInToolTips = uts.showShortcutsInToolTips
-            Me.showToolTips = uts.showToolTips
-            Me.style = uts.style
+            Me._rightAlignedMenus = uts.rightAlignedMenus
+            Me._showFontNamesInFont = uts.showFontNamesInFont
+            Me._showFullMenusDelay = uts.showFullMenusDelay
+            Me._showMenuShadows = uts.showMenuShadows
+            Me._showQuickCustomizeButton = uts.showQuickCustomizeButton
+            Me._showShortcutsInToolTips = uts.showShortcutsInToolTips
+            Me._showToolTips = uts.showToolTips
+            Me._style = uts.style
 
-            If Not Me.m_toolbars Is Nothing Then
-                RemoveHandler Me.m_toolbars.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Not Me._toolbars Is Nothing Then
+                RemoveHandler Me._toolbars.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.m_toolbars = uts.toolbars
+            Me._toolbars = uts.toolbars
             If Not uts.toolbars Is Nothing Then
-                AddHandler Me.m_toolbars.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler Me._toolbars.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            If Not Me.m_tools Is Nothing Then
-                RemoveHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            If Not Me._tools Is Nothing Then
+                RemoveHandler Me._tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
-            Me.m_tools = uts.tools
+            Me._tools = uts.tools
             If Not uts.tools Is Nothing Then
-                AddHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                AddHandler Me._tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
-            Me.useLargeImagesOnMenu = uts.useLargeImagesOnMenu
-            Me.useLargeImagesOnToolbar = uts.useLargeImagesOnToolbar
-            Me.runtimeCustomizationOptions = uts.runtimeCustomizationOptions
+            Me._useLargeImagesOnMenu = uts.useLargeImagesOnMenu
+            Me._useLargeImagesOnToolbar = uts.useLargeImagesOnToolbar
+            Me._runtimeCustomizationOptions = uts.runtimeCustomizationOptions
         End Sub
 
         Friend Sub InitializeSystemMenu(ByVal hMenu As IntPtr)
@@ -525,7 +517,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     Return
                 End If
 
-                Me.systemMenu = New SystemMenuTool(Me.MainMenuBar, hMenu)
+                Me._systemMenu = New SystemMenuTool(Me.MainMenuBar, hMenu)
                 Me.systemMenu.PopuplateMenu(False)
             Finally
                 If Not Me.systemMenu Is Nothing Then
@@ -584,7 +576,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' should unhook the tools because the existing tools are no
                     ' longer relevant.
                     If Not calledFromMdiChildActivate OrElse _
-                       Me.m_mdiMergeable Then
+                       Me._mdiMergeable Then
                         Me.DisconnectMergedTools()
                         Dim childForm As Form = Me.m_activeMdiChildManager.FindForm()
                         If Not childForm Is Nothing Then
@@ -738,7 +730,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     End If
                 End If
 
-                Me.newMdiChildInitializing = Nothing
+                Me._newMdiChildInitializing = Nothing
             End Try
         End Sub
 
@@ -746,7 +738,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' The reason we check for mdiParentManager being null is that when it's
             ' not null then this manager's activation state is same as mdi parent's.
             ' 
-            If Me.m_mdiParentManager Is Nothing AndAlso Not Me.lastActiveTaskPane Is Nothing Then
+            If Me._mdiParentManager Is Nothing AndAlso Not Me.lastActiveTaskPane Is Nothing Then
                 Me.InvalidateToolbar(Me.lastActiveTaskPane.HeaderToolbar)
             End If
         End Sub
@@ -799,7 +791,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Return Utilities.IsActiveFormRelated(c)
         End Function
 
-        Private Function IsDescendantOf(ByVal potentialDescendant As IntPtr, ByVal potentialAncestor As IntPtr) As Boolean
+        Private Shared Function IsDescendantOf(ByVal potentialDescendant As IntPtr, ByVal potentialAncestor As IntPtr) As Boolean
             Dim c1 As Control = Control.FromHandle(potentialDescendant)
             Dim c2 As Control = Control.FromHandle(potentialAncestor)
 
@@ -830,7 +822,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             End If
 
             Try
-                Me.loading = True
+                Me._loading = True
 
                 ' Make sure the control containers of docking areas are not located in the desktop.
                 '
@@ -874,7 +866,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' First remove the current toolbars from the docking areas.
                     '
                     Dim tb As UltraToolbar
-                    For Each tb In Me.m_toolbars
+                    For Each tb In Me._toolbars
                         Me.RemoveToolbarFromDockArea(tb)
                     Next tb
 
@@ -894,7 +886,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 Me.DirtyChildElements()
             Finally
-                Me.loading = False
+                Me._loading = False
 
                 If Not mainForm Is Nothing Then
                     ' If the deserialization failed, then the docking areas may 
@@ -919,7 +911,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private Sub MergeMdiChild(ByVal childToolbarsManager As UltraToolbarsManager)
             Dim origIsMergingMdiChild As Boolean = Me.isMergingMdiChild
 
-            Me.isMergingMdiChild = True
+            Me._isMergingMdiChild = True
             Try
 
                 ' First add all the root tools of the child to the parent manager
@@ -940,7 +932,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Me.MergeMdiChildMenuTools()
 
             Finally
-                Me.isMergingMdiChild = origIsMergingMdiChild
+                Me._isMergingMdiChild = origIsMergingMdiChild
             End Try
 
             ' Since the toolbars have been synched up, set the floating window sizes.

@@ -752,7 +752,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' TFS12033
             ' It is possible that the form has not been loaded yet and the CheckIfMdiClientSubClasserNeeded
             ' may not have been called yet, so call it here.
-            If Me.mdiClientSubClasser Is Nothing Then
+            If Me._mdiClientSubClasser Is Nothing Then
                 Me.CheckIfMdiClientSubclasserNeeded(Me.FindForm())
             End If
 
@@ -808,7 +808,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' instance built for the previous theme is not kept.
             If Not Me.menuExpandButton2003 Is Nothing Then
                 Me.menuExpandButton2003.Dispose()
-                Me.menuExpandButton2003 = Nothing
+                Me._menuExpandButton2003 = Nothing
             End If
         End Sub
 
@@ -818,7 +818,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             If e.Category = UserPreferenceCategory.Window Then
                 ' If menu font is changed, reset the state info.
                 '
-                Me.menuFont = Nothing
+                Me._menuFont = Nothing
 
                 ' Dirty the toolbars area since non client paint metrics change can affect
                 ' the menubar height.

@@ -232,7 +232,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             If customizeDialog IsNot Nothing Then
                 ' The flag changes only when a dialog exists, and then always matches what was
                 ' last passed to SetCapture.
-                customizeDialogHasCapture = setOn
+                _customizeDialogHasCapture = setOn
                 customizeDialog.SetCapture(customizeDialogHasCapture)
             End If
         End Sub 'SetCustomizeDialogCapture
@@ -690,10 +690,10 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' Unhook DropDown events if the editor supports a drop down
             '
             If editor.SupportsDropDown Then
-                RemoveHandler editor.BeforeDropDown, AddressOf OnEditor_BeforeDropDown
-                RemoveHandler editor.AfterDropDown, AddressOf OnEditor_AfterDropdown
-                RemoveHandler editor.AfterCloseUp, AddressOf OnEditor_AfterCloseup
-                RemoveHandler editor.SelectionChanged, AddressOf OnEditor_SelectionChanged
+                RemoveHandler DirectCast(editor, EditorWithText).BeforeDropDown, AddressOf OnEditor_BeforeDropDown
+                RemoveHandler DirectCast(editor, EditorWithText).AfterDropDown, AddressOf OnEditor_AfterDropdown
+                RemoveHandler DirectCast(editor, EditorWithText).AfterCloseUp, AddressOf OnEditor_AfterCloseup
+                RemoveHandler DirectCast(editor, EditorWithText).SelectionChanged, AddressOf OnEditor_SelectionChanged
             End If
         End Sub 'UnhookEditorEvents
 

@@ -13,9 +13,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 Partial Public Class UltraToolbarsManager
     Inherits UltraComponentControlManagerBase
     Implements Infragistics.Shared.IUltraLicensedComponent, _
-        ComponentModel.ISupportInitialize, _
+        System.ComponentModel.ISupportInitialize, _
         IToolsCollectionOwner, _
-        ComponentModel.IExtenderProvider, _
+        System.ComponentModel.IExtenderProvider, _
         System.Windows.Forms.IMessageFilter, _
         IImageListProvider, _
         IPopupItemProvider
@@ -146,7 +146,7 @@ Partial Public Class UltraToolbarsManager
 	''' <summary>
 	''' Determines whether the control can call this extender provider or if it should be called by this extender provider.
 	''' </summary>
-	Private Function System_ComponentModel_IExtenderProvider_CanExtend(ByVal extendee As Object) As Boolean Implements ComponentModel.IExtenderProvider.CanExtend
+	Private Function System_ComponentModel_IExtenderProvider_CanExtend(ByVal extendee As Object) As Boolean Implements System.ComponentModel.IExtenderProvider.CanExtend
 		' AS 1/2/03 Added support for NotifyIcon
 		If TypeOf extendee Is NotifyIcon Then
 			Return True
@@ -169,7 +169,7 @@ Partial Public Class UltraToolbarsManager
 	 LocalizedCategory("LC_Behavior"), _
 	 DefaultValue(CType(Nothing, String)), _
 	 TypeConverter(GetType(Infragistics.Win.UltraWinToolbars.Design.ContextMenuUltraConverter))> _
-	Public Function GetContextMenuUltra(ByVal component As ComponentModel.Component) As String
+	Public Function GetContextMenuUltra(ByVal component As System.ComponentModel.Component) As String
 		' Returns Nothing for components that were never given a menu or whose menu was cleared.
 		If Me.ContextMenuUltras.Contains(component) = False Then
 			Return Nothing
@@ -189,7 +189,7 @@ Partial Public Class UltraToolbarsManager
 	''' <param name="component">The object or control to set the context menu of.</param>
 	''' <param name="menuKey">Value of new context menu for the control.</param>
 	''' <seealso cref="ContextMenuUltra"/>
-	Public Sub SetContextMenuUltra(ByVal component As ComponentModel.Component, ByVal menuKey As String)
+	Public Sub SetContextMenuUltra(ByVal component As System.ComponentModel.Component, ByVal menuKey As String)
 		' Null components are rejected, as are components that are neither a Control nor a
 		' NotifyIcon.
 		If component Is Nothing Then
@@ -452,7 +452,7 @@ Partial Public Class UltraToolbarsManager
 	''' Used to start the initialization of various properties.
 	''' </summary>
 	Private Sub System_ComponentModel_ISupportInitialize_BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
-		Me.initializing = True
+		Me._initializing = True
 
 		If MyBase.DesignMode AndAlso (Not Me._designModeBeginInitCalled) Then
 			' Latched once in design mode; BeginInit never resets it.
@@ -470,7 +470,7 @@ Partial Public Class UltraToolbarsManager
 	''' Ends the initialization process of the control.
 	''' Used to re-enable visual updating of control.
 	''' </summary>
-	Private Sub System_ComponentModel_ISupportInitialize_EndInit() Implements ComponentModel.ISupportInitialize.EndInit
+	Private Sub System_ComponentModel_ISupportInitialize_EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
 		' MD 3/1/06 - BR10570
 		' Convert the dock areas back to their correct positions after being serialized
 		If Me.cachedDockAreas IsNot Nothing Then
@@ -502,7 +502,7 @@ Partial Public Class UltraToolbarsManager
 
 		' initializing is cleared before sub objects are hooked up and before the visible and
 		' enabled state is synchronized.
-		Me.initializing = False
+		Me._initializing = False
 
 		' SSP 12/15/03 UWT882
 		'

@@ -871,7 +871,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 If Me.quickToolCustomizer IsNot Nothing Then
                     Me.quickToolCustomizer.Dispose()
-                    Me.quickToolCustomizer = Nothing
+                    Me._quickToolCustomizer = Nothing
                 End If
 
                 ' No null check here, so DropdownCloseupManager must exist whenever Dispose(True)
@@ -884,7 +884,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     Me.floatingToolbarFadeTimer.Enabled = False
                     RemoveHandler Me.floatingToolbarFadeTimer.Tick, AddressOf OnFloatingToolbarFadeTimer
                     Me.floatingToolbarFadeTimer.Dispose()
-                    Me.floatingToolbarFadeTimer = Nothing
+                    Me._floatingToolbarFadeTimer = Nothing
                 End If
 
                 Me.SetNonManagedActiveMdiChildForm(Nothing)
@@ -940,7 +940,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' The dictionary is emptied and then dropped, so later code sees Nothing
                     ' rather than disposed menus.
                     Me.contextMenuUltras.Clear()
-                    Me.contextMenuUltras = Nothing
+                    Me._contextMenuUltras = Nothing
                 End If
 
 
@@ -950,7 +950,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 '
                 If Not (Me.toolbarListMenuAgent Is Nothing) Then
                     Me.toolbarListMenuAgent.Dispose()
-                    Me.toolbarListMenuAgent = Nothing
+                    Me._toolbarListMenuAgent = Nothing
                 End If
 
                 ' Clear images cache if we added any.
@@ -962,7 +962,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' editor holds no delegates back to this manager.
                     UnhookEditorEvents(Me.textEditor)
                     Me.textEditor.Dispose()
-                    Me.textEditor = Nothing
+                    Me._textEditor = Nothing
                 End If
 
                 If Me.editorWithCombo IsNot Nothing Then
@@ -975,12 +975,12 @@ Namespace Infragistics.Win.UltraWinToolbars
                 If Not Me.fontEditor Is Nothing Then
                     UnhookEditorEvents(Me.fontEditor)
                     Me.fontEditor.Dispose()
-                    Me.fontEditor = Nothing
+                    Me._fontEditor = Nothing
                 End If
 
                 If Not Me.toolTip Is Nothing Then
                     Me.toolTip.Dispose()
-                    Me.toolTip = Nothing
+                    Me._toolTip = Nothing
                 End If
 
                 If Not Me.toolTipDisplayModeDelayTimer Is Nothing Then
@@ -989,7 +989,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' field.
                     RemoveHandler Me.toolTipDisplayModeDelayTimer.Tick, AddressOf Me.ToolTipDisplayModeDelayTimerExpired
                     Me.toolTipDisplayModeDelayTimer.Dispose()
-                    Me.toolTipDisplayModeDelayTimer = Nothing
+                    Me._toolTipDisplayModeDelayTimer = Nothing
                 End If
 
                 ' Unhook events if necessary.
@@ -1004,7 +1004,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' is the field cleared.
                 If Not Me.dockWithinContainer Is Nothing Then
                     Me.UnregisterDockWithinContainer()
-                    Me.dockWithinContainer = Nothing
+                    Me._dockWithinContainer = Nothing
                 End If
 
 
@@ -1017,27 +1017,27 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 If Me.customizeToolCopyCursor IsNot Nothing Then
                     Me.customizeToolCopyCursor.Dispose()
-                    Me.customizeToolCopyCursor = Nothing
+                    Me._customizeToolCopyCursor = Nothing
                 End If
 
                 If Me.customizeToolMoveCursor IsNot Nothing Then
                     Me.customizeToolMoveCursor.Dispose()
-                    Me.customizeToolMoveCursor = Nothing
+                    Me._customizeToolMoveCursor = Nothing
                 End If
 
                 If Me.customizeToolNoDropCursor IsNot Nothing Then
                     Me.customizeToolNoDropCursor.Dispose()
-                    Me.customizeToolNoDropCursor = Nothing
+                    Me._customizeToolNoDropCursor = Nothing
                 End If
 
                 If Me.customizeToolResizeCursorEW IsNot Nothing Then
                     Me.customizeToolResizeCursorEW.Dispose()
-                    Me.customizeToolResizeCursorEW = Nothing
+                    Me._customizeToolResizeCursorEW = Nothing
                 End If
 
                 If Me.customizeToolResizeCursorNS IsNot Nothing Then
                     Me.customizeToolResizeCursorNS.Dispose()
-                    Me.customizeToolResizeCursorNS = Nothing
+                    Me._customizeToolResizeCursorNS = Nothing
                 End If
 
                 ' Destroy the system menu image.
@@ -1071,7 +1071,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 '
                 If Me.menuExpandButton2003 IsNot Nothing Then
                     Me.menuExpandButton2003.Dispose()
-                    Me.menuExpandButton2003 = Nothing
+                    Me._menuExpandButton2003 = Nothing
                 End If
 
 
@@ -1183,7 +1183,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 #End Region ' OnMouseLeaveElement
 
 #Region "OnPropertyChanged"
-        Protected Overrides Sub OnPropertyChanged(ByVal e As Infragistics.Shared.PropertyChangedEventArgs)
+        Protected Overrides Sub OnPropertyChanged(ByVal e As Infragistics.Win.PropertyChangedEventArgs)
             ' Only changes raised by this manager itself are inspected here. Changes from other
             ' sources go straight to the base call.
             If e.ChangeInfo.Source Is Me Then
@@ -1196,9 +1196,9 @@ Namespace Infragistics.Win.UltraWinToolbars
                         ' value is 1. Only PropertyIds changes bump it, never UltraControlPropIds
                         ' changes.
                         If Me.settingsSequence < Integer.MaxValue - 1 Then
-                            Me.settingsSequence += 1
+                            Me._settingsSequence += 1
                         Else
-                            Me.settingsSequence = 1
+                            Me._settingsSequence = 1
                         End If
                         ' The listed properties affect how tools are drawn. Edit mode is forced
                         ' off first, and then the elements are dirtied.
@@ -1284,7 +1284,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         > _
         Public Property ActiveMdiChildManager() As UltraToolbarsManager
             Get
-                Return Me._activeMdiChildManager
+                Return Me.m_activeMdiChildManager
             End Get
             Set(ByVal Value As UltraToolbarsManager)
                 ' Rules: a manager cannot be its own child, a mergeable manager cannot own a
@@ -1307,7 +1307,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Me.SetRedraw(False)
 
                 Try
-                    Dim ultraOld As UltraToolbarsManager = Me._activeMdiChildManager
+                    Dim ultraOld As UltraToolbarsManager = Me.m_activeMdiChildManager
 
                     ' The new child is set before the old one is released.
                     Me.InternalSetActiveMdiChildManager(Value, False)
@@ -1444,7 +1444,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' allocates a holder. Use HasAppearance to test without allocating.
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The holder is pointed at the current Appearances collection on every read, not
@@ -1465,7 +1465,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' before any read.
                     If Me.appearanceHolder Is Nothing Then
                         Me.appearanceHolder = New AppearanceHolder
-                        AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.appearanceHolder.Collection = Me.Appearances

@@ -1054,7 +1054,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         <LocalizedCategory("LC_Behavior")> _
         <LocalizedDescription("LD_UltraToolbarsManager_P_RuntimeCustomizationOptions")> _
-        <Editor(GetType(FlagsEnumUITypeEditor), GetType(UITypeEditor))> _
+        <Editor(GetType(Infragistics.Win.Design.FlagsEnumUITypeEditor), GetType(UITypeEditor))> _
         <DefaultValue(RuntimeCustomizationOptions.All)> _
         Public Property RuntimeCustomizationOptions() As RuntimeCustomizationOptions
             Get

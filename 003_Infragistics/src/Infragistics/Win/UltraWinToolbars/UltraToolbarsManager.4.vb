@@ -146,7 +146,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					' it bubble up through SubObjectPropChangeHandler.
 					Me._toolbars = New ToolbarsCollection(Me)
 
-					AddHandler Me._toolbars.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+					AddHandler Me._toolbars.SubObjectPropChanged, SubObjectPropChangeHandler
 				End If
 
 				Return Me._toolbars
@@ -196,7 +196,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If (Me._toolbarSettings Is Nothing) Then
 					Me._toolbarSettings = New ToolbarSettings(Me)
 
-					AddHandler Me._toolbarSettings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+					AddHandler Me._toolbarSettings.SubObjectPropChanged, SubObjectPropChangeHandler
 				End If
 
 				Return Me._toolbarSettings
@@ -230,7 +230,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					' it bubble up through SubObjectPropChangeHandler.
 					Me._tools = New RootToolsCollection(Me)
 
-					AddHandler Me._tools.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+					AddHandler Me._tools.SubObjectPropChanged, SubObjectPropChangeHandler
 				End If
 
 				Return Me._tools
@@ -795,11 +795,11 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 		Friend ReadOnly Property EmbeddableEditorOwner() As EmbeddableEditorOwnerBase
 			Get
-				If Me._editorOwner Is Nothing Then
-					Me._editorOwner = New EditorOwner(Me)
+				If Me.toolbarEditorOwner Is Nothing Then
+					Me.toolbarEditorOwner = New EditorOwner(Me)
 				End If
 
-				Return Me._editorOwner
+				Return Me.toolbarEditorOwner
 			End Get
 		End Property
 
@@ -1193,7 +1193,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					Return Me._mdiParentManager.MdiMergeable = Me._mdiMergeable
 				End If
 
-				Return Me.activeMdiChildManager IsNot Nothing AndAlso Me.activeMdiChildManager.MdiMergeable = Me._mdiMergeable
+				Return Me.m_activeMdiChildManager IsNot Nothing AndAlso Me.m_activeMdiChildManager.MdiMergeable = Me._mdiMergeable
 			End Get
 		End Property
 

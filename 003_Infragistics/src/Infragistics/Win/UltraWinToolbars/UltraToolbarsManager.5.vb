@@ -540,7 +540,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' Keep track of the customize tool for clients
             ' as well as quick tool customizer stuff.
             '
-            Me.customizeDialog = dlg.ToolCustomizer
+            Me._customizeDialog = dlg.ToolCustomizer
 
             ' Indicates whether the dock areas entered the customizing mode
             ' and therefore have to be taken out of it again.
@@ -684,7 +684,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     customizeDialog.Dispose()
                 End If
 
-                Me.customizeDialog = Nothing
+                Me._customizeDialog = Nothing
 
                 If endCustomizationSuccessful Then
                     Me.DockWithinContainer.SuspendLayout()

@@ -339,7 +339,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 						Dim rc As RowCol = floatingWindow.DockArea.AddToolbar( toolbar, 0, 0 )
 
 						If Me.IsToolbarBeingDragged(toolbar) Then
-							Me.floatingWindowBeingDragged = floatingWindow
+							Me._floatingWindowBeingDragged = floatingWindow
 						End If
 
 						floatingWindow.ShowNoActivate()
@@ -874,7 +874,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 		''' once. Floating windows join only when the dialog shows the new tool placeholder.
 		''' </summary>
 		Friend Sub EnterCustomizeMode(ByVal dlg As Infragistics.Win.UltraWinToolbars.Design.IToolbarCustomizer)
-			Me.customizeDialog = dlg
+			Me._customizeDialog = dlg
 			Me._customizing = True
 			Me.RefreshStatusBar()
 
@@ -939,7 +939,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			Me._customizing = False
 			Me._toolBeingCustomized = Nothing
 			Me.menuItemBeingCustomized = Nothing
-			Me.customizeDialog = Nothing
+			Me._customizeDialog = Nothing
 			' We can get here even though DockWithinContainer may be null.
 			'
 			If Not Me.DockWithinContainer Is Nothing Then
@@ -1143,7 +1143,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			If editor.IsInputKey(e.KeyData) Then
 				Me.editorWantedLastKeyDown = True
-				Me.editorOwner.RaiseKeyDown(e)
+				Me.toolbarEditorOwner.RaiseKeyDown(e)
 				e.Handled = True
 			End If
 
@@ -1168,7 +1168,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If e.Handled Then Return
 
 			' Unlike key down, every unhandled key press is raised, without an input key check.
-			Me.editorOwner.RaiseKeyPress(e)
+			Me.toolbarEditorOwner.RaiseKeyPress(e)
 			e.Handled = True
 		End Sub
 
@@ -1195,7 +1195,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				Me.OnEditor_KeyUp(Me.ToolBeingEdited.Editor, e)
 
 				If Not e.Handled Then
-					Me.editorOwner.RaiseKeyUp(e)
+					Me.toolbarEditorOwner.RaiseKeyUp(e)
 					e.Handled = True
 				End If
 			End If

@@ -558,7 +558,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 'posted wmshowtooltip message so we need to remove the outstanding
                 'posted messages before we dispose it.
                 '
-                Me.toolTip = Nothing
+                Me._toolTip = Nothing
                 ' The field is cleared before Hide, so any call made meanwhile sees no tooltip
                 ' instead of one that is about to be disposed.
                 tt.Hide()
@@ -615,7 +615,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             If clearToolBeingEdited AndAlso Not Me.toolBeingEdited Is Nothing Then
                 ' The edited tool is cleared before the design mode check, so this clearing also
                 ' happens in design mode.
-                Me.toolBeingEdited = Nothing
+                Me._toolBeingEdited = Nothing
             End If
 
             ' if we are in design mode, don't do anything
@@ -797,7 +797,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Friend Sub InternalSetMdiParentManager(ByVal mdiParentManager As UltraToolbarsManager)
-            Me.mdiParentManager = mdiParentManager
+            Me._mdiParentManager = mdiParentManager
 
             If Not mdiParentManager Is Nothing Then
                 ' This flag is never reset to False here, even when the manager is detached later.
@@ -820,7 +820,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Friend Sub InternalSetToolBeingEdited(ByVal tool As ToolBase)
-            Me.toolBeingEdited = tool
+            Me._toolBeingEdited = tool
         End Sub
 
         ''' <summary>
@@ -1329,7 +1329,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' Otherwise after the user attaches the tool to the popup menu and drags it away, the attach
             ' tool dropdown pops up again.
             '
-            Me.DropDownManager.SuspendAutoCloseUp()
+            DropDownManager.SuspendAutoCloseUp()
 
             ' StartDrag is raised after the drag state is set, so handlers already see the
             ' tearaway as being dragged.

@@ -30,7 +30,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 #Region "Member variables"
 
 		' variables to keep track of the toolbar being dragged
-		Private toolbarWithCapture As UltraToolbar
+		Private _toolbarWithCapture As UltraToolbar
 
 		' keep track of a floating toolbar being dragged
 
@@ -799,7 +799,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			'
 			Me.toolbarDragOffset = toolbarDragOffset
 
-			Me.toolbarBeingDragged = toolbar
+			Me._toolbarBeingDragged = toolbar
 
 			' Init the capture point
 			'
@@ -830,7 +830,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			' If this is a floating toolbar, get its parent floating window
 			'
-			Me.floatingWindowBeingDragged = Me.GetFloatingWindow(toolbar)
+			Me._floatingWindowBeingDragged = Me.GetFloatingWindow(toolbar)
 
 
 			' set the dialog capture
@@ -1344,14 +1344,14 @@ Namespace Infragistics.Win.UltraWinToolbars
 						CType(Me.floatingWindowBeingDragged, Component).Dispose()
 						floatingWindow = Nothing
 					End If
-					Me.floatingWindowBeingDragged = Nothing
+					Me._floatingWindowBeingDragged = Nothing
 				End If
 
 				' A pending drag never left its threshold and changed no layout, so the EndDrag
 				' event, the save and NotifyToolbarDragEnd are all skipped.
 				If Me.toolbarDragTypePending Then
 					' if drag type is pending, then we can just null it out
-					Me.toolbarBeingDragged = Nothing
+					Me._toolbarBeingDragged = Nothing
 
 					If Not floatingWindow Is Nothing Then
 						floatingWindow.OnFloatingToolbarFadeTimer()
@@ -1371,7 +1371,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					toolbar.TargetPositionInDockedRow = Me.holdToolbarTargetPositionInDockRow
 				End If
 
-				Me.toolbarBeingDragged = Nothing
+				Me._toolbarBeingDragged = Nothing
 
 				' Move the toolbar into the dock area now that the drag is complete.
 				'

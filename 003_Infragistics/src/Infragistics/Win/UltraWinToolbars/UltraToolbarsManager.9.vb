@@ -10,8 +10,6 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 #Region "Member Variables"
 
-		Private m_customizeDialog As IToolbarCustomizer
-        Private m_toolBeingResized As ToolBase
 
 #End Region
 
@@ -28,20 +26,20 @@ Namespace Infragistics.Win.UltraWinToolbars
 				Return
 			End If
 
-			If m_customizeDialog Is Nothing Then
+			If _customizeDialog Is Nothing Then
 				Return
 			End If
 
 			Me.SetCustomizeDialogCapture(True)
 
-			m_toolBeingResized = tool
+			_toolBeingResized = tool
 			' The starting rectangle is kept in screen coordinates so it can be compared directly
 			' with Control.MousePosition.
 			toolResizeInitialRect = tool.UIElement.Control.RectangleToScreen(tool.UIElement.Rect)
 			toolResizeLastRect = toolResizeInitialRect
 			Me.toolResizeInitialEdge = toolResizeInitialEdge
 
-			m_toolBeingResized.UIElement.Invalidate(True)
+			_toolBeingResized.UIElement.Invalidate(True)
 
 			Dim frameRect As Rectangle = Rectangle.Empty
 
@@ -62,7 +60,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 #Region "OnResizeToolMove"
 
 		Friend Sub OnResizeToolMove()
-			If m_toolBeingResized Is Nothing Then
+			If _toolBeingResized Is Nothing Then
 				Return
 			End If
 
@@ -92,23 +90,23 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			' A tool in a menu cannot have its left edge dragged to the right of where it started.
 			' In that case the rectangle snaps back to the starting one instead of shrinking.
-			If m_toolBeingResized.OwnerIsMenuInternal AndAlso toolResizeInitialEdge = ToolResizeEdges.Left AndAlso mousePos.X > toolResizeInitialRect.X Then
+			If _toolBeingResized.OwnerIsMenuInternal AndAlso toolResizeInitialEdge = ToolResizeEdges.Left AndAlso mousePos.X > toolResizeInitialRect.X Then
 				newRect = toolResizeInitialRect
-			ElseIf newExtent < m_toolBeingResized.MinWidthResolved Then
+			ElseIf newExtent < _toolBeingResized.MinWidthResolved Then
 				If toolResizeInitialEdge = ToolResizeEdges.Left Then
-					newRect.X = newRect.Right - m_toolBeingResized.MinWidthResolved
-					newRect.Width = m_toolBeingResized.MinWidthResolved
+					newRect.X = newRect.Right - _toolBeingResized.MinWidthResolved
+					newRect.Width = _toolBeingResized.MinWidthResolved
 				ElseIf toolResizeInitialEdge = ToolResizeEdges.Right Then
-					newRect.Width = m_toolBeingResized.MinWidthResolved
+					newRect.Width = _toolBeingResized.MinWidthResolved
 				ElseIf toolResizeInitialEdge = ToolResizeEdges.Top Then
-					newRect.Y = newRect.Bottom - m_toolBeingResized.MinWidthResolved
-					newRect.Height = m_toolBeingResized.MinWidthResolved
+					newRect.Y = newRect.Bottom - _toolBeingResized.MinWidthResolved
+					newRect.Height = _toolBeingResized.MinWidthResolved
 				Else
-					newRect.Height = m_toolBeingResized.MinWidthResolved
+					newRect.Height = _toolBeingResized.MinWidthResolved
 				End If
-			ElseIf m_toolBeingResized.OwnerIsToolbarInternal Then
+			ElseIf _toolBeingResized.OwnerIsToolbarInternal Then
 				' Keep the tool within the display area of its toolbar control
-				Dim displayRect As Rectangle = m_toolBeingResized.UIElement.Control.RectangleToScreen(m_toolBeingResized.UIElement.Control.DisplayRectangle)
+				Dim displayRect As Rectangle = _toolBeingResized.UIElement.Control.RectangleToScreen(_toolBeingResized.UIElement.Control.DisplayRectangle)
 
 				' On a toolbar, a drag past the display rectangle pins the dragged edge to that
 				' rectangle. Only inside it does the raw mouse extent apply.
@@ -191,7 +189,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 #Region "OnResizeToolEnd"
 
 		''' <summary>
-		''' Call only after a successful OnResizeToolBegin: m_toolBeingResized and the saved
+		''' Call only after a successful OnResizeToolBegin: _toolBeingResized and the saved
 		''' rectangles are used without checks.
 		''' </summary>
 		Friend Sub OnResizeToolEnd()
@@ -217,12 +215,12 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If toolResizeInitialEdge = ToolResizeEdges.Left OrElse toolResizeInitialEdge = ToolResizeEdges.Right Then
 				Dim widthDelta As Integer = 0
 
-				If m_toolBeingResized.OwnerIsToolbarInternal Then
+				If _toolBeingResized.OwnerIsToolbarInternal Then
 					' The new width is the old resolved width plus the change in outline width.
 					' For example, an 80 wide outline dragged to 110 adds 30.
 					widthDelta = toolResizeLastRect.Width - toolResizeInitialRect.Width
 				Else
-					Dim item As MenuItemBase = TryCast(m_toolBeingResized.UIElement.GetContext(GetType(MenuItemBase), True), MenuItemBase)
+					Dim item As MenuItemBase = TryCast(_toolBeingResized.UIElement.GetContext(GetType(MenuItemBase), True), MenuItemBase)
 
 					If item IsNot Nothing Then
 						' For menu items the menu agent adds its own width adjustment on top of
@@ -233,20 +231,20 @@ Namespace Infragistics.Win.UltraWinToolbars
 					End If
 				End If
 
-				m_toolBeingResized.UnderlyingTool.InstanceProps.Width = m_toolBeingResized.WidthResolved + widthDelta
+				_toolBeingResized.UnderlyingTool.InstanceProps.Width = _toolBeingResized.WidthResolved + widthDelta
 			Else
 				' Top or bottom drags change the Width property by the difference in outline
 				' height.
-				m_toolBeingResized.UnderlyingTool.InstanceProps.Width = m_toolBeingResized.WidthResolved + (toolResizeLastRect.Height - toolResizeInitialRect.Height)
+				_toolBeingResized.UnderlyingTool.InstanceProps.Width = _toolBeingResized.WidthResolved + (toolResizeLastRect.Height - toolResizeInitialRect.Height)
 			End If
 
-			If m_toolBeingResized.OwnerIsMenuInternal Then
-				m_toolBeingResized.OwningMenuInternal.MenuAgent.RecalculateDropdownSize()
+			If _toolBeingResized.OwnerIsMenuInternal Then
+				_toolBeingResized.OwningMenuInternal.MenuAgent.RecalculateDropdownSize()
 			End If
 
 			' Clearing the tool makes any later OnResizeToolMove return at once. Capture is
 			' released only after the new size has been stored.
-			m_toolBeingResized = Nothing
+			_toolBeingResized = Nothing
 			toolResizeLastRect = Rectangle.Empty
 
 			Me.SetCustomizeDialogCapture(False)

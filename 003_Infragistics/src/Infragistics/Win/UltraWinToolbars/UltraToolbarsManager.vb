@@ -119,60 +119,49 @@ Namespace Infragistics.Win.UltraWinToolbars
 		Private floatingCaptionFontTextHeight As Integer
 		Private license As UltraLicense
         Private fDirtyChildElements As Boolean
-        Private cachedBitmaps As Image()
-        Private cachedBitmapStreams As Stream()
-        Private contextMenuUltras As Hashtable
+        Private cachedBitmaps As Image() = New Image(42) {}
+        Private cachedBitmapStreams As Stream() = New Stream(42) {}
+        Private _contextMenuUltras As Hashtable
         Private contextMenuShiftF10KeyPending As Boolean
-        Private initializing As Boolean
+        Private _initializing As Boolean
 
         Private hookedIntoComponentChangeService As Boolean
 
-        Private lockToolbars As Boolean
-        Private showQuickCustomizeButton As Boolean
-        Private showShortcutsInToolTips As Boolean
-        Private showToolTips As Boolean
-        Private useLargeImagesOnMenu As Boolean
-        Private useLargeImagesOnToolbar As Boolean
-        Private customizing As Boolean
+        Private _showQuickCustomizeButton As Boolean
+        Private _showShortcutsInToolTips As Boolean
+        Private _showToolTips As Boolean
+        Private _useLargeImagesOnMenu As Boolean
+        Private _useLargeImagesOnToolbar As Boolean
+        Private _customizing As Boolean
         Private showingFloatingWindows As Boolean
-        Private hideNonRecentlyUsedItems As Boolean
-        Private allowToolbarCaptureRelease As Boolean
-        Private alwaysShowFullMenus As Boolean
-        Private immediateToolTipDisplayMode As Boolean
-        Private showFontNamesInFont As Boolean
+        Private _hideNonRecentlyUsedItems As Boolean
+        Private _allowToolbarCaptureRelease As Boolean
+        Private _alwaysShowFullMenus As Boolean
+        Private _immediateToolTipDisplayMode As Boolean
         Private messageFilterActive As Boolean
         Private altKeyPending As Boolean
-        Private menuAnimationEnabled As Boolean
+        Private _menuAnimationEnabled As Boolean
         Private editorWantedLastKeyDown As Boolean
         Private inOnActivationChanged As Boolean
-        Private hideToolbars As Boolean
-        Private processingSysCommand As Boolean
+        Private _processingSysCommand As Boolean
         Private lastHideToolbarsSetting As Boolean
-        Private mdiMergeable As Boolean
         Private hasBeenMergedAtLeastOnce As Boolean
         Private formEventsAlreadyHooked As Boolean
-        Private loading As Boolean
+        Private _loading As Boolean
         Private dockAreaToolbarsInitialized As Boolean
-        Private leftButtonDownOnMenuItem As Boolean
-        Private floatingToolbarFadeTimer As System.Windows.Forms.Timer
-        Private showMenuShadows As DefaultableBoolean
-        Private floatingToolbarFadeDelay As Integer
-        Private showFullMenusDelay As Integer
-        Private settingsSequence As Integer
-        Private imageSizeLarge As System.Drawing.Size
-        Private imageSizeSmall As System.Drawing.Size
+        Private _leftButtonDownOnMenuItem As Boolean
+        Private _floatingToolbarFadeTimer As System.Windows.Forms.Timer
+        Private _settingsSequence As Integer
         Private ownerContainer As System.ComponentModel.IContainer
         Private appearanceHolder As AppearanceHolder
-        Private appearances As AppearancesCollection
         Private dockAreaAppearanceHolder As AppearanceHolder
         Private dockAreaVerticalAppearanceHolder As AppearanceHolder
         Private toolbarEditorOwner As UltraToolbarsManager.EditorOwner
         Private toolbarsEventManager As ToolbarsEventManager
-        Private tools As RootToolsCollection
-        Private mergedTools As MergedToolsCollection
-        Private toolbars As ToolbarsCollection
-        Private toolBeingEdited As ToolBase
-        Private toolbarBeingDragged As UltraToolbar
+        Private _tools As RootToolsCollection
+        Private _toolbars As ToolbarsCollection
+        Private _toolBeingEdited As ToolBase
+        Private _toolbarBeingDragged As UltraToolbar
         Private capturedToolbar As UltraToolbar
         Private toolbarCapturePoint As System.Drawing.Point
         Private originalCapturePoint As System.Drawing.Point
@@ -181,41 +170,34 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private toolbarDragTypeFourWay As Boolean
         Private toolbarDragTypePending As Boolean
         Private toolbarDragStartDragEventFired As Boolean
-        Private floatingWindowBeingDragged As FloatingToolbarWindowBase
-        Private optionSets As OptionSetsCollection
+        Private _floatingWindowBeingDragged As FloatingToolbarWindowBase
         Private dockWithinContainerControl As System.Windows.Forms.Control
-        Private floatingWindows As ArrayList
-        Private popupControls As ArrayList
-        Private dockAreas As UltraToolbarsDockArea()
+        Private _floatingWindows As ArrayList
+        Private _popupControls As ArrayList
+        Private dockAreas As UltraToolbarsDockArea() = New UltraToolbarsDockArea(3) {}
         Private cachedDockAreas As ArrayList
-        Private menuSettings As MenuSettings
-        Private toolbarSettings As ToolbarSettings
-        Private style As ToolbarStyle
-        Private activeTool As ToolBase
-        Private toolBeingCustomized As ToolBase
+        Private _toolbarSettings As ToolbarSettings
+        Private _style As ToolbarStyle
+        Private _activeTool As ToolBase
+        Private _toolBeingCustomized As ToolBase
         Private menuItemBeingCustomized As MenuItemBase
-        Private toolbarListMenuAgent As ToolbarListMenuAgent
-        Private textEditor As EditorWithText
+        Private _toolbarListMenuAgent As ToolbarListMenuAgent
+        Private _textEditor As EditorWithText
         Private editorWithCombo As EditorWithCombo
-        Private fontEditor As FontNameEditor
-        Private imageListSmall As System.Windows.Forms.ImageList
-        Private imageListLarge As System.Windows.Forms.ImageList
-        Private menuAnimationStyle As MenuAnimationStyle
-        Private imageTransparentColor As System.Drawing.Color
-        Private popupManager As PopupManager
-        Private metrics As PopupMenuMetrics
-        Private mdiParentManager As UltraToolbarsManager
+        Private _fontEditor As FontNameEditor
+        Private _popupManager As PopupManager
+        Private _metrics As PopupMenuMetrics
         Private activeMdiChildToolbarsManager As UltraToolbarsManager
-        Private newMdiChildInitializing As UltraToolbarsManager
-        Private mdiClientSubClasser As Object
-        Private mdiParentSubClasser As Object
+        Private _newMdiChildInitializing As UltraToolbarsManager
+        Private _mdiClientSubClasser As Object
+        Private _mdiParentSubClasser As Object
         Private setRedrawPending As Boolean
-        Private toolTip As ToolTip
-        Private toolTipDisplayModeDelayTimer As System.Windows.Forms.Timer
+        Private _toolTip As ToolTip
+        Private _toolTipDisplayModeDelayTimer As System.Windows.Forms.Timer
         Private nonManagedActiveMdiChildForm As System.Windows.Forms.Form
         Private randomNumber As System.Random
         Private tearawayBeingDragged As TearawayToolBase
-        Private systemMenu As SystemMenuTool
+        Private _systemMenu As SystemMenuTool
         Private systemMenuImage As System.Drawing.Image
         Private systemMenuImageStream As System.IO.Stream
         Private tearawayCapturePoint As System.Drawing.Point
@@ -223,56 +205,53 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private tearawayDragThreshholdRect As System.Drawing.Rectangle
         Private tearawayDragIsPending As Boolean
         Private holdToolbarWithCapture As UltraToolbar
-        Private dropdownCloseupManager As DropdownCloseupManager
-        Private customizeDialog As Infragistics.Win.UltraWinToolbars.Design.IToolbarCustomizer
-        Private customizeToolCopyCursor As System.Windows.Forms.Cursor
-        Private customizeToolMoveCursor As System.Windows.Forms.Cursor
-        Private customizeToolNoDropCursor As System.Windows.Forms.Cursor
-        Private customizeToolResizeCursorEW As System.Windows.Forms.Cursor
-        Private customizeToolResizeCursorNS As System.Windows.Forms.Cursor
-        Private toolBeingDragged As ToolBase
+        Private _dropdownCloseupManager As DropdownCloseupManager
+        Private _customizeDialog As Infragistics.Win.UltraWinToolbars.Design.IToolbarCustomizer
+        Private _customizeToolCopyCursor As System.Windows.Forms.Cursor
+        Private _customizeToolMoveCursor As System.Windows.Forms.Cursor
+        Private _customizeToolNoDropCursor As System.Windows.Forms.Cursor
+        Private _customizeToolResizeCursorEW As System.Windows.Forms.Cursor
+        Private _customizeToolResizeCursorNS As System.Windows.Forms.Cursor
+        Private _toolBeingDragged As ToolBase
         Private toolCapturePoint As System.Drawing.Point
         Private toolDragIsPending As Boolean
-        Private toolDragPointInfo As ToolDragPointInfo
-        Private toolBeingResized As ToolBase
+        Private _toolDragPointInfo As ToolDragPointInfo
+        Private _toolBeingResized As ToolBase
         Private toolResizeLastRect As System.Drawing.Rectangle
         Private toolResizeInitialRect As System.Drawing.Rectangle
         Private toolResizeInitialEdge As ToolResizeEdges
-        Private customizeDialogHasCapture As Boolean
+        Private _customizeDialogHasCapture As Boolean
         Private cachedTools As ArrayList
         Private cachedToolsVersion As Integer
         Private designerHostTransactionCloseHooked As Boolean
-        Private menuFont As System.Drawing.Font
+        Private _menuFont As System.Drawing.Font
         Private userPreferenceChangedHandler As Microsoft.Win32.UserPreferenceChangedEventHandler
         Private onParentChangedForm As System.Windows.Forms.Form
         Private holdToolbarTargetPositionInDockRow As Integer
         Private containerSetOnAncestorForm As Boolean
-        Private designModeBeginInitCalled As Boolean
+        Private _designModeBeginInitCalled As Boolean
         Private hasInheritedToolbars As Boolean
         Private hasInheritedTools As Boolean
         Private hasInheritedOptionSets As Boolean
         Private formLoadProcessingDone As Boolean
-        Private menuExpandButton2003 As System.Drawing.Image
-        Private rightAlignedMenus As DefaultableBoolean
-        Private Shared toolTypes As Hashtable
+        Private _menuExpandButton2003 As System.Drawing.Image
+        Private Shared _toolTypes As Hashtable
         Private Shared sharedToolProvider As UltraToolbarsManager.ToolProvider
         Private isUnhidingTearawayDropdown As Boolean
         Private hookedActiveMdiChild As System.Windows.Forms.Form
         Private activeOwnedForm As System.Windows.Forms.Form
         Private isInMdiChildActivate As Boolean
-        Private isCustomizerToolbarManager As Boolean
-        Private quickToolCustomizer As Infragistics.Win.UltraWinToolbars.Design.QuickToolCustomizer
+        Private _isCustomizerToolbarManager As Boolean
+        Private _quickToolCustomizer As Infragistics.Win.UltraWinToolbars.Design.QuickToolCustomizer
         Private inOnDragToolBegin As Boolean
-        Private gradientBlend As System.Drawing.Drawing2D.Blend
-        Private checkColumnGradientBlend As System.Drawing.Drawing2D.Blend
-        Private designerFlags As Integer
-        Private runtimeCustomizationOptions As RuntimeCustomizationOptions
+        Private _gradientBlend As System.Drawing.Drawing2D.Blend
+        Private _checkColumnGradientBlend As System.Drawing.Drawing2D.Blend
         Private waitingToSendToolbarDragStart As Boolean
         Private toolbarPagerControlsList As Hashtable
         Private isInOnDragToolbarMove As Boolean
-        Private lastActiveTaskPane As UltraTaskPaneToolbar
+        Private _lastActiveTaskPane As UltraTaskPaneToolbar
         Private isInDirtyChildElements As Boolean
-        Private isMergingMdiChild As Boolean
+        Private _isMergingMdiChild As Boolean
         Private hookedContainerControl As System.Windows.Forms.ContainerControl
         Private hookedMdiParent As System.Windows.Forms.Form
         Private hookedUserControl As System.Windows.Forms.UserControl
@@ -294,8 +273,8 @@ Namespace Infragistics.Win.UltraWinToolbars
         Friend Shared ReadOnly TEXTBOX_TOOLID As Guid
         Friend Shared ReadOnly TASKPANE_TOOLID As Guid
 
-        Private subObjectPropChangeHandler As SubObjectPropChangeEventHandler
-        Private childToolbarPropChangeHandler As SubObjectPropChangeEventHandler
+        Private _subObjectPropChangeHandler As SubObjectPropChangeEventHandler
+        Private _childToolbarPropChangeHandler As SubObjectPropChangeEventHandler
 
 #End Region ' Member Variables
 
@@ -307,37 +286,37 @@ Namespace Infragistics.Win.UltraWinToolbars
         ''' These are keys into the component's Events list, which matches keys by reference. Each
         ''' one must stay a distinct object, or two events would share one handler list.
         ''' </summary>
-        Private Shared ReadOnly EVENT_AFTERCOMPONENTRESET As Object
-        Private Shared ReadOnly EVENT_AFTERCUSTOMIZEDIALOGCLOSED As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLACTIVATE As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLCLOSEUP As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLDROPDOWN As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLDEACTIVATE As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLBARRESET As Object
-        Private Shared ReadOnly EVENT_BEFORECOMPONENTRESET As Object
-        Private Shared ReadOnly EVENT_BEFOREDISPLAYCUSTOMIZEDIALOG As Object
-        Private Shared ReadOnly EVENT_BEFOREDISPLAYMOREITEMSDIALOG As Object
-        Private Shared ReadOnly EVENT_BEFORETOOLACTIVATE As Object
-        Private Shared ReadOnly EVENT_BEFORETOOLBARLISTDROPDOWN As Object
-        Private Shared ReadOnly EVENT_BEFORETOOLBARRESET As Object
-        Private Shared ReadOnly EVENT_BEFORETOOLDROPDOWN As Object
-        Private Shared ReadOnly EVENT_TEARAWAYTOOLBARCREATED As Object
-        Private Shared ReadOnly EVENT_TOOLBARMODIFIED As Object
-        Private Shared ReadOnly EVENT_TOOLCLICK As Object
-        Private Shared ReadOnly EVENT_TOOLDOUBLECLICK As Object
-        Private Shared ReadOnly EVENT_TOOLKEYDOWN As Object
-        Private Shared ReadOnly EVENT_TOOLKEYPRESS As Object
-        Private Shared ReadOnly EVENT_TOOLKEYUP As Object
-        Private Shared ReadOnly EVENT_TOOLVALUECHANGED As Object
-        Private Shared ReadOnly EDITOR_EVENT_KEYDOWN As Object
-        Private Shared ReadOnly EDITOR_EVENT_KEYPRESS As Object
-        Private Shared ReadOnly EDITOR_EVENT_KEYUP As Object
-        Private Shared ReadOnly EVENT_BEFORETASKPANETOOLSELECTED As Object
-        Private Shared ReadOnly EVENT_AFTERTASKPANETOOLSELECTED As Object
-        Private Shared ReadOnly EVENT_TASKPANETOOLRESIZE As Object
-        Private Shared ReadOnly EVENT_BEFORETOOLDRAGBEGIN As Object
-        Private Shared ReadOnly EVENT_AFTERTOOLDRAGEND As Object
-        Private Shared ReadOnly EVENT_BEFORESHORTCUTKEYPROCESSED As Object
+        Private Shared ReadOnly EVENT_AFTERCOMPONENTRESET As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERCUSTOMIZEDIALOGCLOSED As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLACTIVATE As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLCLOSEUP As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLDROPDOWN As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLDEACTIVATE As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLBARRESET As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORECOMPONENTRESET As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFOREDISPLAYCUSTOMIZEDIALOG As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFOREDISPLAYMOREITEMSDIALOG As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETOOLACTIVATE As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETOOLBARLISTDROPDOWN As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETOOLBARRESET As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETOOLDROPDOWN As Object = New Object()
+        Private Shared ReadOnly EVENT_TEARAWAYTOOLBARCREATED As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLBARMODIFIED As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLCLICK As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLDOUBLECLICK As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLKEYDOWN As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLKEYPRESS As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLKEYUP As Object = New Object()
+        Private Shared ReadOnly EVENT_TOOLVALUECHANGED As Object = New Object()
+        Private Shared ReadOnly EDITOR_EVENT_KEYDOWN As Object = New Object()
+        Private Shared ReadOnly EDITOR_EVENT_KEYPRESS As Object = New Object()
+        Private Shared ReadOnly EDITOR_EVENT_KEYUP As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETASKPANETOOLSELECTED As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTASKPANETOOLSELECTED As Object = New Object()
+        Private Shared ReadOnly EVENT_TASKPANETOOLRESIZE As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORETOOLDRAGBEGIN As Object = New Object()
+        Private Shared ReadOnly EVENT_AFTERTOOLDRAGEND As Object = New Object()
+        Private Shared ReadOnly EVENT_BEFORESHORTCUTKEYPROCESSED As Object = New Object()
 
 #End Region ' Private Constants
 

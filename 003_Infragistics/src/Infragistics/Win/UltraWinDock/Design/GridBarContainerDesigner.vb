@@ -81,7 +81,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
 
         Friend ReadOnly Property DockManager() As UltraDockManager
             Get
-                Dim ctrl As ManagedContainerControlBase = TryCast(Me.Control, ManagedContainerControlBase)
+                Dim ctrl As DockControlBase = TryCast(Me.Control, DockControlBase)
 
                 If ctrl IsNot Nothing Then
                     Return TryCast(ctrl.Owner, UltraDockManager)
@@ -154,7 +154,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
             Dim uce As IUltraControlElement = TryCast(Me.Control, IUltraControlElement)
 
             If uce IsNot Nothing AndAlso uce.MainUIElement IsNot Nothing AndAlso Me.CanForwardKeyMessage(e) Then
-                uce.MainUIElement.ProcessKeyDown(Me, e)
+                uce.MainUIElement.ProcessKeyDown(Me.Control, e)
             End If
         End Sub ' OnKeyHookMessage
 

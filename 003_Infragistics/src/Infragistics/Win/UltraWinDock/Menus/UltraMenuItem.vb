@@ -280,7 +280,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 			Get
 				' Nothing here means the item is not hosted by an UltraContextMenu, for example a
 				' main-menu item or an item not yet added.
-				Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+				Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 
 				' Return Nothing if the UltraContextMenuManager has not yet been found
 				' for the context menu parent.
@@ -391,7 +391,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 			' 6) Get app from the context menumanager's generic appearance
 			'
 
-			Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+			Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 
 			' Get the appearance from the selected appearance object if appropriate.
 			'
@@ -544,7 +544,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 		''' </summary>
 		Protected ReadOnly Property Style() As MenuStyle
 			Get
-				Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+				Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 
 				If menuManager IsNot Nothing Then
 					Return menuManager.Style
@@ -644,7 +644,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 
 		Protected Overridable ReadOnly Property ShowShortcutResolved() As Boolean
 			Get
-				Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+				Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 
 				' A manager with ShowShortcuts off hides shortcuts for every item. Otherwise the
 				' item must both show its shortcut and have one assigned.
@@ -787,7 +787,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 		End Function
 
 		Protected Function GetImageSize() As Size
-			Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+			Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 
 			If menuManager IsNot Nothing Then
 				Return menuManager.ImageSize
@@ -823,7 +823,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 		''' re-measure.
 		''' </summary>
 		Protected Overridable Sub DirtyMenuItemSize()
-			Dim menuManager As Infragistics.Win.UltraWinDock.UltraContextMenuManager = Me.GetUltraContextMenu
+			Dim menuManager As UltraContextMenuManager = Me.GetUltraContextMenu
 			If menuManager IsNot Nothing Then
 				menuManager.DirtyMenuItemSize()
 			End If

@@ -236,7 +236,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 					Me._appearanceHolder = New AppearanceHolder
 					' Changes made inside the holder reach this button through the sub-object
 					' change path.
-					AddHandler Me._appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._appearanceHolder.Appearance
@@ -251,7 +251,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
 				If Me._appearanceHolder Is Nothing Then
 					Me._appearanceHolder = New AppearanceHolder
-					AddHandler Me._appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me._appearanceHolder.Appearance = Value
@@ -270,7 +270,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 				' without that side effect.
 				If Me._hotTrackingAppearanceHolder Is Nothing Then
 					Me._hotTrackingAppearanceHolder = New AppearanceHolder
-					AddHandler Me._hotTrackingAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._hotTrackingAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._hotTrackingAppearanceHolder.Appearance
@@ -284,7 +284,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
 				If Me._hotTrackingAppearanceHolder Is Nothing Then
 					Me._hotTrackingAppearanceHolder = New AppearanceHolder
-					AddHandler Me._hotTrackingAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._hotTrackingAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me._hotTrackingAppearanceHolder.Appearance = Value

@@ -339,7 +339,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 			End If
 
 			' The style is set on every call so reused and new elements look the same.
-			element.BorderStyle = UIElementBorderStyle.Inset
+			element.BorderStyleOverride = UIElementBorderStyle.Inset
 			element.TextHAlign = HAlign.Center
 			element.TextVAlign = VAlign.Middle
 

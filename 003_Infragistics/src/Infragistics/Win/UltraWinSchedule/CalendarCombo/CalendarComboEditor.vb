@@ -3,7 +3,7 @@ Imports System.Globalization
 
 Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
-    Public Class CalendarComboEditor
+    Partial Public Class CalendarComboEditor
         Inherits EditorWithText
         Implements IEmbeddableTextBoxListener
 
@@ -50,7 +50,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
             End If
 
             ' Turned off while the drop-down is open and turned back on in DoCloseUp.
-            Me.TextBox.DisableOwnerOnLeaveNotification = True
+            Me.TextBoxDisableOwnerOnLeaveNotification = True
 
             Dim editorElement As CalendarComboEditorUIElement = TryCast(Me.ElementBeingEdited, CalendarComboEditorUIElement)
             If editorElement Is Nothing Then
@@ -250,7 +250,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
             Dim host As Control = Me.ElementBeingEdited.Owner.GetControl(Me.ElementBeingEdited.OwnerContext)
             DropDownManager.CloseDropDown(host)
 
-            Me.TextBox.DisableOwnerOnLeaveNotification = False
+            Me.TextBoxDisableOwnerOnLeaveNotification = False
 
             Me.Focus()
 

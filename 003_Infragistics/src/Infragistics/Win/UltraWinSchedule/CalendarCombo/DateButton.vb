@@ -60,7 +60,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 		Private Const serializeType As String = "Type"
 		Private Const serializeDate As String = "Date"
 		Private Const serializeToolTip As String = "ToolTip"
-		Private Const serializeTag As String = "Tag"
+		Private Const _serializeTag As String = "Tag"
 		Private Const serializeVisible As String = "Visible"
 
 #Region "Private Variables"
@@ -202,7 +202,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 					Case DateButton.serializeToolTip
 						Me._toolTip = CStr(Utils.DeserializeProperty(e, GetType(String), Me._toolTip))
 						Exit Select
-					Case DateButton.serializeTag
+					Case DateButton._serializeTag
 						DeserializeTag(e)
 						Exit Select
 					Case DateButton.serializeVisible
@@ -1103,7 +1103,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
 			' unhook the <see cref="DateButton">DateButtons</see> property changed listener
 			'
-			RemoveHandler dateButton.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+			RemoveHandler dateButton.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Me.InternalRemove(dateButton)
 
@@ -1143,7 +1143,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 			' Every handler is unhooked before the list is emptied, and a single notification
 			' covers the whole clear.
 			For Each dateButton As DateButton In Me
-				RemoveHandler dateButton.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+				RemoveHandler dateButton.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Next
 
 			Me.InternalClear()
@@ -1204,7 +1204,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 				Return Me.IndexOf(db)
 			End If
 
-			AddHandler db.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+			AddHandler db.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Dim i As Integer = Me.InternalAdd(db)
 
@@ -1218,7 +1218,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 		''' There is no duplicate check here. Both insert paths check Contains before calling this.
 		''' </summary>
 		Private Sub InternalInsertHelper(ByVal index As Integer, ByVal db As DateButton)
-			AddHandler db.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+			AddHandler db.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Me.InternalInsert(index, db)
 

@@ -156,11 +156,11 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
                 Return
             End If
 
-            Dim dateArea As Win.UltraWinSchedule.DateButtonAreaUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(Win.UltraWinSchedule.DateButtonAreaUIElement), True), _
-                Win.UltraWinSchedule.DateButtonAreaUIElement)
+            Dim dateArea As Win.UltraWinSchedule.CalendarCombo.DateButtonAreaUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(Win.UltraWinSchedule.CalendarCombo.DateButtonAreaUIElement), True), _
+                Win.UltraWinSchedule.CalendarCombo.DateButtonAreaUIElement)
 
             If dateArea Is Nothing Then
-                dateArea = New Win.UltraWinSchedule.DateButtonAreaUIElement(Me)
+                dateArea = New Win.UltraWinSchedule.CalendarCombo.DateButtonAreaUIElement(Me)
 
             End If
 

@@ -90,7 +90,7 @@ Public Class TimeSlotUIElement
 
         ' Owner-specific appearances apply only when the view groups by owner. With
         ' GroupingStyle.None, owner stays Nothing and those merges are skipped.
-        If dayView.GroupingStyle <> GroupingStyle.None Then
+        If dayView.GroupingStyle <> DayViewGroupingStyle.None Then
             Dim dayUIElement As DayUIElement = TryCast(Me.GetAncestor(GetType(DayUIElement)), DayUIElement)
             If Not dayUIElement Is Nothing Then
                 owner = dayUIElement.Owner
@@ -694,7 +694,7 @@ Public Class TimeSlotUIElement
 
         ' fill the idle time bar based on all day events for the owner
         Dim owner As Owner = Nothing
-        If Not dayView.GroupingStyle = GroupingStyle.None Then
+        If Not dayView.GroupingStyle = DayViewGroupingStyle.None Then
             Dim dayUIElement As DayUIElement = TryCast(Me.GetAncestor(GetType(DayUIElement)), DayUIElement)
             If Not dayUIElement Is Nothing Then
                 owner = dayUIElement.Owner

@@ -62,7 +62,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 			End If
 
 			Dim monthViewMulti As UltraMonthViewMultiBase = DirectCast(Me.ControlElement.UltraControl, UltraMonthViewMultiBase)
-			Dim calendarInfo As CalendarInfoBase = monthViewMulti.CalendarInfo
+			Dim calendarInfo As UltraCalendarInfo = monthViewMulti.CalendarInfo
 
 			Dim uiRect As Rectangle = Me.RectInsideBorders
 

@@ -22,7 +22,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 
 			Me.childElementsCollection = Nothing
 
-			Dim weekDays As DaysOfWeek = Me.monthViewMulti.CalendarInfo.DaysOfWeek
+			Dim weekDays As DaysOfWeekCollection = Me.monthViewMulti.CalendarInfo.DaysOfWeek
 			Dim firstVisibleDay As DayOfWeek = monthViewMulti.GetFirstVisibleDay()
 
 			If firstVisibleDay Is Nothing Then

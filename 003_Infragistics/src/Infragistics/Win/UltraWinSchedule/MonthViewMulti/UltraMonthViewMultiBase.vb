@@ -20,7 +20,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 	''' <remarks>
 	''' <para class="body">Class Level : <see cref="UIElement"/></para>
 	''' </remarks>
-	Public Class DayUIElement
+	Partial Public Class DayUIElement
 		Inherits TextUIElement
 
 #Region "Member Declarations"

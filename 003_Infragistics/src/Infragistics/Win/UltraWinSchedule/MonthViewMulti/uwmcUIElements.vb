@@ -343,7 +343,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
         ' Added Office2003 style and VS2005 style painters.
         ' 
         Protected Overrides Function DrawTheme(ByRef drawParams As UIElementDrawParams) As Boolean
-            Dim look As CalendarLook = Me.monthViewMulti.CalendarLook
+            Dim look As UltraCalendarLook = Me.monthViewMulti.CalendarLook
             If ViewStyle.Office2003 = look.ViewStyle OrElse ViewStyle.VisualStudio2005 = look.ViewStyle Then
                 Return False
             Else

@@ -67,7 +67,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			End If
 
 			'With weekend days being compressed, we don't necessarily want to start the WeekDayHeader text with Saturdy
-			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyle.CompressedWeekendDisplay AndAlso _
+			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed AndAlso _
 				(visibleDay.DayOfTheWeek = DayOfWeekEnum.Saturday OrElse visibleDay.DayOfTheWeek = DayOfWeekEnum.Sunday) Then
 
 				Dim dayIndex As Integer
@@ -147,7 +147,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				' collection of visible headers (if CompressWeekends is true and Saturday is
 				' visible, then we assume Sunday is also visible.
 				'
-				If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyle.CompressedWeekendDisplay AndAlso visibleDay.DayOfTheWeek = DayOfWeekEnum.Sunday Then
+				If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed AndAlso visibleDay.DayOfTheWeek = DayOfWeekEnum.Sunday Then
 					visibleDay = CType(monthView, UltraScheduleControlBase).GetNextVisibleDay(visibleDay.DayOfTheWeek)
 				End If
 				i += 1
@@ -326,7 +326,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
 			' Compressed weekends give Saturday a combined Saturday/Sunday label, whatever the
 			' display style.
-			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyle.CompressedWeekendDisplay AndAlso dayOfWeekValue.DayOfTheWeek = DayOfWeekEnum.Saturday Then
+			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed AndAlso dayOfWeekValue.DayOfTheWeek = DayOfWeekEnum.Saturday Then
 				Return Me.GetCompressedDisplayString(useShortDescriptionsForCompressedDays)
 			End If
 
@@ -376,7 +376,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 		Private Function GetCompressedDisplayString(ByVal useShortDescriptionsForCompressedDays As Boolean) As String
 			Dim monthView As UltraMonthViewSingle = CType(Me.Control, UltraMonthViewSingle)
 
-			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyle.CompressedWeekendDisplay AndAlso dayOfWeekValue.DayOfTheWeek = DayOfWeekEnum.Saturday Then
+			If monthView.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed AndAlso dayOfWeekValue.DayOfTheWeek = DayOfWeekEnum.Saturday Then
 				Dim result As String
 				' Saturday's description, a slash, then Sunday's, both short or both long.
 				result = If(useShortDescriptionsForCompressedDays, monthView.CalendarInfo.DaysOfWeek(DayOfWeekEnum.Saturday).ShortDescriptionResolved, monthView.CalendarInfo.DaysOfWeek(DayOfWeekEnum.Saturday).LongDescriptionResolved)

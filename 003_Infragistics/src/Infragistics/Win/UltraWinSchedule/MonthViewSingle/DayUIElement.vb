@@ -736,7 +736,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             Dim owner As UltraMonthViewSingle = DirectCast(Me.Control, UltraMonthViewSingle)
 
             If owner.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed Then
-                If Me.Date.DayOfWeek = DayOfWeek.Saturday Then
+                If Me.Date.DayOfWeek = System.DayOfWeek.Saturday Then
                     Return True
                 End If
             End If
@@ -748,7 +748,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             Dim owner As UltraMonthViewSingle = DirectCast(Me.Control, UltraMonthViewSingle)
 
             If owner.InternalGetWeekendDisplayStyle() = WeekendDisplayStyleEnum.Compressed Then
-                If Me.Date.DayOfWeek = DayOfWeek.Sunday Then
+                If Me.Date.DayOfWeek = System.DayOfWeek.Sunday Then
                     Return True
                 End If
             End If
@@ -999,9 +999,9 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                 Dim offset As Integer = 0
                 ' Saturday and Sunday share one column, Saturday above Sunday, only in compressed
                 ' style with both days visible. All offsets below are in days.
-                Dim hasSaturdayAndSunday As Boolean = (monthViewSingle.WeekendDisplayStyle = WeekendDisplayStyleEnum.Compressed AndAlso monthViewSingle.CalendarInfo.DaysOfWeek(DayOfWeek.Sunday).Visible AndAlso monthViewSingle.CalendarInfo.DaysOfWeek(DayOfWeek.Saturday).Visible)
-                Dim isSunday As Boolean = Me.dayUIElement.Date.DayOfWeek = DayOfWeek.Sunday
-                Dim isSaturday As Boolean = Me.dayUIElement.Date.DayOfWeek = DayOfWeek.Saturday
+                Dim hasSaturdayAndSunday As Boolean = (monthViewSingle.WeekendDisplayStyle = WeekendDisplayStyleEnum.Compressed AndAlso monthViewSingle.CalendarInfo.DaysOfWeek(System.DayOfWeek.Sunday).Visible AndAlso monthViewSingle.CalendarInfo.DaysOfWeek(System.DayOfWeek.Saturday).Visible)
+                Dim isSunday As Boolean = Me.dayUIElement.Date.DayOfWeek = System.DayOfWeek.Sunday
+                Dim isSaturday As Boolean = Me.dayUIElement.Date.DayOfWeek = System.DayOfWeek.Saturday
 
                 If hasSaturdayAndSunday AndAlso (isSunday OrElse isSaturday) Then
 

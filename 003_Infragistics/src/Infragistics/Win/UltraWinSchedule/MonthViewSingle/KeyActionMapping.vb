@@ -23,7 +23,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                 ' Only named action values are accepted. Any other integer throws
                 ' ArgumentException and leaves the base ActionCode unchanged.
                 If Not System.Enum.IsDefined(GetType(UltraMonthViewSingleAction), Value) Then
-                    Throw New ArgumentException(Infragistics.Shared.SR.GetString("LE_ArgumentException_98"))
+                    Throw New ArgumentException(SR.GetString("LE_ArgumentException_98"))
                 End If
                 MyBase.ActionCode = Value
             End Set

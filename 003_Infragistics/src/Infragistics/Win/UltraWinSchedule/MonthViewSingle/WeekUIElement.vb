@@ -259,7 +259,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 									' check every start date for a Saturday or Sunday, and if it has one,
 									' we have to insert the element and adjust every element accordingly.
 									'
-									Dim isWeekendForThisActivity As Boolean = nextDate.DayOfWeek = DayOfWeek.Saturday OrElse nextDate.DayOfWeek = DayOfWeek.Sunday
+									Dim isWeekendForThisActivity As Boolean = nextDate.DayOfWeek = System.DayOfWeek.Saturday OrElse nextDate.DayOfWeek = System.DayOfWeek.Sunday
 									If Not useCompressedWeekends OrElse Not isWeekendForThisActivity Then
 										' Find out if the activity starts on this date
 										'
@@ -347,7 +347,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 												' that is the same day as the start of this multi-day activity.
 												For z As Integer = visibleDayUIElements.Length - 1 To 0 Step -1
 													Dim dayUIElementDate As DateTime = visibleDayUIElements(z).Date
-													If dayUIElementDate.DayOfWeek = DayOfWeek.Saturday Then
+													If dayUIElementDate.DayOfWeek = System.DayOfWeek.Saturday Then
 														If rectF.Right > visibleDayUIElements(z).Rect.Left AndAlso z > 0 Then
 															If visibleDayUIElements(z).MultiDayActivityArea.Height < rectF.Height + interActivityPadding Then
 																' if the saturday wasn't able to have the entire height added, then
@@ -400,7 +400,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 											Dim j2 As Integer = i
 											While j2 < i + daysSpanned
 												If j2 <= visibleDayUIElements.GetUpperBound(0) Then
-													If visibleDayUIElements(j2).Date.DayOfWeek <> DayOfWeek.Sunday Then
+													If visibleDayUIElements(j2).Date.DayOfWeek <> System.DayOfWeek.Sunday Then
 														visibleDayUIElements(j2).DecreaseMultiDayActivityAreaHeight(maxMultiDayActivityHeight + interActivityPadding)
 													End If
 												End If
@@ -467,14 +467,14 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				While d < visibleDayUIElements.GetLength(0)
 					Dim weekendDayElement As DayUIElement = visibleDayUIElements(d)
 					currentY = weekendDayElement.MultiDayActivityArea.Top
-					If weekendDayElement.Date.DayOfWeek <> DayOfWeek.Saturday AndAlso _
-						weekendDayElement.Date.DayOfWeek <> DayOfWeek.Sunday Then
+					If weekendDayElement.Date.DayOfWeek <> System.DayOfWeek.Saturday AndAlso _
+						weekendDayElement.Date.DayOfWeek <> System.DayOfWeek.Sunday Then
 						d += 1
 						Continue While ' To next iteration of the for loop.
 					End If
 
-					Dim isSaturday As Boolean = (weekendDayElement.Date.DayOfWeek = DayOfWeek.Saturday)
-					Dim activitiesForDate As ArrayList = visibleActivities.GetActivitiesForDate(weekendDayElement.Date, isSaturday, weekendDayElement.Date.DayOfWeek = DayOfWeek.Sunday)
+					Dim isSaturday As Boolean = (weekendDayElement.Date.DayOfWeek = System.DayOfWeek.Saturday)
+					Dim activitiesForDate As ArrayList = visibleActivities.GetActivitiesForDate(weekendDayElement.Date, isSaturday, weekendDayElement.Date.DayOfWeek = System.DayOfWeek.Sunday)
 					If Not activitiesForDate Is Nothing Then
 						' Get all activities that start on this date.
 						'
@@ -632,7 +632,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				If useCompressedWeekends AndAlso mvs.IsWeekendDay(nextDate) Then
 					headerHeight = rect.Height \ 2
 
-					If nextDate.DayOfWeek = DayOfWeek.Saturday Then
+					If nextDate.DayOfWeek = System.DayOfWeek.Saturday Then
 						' the saturday header rect is the same for single week view day header rect.
 						'
 						headerYLocation = rect.Top
@@ -646,7 +646,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 						'
 						nextDate = mvs.GetNextVisibleDay(nextDate)
 					End If
-					If nextDate.DayOfWeek = DayOfWeek.Sunday Then
+					If nextDate.DayOfWeek = System.DayOfWeek.Sunday Then
 						headerYLocation = rect.Top + headerHeight
 						' With an odd height, Sunday gets the extra pixel. Example: height 61
 						' gives Saturday 30 and Sunday 31, starting at 30.

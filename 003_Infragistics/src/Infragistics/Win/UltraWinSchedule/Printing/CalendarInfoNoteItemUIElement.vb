@@ -118,7 +118,7 @@ Namespace Infragistics.Win.UltraWinSchedule.Printing
 
             ' The old children are kept in oldCols, so note elements can be reused through
             ' ExtractExistingElement.
-            Dim oldCols As ArrayList = Me.childElementsCollection
+            Dim oldCols As UIElementsCollection = Me.childElementsCollection
             Me.childElementsCollection = Nothing
 
             Me.ChildElements.Clear()

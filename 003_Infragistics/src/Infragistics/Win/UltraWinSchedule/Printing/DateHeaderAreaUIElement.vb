@@ -73,15 +73,12 @@ Public Class DateHeaderAreaUIElement
     Private _monthViewMultiElement As ScheduleControlPlaceHolderUIElement
 
     ''' <summary>
-    ''' The border is always solid, and setting it throws NotSupportedException.
+    ''' The border is always solid.
     ''' </summary>
-    Public Overrides Property BorderStyle() As UIElementBorderStyle
+    Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
 		Get
 			Return UIElementBorderStyle.Solid
 		End Get
-		Set(ByVal value As UIElementBorderStyle)
-			Throw New NotSupportedException()
-		End Set
 	End Property
 
 	Protected Overrides Sub InitAppearance(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags)
@@ -836,7 +833,7 @@ Public Class MemoItemUIElement
         Me.PrimaryContext = If(item Is Nothing, Nothing, item.Appointment)
     End Sub
 
-	Private Function PositionLabelAndValueElements(ByVal oldElements As ArrayList, ByVal label As String, ByVal value As String, ByVal labelWidth As Integer, ByVal valueWidth As Integer,
+	Private Function PositionLabelAndValueElements(ByVal oldElements As UIElementsCollection, ByVal label As String, ByVal value As String, ByVal labelWidth As Integer, ByVal valueWidth As Integer,
 												   ByVal height As Integer, ByVal workRect As Rectangle) As Rectangle
 
 
@@ -872,7 +869,7 @@ Public Class MemoItemUIElement
 	Protected Overrides Sub PositionChildElements()
 		' The old child list is set aside so elements of each type can be reused from it. New
 		' elements are created only when none is found.
-		Dim oldElements As ArrayList = Me.childElementsCollection
+		Dim oldElements As UIElementsCollection = Me.childElementsCollection
 		Me.childElementsCollection = Nothing
 		Me.ChildElements.Clear()
 

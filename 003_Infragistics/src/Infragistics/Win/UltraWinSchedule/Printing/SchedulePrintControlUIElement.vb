@@ -68,7 +68,7 @@ Namespace Infragistics.Win.UltraWinSchedule.Printing
         ''' Returns the element for one tri-fold panel. An element of the matching type is reused
         ''' from oldElements when one is found; otherwise a new one is created under this element.
         ''' </summary>
-        Private Function CreateTriFoldSectionElement(ByVal oldElements As ArrayList, ByVal sectionStyle As TriFoldSectionStyle) As UIElement
+        Private Function CreateTriFoldSectionElement(ByVal oldElements As UIElementsCollection, ByVal sectionStyle As TriFoldSectionStyle) As UIElement
             Select Case sectionStyle
                 Case TriFoldSectionStyle.BlankNotesArea, TriFoldSectionStyle.LinedNotesArea
                     Dim notesElement As NotesAreaUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(NotesAreaUIElement), True), NotesAreaUIElement)
@@ -130,7 +130,7 @@ Namespace Infragistics.Win.UltraWinSchedule.Printing
 
             ' oldElements keeps the previous children for reuse after the field is reset and the
             ' new list is built.
-            Dim oldElements As ArrayList = Me.childElementsCollection
+            Dim oldElements As UIElementsCollection = Me.childElementsCollection
             Me.childElementsCollection = Nothing
             Me.ChildElements.Clear()
             For Each calendarDetail As CalendarDetailItem In calendarDetails
@@ -183,7 +183,7 @@ Namespace Infragistics.Win.UltraWinSchedule.Printing
                 Return
             End If
 
-            Dim oldElements As ArrayList = Me.childElementsCollection
+            Dim oldElements As UIElementsCollection = Me.childElementsCollection
             Me.childElementsCollection = Nothing
             Me.ChildElements.Clear()
             For Each memo As MemoItem In memoItems

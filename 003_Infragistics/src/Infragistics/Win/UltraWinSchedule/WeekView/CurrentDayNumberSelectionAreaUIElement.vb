@@ -37,7 +37,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
             Dim oldElements As Infragistics.Win.UIElementsCollection = MyBase.ChildElements
             Me.childElementsCollection = Nothing
 
-            Dim textElement As TextUIElement = TryCast(UIElement.ExtractExistingElement(CType(oldElements, System.Collections.ArrayList), GetType(TextUIElement), True), TextUIElement)
+            Dim textElement As TextUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(TextUIElement), True), TextUIElement)
 
             If textElement Is Nothing Then
                 textElement = New TextUIElement(Me, Me.text)

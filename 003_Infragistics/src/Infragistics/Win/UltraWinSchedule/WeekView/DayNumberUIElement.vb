@@ -63,7 +63,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
             ultraControl.ResolveDayHeaderAppearance(parentDayElement.Date, dayHeaderAppearance, dayHeaderPropFlags)
 
             Dim rect As Rectangle = Me.RectInsideBorders
-            Dim borderPen As Pen = Infragistics.Win.UltraWinSchedule.Utilities.CreatePen(dayHeaderAppearance.BorderColor)
+            Dim borderPen As Pen = Infragistics.Win.Utilities.CreatePen(dayHeaderAppearance.BorderColor)
 
             ' rect.Right is exclusive, so Right - 1 is the last pixel. Other days get 2 px insets
             ' on both sides: with Left 10 and Width 20, today spans 10..29 and other days span
@@ -316,7 +316,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
 
                 ' Reuses a matching element from the previous children instead of allocating one
                 ' on every layout.
-                Dim selectionAreaElement As CurrentDayNumberSelectionAreaUIElement = TryCast(UIElement.ExtractExistingElement(CType(oldElements, System.Collections.ArrayList), GetType(CurrentDayNumberSelectionAreaUIElement), True), CurrentDayNumberSelectionAreaUIElement)
+                Dim selectionAreaElement As CurrentDayNumberSelectionAreaUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(CurrentDayNumberSelectionAreaUIElement), True), CurrentDayNumberSelectionAreaUIElement)
 
                 If selectionAreaElement Is Nothing Then
                     selectionAreaElement = New CurrentDayNumberSelectionAreaUIElement(Me, Me.displayString)
@@ -329,7 +329,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
 
             Else
                 ' Same reuse as above for the plain text child.
-                Dim textElement As TextUIElement = TryCast(UIElement.ExtractExistingElement(CType(oldElements, System.Collections.ArrayList), GetType(TextUIElement), True), TextUIElement)
+                Dim textElement As TextUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(TextUIElement), True), TextUIElement)
 
 
                 If textElement Is Nothing Then

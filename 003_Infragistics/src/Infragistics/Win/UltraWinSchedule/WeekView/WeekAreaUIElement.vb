@@ -227,7 +227,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
 
 					' Now determine whether this day should be compressed or not.
 					'
-					If isSaturdaySundayCompressed AndAlso ((isSundaySaturday AndAlso currDate.DayOfWeek = DayOfWeek.Saturday) OrElse (Not isSundaySaturday AndAlso row = maxRow AndAlso col = maxCol)) Then
+					If isSaturdaySundayCompressed AndAlso ((isSundaySaturday AndAlso currDate.DayOfWeek = System.DayOfWeek.Saturday) OrElse (Not isSundaySaturday AndAlso row = maxRow AndAlso col = maxCol)) Then
 						' If the current day is compressed, create two day elements and change
 						' the two dates.
 						'

@@ -368,7 +368,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 
 
 #Region "OnManagerPropertyChanged"
-		Private Sub OnManagerPropertyChanged(ByVal sender As Object, ByVal e As Infragistics.Shared.PropertyChangedEventArgs)
+		Private Sub OnManagerPropertyChanged(ByVal sender As Object, ByVal e As Infragistics.Win.PropertyChangedEventArgs)
 			' We should check the property since we only need to react to
 			' a few properties.
 			'
@@ -782,7 +782,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 		End Property
 
 		Friend Sub ShowNewToolbarDialog()
-			Dim dialog As New Infragistics.Win.UltraWinToolbars.Design.CustomizeDialogNewToolbar(Me.ToolbarsManager)
+			Dim dialog As New Infragistics.Win.UltraWinToolbars.CustomizeDialogNewToolbar(Me.ToolbarsManager)
 			If dialog IsNot Nothing Then
 				Me.ShowDialog(dialog)
 			End If

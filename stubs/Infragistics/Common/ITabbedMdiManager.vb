@@ -1,0 +1,9 @@
+' Stand-in for the control vendor's ITabbedMdiManager (Infragistics.Win.UltraWinTabs), which is not in the code base:
+' a tabbed MDI manager as other components see it. Written from the callers in 003.
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Interface ITabbedMdiManager
+        ReadOnly Property Enabled() As Boolean
+    End Interface
+
+End Namespace

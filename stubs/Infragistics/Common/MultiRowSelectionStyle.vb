@@ -1,0 +1,12 @@
+' Stand-in for the control vendor's MultiRowSelectionStyle (Infragistics.Win.UltraWinTabs), which is not in the code base.
+' Written from the callers in 003 (UltraWinDock): only the members they use.
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Enum MultiRowSelectionStyle
+        DefaultForStyle
+        MoveSelectedRowToFront
+        PreserveRowPositions
+    End Enum
+
+End Namespace

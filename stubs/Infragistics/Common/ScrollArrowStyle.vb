@@ -1,0 +1,12 @@
+' Stand-in for the control vendor's ScrollArrowStyle (Infragistics.Win.UltraWinTabs), which is not in the code base.
+' Written from the callers in 003 (UltraWinDock): only the members they use.
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Enum ScrollArrowStyle
+        [Default]
+        Standard
+        VisualStudio
+    End Enum
+
+End Namespace

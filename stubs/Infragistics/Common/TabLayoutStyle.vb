@@ -1,0 +1,15 @@
+' Stand-in for the control vendor's TabLayoutStyle (Infragistics.Win.UltraWinTabs), which is not in the code base.
+' Written from the callers in 003 (UltraWinDock): only the members they use.
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Enum TabLayoutStyle
+        SingleRowAutoSize
+        SingleRowCompressed
+        SingleRowFixed
+        SingleRowJustified
+        SingleRowSizeToFit
+        SingleRowTabsPerRow
+    End Enum
+
+End Namespace

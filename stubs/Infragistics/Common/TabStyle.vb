@@ -1,0 +1,16 @@
+' Stand-in for the control vendor's TabStyle (Infragistics.Win.UltraWinTabs), which is not in the code base.
+' Written from the callers in 003 (UltraWinDock): only the members they use.
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Enum TabStyle
+        [Default]
+        Flat
+        PropertyPage
+        PropertyPageSelected
+        StateButtons
+        VisualStudio
+        VisualStudio2005
+    End Enum
+
+End Namespace

@@ -1,0 +1,12 @@
+' Stand-in for the control vendor's TextOrientation (Infragistics.Win.UltraWinTabs), which is not in the code base.
+' Written from the callers in 003 (UltraWinDock): only the members they use.
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    Public Enum TextOrientation
+        [Default]
+        Horizontal
+        DefaultPlus180
+    End Enum
+
+End Namespace

@@ -1,0 +1,19 @@
+' Stand-in for the control vendor's grid classes MergedCellCache, MergedCellCollection (Infragistics.Win.UltraWinGrid), which are not in the code base.
+' Written from the callers in 003's UltraWinGrid folder; only the members they use.
+Imports System.ComponentModel
+Imports Infragistics.Shared
+Imports Infragistics.Win
+
+Namespace Infragistics.Win.UltraWinGrid
+
+    Public Class MergedCellCache
+
+    End Class
+
+    Public Class MergedCellCollection
+
+        Friend likelyCellElementIndex As Integer
+
+    End Class
+
+End Namespace

@@ -1,0 +1,150 @@
+' Parts of the day elements of the single month view, the week view and the multi-month view that their files
+' (MonthViewSingle/DayUIElement.vb, WeekView/UltraWinScheduleWeekView.vb, MonthViewMulti/UltraMonthViewMultiBase.vb)
+' do not hold: the constructors and the area each day keeps for its activities as they are laid out in it.
+Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
+
+    Partial Public Class DayUIElement
+
+        Friend Sub New(ByVal parent As UIElement, ByVal visiblePosition As Integer, ByVal [date] As DateTime)
+            MyBase.New(parent)
+            Me.InitDate(visiblePosition, [date])
+        End Sub
+
+        ''' <summary>The room left for activities below the day number; the week's layout takes from its top.</summary>
+        Friend ReadOnly Property MultiDayActivityArea() As Rectangle
+            Get
+                If Me._multiDayActivityArea.IsEmpty Then
+                    Dim owner As UltraMonthViewSingleBase = DirectCast(Me.Control, UltraMonthViewSingleBase)
+                    Dim rect As Rectangle = Me.RectInsideBorders
+                    Dim numberHeight As Integer = owner.MeasureString("Wj", Me).Height + owner.DayNumberHeightPadding + 2 * owner.GetDayNumberBorderPaddingConst()
+                    Me._multiDayActivityArea = New Rectangle(rect.X, rect.Y + numberHeight, rect.Width, Math.Max(0, rect.Height - numberHeight))
+                End If
+                Return Me._multiDayActivityArea
+            End Get
+        End Property
+
+        Friend Sub DecreaseMultiDayActivityAreaHeight(ByVal height As Integer)
+            Dim area As Rectangle = Me.MultiDayActivityArea
+            Dim used As Integer = Math.Min(height, area.Height)
+            Me._multiDayActivityArea = New Rectangle(area.X, area.Y + used, area.Width, area.Height - used)
+            If Me._multiDayActivityArea.Height = 0 Then Me._multiDayActivityArea.Height = 0
+        End Sub
+
+        ''' <summary>Keeps a note's rectangle inside the day.</summary>
+        Private Sub VerifyNoteUIElementRect(ByRef rect As Rectangle)
+            ' An edit-mode note may be larger than its day; it is moved (not cut) to stay inside the control.
+            Dim bounds As Rectangle = If(Me.ControlElement IsNot Nothing, Me.ControlElement.Rect, Me.RectInsideBorders)
+            If rect.Right > bounds.Right Then rect.X = Math.Max(bounds.Left, bounds.Right - rect.Width)
+            If rect.Bottom > bounds.Bottom Then rect.Y = Math.Max(bounds.Top, bounds.Bottom - rect.Height)
+        End Sub
+
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Win.UltraWinSchedule.WeekView
+
+    Partial Public Class DayUIElement
+
+        Friend Sub New(ByVal parent As UIElement, ByVal [date] As DateTime, ByVal row As Integer, ByVal column As Integer, ByVal position As DaySizeAndPositionInfo)
+            MyBase.New(parent)
+            Me.ReInitializeElement([date], row, column, position)
+        End Sub
+
+        Friend Sub ReInitializeElement(ByVal [date] As DateTime, ByVal row As Integer, ByVal column As Integer, ByVal position As DaySizeAndPositionInfo)
+            If Me.m_date <> [date] Then Me.m_day = Nothing
+            Me.m_date = [date]
+            Me.m_row = row
+            Me.col = column
+            Me.m_position = position
+            Me.m_activityArea = Rectangle.Empty
+            Me.m_moreActivityIndicatorVisible = False
+            Dim view As UltraMonthViewSingleBase = TryCast(Me.Control, UltraMonthViewSingleBase)
+            If view IsNot Nothing Then
+                Me.defaultPadding = view.GetDefaultPaddingConst()
+                Me.interActivityPadding = view.GetInterActivityPaddingConst()
+                Me.horizontalPadding = view.GetDefaultPaddingConst()
+            End If
+        End Sub
+
+        ''' <summary>The room left for activities below the day's header; laying out an activity takes from its top.</summary>
+        Friend ReadOnly Property ActivityArea() As Rectangle
+            Get
+                If Me.m_activityArea.IsEmpty Then
+                    Dim view As UltraMonthViewSingleBase = DirectCast(Me.Control, UltraMonthViewSingleBase)
+                    Dim rect As Rectangle = Me.RectInsideBorders
+                    Dim header As Integer = view.MeasureString("Wj", Me).Height + view.DayNumberHeightPadding
+                    Me.m_activityArea = New Rectangle(rect.X + Me.horizontalPadding, rect.Y + header, Math.Max(0, rect.Width - 2 * Me.horizontalPadding), Math.Max(0, rect.Height - header))
+                End If
+                Return Me.m_activityArea
+            End Get
+        End Property
+
+        Friend Sub DecreaseActivityAreaHeight(ByVal height As Integer)
+            Dim area As Rectangle = Me.ActivityArea
+            Dim used As Integer = Math.Min(height, area.Height)
+            Me.m_activityArea = New Rectangle(area.X, area.Y + used, area.Width, area.Height - used)
+        End Sub
+
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
+
+    Partial Public Class DayUIElement
+
+        ''' <summary>The day shows whole, not cut off by its parent (a month at the control's edge).</summary>
+        Friend ReadOnly Property IsFullyVisible() As Boolean
+            Get
+                If Me.Parent Is Nothing Then Return True
+                Return Me.Parent.Rect.Contains(Me.Rect)
+            End Get
+        End Property
+
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
+
+    Partial Public Class WeekUIElement
+
+        ' The width of the more activity indicator's image (MoreActivityIndicator.vb draws it 20 pixels wide).
+        Private Const MoreActivityIndicatorWidth As Integer = 20
+
+        ''' <summary>
+        ''' Cuts an activity's rect short where it ends in a day that shows the more activity indicator, so that it
+        ''' stops before the indicator instead of running under it.
+        ''' </summary>
+        Private Sub AdjustActivityRect(ByRef rect As Rectangle, ByVal defaultPadding As Integer)
+            For Each child As UIElement In Me.ChildElements
+                Dim dayElement As DayUIElement = TryCast(child, DayUIElement)
+                If dayElement Is Nothing OrElse Not dayElement.MoreActivityIndicatorVisible Then Continue For
+                If rect.Right > dayElement.Rect.Left AndAlso rect.Right <= dayElement.Rect.Right Then
+                    Dim limit As Integer = dayElement.Rect.Right - MoreActivityIndicatorWidth - defaultPadding
+                    If rect.Right > limit Then rect.Width = Math.Max(0, limit - rect.Left)
+                    Exit For
+                End If
+            Next
+        End Sub
+
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Win.UltraWinSchedule.WeekView
+
+    Partial Public Class DayUIElement
+
+        ''' <summary>Keeps a note's (edit-mode, possibly enlarged) rect inside the control.</summary>
+        Private Sub VerifyNoteUIElementRect(ByRef rect As Rectangle)
+            ' An edit-mode note may be larger than its day; it is moved (not cut) to stay inside the control.
+            Dim bounds As Rectangle = If(Me.ControlElement IsNot Nothing, Me.ControlElement.Rect, Me.RectInsideBorders)
+            If rect.Right > bounds.Right Then rect.X = Math.Max(bounds.Left, bounds.Right - rect.Width)
+            If rect.Bottom > bounds.Bottom Then rect.Y = Math.Max(bounds.Top, bounds.Bottom - rect.Height)
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,197 @@
+' Tests of the control suite's dock family (003): the dock manager (docking and grouping, pin and unpin, floating,
+' saving and loading the layout) and the context menu manager, through the family's own code.
+Imports System.IO
+Imports Infragistics.Win.UltraWinDock
+Imports Infragistics.Win.UltraWinDock.Menus
+
+Namespace InfragisticsTests
+
+    Public Class DockTests
+
+        Private Shared Function NewHost(ByRef manager As UltraDockManager) As Form
+            Dim form As New Form()
+            form.ClientSize = New Size(600, 400)
+            form.Controls.Add(New TextBox() With {.Name = "Client", .Multiline = True, .Dock = DockStyle.Fill})
+            manager = New UltraDockManager()
+            manager.HostControl = form
+            Return form
+        End Function
+
+        Private Shared Function Named(ByVal name As String) As Control
+            Return New ListBox() With {.Name = name, .Text = name}
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_DocksFloatsAndUnpinsPanes_AndItsMenuDrivesTheManager()
+            Using form As Form = InfragisticsExample.DockExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraDockManager = CType(CType(form.Tag, Object())(0), UltraDockManager)
+                Dim solution As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Solution", True)(0))
+                Dim output As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Output", True)(0))
+                Dim properties As DockableControlPane = Nothing
+                For Each pane As DockableControlPane In manager.ControlPanes
+                    If pane.Control.Name = "Properties" Then properties = pane
+                Next
+
+                ' Docked on the left in a tab group, unpinned on the bottom edge, floating in its own window.
+                Assert.Equal(DockedLocation.DockedLeft, solution.DockAreaPane.DockedLocation)
+                Assert.Equal(ChildPaneStyle.TabGroup, solution.Parent.ChildPaneStyle)
+                Assert.True(solution.Control.Visible)
+                Assert.False(output.Pinned)
+                Assert.Equal(DockedState.Floating, properties.DockedState)
+                Assert.True(properties.Control.FindForm().Visible)
+                Assert.NotSame(form, properties.Control.FindForm())
+
+                ' The form showed the context menu manager's menu over the client area: its items were drawn by the
+                ' manager. Its items drive the dock manager.
+                Dim menu As ContextMenu = form.Controls("ClientArea").ContextMenu
+                Assert.IsType(Of UltraContextMenuManager.UltraContextMenu)(menu)
+                Assert.True(menu.MenuItems(0).OwnerDraw)
+                menu.MenuItems(0).PerformClick()
+                Application.DoEvents()
+                Assert.True(output.Pinned)
+                Assert.True(output.Control.Visible)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DockControls_TabGroupHoldsThePanesAndShowsTheSelectedOne()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A"), b As Control = Named("B")
+                Dim area As DockAreaPane = manager.DockControls(New Control() {a, b}, DockedLocation.DockedRight, ChildPaneStyle.TabGroup)
+                form.Show()
+                Application.DoEvents()
+
+                Dim group As DockableGroupPane = manager.PaneFromControl(a).Parent
+                Assert.Equal(ChildPaneStyle.TabGroup, group.ChildPaneStyle)
+                Assert.Equal(2, group.Panes.Count)
+                Assert.Same(group, manager.PaneFromControl(b).Parent)
+                Assert.Same(area, manager.PaneFromControl(b).DockAreaPane)
+                ' The docking area stands on the host's right edge; only the selected tab's control shows there.
+                Assert.Equal(DockStyle.Right, a.Parent.Parent.Dock)
+                Assert.True(a.Parent.Bounds.IntersectsWith(a.Parent.Parent.ClientRectangle))
+                Assert.False(b.Parent.Bounds.IntersectsWith(b.Parent.Parent.ClientRectangle))
+                manager.PaneFromControl(b).Activate()
+                Application.DoEvents()
+                Assert.True(b.Parent.Bounds.IntersectsWith(b.Parent.Parent.ClientRectangle))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SplitGroup_SharesTheAreaBetweenItsPanes()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A"), b As Control = Named("B")
+                Dim area As DockAreaPane = manager.DockControls(New Control() {a, b}, DockedLocation.DockedLeft, ChildPaneStyle.HorizontalSplit)
+                area.Size = New Size(150, 300)
+                form.Show()
+                Application.DoEvents()
+                ' Stacked one above the other, each with the area's width less the splitter bar.
+                Assert.True(b.Parent.Top >= a.Parent.Bottom)
+                Assert.Equal(a.Parent.Width, b.Parent.Width)
+                Assert.True(a.Parent.Height > 0 AndAlso b.Parent.Height > 0)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UnpinAndPin_MoveThePaneToTheEdgesTabAreaAndBack()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A")
+                manager.DockControls(New Control() {a}, DockedLocation.DockedBottom, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+                Dim pane As DockableControlPane = manager.PaneFromControl(a)
+                Dim dockingArea As Control = a.Parent.Parent
+
+                pane.Unpin()
+                Application.DoEvents()
+                Assert.False(pane.Pinned)
+                Assert.False(dockingArea.Visible)
+                Dim bottomTabs As Control = form.Controls("_UnpinnedTabAreaBottom")
+                Assert.True(bottomTabs.Visible AndAlso bottomTabs.Height > 0)
+
+                pane.Pin()
+                Application.DoEvents()
+                Assert.True(pane.Pinned)
+                Assert.True(dockingArea.Visible)
+                Assert.Same(dockingArea, a.Parent.Parent)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ToggleDockState_FloatsThePaneInItsOwnWindowAndDocksItBack()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A")
+                manager.DockControls(New Control() {a}, DockedLocation.DockedTop, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+                Dim pane As DockableControlPane = manager.PaneFromControl(a)
+
+                pane.ToggleDockState()
+                Application.DoEvents()
+                Assert.Equal(DockedState.Floating, pane.DockedState)
+                Assert.NotSame(form, a.FindForm())
+
+                pane.ToggleDockState()
+                Application.DoEvents()
+                Assert.Equal(DockedState.Docked, pane.DockedState)
+                Assert.Equal(DockedLocation.DockedTop, pane.DockAreaPane.DockedLocation)
+                Assert.Same(form, a.FindForm())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SaveAndLoadLayout_RestoresWhereEachPaneWas()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A"), b As Control = Named("B")
+                manager.DockControls(New Control() {a}, DockedLocation.DockedLeft, ChildPaneStyle.HorizontalSplit)
+                manager.DockControls(New Control() {b}, DockedLocation.DockedRight, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+                Dim stream As New MemoryStream()
+                manager.SaveAsBinary(stream)
+
+                manager.PaneFromControl(a).Unpin()
+                manager.PaneFromControl(b).ToggleDockState()
+                Application.DoEvents()
+
+                stream.Position = 0
+                manager.LoadFromBinary(stream)
+                Application.DoEvents()
+                Dim paneA As DockableControlPane = manager.PaneFromControl(a)
+                Dim paneB As DockableControlPane = manager.PaneFromControl(b)
+                Assert.True(paneA.Pinned)
+                Assert.Equal(DockedLocation.DockedLeft, paneA.DockAreaPane.DockedLocation)
+                Assert.Equal(DockedState.Docked, paneB.DockedState)
+                Assert.Equal(DockedLocation.DockedRight, paneB.DockAreaPane.DockedLocation)
+                Assert.Same(form, b.FindForm())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ContextMenuPopup_OwnerDrawsTheItemsUnlessTheStyleIsCustom()
+            Dim manager As New UltraContextMenuManager()
+            Dim menu As UltraContextMenuManager.UltraContextMenu = manager.ContextMenu
+            Dim item As New UltraMenuItem("Item", New UltraMenuItem() {New UltraMenuItem("Sub item")})
+            menu.MenuItems.Add(item)
+            Dim onPopup As Reflection.MethodInfo = GetType(Menu).Assembly.GetType("System.Windows.Forms.ContextMenu").GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+            manager.Style = MenuStyle.OfficeXP
+            onPopup.Invoke(menu, New Object() {EventArgs.Empty})
+            Assert.True(item.OwnerDraw)
+            Assert.True(item.MenuItems(0).OwnerDraw)
+
+            manager.Style = MenuStyle.Custom
+            onPopup.Invoke(menu, New Object() {EventArgs.Empty})
+            Assert.False(item.OwnerDraw)
+            Assert.False(item.MenuItems(0).OwnerDraw)
+        End Sub
+
+    End Class
+
+End Namespace

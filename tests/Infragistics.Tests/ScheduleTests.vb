@@ -1,0 +1,289 @@
+' Tests of the control suite's schedule family (003): the calendar data (appointments, recurrences, holidays,
+' notes, owners, days and selection) that UltraCalendarInfo keeps, then one short test a control (the calendar
+' combo, the multi-month view, the single month view, the week view and the day view).
+Imports Infragistics.Win.UltraWinSchedule
+
+Namespace InfragisticsTests
+
+    Public Class ScheduleTests
+
+        ' A fixed Monday, so that the tests do not depend on the day they run.
+        Private Shared ReadOnly Monday As New DateTime(2024, 3, 4)
+
+        Private Shared Function ShowOnForm(ByVal ParamArray controls As Control()) As Form
+            Dim form As New Form()
+            form.ClientSize = New Size(800, 600)
+            form.Controls.AddRange(controls)
+            form.Show()
+            Application.DoEvents()
+            Return form
+        End Function
+
+        Private Shared Function Occurrences(ByVal info As UltraCalendarInfo, ByVal first As DateTime, ByVal last As DateTime, ByVal subject As String) As List(Of DateTime)
+            Dim starts As New List(Of DateTime)()
+            For Each appt As Appointment In info.GetAppointmentsInRange(first, UltraCalendarInfo.ForceLatestTimeOfDay(last))
+                If appt.Subject = subject Then starts.Add(appt.StartDateTime)
+            Next
+            starts.Sort()
+            Return starts
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_ShowsTheFamilysControls()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim types As New List(Of Type)()
+                For Each c As Control In form.Controls
+                    types.Add(c.GetType())
+                Next
+                Assert.Contains(GetType(UltraCalendarCombo), types)
+                Assert.Contains(GetType(UltraMonthViewMulti), types)
+                Assert.Contains(GetType(UltraMonthViewSingle), types)
+                Assert.Contains(GetType(UltraWeekView), types)
+                Assert.Contains(GetType(UltraDayView), types)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub CalendarInfo_Defaults_OfferEveryDayFromToday()
+            Dim info As New UltraCalendarInfo()
+            Assert.True(info.MinDate < DateTime.Today AndAlso DateTime.Today < info.MaxDate)
+            Assert.Equal(DateTime.Today, info.ActiveDay.Date)
+            Assert.Equal(TimeSpan.FromDays(1), info.LogicalDayDuration)
+            Assert.Equal(TimeSpan.Zero, info.LogicalDayOffset)
+            For i As Integer = 0 To 6
+                Assert.True(info.DaysOfWeek(CType(i, DayOfWeekEnum)).Visible)
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub Appointments_AreFoundByTheirDateRangeAndOwner()
+            Dim info As New UltraCalendarInfo()
+            Dim anna As Owner = info.Owners.Add("anna", "Anna")
+            Dim meeting As Appointment = info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Meeting")
+            meeting.Owner = anna
+            info.Appointments.Add(Monday.AddDays(1).AddHours(12), Monday.AddDays(1).AddHours(13), "Lunch")
+
+            Assert.Equal(2, info.Appointments.Count)
+            Assert.Equal(1, info.GetAppointmentsInRange(Monday, Monday.AddHours(23)).Count)
+            Assert.Equal(2, info.GetAppointmentsInRange(Monday, Monday.AddDays(2)).Count)
+            Assert.Equal(0, info.GetAppointmentsInRange(Monday.AddDays(3), Monday.AddDays(4)).Count)
+            Dim annas As AppointmentsSubsetCollection = info.GetAppointmentsInRange(Monday, Monday.AddDays(2), anna)
+            Assert.Equal(1, annas.Count)
+            Assert.Same(meeting, annas(0))
+            Assert.Equal(TimeSpan.FromHours(1), meeting.Duration)
+        End Sub
+
+        <Fact>
+        Public Sub Appointment_MovedStart_KeepsItsEndUnlessPassed()
+            Dim info As New UltraCalendarInfo()
+            Dim appt As Appointment = info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Call")
+            appt.StartDateTime = Monday.AddHours(9.5)
+            Assert.Equal(Monday.AddHours(10), appt.EndDateTime)
+            ' A start past the end takes the end along, keeping the length.
+            appt.StartDateTime = Monday.AddHours(11)
+            Assert.Equal(Monday.AddHours(11.5), appt.EndDateTime)
+            Assert.Throws(Of ArgumentOutOfRangeException)(Sub() appt.EndDateTime = Monday.AddHours(8))
+        End Sub
+
+        <Fact>
+        Public Sub Recurrence_Daily_EndsAfterItsNumberOfOccurrences()
+            Dim info As New UltraCalendarInfo()
+            Dim appt As Appointment = info.Appointments.Add(Monday.AddHours(8), Monday.AddHours(8.5), "Stand-up")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Daily
+            recurrence.RangeLimit = RecurrenceRangeLimit.LimitByNumberOfOccurrences
+            recurrence.RangeMaxOccurrences = 5
+            appt.Recurrence = recurrence
+
+            ' The series takes its start and length from the appointment.
+            Assert.Equal(Monday, recurrence.RangeStartDate)
+            Assert.Equal(TimeSpan.FromMinutes(30), recurrence.OccurrenceDuration)
+
+            Dim starts As List(Of DateTime) = Occurrences(info, Monday, Monday.AddDays(13), "Stand-up")
+            Assert.Equal(5, starts.Count)
+            For i As Integer = 0 To 4
+                Assert.Equal(Monday.AddDays(i).AddHours(8), starts(i))
+            Next
+            Assert.Equal(Monday.AddDays(4), recurrence.RangeEndDate.Date)
+        End Sub
+
+        <Fact>
+        Public Sub Recurrence_Weekly_OnTheChosenDays()
+            Dim info As New UltraCalendarInfo()
+            Dim appt As Appointment = info.Appointments.Add(Monday.AddHours(17), Monday.AddHours(18), "Gym")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Weekly
+            recurrence.PatternDaysOfWeek = RecurrencePatternDaysOfWeek.Monday Or RecurrencePatternDaysOfWeek.Wednesday Or RecurrencePatternDaysOfWeek.Friday
+            appt.Recurrence = recurrence
+
+            Dim starts As List(Of DateTime) = Occurrences(info, Monday, Monday.AddDays(13), "Gym")
+            Assert.Equal(6, starts.Count)
+            Dim expected As Integer() = {0, 2, 4, 7, 9, 11}
+            For i As Integer = 0 To 5
+                Assert.Equal(Monday.AddDays(expected(i)).AddHours(17), starts(i))
+            Next
+            ' Without a range limit the series runs on.
+            Assert.Equal(6, Occurrences(info, Monday.AddDays(70), Monday.AddDays(83), "Gym").Count)
+        End Sub
+
+        <Fact>
+        Public Sub Recurrence_Monthly_OnItsDayOfTheMonth_UntilTheEndDate()
+            Dim info As New UltraCalendarInfo()
+            Dim first As New DateTime(2024, 1, 15, 10, 0, 0)
+            Dim appt As Appointment = info.Appointments.Add(first, first.AddHours(1), "Rent")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Monthly
+            recurrence.PatternDayOfMonth = 15
+            recurrence.RangeLimit = RecurrenceRangeLimit.LimitByDate
+            recurrence.RangeEndDate = New DateTime(2024, 6, 30)
+            appt.Recurrence = recurrence
+
+            Dim starts As List(Of DateTime) = Occurrences(info, New DateTime(2024, 1, 1), New DateTime(2024, 12, 31), "Rent")
+            Assert.Equal(6, starts.Count)
+            For i As Integer = 0 To 5
+                Assert.Equal(first.AddMonths(i), starts(i))
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub Recurrence_Yearly_OnItsDate()
+            Dim info As New UltraCalendarInfo()
+            Dim birthday As New DateTime(2020, 7, 9)
+            Dim appt As Appointment = info.Appointments.Add(birthday, birthday.AddDays(1), "Birthday")
+            appt.AllDayEvent = True
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Yearly
+            recurrence.PatternMonthOfYear = 7
+            recurrence.PatternDayOfMonth = 9
+            appt.Recurrence = recurrence
+
+            Dim starts As List(Of DateTime) = Occurrences(info, New DateTime(2020, 1, 1), New DateTime(2024, 12, 31), "Birthday")
+            Assert.Equal(5, starts.Count)
+            Assert.Equal(New DateTime(2024, 7, 9), starts(4).Date)
+            Assert.Empty(Occurrences(info, New DateTime(2023, 1, 1), New DateTime(2023, 7, 8), "Birthday"))
+        End Sub
+
+        <Fact>
+        Public Sub HolidaysAndNotes_BelongToTheirDays()
+            Dim info As New UltraCalendarInfo()
+            info.Holidays.Add(Monday.AddDays(2), "Founders' day")
+            info.Notes.Add(Monday, "Bring the slides")
+
+            Assert.Equal(1, info.GetHolidaysInRange(Monday, Monday.AddDays(6)).Count)
+            Assert.Equal(0, info.GetHolidaysInRange(Monday.AddDays(3), Monday.AddDays(6)).Count)
+            Assert.Equal("Founders' day", info.GetDay(Monday.AddDays(2), True).Holidays(0).Name)
+            Assert.Equal(1, info.GetNotesInRange(Monday, UltraCalendarInfo.ForceLatestTimeOfDay(Monday)).Count)
+            Assert.Equal("Bring the slides", info.GetDay(Monday, True).Notes(0).Description)
+        End Sub
+
+        <Fact>
+        Public Sub DisabledDaysOfTheWeek_AreSkippedByTheActiveDay()
+            Dim info As New UltraCalendarInfo()
+            info.DaysOfWeek(DayOfWeekEnum.Saturday).Enabled = False
+            info.DaysOfWeek(DayOfWeekEnum.Sunday).Enabled = False
+            Dim saturday As DateTime = Monday.AddDays(5)
+            ' A disabled day cannot become active: the closest enabled day does.
+            info.ActiveDay = info.GetDay(saturday, True)
+            Assert.True(info.ActiveDay.Date.DayOfWeek <> System.DayOfWeek.Saturday AndAlso info.ActiveDay.Date.DayOfWeek <> System.DayOfWeek.Sunday)
+            Assert.True(Math.Abs((info.ActiveDay.Date - saturday).TotalDays) <= 2)
+        End Sub
+
+        <Fact>
+        Public Sub SelectedDateRanges_HoldTheSelectedDays()
+            Dim info As New UltraCalendarInfo()
+            info.SelectedDateRanges.Add(Monday, Monday.AddDays(2))
+            Assert.Equal(3, info.SelectedDateRanges.SelectedDaysCount)
+            Assert.True(info.GetDay(Monday.AddDays(1), True).Selected)
+            Assert.False(info.GetDay(Monday.AddDays(3), True).Selected)
+            info.SelectedDateRanges.Clear()
+            Assert.Equal(0, info.SelectedDateRanges.SelectedDaysCount)
+        End Sub
+
+        <Fact>
+        Public Sub UltraCalendarCombo_ValueFollowsTheActiveDay()
+            Dim info As New UltraCalendarInfo()
+            Dim combo As New UltraCalendarCombo()
+            combo.CalendarInfo = info
+            combo.Bounds = New Rectangle(10, 10, 180, 22)
+            Using form As Form = ShowOnForm(combo)
+                combo.Value = Monday
+                Application.DoEvents()
+                Assert.Equal(Monday, CDate(combo.Value).Date)
+                Assert.Equal(Monday, info.ActiveDay.Date)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraMonthViewMulti_ShowsItsMonthsFromTheFirstOne()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            Dim view As New UltraMonthViewMulti()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 420, 200)
+            Using form As Form = ShowOnForm(view)
+                Dim firstDay As Day = view.GetDayFromPoint(1, 1)
+                Assert.True(view.VisibleMonths.Count >= 1)
+                Dim month As Month = view.VisibleMonths(0).Month
+                Assert.Equal(3, month.MonthNumber)
+                Assert.Equal(2024, month.Year.YearNumber)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraMonthViewSingle_ShowsTheActiveDaysMonth()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Meeting")
+            Dim view As New UltraMonthViewSingle()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 500, 400)
+            Using form As Form = ShowOnForm(view)
+                Dim first As Day = view.FirstVisibleDay
+                Assert.NotNull(first)
+                ' The month's first week is the first shown: 1 March 2024 is a Friday.
+                Assert.True(first.Date <= New DateTime(2024, 3, 1) AndAlso (New DateTime(2024, 3, 1) - first.Date).TotalDays < 7, first.Date.ToString("d"))
+                Dim center As Point = view.ClientRectangle.Location + New Size(view.ClientSize.Width \ 2, view.ClientSize.Height \ 2)
+                Dim dayAtCenter As Day = view.GetDayFromPoint(center.X, center.Y)
+                Assert.NotNull(dayAtCenter)
+                Assert.Equal(3, dayAtCenter.Date.Month)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraWeekView_ShowsTheActiveDaysWeek()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday.AddDays(2), True)
+            Dim view As New UltraWeekView()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 500, 400)
+            Using form As Form = ShowOnForm(view)
+                Dim first As Day = view.FirstVisibleDay
+                Assert.NotNull(first)
+                Assert.True(first.Date <= Monday.AddDays(2) AndAlso (Monday.AddDays(2) - first.Date).TotalDays < 7)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraDayView_HasASlotPerIntervalOfTheDay()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Meeting")
+            Dim view As New UltraDayView()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 500, 400)
+            Using form As Form = ShowOnForm(view)
+                view.TimeSlotInterval = TimeSlotInterval.Minutes30
+                Application.DoEvents()
+                Assert.Equal(48, view.TimeSlots.Count)
+                Assert.Equal(New TimeSpan(9, 30, 0), view.TimeSlots(19).StartTime.TimeOfDay)
+                view.TimeSlotInterval = TimeSlotInterval.SixtyMinutes
+                Application.DoEvents()
+                Assert.Equal(24, view.TimeSlots.Count)
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace

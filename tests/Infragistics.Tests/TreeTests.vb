@@ -1,0 +1,203 @@
+' Tests of the control suite's tree family (003): the scroll bar, progress bar, pager and print document, one
+' short test a control, then the rules they rest on.
+Imports System.Drawing.Printing
+Imports Infragistics.Win
+Imports Infragistics.Win.UltraWinScrollBar
+Imports Infragistics.Win.UltraWinProgressBar
+Imports Infragistics.Win.Pager
+Imports Infragistics.Win.Printing
+
+Namespace InfragisticsTests
+
+    Public Class TreeTests
+
+        Private Shared Function ShowOnForm(ByVal ParamArray controls As Control()) As Form
+            Dim form As New Form()
+            form.ClientSize = New Size(400, 300)
+            form.Controls.AddRange(controls)
+            form.Show()
+            Application.DoEvents()
+            Return form
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_ShowsTheFamilysControlsAndPrints()
+            Using form As Form = InfragisticsExample.TreeExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim types As New List(Of Type)()
+                For Each c As Control In form.Controls
+                    types.Add(c.GetType())
+                Next
+                Assert.Contains(GetType(UltraScrollBar), types)
+                Assert.Contains(GetType(UltraProgressBar), types)
+                Assert.Contains(GetType(UltraPagerContentControl), types)
+                Assert.Contains(GetType(UltraPrintPreviewControl), types)
+                Assert.Contains(GetType(UltraPrintPreviewThumbnail), types)
+                Assert.StartsWith("Printed 3 pages", form.Controls("PrintStatus").Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraScrollBar_ClickOnArrowAndTrack_StepsTheValue()
+            Dim bar As New UltraScrollBar()
+            bar.Orientation = Orientation.Horizontal
+            bar.Bounds = New Rectangle(0, 0, 200, 17)
+            bar.SmallChange = 3
+            bar.LargeChange = 20
+            Using form As Form = ShowOnForm(bar)
+                ' The right arrow steps by SmallChange; the track right of the thumb pages by LargeChange.
+                MiscControlsTests.SendMouse(bar, "OnMouseDown", 195, 8)
+                MiscControlsTests.SendMouse(bar, "OnMouseUp", 195, 8)
+                Assert.Equal(3, bar.Value)
+                MiscControlsTests.SendMouse(bar, "OnMouseDown", 150, 8)
+                MiscControlsTests.SendMouse(bar, "OnMouseUp", 150, 8)
+                Assert.Equal(23, bar.Value)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ScrollBarInfo_Steps_StayWithinTheLastPage()
+            Dim bar As New UltraScrollBar()
+            bar.Minimum = 10
+            bar.Maximum = 100
+            bar.SmallChange = 7
+            bar.LargeChange = 30
+            bar.PerformAction(ScrollBarAction.LargeIncrement, False, False)
+            Assert.Equal(40, bar.Value)
+            ' The value never passes Maximum + 1 - LargeChange, the start of the last page.
+            bar.PerformAction(ScrollBarAction.Last, False, False)
+            Assert.Equal(71, bar.Value)
+            bar.PerformAction(ScrollBarAction.SmallIncrement, False, False)
+            Assert.Equal(71, bar.Value)
+            bar.PerformAction(ScrollBarAction.First, False, False)
+            Assert.Equal(10, bar.Value)
+            bar.PerformAction(ScrollBarAction.SmallDecrement, False, False)
+            Assert.Equal(10, bar.Value)
+        End Sub
+
+        <Fact>
+        Public Sub ScrollBarInfo_ThumbLength_IsThePageShareOfTheTrack()
+            Dim bar As New UltraScrollBar()
+            bar.Bounds = New Rectangle(0, 0, 240, 17)
+            bar.Minimum = 0
+            bar.Maximum = 100
+            bar.LargeChange = 10
+            bar.Value = 45
+            Using form As Form = ShowOnForm(bar)
+                bar.UIElement.VerifyChildElements(True)
+                Dim track As UIElement = bar.UIElement.GetDescendant(GetType(ScrollTrackUIElement))
+                Dim thumb As UIElement = bar.UIElement.GetDescendant(GetType(ScrollThumbUIElement))
+                ' 10 of the 101 values fill the track; value 45 of the 91 thumb positions sets its offset.
+                Dim length As Integer = track.RectInsideBorders.Width
+                Assert.Equal(CInt(Fix(length * 10.0 / 101.0 + 0.5)), thumb.Rect.Width)
+                Assert.Equal(track.RectInsideBorders.Left + CInt(Fix(45.0 / 91.0 * (length - thumb.Rect.Width) + 0.5)), thumb.Rect.Left)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraProgressBar_Value_ShowsFormattedText()
+            Dim progress As New UltraProgressBar()
+            progress.Bounds = New Rectangle(0, 0, 200, 20)
+            progress.Minimum = 20
+            progress.Maximum = 70
+            progress.Value = 45
+            progress.Text = "[Completed] of [Range]: [Percent]%"
+            Using form As Form = ShowOnForm(progress)
+                Assert.Equal("25 of 50: 50%", UltraProgressBar.FormatText(CType(progress, IProgressBarInfo), Nothing))
+                ' The fill covers the completed half of the bar.
+                Dim element As ProgressBarControlUIElement = progress.UIElement
+                Assert.Equal(element.RectInsideBorders.Width \ 2, element.GetFillRect().Width)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ProgressBar_PercentTokens_TruncateAndHideWithTheLabel()
+            Dim progress As New UltraProgressBar()
+            progress.Minimum = 0
+            progress.Maximum = 3
+            progress.Value = 2
+            progress.Text = "[Percent]+[RemainingPercent] [Value]/[Maximum]"
+            Assert.Equal("66+33 2/3", UltraProgressBar.FormatText(CType(progress, IProgressBarInfo), Nothing))
+            progress.TextVisible = False
+            Assert.Equal(String.Empty, UltraProgressBar.FormatText(CType(progress, IProgressBarInfo), Nothing))
+        End Sub
+
+        <Fact>
+        Public Sub PagerInfo_Position_ScrollsTheControlAndStopsAtItsEnd()
+            Dim pager As New UltraPagerContentControl()
+            pager.Bounds = New Rectangle(0, 0, 100, 30)
+            Dim strip As New Panel()
+            strip.Size = New Size(250, 30)
+            pager.Controls.Add(strip)
+            Using form As Form = ShowOnForm(pager)
+                Dim info As New PagerInfo()
+                info.Orientation = Orientation.Horizontal
+                info.ContentControl = pager
+                info.Position = 60
+                Assert.Equal(-60, strip.Left)
+                info.Position = 1000
+                Assert.Equal(pager.MaxScrollPosition, info.Position)
+                Assert.Equal(-info.Position, strip.Left)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub PrintPreview_Zoom_StaysWithinEachControlsLimits()
+            Dim preview As New UltraPrintPreviewControl()
+            preview.Bounds = New Rectangle(0, 0, 200, 150)
+            preview.Document = New UltraPrintDocument()
+            preview.AutoGeneratePreview = False
+            Dim thumbnail As New UltraPrintPreviewThumbnail()
+            thumbnail.PreviewControl = preview
+            Using form As Form = ShowOnForm(preview, thumbnail)
+                preview.Settings.Zoom = 100
+                Assert.Equal(75.0, preview.Settings.Zoom)
+                preview.Settings.Zoom = 0.001
+                Assert.Equal(0.05, preview.Settings.Zoom)
+                ' The thumbnail keeps its own, smaller limits and flows its pages by default.
+                thumbnail.Settings.Zoom = 1
+                Assert.Equal(0.75, thumbnail.Settings.Zoom)
+                Assert.Equal(ZoomMode.AutoFlow, thumbnail.Settings.ZoomMode)
+                Assert.Equal(preview.PageCount, thumbnail.PageCount)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraPrintDocument_Pages_PutBodyBetweenHeaderAndFooter()
+            Dim document As New UltraPrintDocument()
+            document.Header.Height = 40
+            document.Footer.Height = 30
+            document.Header.TextLeft = "Header"
+            Dim printed As New List(Of PagePrintedEventArgs)()
+            Dim bodyPages As Integer = 0
+            AddHandler document.PagePrinted, Sub(s, e) printed.Add(e)
+            AddHandler document.PrintPage, Sub(s, e)
+                                                bodyPages += 1
+                                                e.HasMorePages = bodyPages < 2
+                                            End Sub
+            InfragisticsExample.TreeExample.PrintToImages(document, New Size(850, 1100), 10)
+            Assert.Equal(2, printed.Count)
+            Dim page As PagePrintedEventArgs = printed(1)
+            Assert.Equal(40, page.HeaderRect.Height)
+            Assert.Equal(30, page.FooterRect.Height)
+            Assert.Equal(page.HeaderRect.Bottom, page.PageBodyRect.Top)
+            Assert.Equal(page.FooterRect.Top, page.PageBodyRect.Bottom)
+        End Sub
+
+        <Fact>
+        Public Sub UltraPrintDocument_CancelledPage_EndsThePrintJob()
+            Dim document As New UltraPrintDocument()
+            Dim bodyPages As Integer = 0
+            AddHandler document.PagePrinting, Sub(s, e) e.Cancel = document.PageNumber = 2
+            AddHandler document.PrintPage, Sub(s, e)
+                                                bodyPages += 1
+                                                e.HasMorePages = True
+                                            End Sub
+            Assert.Equal(1, InfragisticsExample.TreeExample.PrintToImages(document, New Size(850, 1100), 10).Count)
+            Assert.Equal(1, bodyPages)
+        End Sub
+
+    End Class
+
+End Namespace
