@@ -1276,7 +1276,7 @@ Namespace Infragistics.Win.Design
     End Class
 
     ''' <summary>A list box for drop-down editors.</summary>
-    Public Class DropDownListBox
+    Partial Public Class DropDownListBox
         Inherits ListBox
 
         Private _clicked As Boolean

@@ -645,7 +645,7 @@ Namespace Infragistics.Win
             Return e.AccessibilityInstance
         End Function
 
-        Public Overloads Sub Invalidate(ByVal recursive As Boolean)
+        Public Overridable Overloads Sub Invalidate(ByVal recursive As Boolean)
             Me.Invalidate()
         End Sub
 

@@ -135,6 +135,8 @@ Namespace InfragisticsTests
                 Application.DoEvents()
                 Assert.Equal(DockedState.Floating, pane.DockedState)
                 Assert.NotSame(form, a.FindForm())
+                ' A floating pane has no edge to be pinned to.
+                Assert.Throws(Of NotSupportedException)(Sub() pane.Unpin())
 
                 pane.ToggleDockState()
                 Application.DoEvents()

@@ -166,6 +166,26 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub RecurrenceEditTypeDialog_OpensForAnOccurrence()
+            Dim info As New UltraCalendarInfo()
+            Dim appt As Appointment = info.Appointments.Add(Monday.AddHours(8), Monday.AddHours(9), "Daily")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Daily
+            appt.Recurrence = recurrence
+            Dim occurrence As Appointment = Nothing
+            For Each a As Appointment In info.GetAppointmentsInRange(Monday.AddDays(2), Monday.AddDays(2).AddHours(23))
+                occurrence = a
+            Next
+            Assert.NotNull(occurrence)
+            Assert.True(occurrence.IsOccurrence)
+            Assert.Same(appt, occurrence.RecurringAppointmentRoot)
+            Using dialog As New RecurrenceEditTypeDialog(occurrence, RecurrenceEditTypeDialogType.Open)
+                ' Until the user answers, the dialog counts as cancelled.
+                Assert.Equal(RecurrenceEditTypeDialogResult.None, dialog.Result)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub HolidaysAndNotes_BelongToTheirDays()
             Dim info As New UltraCalendarInfo()
             info.Holidays.Add(Monday.AddDays(2), "Founders' day")

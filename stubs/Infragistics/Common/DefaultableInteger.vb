@@ -4,7 +4,7 @@
 Namespace Infragistics.Win
 
     <Serializable()> _
-    Public Structure DefaultableInteger
+    Partial Public Structure DefaultableInteger
         Private _value As Integer
         Private _isSet As Boolean
 

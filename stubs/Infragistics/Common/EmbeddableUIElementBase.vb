@@ -139,6 +139,15 @@ Namespace Infragistics.Win
             Return args.EatMessage
         End Function
 
+        ''' <summary>Tells the listeners and the owner of a mouse down on one of the element's parts (a button
+        ''' when isButton); True when one of them ate it.</summary>
+        Public Function RaiseMouseDownEvent(ByVal element As UIElement, ByVal e As MouseEventArgs, ByVal isButton As Boolean) As Boolean
+            Dim args As New EmbeddableMouseDownEventArgs(Me, isButton, e)
+            RaiseEvent MouseDown(Me, args)
+            If Me._owner IsNot Nothing Then Me._owner.OnEditorMouseDown(Me, args)
+            Return args.EatMessage
+        End Function
+
         Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
             Dim args As New EmbeddableMouseDownEventArgs(Me, False, e)
             RaiseEvent MouseDown(Me, args)

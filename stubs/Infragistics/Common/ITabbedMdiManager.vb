@@ -2,7 +2,7 @@
 ' a tabbed MDI manager as other components see it. Written from the callers in 003.
 Namespace Infragistics.Win.UltraWinTabs
 
-    Public Interface ITabbedMdiManager
+    Partial Public Interface ITabbedMdiManager
         ReadOnly Property Enabled() As Boolean
     End Interface
 

@@ -8,7 +8,7 @@ Namespace Infragistics.Win
         Private _borderStyleSet As UIElementBorderStyle = UIElementBorderStyle.Default
 
         ''' <summary>The border its owner set (Default: none of its own).</summary>
-        Public Shadows Property BorderStyle() As UIElementBorderStyle
+        Public Overridable Shadows Property BorderStyle() As UIElementBorderStyle
             Get
                 Return Me._borderStyleSet
             End Get

@@ -8,6 +8,8 @@ Namespace Infragistics.Win.UltraWinTabs
         None = 0
         NextPrevious = 1
         FirstLast = 2
+        Thumb = 4
+        [Default] = &H10000
     End Enum
 
 End Namespace

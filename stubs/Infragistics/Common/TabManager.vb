@@ -4,7 +4,7 @@
 
 Namespace Infragistics.Win.UltraWinTabs
 
-    Public MustInherit Class TabManager
+    Partial Public MustInherit Class TabManager
         Inherits Infragistics.Shared.SubObjectBase
 
         ''' <summary>What a tab manager reports changes of.</summary>

@@ -35,8 +35,8 @@ Namespace Infragistics.Win
             End Get
         End Property
 
-        ''' <summary>The color of a hue (degrees), saturation and luminance (0 to 1).</summary>
-        Public Shared Function ColorFromHLS(ByVal hue As Single, ByVal saturation As Single, ByVal luminance As Single) As Color
+        ''' <summary>The color of a hue (degrees), luminance and saturation (0 to 1), in the order of the name (H, L, S).</summary>
+        Public Shared Function ColorFromHLS(ByVal hue As Single, ByVal luminance As Single, ByVal saturation As Single) As Color
             Dim h As Double = (hue Mod 360.0F) / 360.0
             Dim s As Double = Math.Max(0, Math.Min(1, saturation))
             Dim l As Double = Math.Max(0, Math.Min(1, luminance))
@@ -109,8 +109,8 @@ Namespace Infragistics.Shared
             End Get
         End Property
 
-        Public Shared Function ColorFromHLS(ByVal hue As Single, ByVal saturation As Single, ByVal luminance As Single) As Color
-            Return Infragistics.Win.XPItemColor.ColorFromHLS(hue, saturation, luminance)
+        Public Shared Function ColorFromHLS(ByVal hue As Single, ByVal luminance As Single, ByVal saturation As Single) As Color
+            Return Infragistics.Win.XPItemColor.ColorFromHLS(hue, luminance, saturation)
         End Function
     End Class
 

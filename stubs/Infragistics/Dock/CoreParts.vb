@@ -16,18 +16,6 @@ End Namespace
 
 Namespace Infragistics.Win
 
-    Partial Public Class AppearanceHolder
-        ''' <summary>Takes the source holder's appearance: the same one when it stands in the collection, else a copy
-        ''' (the same member stands in stubs/Infragistics/Tree/CoreParts.vb: a build with both families keeps one).</summary>
-        Public Sub InitializeFrom(ByVal source As AppearanceHolder)
-            If source Is Nothing OrElse Not source.HasAppearance Then
-                Me.Reset()
-                Return
-            End If
-            Me.Appearance = source.Clone().Appearance
-        End Sub
-    End Class
-
     Partial Public NotInheritable Class DrawCache
         ''' <summary>How far a button's image moves in the button's state (vertical buttons move the same).</summary>
         Public Shared Function GetButtonImageOffset(ByVal state As UIElementButtonState, ByVal style As UIElementButtonStyle, ByVal buttonType As UIElementButtonType, ByVal isVertical As Boolean) As Size

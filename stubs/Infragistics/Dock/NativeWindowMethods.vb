@@ -164,20 +164,6 @@ Namespace Infragistics.Win
         Friend Shared Sub FillReversibleFrame(ByVal bounds As Rectangle, ByVal parent As Control)
             ControlPaint.FillReversibleRectangle(bounds, Color.Black)
         End Sub
-
-        ' The same two stand in stubs/Infragistics/Toolbars/NativeWindowMethods.vb: a build with both families keeps one.
-
-        Friend Shared Sub CloseForm(ByVal form As Form)
-            form.Close()
-        End Sub
-
-        ''' <summary>Hides the tree's tool tip so the next hover shows it afresh.</summary>
-        Friend Shared Sub ResetTreeTooltips(ByVal tree As TreeView)
-            If tree IsNot Nothing AndAlso tree.ShowNodeToolTips Then
-                tree.ShowNodeToolTips = False
-                tree.ShowNodeToolTips = True
-            End If
-        End Sub
     End Class
 
 End Namespace

@@ -173,6 +173,27 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Set
         End Property
 
+        ''' <summary>Moves the value a day on (Up) or back (Down), within the calendar's dates.</summary>
+        Friend Sub Spin(ByVal direction As ScrollButton)
+            If Not Me.CanSpin(direction) Then Return
+            Me.Value = Me.SpinBaseDate().AddDays(If(direction = ScrollButton.Up, 1, -1))
+        End Sub
+
+        ''' <summary>Whether Spin can move the value that way (not past the calendar's first or last date).</summary>
+        Friend Function CanSpin(ByVal direction As ScrollButton) As Boolean
+            If direction <> ScrollButton.Up AndAlso direction <> ScrollButton.Down Then Return False
+            Dim d As DateTime = Me.SpinBaseDate()
+            Dim info As UltraCalendarInfo = Me.CalendarInfo
+            If direction = ScrollButton.Up Then Return d.Date < If(info Is Nothing, DateTime.MaxValue.Date, info.MaxDate.Date)
+            Return d.Date > If(info Is Nothing, DateTime.MinValue.Date, info.MinDate.Date)
+        End Function
+
+        Private Function SpinBaseDate() As DateTime
+            If TypeOf Me._value Is DateTime Then Return CDate(Me._value)
+            If Me.CalendarInfo IsNot Nothing Then Return Me.CalendarInfo.ActiveDay.Date
+            Return DateTime.Today
+        End Function
+
         Friend Sub RaiseTextChangedEvent()
             Me.OnTextChanged(EventArgs.Empty)
         End Sub

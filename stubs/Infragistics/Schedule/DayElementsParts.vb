@@ -86,6 +86,50 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
             Me.m_activityArea = New Rectangle(area.X, area.Y + used, area.Width, area.Height - used)
         End Sub
 
+        ''' <summary>
+        ''' Lays the day out: its header (the day number or date) across the top, then, in the room below, the day's
+        ''' holidays, appointments and notes (of the owner whose column the day is in), one under another. What does
+        ''' not fit shows the more activity indicator.
+        ''' </summary>
+        Protected Overrides Sub PositionChildElements()
+            Dim oldElements As UIElementsCollection = Me.childElementsCollection
+            Me.childElementsCollection = Nothing
+            Dim view As UltraWeekView = TryCast(Me.Control, UltraWeekView)
+            If view Is Nothing OrElse view.CalendarInfo Is Nothing Then Return
+
+            Dim rect As Rectangle = Me.RectInsideBorders
+            Dim header As Integer = Math.Max(view.MeasureString("Wj", Me).Height + view.DayNumberHeightPadding, Me.GetImageHeight())
+            Me.CreateDayNumberUIElement(oldElements, New Rectangle(rect.X, rect.Y, rect.Width, Math.Min(header, rect.Height)), Me.GetDisplayString())
+            Me.m_activityArea = Rectangle.Empty
+            Me.m_moreActivityIndicatorVisible = False
+
+            If Not view.DisplayActivityInDay(Me.Date) Then Return
+            Dim style As ActivityDisplayStyleEnum = view.ActivityDisplayStyle
+            Dim info As UltraCalendarInfo = view.CalendarInfo
+            Dim owner As Owner = Me.Owner
+            Dim dayStart As DateTime = Me.Date.Date
+            Dim dayEnd As DateTime = UltraCalendarInfo.ForceLatestTimeOfDay(dayStart)
+
+            If (style And ActivityDisplayStyleEnum.Holidays) <> ActivityDisplayStyleEnum.None Then
+                For Each holidayItem As Holiday In info.GetHolidaysInRange(dayStart, dayEnd)
+                    Me.AddHolidayUIElement(oldElements, holidayItem)
+                Next
+            End If
+            If (style And ActivityDisplayStyleEnum.Appointments) <> ActivityDisplayStyleEnum.None Then
+                Dim appointments As AppointmentsSubsetCollection = If(owner Is Nothing, info.GetAppointmentsInRange(dayStart, dayEnd), info.GetAppointmentsInRange(dayStart, dayEnd, owner))
+                For Each appointmentItem As Appointment In appointments
+                    If Me.DoesActivityIncludeThisDay(appointmentItem) Then Me.AddAppointmentUIElement(oldElements, appointmentItem)
+                Next
+            End If
+            If (style And ActivityDisplayStyleEnum.Notes) <> ActivityDisplayStyleEnum.None Then
+                Dim notes As NotesSubsetCollection = If(owner Is Nothing, info.GetNotesInRange(dayStart, dayEnd), info.GetNotesInRange(dayStart, dayEnd, owner))
+                For Each noteItem As Note In notes
+                    Me.AddNoteUIElement(oldElements, noteItem)
+                Next
+            End If
+            If Me.m_moreActivityIndicatorVisible AndAlso Not view.HideMoreActivityIndicator Then Me.AddMoreActivityUIElement()
+        End Sub
+
     End Class
 
 End Namespace

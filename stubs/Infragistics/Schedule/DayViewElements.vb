@@ -345,6 +345,7 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
 
 End Namespace
 
+' The suite's own DropDownButtonUIElement.vb, which holds this element, stays out: this stand-in serves.
 Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 
     ''' <summary>The calendar combo's drop down button: pressing it drops the month calendar down or closes it.</summary>

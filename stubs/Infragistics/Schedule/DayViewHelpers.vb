@@ -287,10 +287,13 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Get
         End Property
 
+        ''' <summary>The height of the area the time slots (and their descriptors) have: the control's less its heading area.</summary>
         Friend ReadOnly Property Height() As Integer
             Get
                 Me.Verify()
-                Return Me._height
+                Dim controlElement As UIElement = Me._dayView.UIElement
+                If controlElement Is Nothing Then Return Me._height
+                Return Math.Max(Me._height, controlElement.RectInsideBorders.Height - Me._dayView.HeadingAreaHeight)
             End Get
         End Property
 

@@ -1,8 +1,6 @@
-' Stand-in for the control vendor's Infragistics.Win.DropDownButtonUIElement when the schedule family is built
-' without the editors family (the suite's own DropDownButtonUIElement.vb, which holds the editors' drop down
-' buttons too, comes in with Editors+Schedule, and this part is then compiled out). A button element that
-' draws a down arrow; written from the schedule's owner header drop down button, which derives from it.
-#If Not INFRAGISTICS_EDITORS Then
+' Stand-in for the control vendor's Infragistics.Win.DropDownButtonUIElement (the suite's own
+' DropDownButtonUIElement.vb needs more of the editor core than is stood in for, and stays out). A button
+' element that draws a down arrow; written from the schedule's owner header drop down button, which derives from it.
 Namespace Infragistics.Win
 
     Public Class DropDownButtonUIElement
@@ -19,4 +17,3 @@ Namespace Infragistics.Win
     End Class
 
 End Namespace
-#End If

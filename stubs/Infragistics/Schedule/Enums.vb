@@ -261,10 +261,11 @@ Namespace Infragistics.Win.UltraWinSchedule
     End Enum
 
     Public Enum DayOfWeekDisplayStyle
-        None
-        AllMonths
-        AllRows
-        FirstRow
+        None = 0
+        AllMonths = 1
+        FirstRow = 2
+        ' The month area's layout names the header on every month this way.
+        <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> AllRows = AllMonths
     End Enum
 
     Public Enum DaySizeAndPositionInfo
@@ -626,19 +627,22 @@ Namespace Infragistics.Win.UltraWinSchedule
         Recurrence
     End Enum
 
+    ''' <summary>What editing an occurrence of a series acts on. The values of Occurrence and Series are those of
+    ''' RecurrenceEditTypeDialogResult, which the dialog's answer is cast from.</summary>
     Public Enum RecurrenceEditType
-        Occurrence
-        OccurrenceOnly
-        Series
-        SeriesOnly
-        UserSelect
+        UserSelect = 0
+        Occurrence = 1
+        Series = 2
+        OccurrenceOnly = 3
+        SeriesOnly = 4
     End Enum
 
+    ''' <summary>The answer of the recurrence edit type dialog; cancelling it answers None (Cancel is the same).</summary>
     Public Enum RecurrenceEditTypeDialogResult
-        None
-        Cancel
-        Occurrence
-        Series
+        None = 0
+        Occurrence = 1
+        Series = 2
+        <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> Cancel = None
     End Enum
 
     Public Enum RecurrenceEditTypeDialogType

@@ -73,11 +73,11 @@ Namespace Infragistics.Win.UltraWinSchedule
                 End Get
             End Property
 
-            ''' <summary>The six week rows of a month with the week numbers.</summary>
+            ''' <summary>One week row of a month (its seven days and week number); the day of week header row is as big.</summary>
             Friend ReadOnly Property WeekAreaSize() As Size
                 Get
                     Dim day As Size = Me.DaySize
-                    Return New Size(Me.WeekNumberSize.Width + 7 * day.Width, 6 * day.Height)
+                    Return New Size(Me.WeekNumberSize.Width + 7 * day.Width, day.Height)
                 End Get
             End Property
 
@@ -87,25 +87,33 @@ Namespace Infragistics.Win.UltraWinSchedule
                 End Get
             End Property
 
+            ''' <summary>The width of a month: its week rows and the week number area.</summary>
+            Private ReadOnly Property MonthWidth() As Integer
+                Get
+                    Return Me.WeekAreaSize.Width + Me.DayAreaExtraPaddingOnRight
+                End Get
+            End Property
+
+            ''' <summary>The month's caption (name and year) above its days.</summary>
             Friend ReadOnly Property MonthHeaderSize() As Size
                 Get
-                    If Not Me.Owner.MonthHeadersVisible Then Return New Size(Me.SingleMonthWithoutHeader.Width, 0)
-                    Return New Size(Me.SingleMonthWithoutHeader.Width, Me.Owner.Font.Height + 2 * Me.MonthHeaderPadding.Height + 2)
+                    If Not Me.Owner.MonthHeadersVisible Then Return New Size(Me.MonthWidth, 0)
+                    Return New Size(Me.MonthWidth, Me.Owner.Font.Height + 2 * Me.MonthHeaderPadding.Height + 2)
                 End Get
             End Property
 
+            ''' <summary>A month without its day of week header row: its caption and six week rows.</summary>
             Friend ReadOnly Property SingleMonthWithoutHeader() As Size
                 Get
-                    Dim week As Size = Me.WeekAreaSize
-                    Return New Size(week.Width + Me.DayAreaExtraPaddingOnRight, week.Height + Me.DayOfWeekHeaderHeight)
+                    Return New Size(Me.MonthWidth, Me.MonthHeaderSize.Height + 6 * Me.WeekAreaSize.Height)
                 End Get
             End Property
 
-            ''' <summary>The size of one month with its header.</summary>
+            ''' <summary>The size of a month with its day of week header row.</summary>
             Friend ReadOnly Property MaxMonthAreaSize() As Size
                 Get
                     Dim body As Size = Me.SingleMonthWithoutHeader
-                    Return New Size(body.Width, body.Height + Me.MonthHeaderSize.Height)
+                    Return New Size(body.Width, body.Height + Me.DayOfWeekHeaderHeight)
                 End Get
             End Property
 

@@ -14,6 +14,8 @@ Namespace Infragistics.Win.UltraWinSchedule
         Office2003
         VisualStudio2005
         OneNote
+        ' The look a calendar look starts with (the calendar combo's drop down button compares against it).
+        <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> [Default] = Standard
     End Enum
 
     <Flags()> Public Enum ActivityDisplayStyleEnum

@@ -22,7 +22,7 @@ Namespace DevExpress.XtraEditors
     ''' </summary>
     <DefaultProperty("Items"), ToolboxItem(True)> _
     Public Class ListBoxControl
-        Inherits DevExpress.XtraEditors.BaseListBoxControl
+        Inherits DevExpress.XtraEditors.ListControls.BaseListBoxControl
 
 #Region "inner classes"
 #End Region ' inner classes

@@ -101,7 +101,7 @@ Public Class RecurrenceEditTypeDialog
         InitializeComponent()
 
         ' Must follow InitializeComponent, which fills imageList1.
-        pictWarning.Image = imageList1.Images(0)
+        pictWarning.Image = If(imageList1.Images.Count > 0, imageList1.Images(0), SystemIcons.Warning.ToBitmap())
 
         Dim delete As Boolean = Me.dialogType = RecurrenceEditTypeDialogType.Delete
 

@@ -336,7 +336,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         <Browsable(False)>
         <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-        Public ReadOnly Property AccessibilityObject As AccessibleObject
+        Public ReadOnly Property AccessibilityObject As AccessibleObject Implements Infragistics.Win.UltraWinTabs.ITabItem.AccessibilityObject
             Get
                 ' The accessible object is cached once created. Until the tab has an owner this
                 ' returns Nothing, and creation is retried on each read.
@@ -406,7 +406,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' directly, so checking it does not create one.
                 If Me.activeAppearanceHolder Is Nothing Then
                     Me.activeAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The Appearances collection is reattached on every access. A holder created
@@ -427,7 +427,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 If Me.activeAppearanceHolder Is Nothing Then
                     Me.activeAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.activeAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -533,7 +533,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' holder.
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -551,7 +551,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder()
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -613,7 +613,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' each read.
                 If Me.clientAreaAppearanceHolder Is Nothing Then
                     Me.clientAreaAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -630,7 +630,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 If Me.clientAreaAppearanceHolder Is Nothing Then
                     Me.clientAreaAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -798,7 +798,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' later.
                 If Me._excludedSharedControls Is Nothing Then
                     Me._excludedSharedControls = New SharedControlsCollection(Nothing, Me)
-                    AddHandler Me._excludedSharedControls.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._excludedSharedControls.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Return Me._excludedSharedControls
             End Get
@@ -907,7 +907,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' each read.
                 If Me.hotTrackAppearanceHolder Is Nothing Then
                     Me.hotTrackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -924,7 +924,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 If Me.hotTrackAppearanceHolder Is Nothing Then
                     Me.hotTrackAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -1180,7 +1180,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' each read.
                 If Me.selectedAppearanceHolder Is Nothing Then
                     Me.selectedAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then
@@ -1197,7 +1197,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 If Me.selectedAppearanceHolder Is Nothing Then
                     Me.selectedAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.selectedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If _tabControl IsNot Nothing Then

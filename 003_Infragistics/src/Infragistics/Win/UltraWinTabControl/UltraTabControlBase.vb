@@ -83,11 +83,11 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         ' Spacing members.
         '
-        Private interRowSpacing As DefaultableInteger
-        Private interTabSpacing As DefaultableInteger
+        Private _interRowSpacing As DefaultableInteger
+        Private _interTabSpacing As DefaultableInteger
         Private _tabPageMargins As Margins
 
-        Private visibleTabsWrapper As VisibleTabsCollectionWrapper
+        Private _visibleTabsWrapper As VisibleTabsCollectionWrapper
 
         ' Holds the TabManager, the shared logic for the tab controls.
         '
@@ -95,7 +95,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         ' The tab provider used by the TabManager.
         '
-        Private tabProvider As TabControlTabProvider
+        Private _tabProvider As TabControlTabProvider
 
         ' Holds the design time verbs.
         '
@@ -109,10 +109,10 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Private hookedIntoComponentChangeService As Boolean
 
-        Private initializing As Boolean = False
+        Private _initializing As Boolean = False
         Private firstDraw As Boolean = True
-        Private convertingInboxTab As Boolean = False
-        Private sharedControlBeingReparented As Control = Nothing
+        Private _convertingInboxTab As Boolean = False
+        Private _sharedControlBeingReparented As Control = Nothing
 
         ' Page# format string.
         ' 
@@ -127,7 +127,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 #Region "Private Vars"
 
         ' AppearanceHolder maintained by Appearance property
-        Private appearances As AppearancesCollection
+        Private _appearances As AppearancesCollection
         Private appearanceHolder As AppearanceHolder
         Private tabHeaderAreaAppearanceHolder As AppearanceHolder
         Private hotTrackAppearanceHolder As AppearanceHolder
@@ -140,57 +140,57 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         ' Property cache variables
         '
-        Private allowTabMoving As Boolean = False
-        Private autoSelect As Boolean = False
-        Private autoSelectDelay As Integer = DefaultAutoSelectDelay
+        Private _allowTabMoving As Boolean = False
+        Private _autoSelect As Boolean = False
+        Private _autoSelectDelay As Integer = DefaultAutoSelectDelay
         Private _eventManager As UltraTabControlEventManager = Nothing
-        Private hotTrack As Boolean = False
-        Private imageSize As Size = DefaultImageSize
-        Private imageList As ImageList = Nothing
-        Private imageTransparentColor As Color = Color.Transparent
-        Private keyActionMappings As UltraTabControlKeyActionMappingsCollection = Nothing
-        Private maxTabWidth As Integer = 0
-        Private minTabWidth As Integer = DefaultMinTabWidth
-        Private maxVisibleTabRows As Integer = DefaultMaxVisibleTabRows
-        Private tabsPerRow As Integer = DefaultTabsPerRow
-        Private scrollTrackExtent As Integer = 0
+        Private _hotTrack As Boolean = False
+        Private _imageSize As Size = DefaultImageSize
+        Private _imageList As ImageList = Nothing
+        Private _imageTransparentColor As Color = Color.Transparent
+        Private _keyActionMappings As UltraTabControlKeyActionMappingsCollection = Nothing
+        Private _maxTabWidth As Integer = 0
+        Private _minTabWidth As Integer = DefaultMinTabWidth
+        Private _maxVisibleTabRows As Integer = DefaultMaxVisibleTabRows
+        Private _tabsPerRow As Integer = DefaultTabsPerRow
+        Private _scrollTrackExtent As Integer = 0
         Private _navigationStyle As NavigationStyle = DefaultNavigationStyle
         Private _multiRowSelectionStyle As UltraWinTabs.MultiRowSelectionStyle = DefaultMultiRowSelectionStyle
-        Private scaleImages As ScaleImage = Infragistics.Win.ScaleImage.Always
-        Private scrollButtons As TabScrollButtons = DefaultScrollButtons
-        Private scrollButtonStyle As UIElementButtonStyle = DefaultScrollButtonStyle
+        Private _scaleImages As ScaleImage = Infragistics.Win.ScaleImage.Always
+        Private _scrollButtons As TabScrollButtons = DefaultScrollButtons
+        Private _scrollButtonStyle As UIElementButtonStyle = DefaultScrollButtonStyle
         Private _scrollArrowStyle As UltraWinTabs.ScrollArrowStyle = DefaultScrollArrowStyle
         Private _scrollButtonTypes As UltraWinTabs.ScrollButtonTypes = DefaultScrollButtonTypes
 
         ' Cache the initially selected tab.
         ' 
-        Private initialSelectedTab As UltraTab = Nothing
+        Private _initialSelectedTab As UltraTab = Nothing
 
         Private persistedSelectedTab As UltraTab = Nothing
 
         Private _activeTab As UltraTab = Nothing
-        Private sharedControls As SharedControlsCollection = Nothing
+        Private _sharedControls As SharedControlsCollection = Nothing
 
         Private _sharedControlsPage As UltraTabSharedControlsPage = Nothing
 
-        Private showButtonSeparators As Boolean = False
-        Private showToolTips As Boolean = True
-        Private showPartialTabs As DefaultableBoolean = DefaultableBoolean.Default
-        Private showTabListButton As DefaultableBoolean = DefaultableBoolean.Default
-        Private spaceBeforeTabs As DefaultableInteger = DefaultableInteger.Default
-        Private spaceAfterTabs As DefaultableInteger = DefaultableInteger.Default
-        Private style As UltraTabControlStyle = UltraTabControlStyle.Default
-        Private tabButtonStyle As UIElementButtonStyle = DefaultTabButtonStyle
+        Private _showButtonSeparators As Boolean = False
+        Private _showToolTips As Boolean = True
+        Private _showPartialTabs As DefaultableBoolean = DefaultableBoolean.Default
+        Private _showTabListButton As DefaultableBoolean = DefaultableBoolean.Default
+        Private _spaceBeforeTabs As DefaultableInteger = DefaultableInteger.Default
+        Private _spaceAfterTabs As DefaultableInteger = DefaultableInteger.Default
+        Private _style As UltraTabControlStyle = UltraTabControlStyle.Default
+        Private _tabButtonStyle As UIElementButtonStyle = DefaultTabButtonStyle
         Private _tabLayoutStyle As UltraWinTabs.TabLayoutStyle = DefaultTabLayoutStyle
         Private _tabOrientation As UltraWinTabs.TabOrientation = DefaultTabOrientation
-        Private tabPadding As Size = DefaultTabPadding
-        Private tabs As UltraTabsCollection = Nothing
+        Private _tabPadding As Size = DefaultTabPadding
+        Private _tabs As UltraTabsCollection = Nothing
 
-        Private tabSize As System.Drawing.Size = Size.Empty
+        Private _tabSize As System.Drawing.Size = Size.Empty
 
         Private _textOrientation As UltraWinTabs.TextOrientation = DefaultTextOrientation
         Private mainElement As UltraTabControlUIElement = Nothing
-        Private useMnemonics As DefaultableBoolean = DefaultableBoolean.Default
+        Private _useMnemonics As DefaultableBoolean = DefaultableBoolean.Default
         Private delayedInitializePending As Boolean = True
 
         Private _subObjectPropChangeHandler As SubObjectPropChangeEventHandler = Nothing
@@ -906,7 +906,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 ' The collection is only released here, not disposed.
                 If Not Me.sharedControls Is Nothing Then
-                    Me.sharedControls = Nothing
+                    Me._sharedControls = Nothing
                 End If
 
                 If Not Me.designTimeLiteralFont Is Nothing Then

@@ -398,7 +398,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 Throw New System.NotSupportedException()
             End If
 
-            AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Dim index As Integer = Me.InternalAdd(tab)
 
@@ -437,7 +437,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 tab.InternalSetListObject(Me.TabStripControl.List(index))
                 Me.TabControl.RaiseEvent(UltraTabControlEventId.TabDataInitialized, New TabDataInitializedEventArgs(tab, False))
 
-                AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 If tab.Visible Then
                     Me._visibleTabsCount += 1
@@ -507,7 +507,7 @@ Namespace Infragistics.Win.UltraWinTabControl
             For i = 0 To listCount - 1
 
                 If Not Me.List(i) Is Nothing Then
-                    RemoveHandler CType(Me.List(i), UltraTab).SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    RemoveHandler CType(Me.List(i), UltraTab).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     If (Not Me.owningControl.IsDesignMode) Then
                         CType(Me.List(i), UltraTab).DestroyTabPage()
@@ -610,7 +610,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                     Me.TabControl.TabManager.Dirty(True, True, False)
                 End If
 
-                RemoveHandler value.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler value.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 ' SetSelectedTab must be called with Nothing before the tab is removed from the
                 ' collection; otherwise it could add the tab back to the collection.
@@ -960,7 +960,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 End If
             End If
 
-            AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Me.InternalInsert(index, tab)
 

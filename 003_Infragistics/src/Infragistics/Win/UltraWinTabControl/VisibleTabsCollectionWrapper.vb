@@ -59,7 +59,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
 #Region "IList Methods"
 
-		Private Function Add(ByVal value As Object) As Integer Implements System.Collections.IList.Add
+		Public Function Add(ByVal value As Object) As Integer Implements System.Collections.IList.Add
 			' Add notifies accessibility clients after the change. Clear, Insert, Remove and
 			' RemoveAt notify before it.
 			Dim retVal As Integer = Me._visibleTabsCollection.List.Add(value)
@@ -100,7 +100,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 			Return Me._visibleTabsCollection.List.IndexOf(value)
 		End Function
 
-		Private Sub Insert(ByVal index As Integer, ByVal value As Object) Implements System.Collections.IList.Insert
+		Public Sub Insert(ByVal index As Integer, ByVal value As Object) Implements System.Collections.IList.Insert
 			' Notify accessibility clients that the tab structure has changed.
 			Me.VisibleTabsCollection.TabControl.AccessibilityNotifyClientsInternal( _
 				AccessibleEvents.Reorder, -1)
@@ -130,7 +130,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 			Me._visibleTabsCollection.List.Remove(value)
 		End Sub
 
-		Private Sub RemoveAt(ByVal index As Integer) Implements System.Collections.IList.RemoveAt
+		Public Sub RemoveAt(ByVal index As Integer) Implements System.Collections.IList.RemoveAt
 			' Notify accessibility clients that the tab structure has changed.
 			Me.VisibleTabsCollection.TabControl.AccessibilityNotifyClientsInternal( _
 				AccessibleEvents.Reorder, -1)

@@ -1120,7 +1120,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Friend Sub Insert(ByVal index As Int32, ByVal tab As MdiTab)
 
 			' hook into this object's prop change notifications
-			AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			' An out-of-range index is clamped, not rejected. Example: with 4 tabs, -3 inserts at
 			' 0 and 10 inserts at 4.
@@ -1154,7 +1154,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			For Each tab As MdiTab In tabs
 
 				' hook into this object's prop change notifications
-				AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 				Me.InternalInsert(index, tab)
 				index += 1
@@ -1177,7 +1177,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Friend Sub Remove(ByVal tab As MdiTab)
 
 			' un-hook from this prop change notifications
-			RemoveHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+			RemoveHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 			Me.InternalRemove(tab)
 			Me.NotifyPropChange(TabbedMdiPropertyIds.MdiTab)
@@ -1198,7 +1198,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			' there is nothing left to walk.
 			For Each tab As MdiTab In Me
 				' un-hook from this prop change notifications
-				RemoveHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			Next
 
 			Me.InternalClear()
@@ -1301,7 +1301,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			For Each tab As MdiTab In Me
 
 				' hook into this object's prop change notifications
-				AddHandler tab.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
             Next
 

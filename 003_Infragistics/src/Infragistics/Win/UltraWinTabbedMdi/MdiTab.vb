@@ -1665,7 +1665,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		''' </summary>
 		<Browsable(False), _
 		DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-		Public ReadOnly Property AccessibilityObject As AccessibleObject 
+		Public ReadOnly Property AccessibilityObject As AccessibleObject Implements ITabItem.AccessibilityObject
 			Get
 				' Created by the group the tab is in at first request. It stays Nothing while the
 				' tab is ungrouped, and later moves don't replace it.

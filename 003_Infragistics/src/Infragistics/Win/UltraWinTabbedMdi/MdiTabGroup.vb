@@ -163,7 +163,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me._settings Is Nothing Then
 
                     Me._settings = New MdiTabGroupSettings(Me)
-                    AddHandler Me._settings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._settings
@@ -203,7 +203,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me._tabSettings Is Nothing Then
 
                     Me._tabSettings = New MdiTabSettings(Me)
-                    AddHandler Me._tabSettings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me._tabSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._tabSettings
@@ -359,7 +359,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                     ' the tab manager has its own wrapper collection
                     Me._tabs = New MdiTabsCollection()
 
-                    AddHandler Me._tabs.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me._tabs.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Return Me._tabs
@@ -636,7 +636,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me._tabGroups Is Nothing Then
 
                     Me._tabGroups = New MdiTabGroupsCollection()
-                    AddHandler Me._tabGroups.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                    AddHandler Me._tabGroups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -1063,7 +1063,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Me.DisposeTabManager()
 
             If Me._settings IsNot Nothing Then
-                RemoveHandler Me._settings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                RemoveHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me._settings.Dispose()
                 Me._settings = Nothing
             End If
@@ -2132,16 +2132,16 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Private Sub IDeserializationCallback_OnDeserialization(ByVal sender As Object) Implements IDeserializationCallback.OnDeserialization
             If Me._settings IsNot Nothing Then
                 Me._settings.InitializeOwner(Me)
-                AddHandler Me._settings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me._tabSettings IsNot Nothing Then
                 Me._tabSettings.InitializeOwner(Me)
-                AddHandler Me._tabSettings.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler Me._tabSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me._tabs IsNot Nothing Then
-                AddHandler Me._tabs.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler Me._tabs.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 For Each tab As MdiTab In Me.Tabs
                     tab.InitializeOwner(Me)
@@ -2149,7 +2149,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             End If
 
             If Me._tabGroups IsNot Nothing Then
-                AddHandler Me._tabGroups.SubObjectPropChanged, AddressOf SubObjectPropChangeHandler
+                AddHandler Me._tabGroups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 ' Child groups get their parent link here. Parent, Level, ParentCollection and
                 ' leaf navigation are wrong for them until this runs.

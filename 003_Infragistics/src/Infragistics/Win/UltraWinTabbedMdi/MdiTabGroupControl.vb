@@ -445,16 +445,13 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		''' <summary>
 		''' The getter always reports RaisedSoft, whatever value was assigned.
 		''' </summary>
-		Public Overrides Property BorderStyle() As Infragistics.Win.UIElementBorderStyle
+		Public Overrides ReadOnly Property BorderStyle() As Infragistics.Win.UIElementBorderStyle
 			Get
 				Return Infragistics.Win.UIElementBorderStyle.RaisedSoft
 			End Get
-			Set(ByVal value As Infragistics.Win.UIElementBorderStyle)
-				MyBase.BorderStyle = value
-			End Set
 		End Property
 
-		Public Overrides Property BorderSides() As System.Windows.Forms.Border3DSide
+		Public Overrides ReadOnly Property BorderSides() As System.Windows.Forms.Border3DSide
 			Get
 				Dim tabGroup As MdiTabGroup = Me.TabGroupControl.TabGroup
 
@@ -465,9 +462,6 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                 Return tabGroup.Manager.TabGroupManager.GetTabGroupBorderSide(tabGroup)
 			End Get
-            Set(ByVal value As Border3DSide)
-                MyBase.BorderSides = value
-            End Set
 		End Property
 
 		Protected Overrides Sub DrawBorders(ByRef drawParams As Infragistics.Win.UIElementDrawParams)

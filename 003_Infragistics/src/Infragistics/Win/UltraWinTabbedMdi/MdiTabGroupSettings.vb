@@ -405,7 +405,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                     ' listen for when the appearance is modified
                     '
-                    AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -437,7 +437,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                         ' listen for when the appearance is modified
                         '
-                        AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -505,7 +505,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                     ' listen for when the appearance is modified
                     '
-                    AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -532,7 +532,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                         ' listen for when the appearance is modified
                         '
-                        AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -597,7 +597,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                     ' listen for when the appearance is modified
                     '
-                    AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -624,7 +624,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                         ' listen for when the appearance is modified
                         '
-                        AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -689,7 +689,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                     ' listen for when the appearance is modified
                     '
-                    AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -716,7 +716,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                         ' listen for when the appearance is modified
                         '
-                        AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -781,7 +781,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                     ' listen for when the appearance is modified
                     '
-                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -808,7 +808,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                         ' listen for when the appearance is modified
                         '
-                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     End If
 
@@ -1765,7 +1765,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Object.ReferenceEquals(Me._tabAreaMargins, Nothing) Then
 
                     Me._tabAreaMargins = New Margins(-1, -1, -1, -1, False)
-                    AddHandler Me._tabAreaMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me._tabAreaMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                 End If
 
@@ -2119,13 +2119,13 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Not Object.ReferenceEquals(Me._tabAreaMargins, Nothing) Then
                     ' The old margins object is detached before being replaced, so its changes no
                     ' longer reach this object.
-                    RemoveHandler Me._tabAreaMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    RemoveHandler Me._tabAreaMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' A clone is stored, so later edits to the source's margins do not affect this
                 ' object.
                 Me._tabAreaMargins = TryCast(source._tabAreaMargins.Clone(), Margins)
-                AddHandler Me._tabAreaMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._tabAreaMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Else
                 Me.ResetTabAreaMargins()
             End If
@@ -2187,35 +2187,35 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             '
 
             If Not Me.closeButtonAppearanceHolder Is Nothing Then
-                RemoveHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.closeButtonAppearanceHolder.Reset()
                 Me.closeButtonAppearanceHolder = Nothing
 
             End If
 
             If Not Me.scrollButtonAppearanceHolder Is Nothing Then
-                RemoveHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.scrollButtonAppearanceHolder.Reset()
                 Me.scrollButtonAppearanceHolder = Nothing
 
             End If
 
             If Not Me.tabAreaAppearanceHolder Is Nothing Then
-                RemoveHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.tabAreaAppearanceHolder.Reset()
                 Me.tabAreaAppearanceHolder = Nothing
 
             End If
 
             If Not Me.scrollTrackAppearanceHolder Is Nothing Then
-                RemoveHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.scrollTrackAppearanceHolder.Reset()
                 Me.scrollTrackAppearanceHolder = Nothing
 
             End If
 
             If Not Me.tabListButtonAppearanceHolder Is Nothing Then
-                RemoveHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                RemoveHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.tabListButtonAppearanceHolder.Reset()
                 Me.tabListButtonAppearanceHolder = Nothing
 
@@ -2409,29 +2409,29 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' objects in the graph may not be fully deserialized while that constructor runs.
                 ' Without this step, edits to a restored appearance would raise no change for this
                 ' object.
-                AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.closeButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.scrollButtonAppearanceHolder Is Nothing Then
-                AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.tabAreaAppearanceHolder Is Nothing Then
-                AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.scrollTrackAppearanceHolder Is Nothing Then
-                AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' Restored margins need their handler too, or TabAreaMargins changes would not be
             ' reported.
             If Not Object.ReferenceEquals(Me._tabAreaMargins, Nothing) Then
-                AddHandler Me._tabAreaMargins.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me._tabAreaMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Me.tabListButtonAppearanceHolder IsNot Nothing Then
-                AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.tabListButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' no extra code here

@@ -144,7 +144,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' HasActiveTabAppearance, or it will create an empty holder.
                 If Me.activeTabAppearanceHolder Is Nothing Then
                     Me.activeTabAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 ' The collection is re-linked on every access, so a holder created before the
                 ' owner was known joins the manager's Appearances once a manager can be found.
@@ -162,7 +162,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me.activeTabAppearanceHolder Is Nothing OrElse (Me.activeTabAppearanceHolder.HasAppearance = False) OrElse ((value Is Me.activeTabAppearanceHolder.Appearance) = False) Then
                     If Me.activeTabAppearanceHolder Is Nothing Then
                         Me.activeTabAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -227,7 +227,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Get
                 If Me.hotTrackTabAppearanceHolder Is Nothing Then
                     Me.hotTrackTabAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Dim manager As UltraTabbedMdiManager = Me.Manager
                 If Not manager Is Nothing Then
@@ -242,7 +242,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me.hotTrackTabAppearanceHolder Is Nothing OrElse (Me.hotTrackTabAppearanceHolder.HasAppearance = False) OrElse ((value Is Me.hotTrackTabAppearanceHolder.Appearance) = False) Then
                     If Me.hotTrackTabAppearanceHolder Is Nothing Then
                         Me.hotTrackTabAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -299,7 +299,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Get
                 If Me.selectedTabAppearanceHolder Is Nothing Then
                     Me.selectedTabAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -315,7 +315,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me.selectedTabAppearanceHolder Is Nothing OrElse (Me.selectedTabAppearanceHolder.HasAppearance = False) OrElse ((value Is Me.selectedTabAppearanceHolder.Appearance) = False) Then
                     If Me.selectedTabAppearanceHolder Is Nothing Then
                         Me.selectedTabAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -373,7 +373,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Get
                 If Me.tabAppearanceHolder Is Nothing Then
                     Me.tabAppearanceHolder = New AppearanceHolder
-                    AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                    AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -389,7 +389,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 If Me.tabAppearanceHolder Is Nothing OrElse (Me.tabAppearanceHolder.HasAppearance = False) OrElse ((value Is Me.tabAppearanceHolder.Appearance) = False) Then
                     If Me.tabAppearanceHolder Is Nothing Then
                         Me.tabAppearanceHolder = New AppearanceHolder
-                        AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                        AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Dim manager As UltraTabbedMdiManager = Me.Manager
@@ -870,25 +870,25 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' change notifications back through an object that is being torn down. A new
                 ' delegate removes the earlier one because delegates compare equal by target and
                 ' method.
-                RemoveHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.activeTabAppearanceHolder.Reset()
                 Me.activeTabAppearanceHolder = Nothing
             End If
 
             If Not Me.hotTrackTabAppearanceHolder Is Nothing Then
-                RemoveHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.hotTrackTabAppearanceHolder.Reset()
                 Me.hotTrackTabAppearanceHolder = Nothing
             End If
 
             If Not Me.tabAppearanceHolder Is Nothing Then
-                RemoveHandler Me.tabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.tabAppearanceHolder.Reset()
                 Me.tabAppearanceHolder = Nothing
             End If
 
             If Not Me.selectedTabAppearanceHolder Is Nothing Then
-                RemoveHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                RemoveHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.selectedTabAppearanceHolder.Reset()
                 Me.selectedTabAppearanceHolder = Nothing
 
@@ -924,19 +924,19 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             ' are hooked here, after the whole object graph has been read. Without this, changes
             ' made later to a restored appearance would not reach this object's listeners.
             If Not Me.activeTabAppearanceHolder Is Nothing Then
-                AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.hotTrackTabAppearanceHolder Is Nothing Then
-                AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.tabAppearanceHolder Is Nothing Then
-                AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             If Not Me.selectedTabAppearanceHolder Is Nothing Then
-                AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' The derived-class hook runs only after the holders are wired, so an override can

@@ -81,7 +81,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		''' The getter reads the base value only when there is no SplitterBarControl. Otherwise the
 		''' value the setter stores is not used.
 		''' </summary>
-		Public Overrides Property BorderStyle() As UIElementBorderStyle
+		Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
 			Get
 				If Not Me.SplitterControl Is Nothing Then
 					Return Me.SplitterControl.BorderStyle
@@ -89,10 +89,6 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 				Return MyBase.BorderStyle
 			End Get
-			Set( ByVal Value As UIElementBorderStyle )
-				' For backwards compatibility.
-				MyBase.BorderStyle = Value
-			End Set
 		End Property
 
 		Public Overrides ReadOnly Property BorderSides() As Border3DSide
@@ -272,7 +268,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 			' Handlers may replace SplitRectangle and DragCursor, so the outline drawn is the
 			' handler's rectangle rather than dragRect.
-			Dim args As New Infragistics.Win.SplitterMoveEventArgs( dragRect, screenPt, Me.startPoint )
+			Dim args As New SplitterMoveEventArgs( dragRect, screenPt, Me.startPoint )
 			Me.SplitterControl.InvokeEvent( SplitterBarEventIds.SplitterMove, args )
 
 			Me.lastDragCursor = args.DragCursor
@@ -306,7 +302,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			Me.InvertScreenRect( Rectangle.Empty )
 
 			' Reports the last processed move point, not the position of the mouse-up.
-			Dim args As New Infragistics.Win.SplitterDraggedEventArgs( Me.lastPoint, Me.startPoint, cancelled )
+			Dim args As New SplitterDraggedEventArgs( Me.lastPoint, Me.startPoint, cancelled )
 			Me.SplitterControl.InvokeEvent( SplitterBarEventIds.SplitterDragged, args )
 		End Sub
 

@@ -706,7 +706,7 @@ Friend Class TabGroupInfoManager
         End If
 
         ' If this is the last group in the parent collection, there is no border
-        Dim parentCollection As MdiTabGroupCollection = tabGroup.ParentCollection
+        Dim parentCollection As MdiTabGroupsCollection = tabGroup.ParentCollection
         If parentCollection Is Nothing OrElse parentCollection.Count = 0 OrElse parentCollection.Item(parentCollection.Count - 1) Is tabGroup Then
             Return CType(0, Border3DSide)
         End If

@@ -62,7 +62,6 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
         ' These variables are used to store the properties of this class
 
-        Private delayedRedraw As IAsyncResult
 
         Private container As IContainer
 
@@ -156,10 +155,10 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Private _splitterWidth As Integer = SplitterWidthDefault
         ' Instance specific MdiParent property.
         Private _mdiParent As Form = Nothing
-        Private hiddenTabs As HiddenMdiTabsCollection = Nothing
+        Private _hiddenTabs As HiddenMdiTabsCollection = Nothing
         ' Used to specify the border style of the parent form's MdiClient window.
-        Private borderStyle As MdiClientBorderStyle = BorderStyleDefault
-        Private borderColor As Color = Color.Empty
+        Private _borderStyle As MdiClientBorderStyle = BorderStyleDefault
+        Private _borderColor As Color = Color.Empty
 
         ' Whether this container allows an external drop
         Private allowExternalDrop As Boolean = False
@@ -197,7 +196,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Private mdiParentSubclasser As IMdiParentWindow = Nothing
 
         ' Indicates whether we are presently activating an MdiChild form.
-        Private isActivatingMdiChild As Boolean = False
+        Private _isActivatingMdiChild As Boolean = False
 
         ' Whether we're in the midst of creating tabs for all the MdiChildren.
         Private _isRestoringTabs As Boolean = False
@@ -209,13 +208,11 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
         Private isSubclasserActivatingMdiChild As Boolean = False
 
-        Private tabGroupControls As HybridDictionary = Nothing
 
-        Private splitterControls As HybridDictionary = Nothing
 
         Private _tabGroupManager As TabGroupInfoManager = Nothing
 
-        Private splitterAppearanceCallback As ResolveAppearanceCallback = Nothing
+        Private _splitterAppearanceCallback As ResolveAppearanceCallback = Nothing
 
         Private lastActiveTabGroup As MdiTabGroup = Nothing
 
@@ -238,13 +235,13 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
         Private maxDelta As Integer = 0
 
-        Private tabContextMenu As Infragistics.Win.IGControls.IGContextMenu = Nothing
+        Private _tabContextMenu As Infragistics.Win.IGControls.IGContextMenu = Nothing
 
         Private menuItems As System.Windows.Forms.MenuItem() = Nothing
 
         ' Delegates to handle the clicking and disposing of cloned menu items
-        Private menuItemClickHandler As EventHandler = Nothing
-        Private menuItemDisposedHandler As EventHandler = Nothing
+        Private _menuItemClickHandler As EventHandler = Nothing
+        Private _menuItemDisposedHandler As EventHandler = Nothing
 
         Private tabForContextMenu As MdiTab = Nothing
 
@@ -270,7 +267,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
         Private ensuringTabIsSelected As Boolean = False
 
-        Private positioningControls As Boolean = False
+        Private _positioningControls As Boolean = False
 
         ''' <summary>
         ''' Starts True.
@@ -283,7 +280,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
         Private lastActivatedTab As MdiTab = Nothing
 
-        Private maximizedTabGroup As MdiTabGroup = Nothing
+        Private _maximizedTabGroup As MdiTabGroup = Nothing
 
         Private isDraggingTab As Boolean = False
 
@@ -914,7 +911,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         ''' <summary>
         ''' Gets or sets the maximum number of MdiTabGroups allowed.
         ''' </summary>
-        <LocalizedCategory("LC_Behavior"), Infragistics.Shared.LocalizedDescription("LD_UltraTabbedMdiManager_P_MaxTabGroups")> _
+        <LocalizedCategory("LC_Behavior"), LocalizedDescription("LD_UltraTabbedMdiManager_P_MaxTabGroups")> _
         Public Property MaxTabGroups() As Integer
             Get
                 Return Me._maxTabGroups

@@ -110,7 +110,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If disposing Then
 				' Set first so code reached during the unhooking below can tell that disposal is
 				' under way.
-				Me.isDisposing = True
+				Me._isDisposing = True
 
 				' Unsubclass the mdi client before unhooking from the mdi parent.
 				Me.UnsubclassMdiClient()
@@ -123,31 +123,31 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 				' Dispose and unhook from events.
 				'
 				If Not Me.appearanceHolder Is Nothing Then
-					RemoveHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					Me.appearanceHolder.Reset()
 					Me.appearanceHolder = Nothing
 				End If
 
 				If Not Me._appearances Is Nothing AndAlso Not Me._appearances.Disposed Then
-					RemoveHandler Me._appearances.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					Me._appearances.Dispose()
 					Me._appearances = Nothing
 				End If
 
 				If Not Me._tabGroups Is Nothing AndAlso Not Me._tabGroups.Disposed Then
-					RemoveHandler Me._tabGroups.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._tabGroups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					Me._tabGroups.Dispose()
 					Me._tabGroups = Nothing
 				End If
 
 				If Not Me._tabSettings Is Nothing AndAlso Not Me._tabSettings.Disposed Then
-					RemoveHandler Me._tabSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._tabSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					Me._tabSettings.Dispose()
 					Me._tabSettings = Nothing
 				End If
 
 				If Not Me._tabGroupSettings Is Nothing AndAlso Not Me._tabGroupSettings.Disposed Then
-					RemoveHandler Me._tabGroupSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._tabGroupSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					Me._tabGroupSettings.Dispose()
 					Me._tabGroupSettings = Nothing
 				End If
@@ -157,7 +157,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 				If Not Me.menuItems Is Nothing Then
 					For Each item As MenuItem In Me.menuItems
 						If Not item Is Nothing Then
-							RemoveHandler item.Click, AddressOf Me.MenuItemClickHandler
+							RemoveHandler item.Click, Me.MenuItemClickHandler
 						End If
 					Next
 				End If
@@ -937,7 +937,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 				' The field is updated before the extents are reset and the groups dirtied, so the
 				' layout pass sees the new maximized group.
-				Me.maximizedTabGroup = tabGroupToMaximize
+				Me._maximizedTabGroup = tabGroupToMaximize
 
 				' Maximized 
 				'

@@ -106,7 +106,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			' are dropped before they are rebuilt.
 			Me.cachedActiveTab = Nothing
 			Me.lastActivatedTab = Nothing
-			Me.maximizedTabGroup = Nothing
+			Me._maximizedTabGroup = Nothing
 
 			' If we don't have a MdiParent, release the tabs and forms.
 			' Otherwise, initialize the deserialized tabs and tab groups.
@@ -383,7 +383,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 						Else
 							Me.appearanceHolder = ah
 							If Me.appearanceHolder IsNot Nothing Then
-								AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+								AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							End If
 						End If
 					Case "SplitterAppearance"
@@ -393,7 +393,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 						Else
 							Me.splitterAppearanceHolder = ah
 							If Me.splitterAppearanceHolder IsNot Nothing Then
-								AddHandler Me.splitterAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+								AddHandler Me.splitterAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							End If
 						End If
 
@@ -403,7 +403,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 						' raises SubObjectPropChanged into this manager.
 						If Me._appearances IsNot Nothing Then
 							'unhook the previously attached Notification Handler
-							RemoveHandler Me._appearances.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							RemoveHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							Me._appearances = Nothing
 						End If
 
@@ -414,7 +414,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 							'
 							Me._appearances.Initialize(Me)
 
-							AddHandler Me._appearances.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 						End If
 					Case "TabSettings"
 						Dim settings As MdiTabSettings = DirectCast(Utils.DeserializeProperty(se, GetType(MdiTabSettings), Me._tabSettings), MdiTabSettings)
@@ -424,7 +424,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 							Me._tabSettings = settings
 							If Me._tabSettings IsNot Nothing Then
 								Me._tabSettings.InitializeOwner(Me)
-								AddHandler Me._tabSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+								AddHandler Me._tabSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							End If
 						Else
 							Me._tabSettings.InitializeFrom(settings)
@@ -435,7 +435,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 							Me._tabGroupSettings = t
 							If Me._tabGroupSettings IsNot Nothing Then
 								Me._tabGroupSettings.InitializeOwner(Me)
-								AddHandler Me._tabGroupSettings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+								AddHandler Me._tabGroupSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							End If
 						Else
 							Me._tabGroupSettings.InitializeFrom(t)
@@ -444,14 +444,14 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 						If Me._tabGroups IsNot Nothing Then
 							'unhook the previously attached Notification Handler
-							RemoveHandler Me._tabGroups.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							RemoveHandler Me._tabGroups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							Me._tabGroups = Nothing
 						End If
 
 
 						Me._tabGroups = DirectCast(Utils.DeserializeProperty(se, GetType(MdiTabGroupsCollection), Me._tabGroups), MdiTabGroupsCollection)
 						If Me._tabGroups IsNot Nothing Then
-							AddHandler Me._tabGroups.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							AddHandler Me._tabGroups.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 							' Deserialized groups get a reference to this manager before any of
 							' their tabs are restored.
@@ -485,7 +485,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 					Case "HiddenTabs"
 						If Me._hiddenTabs IsNot Nothing Then
 							'unhook the previously attached Notification Handler
-							RemoveHandler Me._hiddenTabs.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							RemoveHandler Me._hiddenTabs.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 							Me._hiddenTabs = Nothing
 						End If
 
@@ -493,7 +493,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 						Me._hiddenTabs = DirectCast(Utils.DeserializeProperty(se, GetType(HiddenMdiTabsCollection), Me._hiddenTabs), HiddenMdiTabsCollection)
 
 						If Me._hiddenTabs IsNot Nothing Then
-							AddHandler Me._hiddenTabs.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+							AddHandler Me._hiddenTabs.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 							' Hidden tabs are owned by the manager itself, not by a tab group.
 							For Each tab As MdiTab In Me._hiddenTabs
@@ -673,7 +673,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 #Region "RestoreTabs"
 		Private Sub RestoreTabs(ByVal tabs As MdiTabsBaseCollection)
-			Me.isRestoringTabs = True
+			Me._isRestoringTabs = True
 
 			Try
 
@@ -712,7 +712,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			Finally
 				' Reset in Finally so an exception thrown by an event handler does not leave
 				' restoring mode on.
-				Me.isRestoringTabs = False
+				Me._isRestoringTabs = False
 			End Try
 
 		End Sub

@@ -626,7 +626,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 			' positioningControls marks the window in which bounds are being assigned, and the
 			' Finally always clears it.
-			Me.positioningControls = True
+			Me._positioningControls = True
 
 			Try
 				' make sure we have the necessary controls
@@ -688,7 +688,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 					c.Visible = True
 				Next
 			Finally
-				Me.positioningControls = False
+				Me._positioningControls = False
 
 				' Layout is resumed in the reverse order it was suspended, and this happens even
 				' if positioning throws.

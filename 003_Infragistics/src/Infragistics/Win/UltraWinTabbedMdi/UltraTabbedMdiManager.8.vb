@@ -469,7 +469,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		MergableProperty(False), _
 		ParenthesizePropertyName(True), _
 		LocalizedDescription("LD_MenuItemInfo_P_About")> _
-		Public ReadOnly Property About() As Object Implements IUltraLicensedComponent.About
+		Public ReadOnly Property About() As Object
 			Get
 				Return Nothing
 			End Get
@@ -582,7 +582,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		''' A splitter appearance change adds its own invalidation with the last flag off. The base
 		''' handler still runs for every property, including this one.
 		''' </summary>
-		Protected Overrides Sub OnPropertyChanged(ByVal e As Infragistics.Shared.PropertyChangedEventArgs)
+		Protected Overrides Sub OnPropertyChanged(ByVal e As Infragistics.Win.PropertyChangedEventArgs)
 			If TypeOf e.ChangeInfo.PropId Is TabbedMdiPropertyIds Then
 				Dim id As TabbedMdiPropertyIds = CType(e.ChangeInfo.PropId, TabbedMdiPropertyIds)
 

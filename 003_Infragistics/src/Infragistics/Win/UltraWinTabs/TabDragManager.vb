@@ -499,7 +499,7 @@ Public Class TabDragManager
             Dim dragTab As ITabItem = Me.tabBeingDragged
 
             If dragTab IsNot Me.dropTab Then
-                Dim relation As Infragistics.Win.UltraWinTabs.RelativePosition = _
+                Dim relation As Infragistics.Win.RelativePosition = _
                     CType(IIf(Me.isDropPointBeforeDropTab, RelativePosition.Before, RelativePosition.After), RelativePosition)
                 Me.TabManager.MoveTabItem(dragTab, Me.dropTab, relation)
             End If

@@ -423,7 +423,7 @@ Namespace Infragistics.Win.UltraWinTabs
 				If Me._settings Is Nothing Then
 					Me._settings = New TabSettings
 
-					AddHandler Me._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._settings
@@ -436,13 +436,13 @@ Namespace Infragistics.Win.UltraWinTabs
 				' The old settings are unsubscribed before the swap, so their later changes no
 				' longer reach this object.
 				If Not Me._settings Is Nothing Then
-					RemoveHandler Me._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					RemoveHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me._settings = value
 
 				If Not Me._settings Is Nothing Then
-					AddHandler Me._settings.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._settings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Me.NotifyPropChange(TabPropertyIds.Settings)
@@ -483,7 +483,7 @@ Namespace Infragistics.Win.UltraWinTabs
 				If Me._tabs Is Nothing Then
 					Me._tabs = New TabItemsCollection(Me)
 
-					AddHandler Me._tabs.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._tabs.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._tabs

@@ -148,7 +148,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 ' two handlers.
                 If Me.tabAreaAppearanceHolder Is Nothing Then
                     Me.tabAreaAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' Collection is reassigned on every read because Appearances can be replaced after
@@ -166,7 +166,7 @@ Namespace Infragistics.Win.UltraWinTabs
 
                     If Me.tabAreaAppearanceHolder Is Nothing Then
                         Me.tabAreaAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.tabAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     ' Collection is refreshed before the appearance is stored, the same order the
                     ' getter uses.
@@ -406,7 +406,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 ' Collection refreshed on each read.
                 If Me.tabAppearanceHolder Is Nothing Then
                     Me.tabAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.tabAppearanceHolder.Collection = Me.Appearances
@@ -421,7 +421,7 @@ Namespace Infragistics.Win.UltraWinTabs
 
                     If Me.tabAppearanceHolder Is Nothing Then
                         Me.tabAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.tabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.tabAppearanceHolder.Collection = Me.Appearances
                     Me.tabAppearanceHolder.Appearance = Value
@@ -469,7 +469,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 ' Lazy creation with one handler per holder, as for the other appearances.
                 If Me.selectedTabAppearanceHolder Is Nothing Then
                     Me.selectedTabAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.selectedTabAppearanceHolder.Collection = Me.Appearances
@@ -483,7 +483,7 @@ Namespace Infragistics.Win.UltraWinTabs
 
                     If Me.selectedTabAppearanceHolder Is Nothing Then
                         Me.selectedTabAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.selectedTabAppearanceHolder.Collection = Me.Appearances
                     Me.selectedTabAppearanceHolder.Appearance = Value
@@ -531,7 +531,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 ' Lazy creation with one handler per holder, as for the other appearances.
                 If Me.hotTrackTabAppearanceHolder Is Nothing Then
                     Me.hotTrackTabAppearanceHolder = New AppearanceHolder()
-                    AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.hotTrackTabAppearanceHolder.Collection = Me.Appearances
@@ -545,7 +545,7 @@ Namespace Infragistics.Win.UltraWinTabs
 
                     If Me.hotTrackTabAppearanceHolder Is Nothing Then
                         Me.hotTrackTabAppearanceHolder = New AppearanceHolder()
-                        AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                        AddHandler Me.hotTrackTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
                     Me.hotTrackTabAppearanceHolder.Collection = Me.Appearances
                     Me.hotTrackTabAppearanceHolder.Appearance = Value

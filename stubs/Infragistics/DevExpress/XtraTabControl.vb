@@ -1,0 +1,272 @@
+' Stand-in for the other vendor's tab control (DevExpress.XtraTab: XtraTabControl, its page collection and the
+' IXtraTab/IXtraTabPage interfaces; its view info and painter), which 003's XtraTabPage.vb and
+' TabDrawArgs.vb belong to. Written from those callers: the control holds the pages, shows the selected one
+' below a strip of plainly painted headers and selects a page by its header.
+Imports DevExpress.Utils
+Imports DevExpress.XtraTab.Drawing
+Imports DevExpress.XtraTab.ViewInfo
+
+Namespace DevExpress.XtraTab
+
+    Public Interface IXtraTab
+    End Interface
+
+    Public Interface IXtraTabPage
+        ReadOnly Property TabControl() As IXtraTab
+    End Interface
+
+    Public Delegate Sub TabPageChangedEventHandler(ByVal sender As Object, ByVal e As TabPageChangedEventArgs)
+
+    ''' <summary>The pages of a tab control, in header order.</summary>
+    Public Class XtraTabPageCollection
+        Inherits CollectionBase
+
+        Private _owner As XtraTabControl
+
+        Public Sub New(ByVal owner As XtraTabControl)
+            _owner = owner
+        End Sub
+
+        Default Public ReadOnly Property Item(ByVal index As Integer) As XtraTabPage
+            Get
+                Return CType(List(index), XtraTabPage)
+            End Get
+        End Property
+
+        Public Function Add(ByVal page As XtraTabPage) As XtraTabPage
+            ' A page belongs to one tab control at a time.
+            If page.TabControl IsNot Nothing AndAlso page.TabControl IsNot _owner Then Return page
+            List.Add(page)
+            Return page
+        End Function
+
+        Public Function Add(ByVal text As String) As XtraTabPage
+            Dim page As New XtraTabPage()
+            page.Text = text
+            Return Add(page)
+        End Function
+
+        Public Sub Remove(ByVal page As XtraTabPage)
+            If List.Contains(page) Then List.Remove(page)
+        End Sub
+
+        Public Function IndexOf(ByVal page As XtraTabPage) As Integer
+            Return List.IndexOf(page)
+        End Function
+
+        Protected Overrides Sub OnInsertComplete(ByVal index As Integer, ByVal value As Object)
+            _owner.OnPageAdded(CType(value, XtraTabPage))
+        End Sub
+
+        Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
+            _owner.OnPageRemoved(CType(value, XtraTabPage))
+        End Sub
+    End Class
+
+    ''' <summary>A control of pages, one shown at a time below the pages' headers.</summary>
+    Public Class XtraTabControl
+        Inherits Control
+        Implements IXtraTab
+
+        Private _pages As XtraTabPageCollection
+        Private _selected As XtraTabPage
+        Private _styles As New Dictionary(Of String, ViewStyle)()
+        Private _viewInfo As BaseTabControlViewInfo
+        Private _painter As New BaseTabPainter()
+
+        Public Event SelectedPageChanged As TabPageChangedEventHandler
+
+        Public Sub New()
+            _pages = New XtraTabPageCollection(Me)
+            _viewInfo = New BaseTabControlViewInfo(Me)
+            SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
+        End Sub
+
+        Public ReadOnly Property TabPages() As XtraTabPageCollection
+            Get
+                Return _pages
+            End Get
+        End Property
+
+        Public ReadOnly Property ViewInfoCore() As BaseTabControlViewInfo
+            Get
+                Return _viewInfo
+            End Get
+        End Property
+
+        Public ReadOnly Property PainterCore() As BaseTabPainter
+            Get
+                Return _painter
+            End Get
+        End Property
+
+        Public Property SelectedTabPage() As XtraTabPage
+            Get
+                Return _selected
+            End Get
+            Set(ByVal value As XtraTabPage)
+                If value Is _selected Then Return
+                If value IsNot Nothing AndAlso (_pages.IndexOf(value) < 0 OrElse Not value.PageVisible OrElse Not value.PageEnabled) Then Return
+                Dim prev As XtraTabPage = _selected
+                _selected = value
+                LayoutChanged()
+                RaiseEvent SelectedPageChanged(Me, New TabPageChangedEventArgs(prev, value))
+            End Set
+        End Property
+
+        Public Property SelectedTabPageIndex() As Integer
+            Get
+                Return _pages.IndexOf(_selected)
+            End Get
+            Set(ByVal value As Integer)
+                SelectedTabPage = If(value >= 0 AndAlso value < _pages.Count, _pages(value), Nothing)
+            End Set
+        End Property
+
+        ''' <summary>The style of the given name, made with the control's colours the first time it is asked for.</summary>
+        Public Function GetStyleByViewName(ByVal name As String) As ViewStyle
+            Dim style As ViewStyle = Nothing
+            If Not _styles.TryGetValue(name, style) Then
+                style = New ViewStyle(name)
+                style.BackColor = SystemColors.Control
+                _styles.Add(name, style)
+            End If
+            Return style
+        End Function
+
+        Friend Sub OnPageAdded(ByVal page As XtraTabPage)
+            page.SetTabControl(Me)
+            Controls.Add(page)
+            If _selected Is Nothing AndAlso page.PageVisible AndAlso page.PageEnabled Then SelectedTabPage = page Else LayoutChanged()
+        End Sub
+
+        Friend Sub OnPageRemoved(ByVal page As XtraTabPage)
+            If page.TabControl Is Me Then page.SetTabControl(Nothing)
+            Controls.Remove(page)
+            If page Is _selected Then
+                _selected = Nothing
+                For Each p As XtraTabPage In _pages
+                    If p.PageVisible AndAlso p.PageEnabled Then
+                        SelectedTabPage = p
+                        Exit For
+                    End If
+                Next
+            End If
+            LayoutChanged()
+        End Sub
+
+        ''' <summary>Lays the headers and the selected page out again and repaints.</summary>
+        Public Sub LayoutChanged()
+            If _selected IsNot Nothing AndAlso Not _selected.PageVisible Then _selected = Nothing
+            _viewInfo.Calc(ClientRectangle)
+            For Each page As XtraTabPage In _pages
+                If page Is _selected Then
+                    page.Visible = True
+                    page.Bounds = _viewInfo.PageClientBounds
+                Else
+                    page.Visible = False
+                End If
+            Next
+            Invalidate()
+        End Sub
+
+        Protected Overrides Sub OnSizeChanged(ByVal e As EventArgs)
+            MyBase.OnSizeChanged(e)
+            LayoutChanged()
+        End Sub
+
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            MyBase.OnMouseDown(e)
+            Dim page As XtraTabPage = _viewInfo.PageAt(e.Location)
+            If page IsNot Nothing Then SelectedTabPage = page
+        End Sub
+
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            MyBase.OnPaint(e)
+            Using cache As New DevExpress.Utils.Drawing.GraphicsCache(e)
+                _painter.Draw(New TabDrawArgs(cache, _viewInfo, ClientRectangle))
+            End Using
+        End Sub
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraTab.ViewInfo
+
+    ''' <summary>Where a tab control's headers and page client area lie.</summary>
+    Public Class BaseTabControlViewInfo
+        Private _owner As XtraTabControl
+        Private _headers As New List(Of KeyValuePair(Of XtraTabPage, Rectangle))()
+        Private _pageClient As Rectangle
+
+        Public Sub New(ByVal owner As XtraTabControl)
+            _owner = owner
+        End Sub
+
+        Public ReadOnly Property TabControl() As XtraTabControl
+            Get
+                Return _owner
+            End Get
+        End Property
+
+        Public ReadOnly Property HeaderBounds() As List(Of KeyValuePair(Of XtraTabPage, Rectangle))
+            Get
+                Return _headers
+            End Get
+        End Property
+
+        Public ReadOnly Property PageClientBounds() As Rectangle
+            Get
+                Return _pageClient
+            End Get
+        End Property
+
+        Public Sub Calc(ByVal bounds As Rectangle)
+            _headers.Clear()
+            Dim height As Integer = _owner.Font.Height + 8
+            Dim x As Integer = bounds.Left
+            For Each page As XtraTabPage In _owner.TabPages
+                If Not page.PageVisible Then Continue For
+                Dim width As Integer = TextRenderer.MeasureText(If(page.Text, String.Empty), _owner.Font).Width + 16
+                _headers.Add(New KeyValuePair(Of XtraTabPage, Rectangle)(page, New Rectangle(x, bounds.Top, width, height)))
+                x += width
+            Next
+            _pageClient = Rectangle.FromLTRB(bounds.Left + 1, bounds.Top + height + 1, Math.Max(bounds.Left + 1, bounds.Right - 1), Math.Max(bounds.Top + height + 1, bounds.Bottom - 1))
+        End Sub
+
+        Public Function PageAt(ByVal pt As Point) As XtraTabPage
+            For Each header As KeyValuePair(Of XtraTabPage, Rectangle) In _headers
+                If header.Value.Contains(pt) Then Return header.Key
+            Next
+            Return Nothing
+        End Function
+    End Class
+
+End Namespace
+
+Namespace DevExpress.XtraTab.Drawing
+
+    ''' <summary>Paints a tab control plainly: header rectangles with their captions, and the page client area.</summary>
+    Public Class BaseTabPainter
+
+        Public Overridable Sub Draw(ByVal e As TabDrawArgs)
+            Dim control As XtraTabControl = e.ViewInfo.TabControl
+            e.Cache.FillRectangle(control.BackColor, e.Bounds)
+            For Each header As KeyValuePair(Of XtraTabPage, Rectangle) In e.ViewInfo.HeaderBounds
+                Dim page As XtraTabPage = header.Key
+                Dim style As DevExpress.Utils.ViewStyle = If(Not page.PageEnabled, page.HeaderDisabledStyle, If(page Is control.SelectedTabPage, page.HeaderPressedStyle, page.HeaderStyle))
+                e.Cache.FillRectangle(If(page Is control.SelectedTabPage, SystemColors.Window, style.BackColor), header.Value)
+                e.Graphics.DrawRectangle(SystemPens.ControlDark, header.Value)
+                TextRenderer.DrawText(e.Graphics, page.Text, control.Font, header.Value, If(page.PageEnabled, control.ForeColor, SystemColors.GrayText))
+            Next
+            Dim client As Rectangle = Rectangle.Inflate(e.ViewInfo.PageClientBounds, 1, 1)
+            e.Graphics.DrawRectangle(SystemPens.ControlDark, client.X, client.Y, client.Width - 1, client.Height - 1)
+        End Sub
+
+        ''' <summary>Fills a page's client area with the style's back colour.</summary>
+        Public Overridable Sub DrawPageClient(ByVal e As TabDrawArgs, ByVal style As DevExpress.Utils.ViewStyle)
+            e.Cache.FillRectangle(style.BackColor, e.Bounds)
+        End Sub
+    End Class
+
+End Namespace

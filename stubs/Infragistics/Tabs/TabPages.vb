@@ -1,0 +1,45 @@
+' Stand-in for the control vendor's tab page controls (Infragistics.Win.UltraWinTabControl), which are not in the code
+' base: the panel that holds one tab's controls, and the page of the controls every tab shares. Written from the
+' callers in 003 (UltraWinTabControl).
+
+Imports System.ComponentModel
+
+Namespace Infragistics.Win.UltraWinTabControl
+
+    ''' <summary>The page of one tab: a panel the tab control shows under the selected tab.</summary>
+    <ToolboxItem(False)> _
+    Public Class UltraTabPageControl
+        Inherits System.Windows.Forms.Panel
+
+        Private _tab As UltraTab
+
+        Public Sub New()
+            Me.Visible = False
+        End Sub
+
+        ''' <summary>The tab the page belongs to.</summary>
+        <Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
+        Public Property Tab() As UltraTab
+            Get
+                Return Me._tab
+            End Get
+            Set(ByVal value As UltraTab)
+                Me._tab = value
+            End Set
+        End Property
+
+        ''' <summary>The tab control the page stands in.</summary>
+        Public ReadOnly Property TabControl() As UltraTabControlBase
+            Get
+                Return TryCast(Me.Parent, UltraTabControlBase)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>The page whose controls show on every tab of the control.</summary>
+    <ToolboxItem(False)> _
+    Public Class UltraTabSharedControlsPage
+        Inherits UltraTabPageControl
+    End Class
+
+End Namespace
