@@ -121,6 +121,71 @@ Namespace InfragisticsExample
                                        navigator.DoButtonClick(navigator.Buttons.Next)
                                    End Sub
 
+            ' A combo box of fruits, and an MRU editor that keeps the last three values entered.
+            Dim combo As New ComboBoxEdit()
+            combo.Name = "Combo"
+            combo.Location = New Point(440, 390)
+            combo.Size = New Size(150, 22)
+            combo.Properties.Items.AddRange(New Object() {"Apple", "Banana", "Cherry"})
+            combo.SelectedIndex = 1
+            form.Controls.Add(combo)
+            Dim mru As New MRUEdit()
+            mru.Name = "Mru"
+            mru.Location = New Point(440, 360)
+            mru.Size = New Size(150, 22)
+            mru.Properties.MaxItemCount = 3
+            For Each entry As String In New String() {"alpha", "beta", "gamma", "beta", "delta"}
+                mru.Properties.Items.Add(entry)
+            Next
+            mru.SelectedIndex = 0
+            form.Controls.Add(mru)
+
+            ' A 24-hour time editor set to a quarter to eleven, stepped on an hour by its spin.
+            Dim time As New TimeEdit()
+            time.Name = "Time"
+            time.Location = New Point(440, 330)
+            time.Size = New Size(150, 22)
+            time.Properties.HourFormat = DevExpress.XtraEditors.Controls.HourFormat.Hour24
+            time.Time = DateTime.Today.AddHours(10).AddMinutes(45)
+            form.Controls.Add(time)
+
+            ' A calculator editor: its popup works out 12 + 3 * 2 when the form is shown.
+            Dim calc As New CalcEdit()
+            calc.Name = "Calc"
+            calc.Location = New Point(440, 300)
+            calc.Size = New Size(150, 22)
+            calc.Value = 12D
+            form.Controls.Add(calc)
+            AddHandler form.Shown, Sub(s, e)
+                                       calc.ShowPopup()
+                                       For Each c As Char In "+3*2="
+                                           CType(GetType(DevExpress.XtraEditors.PopupBaseEdit).GetProperty("PopupForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(calc, Nothing), DevExpress.XtraEditors.Popup.PopupBaseForm).ProcessKeyPress(New KeyPressEventArgs(c))
+                                       Next
+                                       calc.ClosePopup()
+                                   End Sub
+
+            ' A popup container control (kept hidden on the form) shown by a popup container editor.
+            Dim container As New PopupContainerControl()
+            container.Name = "Container"
+            container.Size = New Size(180, 60)
+            container.Controls.Add(New Label() With {.Text = "Popup content", .AutoSize = True, .Location = New Point(6, 6)})
+            form.Controls.Add(container)
+            Dim containerEdit As New PopupContainerEdit()
+            containerEdit.Name = "ContainerEdit"
+            containerEdit.Location = New Point(440, 270)
+            containerEdit.Size = New Size(150, 22)
+            containerEdit.Properties.PopupControl = container
+            form.Controls.Add(containerEdit)
+            AddHandler form.Shown, Sub(s, e) containerEdit.ShowPopup()
+
+            ' A color editor set to a web color.
+            Dim colorEdit As New ColorEdit()
+            colorEdit.Name = "Color"
+            colorEdit.Location = New Point(440, 240)
+            colorEdit.Size = New Size(150, 22)
+            colorEdit.Color = Color.SteelBlue
+            form.Controls.Add(colorEdit)
+
             Dim tabs As New XtraTabControl()
             tabs.Location = New Point(10, 10)
             tabs.Size = New Size(400, 200)

@@ -23,6 +23,9 @@ Namespace Infragistics.Win
             ControlLight
             ControlLightLight
             Dotted
+            Dark
+            LightLight
+            Dashed
         End Enum
 
         Private Shared ReadOnly _pens As New Dictionary(Of String, Pen)()
@@ -34,6 +37,7 @@ Namespace Infragistics.Win
                 If Not _pens.TryGetValue(key, p) Then
                     p = New Pen(color)
                     If penType = PenType.Dotted Then p.DashStyle = DashStyle.Dot
+                    If penType = PenType.Dashed Then p.DashStyle = DashStyle.Dash
                     _pens(key) = p
                 End If
             End SyncLock
@@ -1177,7 +1181,7 @@ Namespace Infragistics.Win
 
     ''' <summary>Four margins, with change notification.</summary>
     <TypeConverter(GetType(ExpandableObjectConverter))> _
-    Public Class Margins
+    Partial Public Class Margins
         Inherits Infragistics.Shared.SubObjectBase
 
         Private _left, _top, _right, _bottom As Integer

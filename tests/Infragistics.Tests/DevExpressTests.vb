@@ -26,6 +26,14 @@ Namespace InfragisticsTests
                 Assert.Equal("Header, Footer, Lines", form.Controls("CheckedStatus").Text)
                 Dim navigator As DataNavigator = CType(form.Controls("Navigator"), DataNavigator)
                 Assert.Equal("South", navigator.BindingContext(navigator.DataSource).Current)
+                Assert.Equal("Banana", CType(form.Controls("Combo"), ComboBoxEdit).EditValue)
+                Assert.Equal("delta", CType(form.Controls("Mru"), MRUEdit).EditValue)
+                Assert.Equal(New TimeSpan(10, 45, 0), CType(form.Controls("Time"), TimeEdit).Time.TimeOfDay)
+                Assert.Equal(30D, CType(form.Controls("Calc"), CalcEdit).Value)
+                Assert.Equal(Color.SteelBlue, CType(form.Controls("Color"), ColorEdit).Color)
+                Dim containerEdit As PopupContainerEdit = CType(form.Controls("ContainerEdit"), PopupContainerEdit)
+                Assert.True(containerEdit.IsPopupOpen)
+                Assert.Same(containerEdit, containerEdit.Properties.PopupControl.OwnerEdit)
                 Assert.Equal("Hello over GenuineTcp (21 sent, 21 received)", form.Controls("ChannelStatus").Text)
             End Using
         End Sub
@@ -214,6 +222,172 @@ Namespace InfragisticsTests
                 box.SelectionLength = 1
                 GetType(DevExpress.XtraEditors.Mask.MaskBox).GetMethod("IsInputKey", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(box, New Object() {Keys.Delete})
                 Assert.Equal("98-_6", box.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub MRUEdit_KeepsTheNewestFirst_DropsTheOldest_AndSkipsRepeats()
+            Dim mru As New MRUEdit()
+            mru.Properties.MaxItemCount = 3
+            AddHandler mru.AddingMRUItem, Sub(s, e) e.Cancel = (CStr(e.Item) = "secret")
+            For Each entry As String In New String() {"one", "two", "three", "two", "secret", "four"}
+                mru.Properties.Items.Add(entry)
+            Next
+            Assert.Equal(New Object() {"four", "three", "two"}, mru.Properties.Items.Cast(Of Object)().ToArray())
+            ' A value validated in the editor joins the list; a smaller limit trims the oldest.
+            mru.EditValue = "five"
+            GetType(MRUEdit).GetMethod("OnValidating", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(mru, New Object() {New System.ComponentModel.CancelEventArgs()})
+            Assert.Equal("five", mru.Properties.Items(0))
+            mru.Properties.MaxItemCount = 2
+            Assert.Equal(New Object() {"five", "four"}, mru.Properties.Items.Cast(Of Object)().ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub ComboBoxEdit_TypingFindsAnItem_AndArrowsScroll()
+            Dim combo As New ComboBoxEdit()
+            combo.Properties.Items.AddRange(New Object() {"Apple", "Banana", "Cherry"})
+            Dim changes As Integer = 0
+            AddHandler combo.SelectedIndexChanged, Sub(s, e) changes += 1
+            Using form As New Form()
+                form.Controls.Add(combo)
+                form.Show()
+                Application.DoEvents()
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(combo, New Object() {New KeyPressEventArgs("b"c)})
+                Assert.Equal("Banana", combo.EditValue)
+                Dim keyDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                keyDown.Invoke(combo, New Object() {New KeyEventArgs(Keys.Down)})
+                keyDown.Invoke(combo, New Object() {New KeyEventArgs(Keys.Down)})
+                ' Scrolling stops at the last item.
+                Assert.Equal(2, combo.SelectedIndex)
+                Assert.Equal(2, changes)
+                ' The popup list takes the current item; choosing another there and closing takes it.
+                combo.ShowPopup()
+                Assert.True(combo.IsPopupOpen)
+                Dim popup As DevExpress.XtraEditors.Popup.PopupListBoxForm = CType(GetType(ComboBoxEdit).GetProperty("PopupForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.DeclaredOnly).GetValue(combo, Nothing), DevExpress.XtraEditors.Popup.PopupListBoxForm)
+                Assert.Equal(2, popup.SelectedItemIndex)
+                popup.SelectedItemIndex = 0
+                combo.ClosePopup()
+                Assert.Equal("Apple", combo.EditValue)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TimeEdit_TypedDigitsAndSpinStepTheSelectedPart_WithinTheDay()
+            Dim edit As New TimeEdit()
+            edit.Properties.HourFormat = DevExpress.XtraEditors.Controls.HourFormat.Hour24
+            edit.Time = DateTime.Today.AddHours(10).AddMinutes(45)
+            Using form As New Form()
+                form.Controls.Add(edit)
+                form.Show()
+                edit.Focus()
+                Application.DoEvents()
+                Dim sep As String = Globalization.CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator
+                Assert.Equal("10" & sep & "45" & sep & "00", edit.Text)
+                ' A digit overwrites the selected hour digit; the spin then steps the hours.
+                GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(edit, New Object() {New KeyPressEventArgs("2"c)})
+                Assert.Equal(New TimeSpan(20, 45, 0), edit.Time.TimeOfDay)
+                Dim keyDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                For i As Integer = 1 To 4
+                    keyDown.Invoke(edit, New Object() {New KeyEventArgs(Keys.Control Or Keys.Up)})
+                Next
+                ' A step past midnight is dropped.
+                Assert.Equal(New TimeSpan(23, 45, 0), edit.Time.TimeOfDay)
+                Assert.Equal(DateTime.Today, edit.Time.Date)
+            End Using
+            ' The mask's format follows the hour and time formats, and a text in it reads back as that time.
+            Dim item As New DevExpress.XtraEditors.Repository.RepositoryItemTimeEdit()
+            item.HourFormat = DevExpress.XtraEditors.Controls.HourFormat.Hour12
+            item.TimeFormat = DevExpress.XtraEditors.Controls.TimeFormat.HourMin
+            Assert.Equal("hh" & Globalization.CultureInfo.CurrentCulture.DateTimeFormat.TimeSeparator & "mm tt", item.TimeMask.FormatString)
+            Assert.Equal(DevExpress.XtraEditors.Controls.TimeSelectionType.HourDesignator, item.TimeMask.GetTimeCursorInfoByPos(7).SelectionType)
+        End Sub
+
+        <Fact>
+        Public Sub CalcEdit_PopupCalculatesAsTyped_AndEnterTakesTheResult()
+            Dim calc As New CalcEdit()
+            calc.Value = 12D
+            Using form As New Form()
+                form.Controls.Add(calc)
+                form.Show()
+                Application.DoEvents()
+                Dim keyPress As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                Dim keyDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                Dim type As Action(Of String) = Sub(keys As String)
+                                                    For Each c As Char In keys
+                                                        keyPress.Invoke(calc, New Object() {New KeyPressEventArgs(c)})
+                                                    Next
+                                                End Sub
+                ' Each operator acts on the result so far: (12 + 3) * 2.
+                calc.ShowPopup()
+                type("+3*2")
+                keyDown.Invoke(calc, New Object() {New KeyEventArgs(Keys.Enter)})
+                Assert.False(calc.IsPopupOpen)
+                Assert.Equal(30D, calc.Value)
+                ' Dividing by zero is an error; Escape leaves the value as it was.
+                calc.ShowPopup()
+                type("/0=")
+                Assert.Equal(DevExpress.XtraEditors.Controls.Localizer.Active.GetLocalizedString(DevExpress.XtraEditors.Controls.StringId.CalcError), calc.Text)
+                keyDown.Invoke(calc, New Object() {New KeyEventArgs(Keys.Escape)})
+                Assert.Equal(30D, calc.Value)
+                ' The square root of 81, then the percentage of 50 it is: 9 - 50% of 9.
+                calc.ShowPopup()
+                type("81@-50%=")
+                keyDown.Invoke(calc, New Object() {New KeyEventArgs(Keys.Enter)})
+                Assert.Equal(4.5D, calc.Value)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub PopupContainerControl_ShowsOnlyInItsEditorsPopup()
+            Dim container As New PopupContainerControl()
+            container.Size = New Size(100, 50)
+            Dim edit As New PopupContainerEdit()
+            edit.Properties.PopupControl = container
+            Using form As New Form()
+                form.Controls.AddRange(New Control() {container, edit})
+                form.Show()
+                Application.DoEvents()
+                ' Made visible from outside, the control stays hidden.
+                container.Visible = True
+                Assert.False(container.Visible)
+                Assert.Same(edit.Properties, container.PopupContainerProperties)
+                edit.ShowPopup()
+                Assert.True(container.Visible)
+                Assert.Same(edit, container.OwnerEdit)
+                edit.ClosePopup()
+                Assert.False(container.Visible)
+                Assert.Null(container.OwnerEdit)
+                Assert.Same(form, container.Parent)
+                ' Taken by another item, the control leaves the first.
+                Dim other As New DevExpress.XtraEditors.Repository.RepositoryItemPopupContainerEdit()
+                other.PopupControl = container
+                Assert.Null(edit.Properties.PopupControl)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ColorEdit_PopupOpensOnTheColorsPage_AndEnterTakesTheChosenColor()
+            Dim edit As New ColorEdit()
+            edit.Color = Color.Red
+            Using form As New Form()
+                form.Controls.Add(edit)
+                form.Show()
+                Application.DoEvents()
+                edit.ShowPopup()
+                Dim popup As DevExpress.XtraEditors.Popup.PopupColorEditForm = CType(GetType(DevExpress.XtraEditors.PopupBaseEdit).GetProperty("PopupForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(edit, Nothing), DevExpress.XtraEditors.Popup.PopupColorEditForm)
+                ' Red is a web color: the web page opens on it; the next one down is entered.
+                Assert.Equal(1, popup.TabControl.SelectedTabPageIndex)
+                Dim keyDown As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                keyDown.Invoke(edit, New Object() {New KeyEventArgs(Keys.Down)})
+                keyDown.Invoke(edit, New Object() {New KeyEventArgs(Keys.Enter)})
+                Assert.False(edit.IsPopupOpen)
+                Assert.Equal(Color.RosyBrown.ToArgb(), edit.Color.ToArgb())
+                ' A color of no list opens the custom cells; the editor shows it as its ARGB number.
+                edit.Color = Color.FromArgb(255, 1, 2, 3)
+                edit.ShowPopup()
+                Assert.Equal(0, popup.TabControl.SelectedTabPageIndex)
+                edit.CancelPopup()
+                Assert.Equal(Color.FromArgb(255, 1, 2, 3).ToArgb().ToString(), edit.Text)
             End Using
         End Sub
 

@@ -14,6 +14,7 @@ Namespace Infragistics.Win.UltraWinTabs
         Excel
         PropertyPage2003
         Wizard
+        PropertyPageFlat
     End Enum
 
 End Namespace

@@ -11,7 +11,7 @@ Namespace Infragistics.Win
         Private _maxInclusive As Object
         Private _regexPattern As String
         Private _fixedValue As Object
-        Private _enumeration As ValueList
+        Private _enumeration As IValueList
 
         Public Sub New()
         End Sub
@@ -111,18 +111,20 @@ Namespace Infragistics.Win
         End Sub
 
         ''' <summary>The values allowed, or Nothing when any value is.</summary>
-        Public Property Enumeration() As ValueList
+        Public Property Enumeration() As IValueList
             Get
                 Return Me._enumeration
             End Get
-            Set(ByVal value As ValueList)
+            Set(ByVal value As IValueList)
                 Me._enumeration = value
             End Set
         End Property
 
         Public ReadOnly Property HasEnumeration() As Boolean
             Get
-                Return Me._enumeration IsNot Nothing AndAlso Me._enumeration.ValueListItems.Count > 0
+                If Me._enumeration Is Nothing Then Return False
+                Dim list As ValueList = TryCast(Me._enumeration, ValueList)
+                Return list Is Nothing OrElse list.ValueListItems.Count > 0
             End Get
         End Property
 

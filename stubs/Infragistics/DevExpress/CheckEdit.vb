@@ -570,7 +570,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Select
         End Function
 
-        Public Overrides Function GetDisplayText(ByVal format As FormatInfo, ByVal editValue As Object) As String
+        Protected Friend Overrides Function GetDisplayText(ByVal format As FormatInfo, ByVal editValue As Object) As String
             Return _caption
         End Function
 

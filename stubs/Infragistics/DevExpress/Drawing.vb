@@ -61,6 +61,11 @@ Namespace DevExpress.Utils.Drawing
             _bounds = bounds
         End Sub
 
+        ''' <summary>Arguments drawing on the same cache as info, in other bounds.</summary>
+        Public Sub New(ByVal info As GraphicsInfoArgs, ByVal bounds As Rectangle)
+            Me.New(info.Cache, bounds)
+        End Sub
+
         Public Property Cache() As GraphicsCache
             Get
                 Return _cache

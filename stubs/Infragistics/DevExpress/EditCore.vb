@@ -287,7 +287,15 @@ Namespace DevExpress.XtraEditors.Registrator
                 New String() {"CheckEdit", "CheckEdit", "Repository.RepositoryItemCheckEdit", "ViewInfo.CheckEditViewInfo", "Drawing.CheckEditPainter"}, _
                 New String() {"PictureEdit", "PictureEdit", "Repository.RepositoryItemPictureEdit", "ViewInfo.PictureEditViewInfo", "Drawing.PictureEditPainter"}, _
                 New String() {"TextEdit", "TextEdit", "Repository.RepositoryItemTextEdit", "ViewInfo.TextEditViewInfo", "Drawing.TextEditPainter"}, _
-                New String() {"ButtonEdit", "ButtonEdit", "Repository.RepositoryItemButtonEdit", "ViewInfo.ButtonEditViewInfo", "Drawing.ButtonEditPainter"}}
+                New String() {"ButtonEdit", "ButtonEdit", "Repository.RepositoryItemButtonEdit", "ViewInfo.ButtonEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"PopupBaseEdit", "PopupBaseEdit", "Repository.RepositoryItemPopupBase", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"ComboBoxEdit", "ComboBoxEdit", "Repository.RepositoryItemComboBox", "ViewInfo.ComboBoxViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"MRUEdit", "MRUEdit", "Repository.RepositoryItemMRUEdit", "ViewInfo.MRUEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"BaseSpinEdit", "BaseSpinEdit", "Repository.RepositoryItemBaseSpinEdit", "ViewInfo.BaseSpinEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"TimeEdit", "TimeEdit", "Repository.RepositoryItemTimeEdit", "ViewInfo.TimeEditViewInfo", "Drawing.TimeEditPainter"}, _
+                New String() {"CalcEdit", "CalcEdit", "Repository.RepositoryItemCalcEdit", "ViewInfo.CalcEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"PopupContainerEdit", "PopupContainerEdit", "Repository.RepositoryItemPopupContainerEdit", "ViewInfo.PopupContainerEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"ColorEdit", "ColorEdit", "Repository.RepositoryItemColorEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}}
                 Dim editorType As Type = asm.GetType("DevExpress.XtraEditors." & entry(1))
                 Dim itemType As Type = asm.GetType("DevExpress.XtraEditors." & entry(2))
                 Dim viewInfoType As Type = asm.GetType("DevExpress.XtraEditors." & entry(3))
@@ -479,7 +487,7 @@ Namespace DevExpress.XtraEditors.Repository
         End Sub
 
         ''' <summary>The edit value as text in the format, or NullText for no value.</summary>
-        Public Overridable Function GetDisplayText(ByVal format As FormatInfo, ByVal editValue As Object) As String
+        Protected Friend Overridable Function GetDisplayText(ByVal format As FormatInfo, ByVal editValue As Object) As String
             If editValue Is Nothing OrElse TypeOf editValue Is DBNull Then Return NullText
             If format Is Nothing Then Return editValue.ToString()
             Return format.GetDisplayText(editValue)
@@ -825,6 +833,13 @@ Namespace DevExpress.XtraEditors.ViewInfo
             End Get
         End Property
 
+        ''' <summary>Whether the editor is drawn enabled.</summary>
+        Public ReadOnly Property Enabled() As Boolean
+            Get
+                Return State <> ObjectState.Disabled AndAlso _item.Enabled
+            End Get
+        End Property
+
         Public Property FillBackground() As Boolean
             Get
                 Return _fillBackground
@@ -911,7 +926,12 @@ Namespace DevExpress.XtraEditors.ViewInfo
 
         ''' <summary>Takes what the view info shows from the editor.</summary>
         Protected Overridable Sub UpdateFromEditor()
-            If OwnerEdit IsNot Nothing Then fEditValue = OwnerEdit.EditValue
+            If OwnerEdit IsNot Nothing Then UpdateEditValue()
+        End Sub
+
+        ''' <summary>Takes the edit value from the editor.</summary>
+        Protected Overridable Sub UpdateEditValue()
+            fEditValue = OwnerEdit.EditValue
         End Sub
 
         Public Overrides Sub CalcViewInfo(ByVal g As Graphics)

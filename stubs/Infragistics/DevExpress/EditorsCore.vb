@@ -3,6 +3,7 @@
 ' it; IStyleController; the Controls enums ButtonPredefines and BorderStyles; the ViewInfo bases; the Drawing
 ' bases: BaseControlPainter, ControlGraphicsInfoArgs, EditorButtonPainter; DevExpress.LookAndFeel). Elements
 ' paint plainly. Written from the callers in 003's DevExpress folder.
+Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing
 Imports DevExpress.XtraEditors.Controls
@@ -27,7 +28,7 @@ Namespace DevExpress.LookAndFeel
     End Enum
 
     ''' <summary>The painters of one look and feel.</summary>
-    Public Class LookAndFeelPainters
+    Partial Public Class LookAndFeelPainters
         Private _button As ObjectPainter = New Style3DButtonObjectPainter()
         Private _progressBar As New ProgressBarObjectPainter()
 
@@ -52,7 +53,7 @@ Namespace DevExpress.LookAndFeel
     End Class
 
     ''' <summary>The look and feel controls are drawn in; Default is the application's.</summary>
-    Public Class UserLookAndFeel
+    Partial Public Class UserLookAndFeel
         Private Shared _default As New UserLookAndFeel()
         Private _style As LookAndFeelStyle = LookAndFeelStyle.Style3D
         Private _painter As New LookAndFeelPainters()
@@ -135,7 +136,7 @@ Namespace DevExpress.XtraEditors
 
         Private _borderStyle As BorderStyles = BorderStyles.Default
         Private _styleController As IStyleController
-        Private _lookAndFeel As DevExpress.LookAndFeel.UserLookAndFeel = DevExpress.LookAndFeel.UserLookAndFeel.Default
+        Private _lookAndFeel As New DevExpress.LookAndFeel.UserLookAndFeel()
 
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.ResizeRedraw Or ControlStyles.SupportsTransparentBackColor, True)
@@ -192,10 +193,17 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Protected Overridable ReadOnly Property FocusOnMouseDown() As Boolean
+        Private _focusOnMouseDown As Boolean = True
+
+        ''' <summary>Whether a mouse press focuses the control.</summary>
+        <Browsable(False)> _
+        Public Property FocusOnMouseDown() As Boolean
             Get
-                Return True
+                Return _focusOnMouseDown
             End Get
+            Set(ByVal value As Boolean)
+                _focusOnMouseDown = value
+            End Set
         End Property
 
         ''' <summary>The control's settings changed: lays it out again and repaints.</summary>
@@ -440,7 +448,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
         ''' <summary>Takes the state from the mouse and focus; True when it changed.</summary>
         Protected Overridable Function UpdateObjectState() As Boolean
             Dim prev As ObjectState = _state
-            Focused = OwnerControl.Focused
+            Focused = OwnerControl.ContainsFocus
             If Not OwnerControl.Enabled Then
                 _state = ObjectState.Disabled
             Else

@@ -257,10 +257,13 @@ Namespace DevExpress.XtraEditors
             End Get
         End Property
 
-        Public ReadOnly Property Style() As ViewStyle
+        Public Property Style() As ViewStyle
             Get
                 Return _style
             End Get
+            Set(ByVal value As ViewStyle)
+                _style = value
+            End Set
         End Property
 
         Public ReadOnly Property Bounds() As Rectangle
@@ -672,27 +675,96 @@ Namespace DevExpress.XtraEditors.ListControls
         ''' <summary>A data source is bound (this list box has none).</summary>
         Protected ReadOnly Property IsValidDataSource() As Boolean
             Get
-                Return False
+                Return _dataSource IsNot Nothing
             End Get
         End Property
 
         <Browsable(False)> _
         Public ReadOnly Property ItemCount() As Integer
             Get
+                If _dataSource IsNot Nothing Then Return _dataSource.Count
                 Return ItemCountCore
             End Get
         End Property
 
         Public Function GetItemValue(ByVal index As Integer) As Object
             If index < 0 OrElse index >= ItemCount Then Return Nothing
+            If _dataSource IsNot Nothing Then Return _dataSource(index)
             Return GetItemValueCore(index)
         End Function
 
-        Public Function GetItemText(ByVal index As Integer) As String
-            Dim value As Object = GetItemValue(index)
+        Public Overridable Function GetItemText(ByVal index As Integer) As String
+            Dim value As Object = GetDisplayItemValue(index)
             If value Is Nothing Then Return String.Empty
             Return value.ToString()
         End Function
+
+        ''' <summary>The value shown for an item: from the data source when one is bound.</summary>
+        Public Function GetDisplayItemValue(ByVal index As Integer) As Object
+            Return GetItemValue(index)
+        End Function
+
+        Private _dataSource As IList
+        Private _mouseHotTrack As Boolean
+
+        ''' <summary>A list whose items the list box shows instead of its own.</summary>
+        <DefaultValue(CType(Nothing, String))> _
+        Public Property DataSource() As Object
+            Get
+                Return _dataSource
+            End Get
+            Set(ByVal value As Object)
+                Dim list As IList = TryCast(value, IList)
+                If list Is Nothing AndAlso TypeOf value Is IListSource Then list = CType(value, IListSource).GetList()
+                _dataSource = list
+                UpdateBindingManager()
+                LayoutChanged()
+            End Set
+        End Property
+
+        ''' <summary>Ties the list box to its data source's binding manager.</summary>
+        Protected Overridable Sub UpdateBindingManager()
+        End Sub
+
+        ''' <summary>Whether items follow the mouse (selected as it moves over them).</summary>
+        <DefaultValue(False)> _
+        Public Property MouseHotTrack() As Boolean
+            Get
+                Return _mouseHotTrack
+            End Get
+            Set(ByVal value As Boolean)
+                _mouseHotTrack = value
+            End Set
+        End Property
+
+        ''' <summary>Whether a click focuses the list box.</summary>
+        Protected Overridable ReadOnly Property CanFocusListBox() As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+
+        ''' <summary>The item height to use for a proposed one.</summary>
+        Protected Overridable Function CheckMinItemSize(ByVal arg As Integer) As Integer
+            Return Math.Max(arg, Font.Height + 2)
+        End Function
+
+        ''' <summary>The list box's style (the items are drawn in it).</summary>
+        Public Overridable Shadows ReadOnly Property Style() As ViewStyle
+            Get
+                Return MyBase.Style
+            End Get
+        End Property
+
+        <Browsable(False)> _
+        Public Property TopIndex() As Integer
+            Get
+                Return _model.TopIndex
+            End Get
+            Set(ByVal value As Integer)
+                _model.TopIndex = value
+            End Set
+        End Property
 
         <DefaultValue(SelectionMode.One)> _
         Public Property SelectionMode() As SelectionMode
@@ -843,7 +915,7 @@ Namespace DevExpress.XtraEditors.ListControls
 
         Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
             MyBase.OnMouseDown(e)
-            If FocusOnMouseDown Then Focus()
+            If FocusOnMouseDown AndAlso CanFocusListBox Then Focus()
             If e.Button <> MouseButtons.Left Then Return
             Dim index As Integer = IndexFromPoint(e.Location)
             If index >= 0 Then _selectionHelper.MouseDown(index)
@@ -851,6 +923,11 @@ Namespace DevExpress.XtraEditors.ListControls
 
         Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
             MyBase.OnMouseMove(e)
+            If _mouseHotTrack AndAlso e.Button = MouseButtons.None Then
+                Dim hot As Integer = IndexFromPoint(e.Location)
+                If hot >= 0 Then SelectedIndex = hot
+                Return
+            End If
             If e.Button <> MouseButtons.Left Then Return
             Dim index As Integer = IndexFromPoint(e.Location)
             If index >= 0 Then _selectionHelper.MouseMove(index)

@@ -239,6 +239,7 @@ Namespace DevExpress.XtraEditors.Repository
         End Property
 
         Public Overridable Function IsNeededKey(ByVal keyData As Keys) As Boolean
+            If _neededKeys.ContainsKey(keyData) Then Return True
             Return _neededKeys.ContainsKey(keyData And Keys.KeyCode) AndAlso (keyData And (Keys.Control Or Keys.Alt)) = Keys.None
         End Function
 
@@ -361,6 +362,7 @@ Namespace DevExpress.XtraEditors
             If _lockMaskBox <> 0 Then Return
             _lockMaskBox += 1
             Try
+                IsModified = True
                 ParseEditorValue()
             Finally
                 _lockMaskBox -= 1
@@ -392,6 +394,14 @@ Namespace DevExpress.XtraEditors
         Protected Friend Overrides Sub OnPropertiesChanged()
             MyBase.OnPropertiesChanged()
             If IsHandleCreated Then UpdateMaskBox()
+        End Sub
+
+        ''' <summary>Shows the display text again (it may follow more than the edit value, e.g. an open popup).</summary>
+        Protected Friend Sub RefreshDisplayText()
+            If ViewInfo Is Nothing Then Return
+            ViewInfo.CalcViewInfo(Nothing)
+            UpdateMaskBoxDisplayText()
+            Invalidate()
         End Sub
 
         Protected Friend Overridable Sub OnTextEditPropertiesChanged()
@@ -430,6 +440,11 @@ Namespace DevExpress.XtraEditors
                 If _maskBox IsNot Nothing Then _maskBox.SelectionLength = value
             End Set
         End Property
+
+        ''' <summary>Puts text in as the edit value (typed text that matched no item).</summary>
+        Protected Sub SetTextCore(ByVal text As String)
+            EditValue = text
+        End Sub
 
         Public Sub SelectAll()
             If _maskBox IsNot Nothing Then _maskBox.SelectAll()

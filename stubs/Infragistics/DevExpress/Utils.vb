@@ -235,6 +235,15 @@ Namespace DevExpress.Utils
             DrawString(cache.Graphics, text, bounds, Font, brush, StrFormat)
         End Sub
 
+        Public Sub DrawString(ByVal g As Graphics, ByVal text As String, ByVal bounds As Rectangle, ByVal brush As Brush)
+            DrawString(g, text, bounds, Font, brush, StrFormat)
+        End Sub
+
+        Public Function CalcTextSize(ByVal g As Graphics, ByVal format As StringFormat, ByVal text As String, ByVal maxWidth As Integer) As SizeF
+            If maxWidth > 0 Then Return g.MeasureString(text, Font, maxWidth, format)
+            Return g.MeasureString(text, Font, New PointF(0, 0), format)
+        End Function
+
         ''' <summary>The size of the text in the style's font, wrapped at maxWidth (0: no wrapping).</summary>
         Public Function CalcTextSize(ByVal g As Graphics, ByVal text As String, ByVal maxWidth As Integer) As SizeF
             If maxWidth > 0 Then Return g.MeasureString(text, Font, maxWidth, StrFormat)

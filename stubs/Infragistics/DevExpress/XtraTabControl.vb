@@ -18,7 +18,7 @@ Namespace DevExpress.XtraTab
     Public Delegate Sub TabPageChangedEventHandler(ByVal sender As Object, ByVal e As TabPageChangedEventArgs)
 
     ''' <summary>The pages of a tab control, in header order.</summary>
-    Public Class XtraTabPageCollection
+    Partial Public Class XtraTabPageCollection
         Inherits CollectionBase
 
         Private _owner As XtraTabControl
@@ -64,7 +64,7 @@ Namespace DevExpress.XtraTab
     End Class
 
     ''' <summary>A control of pages, one shown at a time below the pages' headers.</summary>
-    Public Class XtraTabControl
+    Partial Public Class XtraTabControl
         Inherits Control
         Implements IXtraTab
 

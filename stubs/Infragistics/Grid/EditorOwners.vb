@@ -38,6 +38,18 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Nothing
         End Function
 
+        ''' <summary>The value list of the column (or of the cell, when it has its own) in the row of the owner context.</summary>
+        Public Overrides Function GetValueList(ByVal ownerContext As Object) As IValueList
+            If Me.column Is Nothing Then Return Nothing
+            Return Me.column.GetValueList(GetRow(ownerContext))
+        End Function
+
+        ''' <summary>The data type of the column.</summary>
+        Public Overrides Function GetDataType(ByVal ownerContext As Object) As Type
+            If Me.column Is Nothing OrElse Me.column.DataType Is Nothing Then Return MyBase.GetDataType(ownerContext)
+            Return Me.column.DataType
+        End Function
+
         ''' <summary>The value of the column's cell in the row of the owner context.</summary>
         Public Overrides Function GetValue(ByVal ownerContext As Object) As Object
             Dim row As UltraGridRow = GetRow(ownerContext)

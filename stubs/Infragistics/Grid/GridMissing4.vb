@@ -961,3 +961,24 @@ Namespace Infragistics.Win
     End Class
 
 End Namespace
+
+Namespace Infragistics.Win.UltraWinGrid
+
+    Partial Public Class UltraGridCell
+        Implements Infragistics.Shared.IKeyedSubObject
+
+        ''' <summary>A cell is keyed by its column's key (the cells collection looks cells up by it).</summary>
+        Private Property IKeyedSubObject_Key() As String Implements Infragistics.Shared.IKeyedSubObject.Key
+            Get
+                Return If(Me.Column Is Nothing, Nothing, Me.Column.Key)
+            End Get
+            Set(ByVal value As String)
+                Throw New NotSupportedException()
+            End Set
+        End Property
+
+        Private Sub IKeyedSubObject_OnRemovedFromCollection(ByVal collection As Infragistics.Shared.KeyedSubObjectsCollectionBase) Implements Infragistics.Shared.IKeyedSubObject.OnRemovedFromCollection
+        End Sub
+    End Class
+
+End Namespace

@@ -282,13 +282,13 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Overridable Function GetEditorResolved(ByVal column As UltraGridColumn) As EmbeddableEditorBase
             Dim cell As UltraGridCell = Me.GetCellIfAllocated(column)
             If cell IsNot Nothing AndAlso cell.Editor IsNot Nothing Then Return cell.Editor
-            Return column.GetEditor(Me)
+            Return column.GetEditor(Nothing)
         End Function
 
         Friend Overridable Function GetValueListResolved(ByVal column As UltraGridColumn) As IValueList
             Dim cell As UltraGridCell = Me.GetCellIfAllocated(column)
             If cell IsNot Nothing AndAlso cell.ValueList IsNot Nothing Then Return cell.ValueList
-            Return column.ValueList
+            Return column.GetValueList(Nothing)
         End Function
 
 #End Region
@@ -634,8 +634,9 @@ Namespace Infragistics.Win.UltraWinGrid
         Friend Overridable Sub InitializeUIElement(ByVal elem As UIElement)
         End Sub
 
+        ''' <summary>The editor owner of the column's cells (the row is the owner context).</summary>
         Friend Overridable Function GetEditorOwnerInfo(ByVal column As UltraGridColumn) As GridEmbeddableEditorOwnerInfoBase
-            Return Nothing
+            Return If(column Is Nothing, Nothing, column.EditorOwnerInfo)
         End Function
 
         Friend Overridable Sub OnActiveStateChanged(ByVal activated As Boolean)

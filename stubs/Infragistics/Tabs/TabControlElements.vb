@@ -73,3 +73,53 @@ Namespace Infragistics.Win.UltraWinTabControl
     End Class
 
 End Namespace
+
+Namespace Infragistics.Win.UltraWinTabControl
+
+    ''' <summary>One of the wizard style's navigation buttons (back, next).</summary>
+    Public Class WizardNavigationButtonUIElement
+        Inherits UIElement
+
+        Public Sub New(ByVal parent As UIElement)
+            MyBase.New(parent)
+        End Sub
+
+        Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
+            Get
+                Return UIElementBorderStyle.Raised
+            End Get
+        End Property
+    End Class
+
+    Partial Public MustInherit Class UltraTabControlBase
+
+        ''' <summary>The controls of a tab control: its pages (and, on a tab strip, any control).</summary>
+        Public Class UltraTabControlCollection
+            Inherits Control.ControlCollection
+
+            Public Sub New(ByVal owner As Control)
+                MyBase.New(owner)
+            End Sub
+        End Class
+    End Class
+
+End Namespace
+
+Namespace Infragistics.Win.UltraWinTabs
+
+    ''' <summary>The close button of a tab strip.</summary>
+    Public Class TabCloseButtonUIElement
+        Inherits UIElement
+
+        Public Sub New(ByVal parent As UIElement)
+            MyBase.New(parent)
+        End Sub
+
+        Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
+            Get
+                Return UIElementBorderStyle.Raised
+            End Get
+        End Property
+    End Class
+
+End Namespace

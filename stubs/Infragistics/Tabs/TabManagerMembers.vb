@@ -194,10 +194,11 @@ Namespace Infragistics.Win.UltraWinTabs
         ''' <summary>What lies under the point (in the control's coordinates).</summary>
         Public Function HitTest(ByVal point As Point) As TabHitTestInfo
             Dim group As TabGroupUIElement = Me.TabGroupElement
-            If group Is Nothing Then Return New TabHitTestInfo(point, Nothing, Rectangle.Empty, DragScrollDirection.None, 0)
+            If group Is Nothing Then Return New TabHitTestInfo(point, Nothing, Nothing, Rectangle.Empty, DragScrollDirection.None, 0)
             Dim rowArea As Rectangle = group.Rect
             Dim tab As ITabItem = Nothing
-            Dim element As UIElement = group.ElementFromPoint(point)
+            Dim hitElement As UIElement = group.ElementFromPoint(point)
+            Dim element As UIElement = hitElement
             While element IsNot Nothing AndAlso tab Is Nothing
                 tab = TryCast(element.GetContext(GetType(ITabItem)), ITabItem)
                 element = element.Parent
@@ -216,7 +217,7 @@ Namespace Infragistics.Win.UltraWinTabs
                     distance = far
                 End If
             End If
-            Return New TabHitTestInfo(point, tab, rowArea, direction, distance)
+            Return New TabHitTestInfo(point, hitElement, tab, rowArea, direction, distance)
         End Function
 
         ''' <summary>The element that shows the tab, or Nothing.</summary>
@@ -290,6 +291,18 @@ Namespace Infragistics.Win.UltraWinTabs
                 Return Me._dragManager IsNot Nothing
             End Get
         End Property
+
+        ''' <summary>True while a mouse down on a tab may still become a drag.</summary>
+        Public ReadOnly Property IsInitiatingDrag() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        ''' <summary>Makes sure the first displayed tab is still a visible one after the tabs changed.</summary>
+        Protected Sub VerifyAllItemsInView()
+            If Not Me.VisibleTabs.Contains(Me.FirstDisplayedTabItem) Then Me.FirstDisplayedTabItem = Nothing
+        End Sub
 
         Public Sub CancelDrag()
             If Me._dragManager Is Nothing Then Return

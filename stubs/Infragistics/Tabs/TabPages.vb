@@ -28,6 +28,14 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Set
         End Property
 
+        ''' <summary>Whether the shared controls were moved onto this page.</summary>
+        Friend Property HasReparentedSharedControls() As Boolean
+
+        ''' <summary>Ties the page to its tab.</summary>
+        Friend Sub InitializeTab(ByVal tab As UltraTab)
+            Me._tab = tab
+        End Sub
+
         ''' <summary>The tab control the page stands in.</summary>
         Public ReadOnly Property TabControl() As UltraTabControlBase
             Get
@@ -40,6 +48,13 @@ Namespace Infragistics.Win.UltraWinTabControl
     <ToolboxItem(False)> _
     Public Class UltraTabSharedControlsPage
         Inherits UltraTabPageControl
+
+        Private _tabControl As UltraTabControlBase
+
+        ''' <summary>Ties the page to the control whose shared controls it holds.</summary>
+        Friend Sub InitializeTabControl(ByVal tabControl As UltraTabControlBase)
+            Me._tabControl = tabControl
+        End Sub
     End Class
 
 End Namespace

@@ -13,9 +13,11 @@ Namespace Infragistics.Win.UltraWinTabs
         Private ReadOnly _rowAreaRect As Rectangle
         Private ReadOnly _scrollDirection As DragScrollDirection
         Private ReadOnly _distance As Integer
+        Private ReadOnly _element As UIElement
 
-        Public Sub New(ByVal point As Point, ByVal tab As ITabItem, ByVal rowAreaRect As Rectangle, ByVal scrollDirection As DragScrollDirection, ByVal distance As Integer)
+        Public Sub New(ByVal point As Point, ByVal element As UIElement, ByVal tab As ITabItem, ByVal rowAreaRect As Rectangle, ByVal scrollDirection As DragScrollDirection, ByVal distance As Integer)
             Me._point = point
+            Me._element = element
             Me._tab = tab
             Me._rowAreaRect = rowAreaRect
             Me._scrollDirection = scrollDirection
@@ -25,6 +27,13 @@ Namespace Infragistics.Win.UltraWinTabs
         Public ReadOnly Property Point() As Point
             Get
                 Return Me._point
+            End Get
+        End Property
+
+        ''' <summary>The deepest element under the point, or Nothing.</summary>
+        Public ReadOnly Property Element() As UIElement
+            Get
+                Return Me._element
             End Get
         End Property
 
@@ -117,6 +126,38 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return Me._list.GetEnumerator()
         End Function
+
+        ''' <summary>The first visible tab that is enabled.</summary>
+        Public ReadOnly Property FirstSelectableTab() As UltraTab
+            Get
+                For Each tab As UltraTab In Me._list
+                    If tab.Enabled Then Return tab
+                Next
+                Return Nothing
+            End Get
+        End Property
+
+        Public ReadOnly Property LastSelectableTab() As UltraTab
+            Get
+                For i As Integer = Me._list.Count - 1 To 0 Step -1
+                    Dim tab As UltraTab = CType(Me._list(i), UltraTab)
+                    If tab.Enabled Then Return tab
+                Next
+                Return Nothing
+            End Get
+        End Property
+
+        Friend Sub AddRangeInternal(ByVal tabs As ICollection)
+            Me._list.AddRange(tabs)
+        End Sub
+
+        Friend Sub ClearInternal()
+            Me._list.Clear()
+        End Sub
+
+        Friend Sub RemoveInternal(ByVal tab As UltraTab)
+            Me._list.Remove(tab)
+        End Sub
     End Class
 
     ''' <summary>The designer verbs of a tab control (none are offered here).</summary>
@@ -161,7 +202,7 @@ End Namespace
 Namespace Infragistics.Win.UltraWinTabbedMdi
 
     ''' <summary>The tabbed MDI manager's event enabling and in-progress counts.</summary>
-    Public Class TabbedMdiEventManager
+    Partial Public Class TabbedMdiEventManager
         Inherits Infragistics.Shared.EventManagerBase
 
         Private ReadOnly _manager As UltraTabbedMdiManager

@@ -6,30 +6,29 @@
 Imports System.ComponentModel
 Imports System.ComponentModel.Design
 Imports Infragistics.Win.UltraWinTabs
+Imports Infragistics.Shared
 
 Namespace Infragistics.Win.UltraWinTabControl
 
     Partial Public MustInherit Class UltraTabControlBase
 
-        Private _initialized As Boolean
+        ''' <summary>The keys of the control's events in its event list.</summary>
+        Shared Sub New()
+            EVENT_ACTIVETABCHANGING = New Object()
+            EVENT_ACTIVETABCHANGED = New Object()
+            EVENT_SELECTEDTABCHANGING = New Object()
+            EVENT_SELECTEDTABCHANGED = New Object()
+            EVENT_TABMOVING = New Object()
+            EVENT_TABMOVED = New Object()
+            EVENT_TABPAGERESIZED = New Object()
+            EVENT_TABSCROLLING = New Object()
+            EVENT_TABSCROLLED = New Object()
+            EVENT_PERFORMINGACTION = New Object()
+            EVENT_PERFORMEDACTION = New Object()
+        End Sub
+
         Private _tabPageSize As Size = Size.Empty
         Private _tabHeaderAreaAppearanceHolderSet As Boolean
-
-        Protected Sub New()
-            MyBase.New()
-            Me.SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw Or ControlStyles.UserPaint, True)
-            Me._tabs = New UltraTabsCollection(Me)
-            Me._visibleTabsWrapper = New VisibleTabsCollectionWrapper(Me)
-            Me._tabProvider = New TabControlTabProvider(Me)
-            Me._tabManager = New TabControlTabManager(Me._tabProvider)
-            AddHandler Me._tabManager.SelectedTabItemChanging, AddressOf Me.OnManagerSelectedTabItemChanging
-            AddHandler Me._tabManager.SelectedTabItemChanged, AddressOf Me.OnManagerSelectedTabItemChanged
-            AddHandler Me._tabManager.TabItemMoving, AddressOf Me.OnManagerTabItemMoving
-            AddHandler Me._tabManager.TabItemMoved, AddressOf Me.OnManagerTabItemMoved
-            AddHandler Me._tabManager.TabScrolling, AddressOf Me.OnManagerTabScrolling
-            AddHandler Me._tabManager.TabScrolled, AddressOf Me.OnManagerTabScrolled
-            Me._initialized = True
-        End Sub
 
         ''' <summary>The tab manager of a tab control: the manager the control's provider answers for.</summary>
         Private Class TabControlTabManager
@@ -46,6 +45,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         <LocalizedDescription("LD_UltraTabControlBase_P_Tabs"), DesignerSerializationVisibility(DesignerSerializationVisibility.Content)> _
         Public ReadOnly Property Tabs() As UltraTabsCollection
             Get
+                If Me._tabs Is Nothing Then Me._tabs = New UltraTabsCollection(Me)
                 Return Me._tabs
             End Get
         End Property
@@ -54,12 +54,13 @@ Namespace Infragistics.Win.UltraWinTabControl
         <Browsable(False)> _
         Public ReadOnly Property VisibleTabs() As VisibleTabsCollection
             Get
-                Return Me._visibleTabsWrapper.VisibleTabsCollection
+                Return Me.VisibleTabsWrapper.VisibleTabsCollection
             End Get
         End Property
 
         Friend ReadOnly Property VisibleTabsWrapper() As VisibleTabsCollectionWrapper
             Get
+                If Me._visibleTabsWrapper Is Nothing Then Me._visibleTabsWrapper = New VisibleTabsCollectionWrapper(Me)
                 Return Me._visibleTabsWrapper
             End Get
         End Property
@@ -67,12 +68,22 @@ Namespace Infragistics.Win.UltraWinTabControl
         <Browsable(False)> _
         Public ReadOnly Property TabManager() As TabManager
             Get
+                If Me._tabManager Is Nothing Then
+                    Me._tabManager = New TabControlTabManager(Me.TabProvider)
+                    AddHandler Me.TabManager.SelectedTabItemChanging, AddressOf Me.OnManagerSelectedTabItemChanging
+                    AddHandler Me.TabManager.SelectedTabItemChanged, AddressOf Me.OnManagerSelectedTabItemChanged
+                    AddHandler Me.TabManager.TabItemMoving, AddressOf Me.OnManagerTabItemMoving
+                    AddHandler Me.TabManager.TabItemMoved, AddressOf Me.OnManagerTabItemMoved
+                    AddHandler Me.TabManager.TabScrolling, AddressOf Me.OnManagerTabScrolling
+                    AddHandler Me.TabManager.TabScrolled, AddressOf Me.OnManagerTabScrolled
+                End If
                 Return Me._tabManager
             End Get
         End Property
 
         Friend ReadOnly Property TabProvider() As TabControlTabProvider
             Get
+                If Me._tabProvider Is Nothing Then Me._tabProvider = New TabControlTabProvider(Me)
                 Return Me._tabProvider
             End Get
         End Property
@@ -91,7 +102,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Friend ReadOnly Property Initialized() As Boolean
             Get
-                Return Me._initialized AndAlso Not Me._initializing
+                Return Not Me._initializing
             End Get
         End Property
 
@@ -134,7 +145,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Friend ReadOnly Property AreTabsDisplayed() As Boolean
             Get
-                Return Me._tabs IsNot Nothing AndAlso Me._tabs.VisibleTabsCount > 0
+                Return Me.Tabs.VisibleTabsCount > 0
             End Get
         End Property
 
@@ -297,7 +308,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Friend ReadOnly Property TabHeaderAreaRect() As Rectangle
             Get
                 If Not Me.AreTabsDisplayed Then Return Rectangle.Empty
-                Dim extent As Integer = Me._tabManager.GetRequiredExtent()
+                Dim extent As Integer = Me.TabManager.GetRequiredExtent()
                 Dim client As Rectangle = Me.ClientRectangle
                 Select Case Me._tabOrientation
                     Case TabOrientation.BottomLeft, TabOrientation.BottomRight
@@ -348,12 +359,21 @@ Namespace Infragistics.Win.UltraWinTabControl
             Return page
         End Function
 
+        Friend Sub PositionTabPages(ByVal forceReposition As Boolean)
+            Me.PositionTabPages()
+        End Sub
+
+        Friend Sub PositionTabPages(ByVal forceReposition As Boolean, ByVal dirtyTabs As Boolean)
+            If dirtyTabs Then Me.TabManager.Dirty(True, True, True)
+            Me.PositionTabPages()
+        End Sub
+
         ''' <summary>Shows the selected tab's page over the page area and hides the others.</summary>
         Friend Sub PositionTabPages()
             If Not TypeOf Me Is UltraTabControl Then Return
             Dim pageRect As Rectangle = Me.TabPageRect
             Dim selected As UltraTab = Me.SelectedTab
-            For Each tab As UltraTab In Me._tabs
+            For Each tab As UltraTab In Me.Tabs
                 Dim page As UltraTabPageControl = tab.TabPage
                 If page Is Nothing Then Continue For
                 If tab Is selected Then
@@ -402,7 +422,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         ''' <summary>The text of a tab added at design time ("tab1", "tab2", ...).</summary>
         Friend Function GetNewTabText() As String
-            Dim n As Integer = Me._tabs.Count + 1
+            Dim n As Integer = Me.Tabs.Count + 1
             Return "tab" & n.ToString(Globalization.CultureInfo.InvariantCulture)
         End Function
 
@@ -411,11 +431,11 @@ Namespace Infragistics.Win.UltraWinTabControl
 #Region "Selection, focus and drawing"
 
         Friend Sub SetSelectedTab(ByVal tab As UltraTab)
-            Me._tabManager.SelectedTabItem = tab
+            Me.TabManager.SelectedTabItem = tab
         End Sub
 
         Friend Sub InvalidateActiveTab()
-            If Me._activeTab IsNot Nothing Then Me._tabManager.DirtyTabItem(Me._activeTab, True, False, False)
+            If Me._activeTab IsNot Nothing Then Me.TabManager.DirtyTabItem(Me._activeTab, True, False, False)
         End Sub
 
         Friend Function InternalSetFocus() As Boolean
@@ -427,7 +447,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         End Function
 
         Friend Sub InternalFontChanged()
-            Me._tabManager.DirtyFont()
+            Me.TabManager.DirtyFont()
         End Sub
 
         Friend Function GetActiveControl() As Control
@@ -455,7 +475,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         End Sub
 
         Friend Function CreateTabAccessibilityInstance(ByVal tab As UltraTab) As AccessibleObject
-            Return New TabManager.TabItemAccessibleObject(tab, Me._tabManager).AccessibleObject
+            Return New TabManager.TabItemAccessibleObject(tab, Me.TabManager).AccessibleObject
         End Function
 
         Friend ReadOnly Property DrawTabThemed() As Boolean
@@ -523,17 +543,17 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         ''' <summary>Performs a key action (select the next tab, ...): True when it was done.</summary>
         Public Function PerformAction(ByVal action As UltraTabControlAction) As Boolean
-            Dim current As ITabItem = If(CType(Me._activeTab, ITabItem), Me._tabManager.SelectedTabItem)
+            Dim current As ITabItem = If(CType(Me._activeTab, ITabItem), Me.TabManager.SelectedTabItem)
             Dim target As ITabItem = Nothing
             Select Case action
                 Case UltraTabControlAction.SelectNextTab, UltraTabControlAction.ActivateNextTab, UltraTabControlAction.NavigateNextTab, UltraTabControlAction.NavigateRight, UltraTabControlAction.NavigateDown
-                    target = Me._tabManager.GetNextSelectableTabItem(current, True)
+                    target = Me.TabManager.GetNextSelectableTabItem(current, True)
                 Case UltraTabControlAction.SelectPreviousTab, UltraTabControlAction.ActivatePreviousTab, UltraTabControlAction.NavigatePreviousTab, UltraTabControlAction.NavigateLeft, UltraTabControlAction.NavigateUp
-                    target = Me._tabManager.GetPreviousSelectableTabItem(current, True)
+                    target = Me.TabManager.GetPreviousSelectableTabItem(current, True)
                 Case UltraTabControlAction.SelectFirstTab, UltraTabControlAction.ActivateFirstTab, UltraTabControlAction.NavigateToFirstTab
-                    target = Me._tabManager.FirstVisibleTabItem
+                    target = Me.TabManager.FirstVisibleTabItem
                 Case UltraTabControlAction.SelectLastTab, UltraTabControlAction.ActivateLastTab, UltraTabControlAction.NavigateToLastTab
-                    target = Me._tabManager.LastVisibleTabItem
+                    target = Me.TabManager.LastVisibleTabItem
                 Case UltraTabControlAction.SelectActiveTab
                     target = Me._activeTab
             End Select
@@ -541,7 +561,7 @@ Namespace Infragistics.Win.UltraWinTabControl
             Dim args As New PerformingActionEventArgs(action)
             Me.RaiseEvent(UltraTabControlEventId.PerformingAction, args)
             If args.Cancel Then Return False
-            Me._tabManager.SelectedTabItem = target
+            Me.TabManager.SelectedTabItem = target
             Me.RaiseEvent(UltraTabControlEventId.PerformedAction, New PerformedActionEventArgs(action))
             Return True
         End Function
@@ -562,7 +582,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Friend Sub PerformDelayedInitialize()
             If Not Me.delayedInitializePending Then Return
             Me.delayedInitializePending = False
-            If Me._initialSelectedTab IsNot Nothing Then Me._tabManager.SelectedTabItem = Me._initialSelectedTab
+            If Me._initialSelectedTab IsNot Nothing Then Me.TabManager.SelectedTabItem = Me._initialSelectedTab
             Me.PositionTabPages()
         End Sub
 
@@ -583,11 +603,14 @@ Namespace Infragistics.Win.UltraWinTabControl
             Me.hookedIntoComponentChangeService = False
         End Sub
 
-        ''' <summary>A change of one of the control's appearances or sub-objects: the control is laid out again.</summary>
-        Private Sub SubObjectPropChangeHandler(ByVal propChangeInfo As Infragistics.Shared.PropChangeInfo)
-            Me._tabManager.Dirty(True, False, True)
-            Me.Invalidate()
-        End Sub
+        ''' <summary>The handler the control's appearances and sub-objects report their changes to
+        ''' (OnSubObjectPropChanged).</summary>
+        Protected ReadOnly Property SubObjectPropChangeHandler() As SubObjectPropChangeEventHandler
+            Get
+                If Me._subObjectPropChangeHandler Is Nothing Then Me._subObjectPropChangeHandler = New SubObjectPropChangeEventHandler(AddressOf Me.OnSubObjectPropChanged)
+                Return Me._subObjectPropChangeHandler
+            End Get
+        End Property
 
 #End Region
 

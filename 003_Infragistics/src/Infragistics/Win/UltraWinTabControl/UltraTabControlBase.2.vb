@@ -675,7 +675,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.activeTabAppearanceHolder Is Nothing Then
 					Me.activeTabAppearanceHolder = New AppearanceHolder()
 
-					AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				Me.activeTabAppearanceHolder.Collection = Me.Appearances
 
@@ -692,7 +692,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 					If Me.activeTabAppearanceHolder Is Nothing Then
 						Me.activeTabAppearanceHolder = New AppearanceHolder()
 
-						AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.activeTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					Me.activeTabAppearanceHolder.Collection = Me.Appearances
 					Me.activeTabAppearanceHolder.Appearance = value
@@ -803,7 +803,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.hotTrackAppearanceHolder Is Nothing Then
 					Me.hotTrackAppearanceHolder = New AppearanceHolder()
 
-					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				Me.hotTrackAppearanceHolder.Collection = Me.Appearances
 
@@ -818,7 +818,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 					If Me.hotTrackAppearanceHolder Is Nothing Then
 						Me.hotTrackAppearanceHolder = New AppearanceHolder()
 
-						AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					Me.hotTrackAppearanceHolder.Collection = Me.Appearances
 
@@ -915,7 +915,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.appearanceHolder Is Nothing Then
 
 					Me.appearanceHolder = New AppearanceHolder()
-					AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				Me.appearanceHolder.Collection = Me.Appearances
 
@@ -926,7 +926,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.appearanceHolder Is Nothing OrElse Not Me.appearanceHolder.HasAppearance OrElse value IsNot Me.appearanceHolder.Appearance Then
 					If Me.appearanceHolder Is Nothing Then
 						Me.appearanceHolder = New AppearanceHolder()
-						AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 
 					Me.appearanceHolder.Collection = Me.Appearances
@@ -974,7 +974,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' OnSubObjectPropChanged.
 				If Me._appearances Is Nothing Then
 					Me._appearances = New AppearancesCollection(Me)
-					AddHandler Me._appearances.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._appearances
@@ -1016,7 +1016,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.clientAreaAppearanceHolder Is Nothing Then
 					Me.clientAreaAppearanceHolder = New AppearanceHolder()
 
-					AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				Me.clientAreaAppearanceHolder.Collection = Me.Appearances
 
@@ -1028,7 +1028,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 					If Me.clientAreaAppearanceHolder Is Nothing Then
 						Me.clientAreaAppearanceHolder = New AppearanceHolder()
 
-						AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+						AddHandler Me.clientAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					Me.clientAreaAppearanceHolder.Collection = Me.Appearances
 

@@ -551,7 +551,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' AddHandler, or sub-property changes would go unnoticed.
 				If Me.scrollButtonAppearanceHolder Is Nothing Then
 					Me.scrollButtonAppearanceHolder = New AppearanceHolder
-					AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+					AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				'Update the collection every time that we give out the appearance holder
 				Me.scrollButtonAppearanceHolder.Collection = Me.Appearances
@@ -566,7 +566,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.scrollButtonAppearanceHolder Is Nothing OrElse Not Me.scrollButtonAppearanceHolder.HasAppearance OrElse Not Value Is Me.scrollButtonAppearanceHolder.Appearance Then
 					If Me.scrollButtonAppearanceHolder Is Nothing Then
 						Me.scrollButtonAppearanceHolder = New AppearanceHolder
-						AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+						AddHandler Me.scrollButtonAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					'Update the collection every time that we give out the appearance holder
 					Me.scrollButtonAppearanceHolder.Collection = Me.Appearances
@@ -752,7 +752,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' refresh Collection.
 				If Me.scrollTrackAppearanceHolder Is Nothing Then
 					Me.scrollTrackAppearanceHolder = New AppearanceHolder
-					AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+					AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				'Update the collection every time that we give out the appearance holder
 				Me.scrollTrackAppearanceHolder.Collection = Me.Appearances
@@ -764,7 +764,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.scrollTrackAppearanceHolder Is Nothing OrElse Not Me.scrollTrackAppearanceHolder.HasAppearance OrElse Not Value Is Me.scrollTrackAppearanceHolder.Appearance Then
 					If Me.scrollTrackAppearanceHolder Is Nothing Then
 						Me.scrollTrackAppearanceHolder = New AppearanceHolder
-						AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+						AddHandler Me.scrollTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					'Update the collection every time that we give out the appearance holder
 					Me.scrollTrackAppearanceHolder.Collection = Me.Appearances
@@ -892,7 +892,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' Collection is refreshed on every read.
 				If Me.selectedTabAppearanceHolder Is Nothing Then
 					Me.selectedTabAppearanceHolder = New AppearanceHolder
-					AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+					AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				'Update the collection every time that we give out the appearance holder
 				Me.selectedTabAppearanceHolder.Collection = Me.Appearances
@@ -904,7 +904,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				If Me.selectedTabAppearanceHolder Is Nothing OrElse Not Me.selectedTabAppearanceHolder.HasAppearance OrElse Not Value Is Me.selectedTabAppearanceHolder.Appearance Then
 					If Me.selectedTabAppearanceHolder Is Nothing Then
 						Me.selectedTabAppearanceHolder = New AppearanceHolder
-						AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+						AddHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					End If
 					'Update the collection every time that we give out the appearance holder
 					Me.selectedTabAppearanceHolder.Collection = Me.Appearances
@@ -961,7 +961,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' SubObjectPropChangeHandler.
 				If Me._sharedControls Is Nothing Then
 					Me._sharedControls = New SharedControlsCollection(Me, Nothing)
-					AddHandler Me._sharedControls.SubObjectPropChanged, New Infragistics.Shared.SubObjectPropChangeEventHandler(AddressOf SubObjectPropChangeHandler)
+					AddHandler Me._sharedControls.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				Return Me._sharedControls
 			End Get

@@ -838,7 +838,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Private Sub System_ComponentModel_ISupportInitialize_BeginInit() Implements System.ComponentModel.ISupportInitialize.BeginInit
             ' From this point on we are initializing
             '
-            Me.initializing = True
+            Me._initializing = True
             Me.delayedInitializePending = True
 
             ' When BeginInit() is called we reset the persistedSelectedTab to null
@@ -850,7 +850,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         Private Sub System_ComponentModel_ISupportInitialize_EndInit() Implements System.ComponentModel.ISupportInitialize.EndInit
             ' We are no longer initializing
             '
-            Me.initializing = False
+            Me._initializing = False
 
             ' Nothing unless this control is an UltraTabStripControl.
             Dim _self As UltraTabStripControl = TryCast(Me, UltraTabStripControl)
@@ -988,7 +988,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                     Me._tabManager = Nothing
 
                     ' The provider is only released with the manager.
-                    Me.tabProvider = Nothing
+                    Me._tabProvider = Nothing
                 End If
             End If
 

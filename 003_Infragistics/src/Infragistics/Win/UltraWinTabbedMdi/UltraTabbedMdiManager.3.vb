@@ -948,7 +948,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' A redraw is pending while the Idle hook is set or an asynchronous redraw has not
                 ' yet completed.
                 Return Me.hookedIdle OrElse _
-                        (Me.delayedRedraw IsNot Nothing AndAlso Me.delayedRedraw.IsCompleted = False)
+                        (Me._delayedRedraw IsNot Nothing AndAlso Me._delayedRedraw.IsCompleted = False)
             End Get
         End Property
 
