@@ -1,6 +1,7 @@
 ' Example of the other vendor's editors in the control suite (003): the simple button driving the progress bar,
-' the tab page on its tab control, and the GenuineChannels sync socket stream sending a line over a loopback
-' connection.
+' check and radio editors, a picture editor, list and checked list boxes, a data navigator, the combo, MRU, time,
+' calculator, color, date and popup container editors, the tab page on its tab control, and the GenuineChannels
+' sync socket stream sending a line over a loopback connection.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe DevExpress [--close]
 Imports System.Net
 Imports System.Net.Sockets
@@ -185,6 +186,14 @@ Namespace InfragisticsExample
             colorEdit.Size = New Size(150, 22)
             colorEdit.Color = Color.SteelBlue
             form.Controls.Add(colorEdit)
+
+            ' A date editor on a fixed date.
+            Dim dateEdit As New DateEdit()
+            dateEdit.Name = "Date"
+            dateEdit.Location = New Point(440, 210)
+            dateEdit.Size = New Size(150, 22)
+            dateEdit.DateTime = New DateTime(2026, 12, 15)
+            form.Controls.Add(dateEdit)
 
             Dim tabs As New XtraTabControl()
             tabs.Location = New Point(10, 10)

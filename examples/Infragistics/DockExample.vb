@@ -62,23 +62,6 @@ Namespace InfragisticsExample
             Dim toggleProperties As New UltraMenuItem("Dock or float the properties", Sub(s, e) propertiesPane.ToggleDockState())
             menu.MenuItems.AddRange(New MenuItem() {pinOutput, unpinOutput, toggleProperties})
             client.ContextMenu = menu
-            ' Once the form is up its context menu opens over the client area. The menu runs its own loop until it is
-            ' closed: Mono's menu has a Hide method, which is called after a moment (elsewhere a click closes it).
-            AddHandler form.Shown, Sub(s, e)
-                                       Dim hide As Reflection.MethodInfo = GetType(ContextMenu).GetMethod("Hide", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.NonPublic)
-                                       Dim closer As System.Threading.Timer = Nothing
-                                       If hide IsNot Nothing Then
-                                           closer = New System.Threading.Timer(Sub(state)
-                                                                                   Try
-                                                                                       client.BeginInvoke(New MethodInvoker(Sub() hide.Invoke(menu, Nothing)))
-                                                                                   Catch ex As InvalidOperationException
-                                                                                       ' The form closed first.
-                                                                                   End Try
-                                                                               End Sub, Nothing, 500, System.Threading.Timeout.Infinite)
-                                       End If
-                                       menu.Show(client, New Point(40, 40))
-                                       If closer IsNot Nothing Then closer.Dispose()
-                                   End Sub
             form.Tag = New Object() {dockManager, menuManager}
             Return form
         End Function

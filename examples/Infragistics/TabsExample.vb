@@ -53,13 +53,16 @@ Namespace InfragisticsExample
             mdiButton.Location = New Point(330, 140)
             AddHandler mdiButton.Click, Sub(s, e)
                                             Dim parent As Form = BuildMdiParent()
+                                            AddHandler form.Disposed, Sub(f, a) parent.Dispose()
                                             parent.Show()
                                             Dim manager As UltraTabbedMdiManager = CType(parent.Tag, UltraTabbedMdiManager)
+                                            manager.TabFromForm(parent.MdiChildren(2)).MoveToNewGroup()
                                             status.Text &= "MDI: " & manager.TabGroups.Count.ToString() & " tab groups" & Environment.NewLine
                                         End Sub
             form.Controls.Add(mdiButton)
 
-            ' Once shown: the tab control and the strip select their second tabs, and the MDI parent opens.
+            ' Once shown: the tab control and the strip select their second tabs, and the MDI parent opens with its third
+            ' document moved to a tab group of its own.
             AddHandler form.Shown, Sub(s, e)
                                        tabControl.SelectedTab = tabControl.Tabs("Details")
                                        strip.SelectedTab = strip.Tabs("Week")
@@ -68,7 +71,7 @@ Namespace InfragisticsExample
             Return form
         End Function
 
-        ''' <summary>An MDI parent with three child forms managed as tabs; the third moves to a new tab group.</summary>
+        ''' <summary>An MDI parent with three child forms managed as tabs by a tabbed MDI manager.</summary>
         Public Function BuildMdiParent() As Form
             Dim parent As New Form()
             parent.Text = "Tabbed MDI"
@@ -77,16 +80,13 @@ Namespace InfragisticsExample
             Dim manager As New UltraTabbedMdiManager()
             manager.MdiParent = parent
             parent.Tag = manager
+            AddHandler parent.Disposed, Sub(s, e) manager.Dispose()
             For i As Integer = 1 To 3
                 Dim child As New Form()
                 child.Text = "Document " & i.ToString()
                 child.MdiParent = parent
                 child.Show()
             Next
-            AddHandler parent.Shown, Sub(s, e)
-                                         Dim third As MdiTab = manager.TabFromForm(parent.MdiChildren(2))
-                                         If third IsNot Nothing Then third.MoveToNewGroup()
-                                     End Sub
             Return parent
         End Function
 

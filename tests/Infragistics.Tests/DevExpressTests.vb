@@ -1,5 +1,7 @@
-' Tests of the other vendor's editors in the control suite (003): the simple button and progress bar, the tab
-' page on its tab control, and GenuineChannels' sync socket stream over a loopback socket.
+' Tests of the other vendor's editors in the control suite (003): one short test a control, the rules the
+' editors rest on (calculator arithmetic, MRU list order, date and time parsing, mask box input), and
+' GenuineChannels' sync socket stream over a loopback socket.
+Imports System.ComponentModel
 Imports System.Linq
 Imports System.Net
 Imports System.Net.Sockets
@@ -31,6 +33,7 @@ Namespace InfragisticsTests
                 Assert.Equal(New TimeSpan(10, 45, 0), CType(form.Controls("Time"), TimeEdit).Time.TimeOfDay)
                 Assert.Equal(30D, CType(form.Controls("Calc"), CalcEdit).Value)
                 Assert.Equal(Color.SteelBlue, CType(form.Controls("Color"), ColorEdit).Color)
+                Assert.Equal(New DateTime(2026, 12, 15), CType(form.Controls("Date"), DateEdit).DateTime)
                 Dim containerEdit As PopupContainerEdit = CType(form.Controls("ContainerEdit"), PopupContainerEdit)
                 Assert.True(containerEdit.IsPopupOpen)
                 Assert.Same(containerEdit, containerEdit.Properties.PopupControl.OwnerEdit)
@@ -388,6 +391,41 @@ Namespace InfragisticsTests
                 Assert.Equal(0, popup.TabControl.SelectedTabPageIndex)
                 edit.CancelPopup()
                 Assert.Equal(Color.FromArgb(255, 1, 2, 3).ToArgb().ToString(), edit.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DateEdit_TypedTextIsParsedOnLeaving_AndDateOnErrorDecidesBadText()
+            Dim edit As New DateEdit()
+            Dim start As New DateTime(2024, 3, 5)
+            edit.DateTime = start
+            Using form As New Form()
+                form.Controls.Add(edit)
+                form.Show()
+                Application.DoEvents()
+                Dim validate As Action(Of String) = Sub(text As String)
+                                                        edit.MaskBox.Text = text
+                                                        GetType(Control).GetMethod("OnValidating", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(edit, New Object() {New CancelEventArgs()})
+                                                    End Sub
+                validate(New DateTime(2025, 1, 2).ToString())
+                Assert.Equal(New DateTime(2025, 1, 2), edit.EditValue)
+                ' Text that is no date: the old value stays (Undo), or today comes in.
+                validate("no date")
+                Assert.Equal(New DateTime(2025, 1, 2), edit.EditValue)
+                edit.Properties.DateOnError = DevExpress.XtraEditors.Controls.DateOnError.Today
+                validate("still no date")
+                Assert.Equal(DateTime.Today, edit.EditValue)
+                ' Empty text is the null date.
+                validate("")
+                Assert.Null(edit.EditValue)
+                ' Choosing a day in the popup calendar closes it with that date.
+                edit.DateTime = start
+                edit.ShowPopup()
+                Dim popup As DevExpress.XtraEditors.Popup.PopupDateEditForm = CType(GetType(DevExpress.XtraEditors.PopupBaseEdit).GetProperty("PopupForm", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(edit, Nothing), DevExpress.XtraEditors.Popup.PopupDateEditForm)
+                Assert.Equal(start, popup.Calendar.SelectionStart)
+                popup.SelectDate(start.AddDays(1))
+                Assert.False(edit.IsPopupOpen)
+                Assert.Equal(start.AddDays(1), edit.DateTime)
             End Using
         End Sub
 

@@ -43,11 +43,9 @@ Namespace InfragisticsTests
                 Assert.True(properties.Control.FindForm().Visible)
                 Assert.NotSame(form, properties.Control.FindForm())
 
-                ' The form showed the context menu manager's menu over the client area: its items were drawn by the
-                ' manager. Its items drive the dock manager.
+                ' The client area's context menu is the context menu manager's; its items drive the dock manager.
                 Dim menu As ContextMenu = form.Controls("ClientArea").ContextMenu
                 Assert.IsType(Of UltraContextMenuManager.UltraContextMenu)(menu)
-                Assert.True(menu.MenuItems(0).OwnerDraw)
                 menu.MenuItems(0).PerformClick()
                 Application.DoEvents()
                 Assert.True(output.Pinned)

@@ -40,11 +40,24 @@ Namespace Infragistics.Win.UltraWinTabs
             End Get
             Set(ByVal value As ITabItem)
                 If value Is Me._selectedTabItem Then Return
+                Dim cancel As Boolean = False
+                Me.SelectingTabItem(value, cancel)
+                If cancel Then Return
+                Dim previous As ITabItem = Me._selectedTabItem
                 Me._selectedTabItem = value
                 If Me._tabGroupElement IsNot Nothing Then Me._tabGroupElement.DirtyChildElements(True)
                 Me.NotifyPropChange(TabManagerPropertyIds.SelectedTab)
+                Me.SelectedTabItemSet(previous)
             End Set
         End Property
+
+        ''' <summary>A tab is about to be selected: the Tabs family's part raises SelectedTabItemChanging here.</summary>
+        Partial Private Sub SelectingTabItem(ByVal tab As ITabItem, ByRef cancel As Boolean)
+        End Sub
+
+        ''' <summary>A tab was selected: the Tabs family's part raises SelectedTabItemChanged here.</summary>
+        Partial Private Sub SelectedTabItemSet(ByVal previous As ITabItem)
+        End Sub
 
         ''' <summary>The tab selected when none has been: the first visible one.</summary>
         Protected Overridable ReadOnly Property DefaultSelectedTabItem() As ITabItem

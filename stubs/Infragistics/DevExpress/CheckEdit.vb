@@ -133,85 +133,6 @@ End Namespace
 
 Namespace DevExpress.Utils.Drawing
 
-    ''' <summary>A check mark: its state, style, caption and where the glyph stands.</summary>
-    Public Class CheckObjectInfoArgs
-        Inherits StyleObjectInfoArgs
-        Private _checkState As CheckState = CheckState.Unchecked
-        Private _checkStyle As CheckStyles = CheckStyles.Standard
-        Private _glyphAlignment As HorzAlignment = HorzAlignment.Near
-        Private _caption As String = String.Empty
-        Private _lookAndFeel As DevExpress.LookAndFeel.UserLookAndFeel
-        Private _glyphRect As Rectangle
-        Private _captionRect As Rectangle
-
-        Public Sub New(ByVal style As ViewStyle)
-            MyBase.New(Nothing, Rectangle.Empty, style, ObjectState.Normal)
-        End Sub
-
-        Public Property CheckState() As CheckState
-            Get
-                Return _checkState
-            End Get
-            Set(ByVal value As CheckState)
-                _checkState = value
-            End Set
-        End Property
-
-        Public Property CheckStyle() As CheckStyles
-            Get
-                Return _checkStyle
-            End Get
-            Set(ByVal value As CheckStyles)
-                _checkStyle = value
-            End Set
-        End Property
-
-        Public Property GlyphAlignment() As HorzAlignment
-            Get
-                Return _glyphAlignment
-            End Get
-            Set(ByVal value As HorzAlignment)
-                _glyphAlignment = value
-            End Set
-        End Property
-
-        Public Property Caption() As String
-            Get
-                Return _caption
-            End Get
-            Set(ByVal value As String)
-                _caption = If(value, String.Empty)
-            End Set
-        End Property
-
-        Public Property LookAndFeel() As DevExpress.LookAndFeel.UserLookAndFeel
-            Get
-                Return _lookAndFeel
-            End Get
-            Set(ByVal value As DevExpress.LookAndFeel.UserLookAndFeel)
-                _lookAndFeel = value
-            End Set
-        End Property
-
-        Public Property GlyphRect() As Rectangle
-            Get
-                Return _glyphRect
-            End Get
-            Set(ByVal value As Rectangle)
-                _glyphRect = value
-            End Set
-        End Property
-
-        Public Property CaptionRect() As Rectangle
-            Get
-                Return _captionRect
-            End Get
-            Set(ByVal value As Rectangle)
-                _captionRect = value
-            End Set
-        End Property
-    End Class
-
     ''' <summary>Lays out and draws a check mark (a box, or a circle for radio style) beside its caption.</summary>
     Public Class CheckObjectPainter
         Inherits ObjectPainter
@@ -308,6 +229,85 @@ Namespace DevExpress.XtraEditors.Drawing
 End Namespace
 
 Namespace DevExpress.XtraEditors.ViewInfo
+
+    ''' <summary>A check mark: its state, style, caption and where the glyph stands.</summary>
+    Public Class CheckObjectInfoArgs
+        Inherits StyleObjectInfoArgs
+        Private _checkState As CheckState = CheckState.Unchecked
+        Private _checkStyle As CheckStyles = CheckStyles.Standard
+        Private _glyphAlignment As HorzAlignment = HorzAlignment.Near
+        Private _caption As String = String.Empty
+        Private _lookAndFeel As DevExpress.LookAndFeel.UserLookAndFeel
+        Private _glyphRect As Rectangle
+        Private _captionRect As Rectangle
+
+        Public Sub New(ByVal style As ViewStyle)
+            MyBase.New(Nothing, Rectangle.Empty, style, ObjectState.Normal)
+        End Sub
+
+        Public Property CheckState() As CheckState
+            Get
+                Return _checkState
+            End Get
+            Set(ByVal value As CheckState)
+                _checkState = value
+            End Set
+        End Property
+
+        Public Property CheckStyle() As CheckStyles
+            Get
+                Return _checkStyle
+            End Get
+            Set(ByVal value As CheckStyles)
+                _checkStyle = value
+            End Set
+        End Property
+
+        Public Property GlyphAlignment() As HorzAlignment
+            Get
+                Return _glyphAlignment
+            End Get
+            Set(ByVal value As HorzAlignment)
+                _glyphAlignment = value
+            End Set
+        End Property
+
+        Public Property Caption() As String
+            Get
+                Return _caption
+            End Get
+            Set(ByVal value As String)
+                _caption = If(value, String.Empty)
+            End Set
+        End Property
+
+        Public Property LookAndFeel() As DevExpress.LookAndFeel.UserLookAndFeel
+            Get
+                Return _lookAndFeel
+            End Get
+            Set(ByVal value As DevExpress.LookAndFeel.UserLookAndFeel)
+                _lookAndFeel = value
+            End Set
+        End Property
+
+        Public Property GlyphRect() As Rectangle
+            Get
+                Return _glyphRect
+            End Get
+            Set(ByVal value As Rectangle)
+                _glyphRect = value
+            End Set
+        End Property
+
+        Public Property CaptionRect() As Rectangle
+            Get
+                Return _captionRect
+            End Get
+            Set(ByVal value As Rectangle)
+                _captionRect = value
+            End Set
+        End Property
+    End Class
 
     ''' <summary>What a point of an editor hits: the editor's content or nothing.</summary>
     Partial Public Class EditHitInfo

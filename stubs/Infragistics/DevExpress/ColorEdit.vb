@@ -27,6 +27,14 @@ Namespace DevExpress.LookAndFeel
     Partial Public Class UserLookAndFeel
         Private _parent As UserLookAndFeel
 
+        ''' <summary>The look and feel in force: the parent's when this one follows a parent.</summary>
+        Public ReadOnly Property ActiveLookAndFeel() As UserLookAndFeel
+            Get
+                If _parent IsNot Nothing Then Return _parent.ActiveLookAndFeel
+                Return Me
+            End Get
+        End Property
+
         ''' <summary>The look and feel this one follows.</summary>
         Public Property ParentLookAndFeel() As UserLookAndFeel
             Get

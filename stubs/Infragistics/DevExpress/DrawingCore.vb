@@ -63,6 +63,13 @@ Namespace DevExpress.Utils.Drawing
             End Get
         End Property
 
+        ''' <summary>The text and image drawer.</summary>
+        Public ReadOnly Property Paint() As DevExpress.Utils.Paint.XPaint
+            Get
+                Return DevExpress.Utils.Paint.XPaint.Graphics
+            End Get
+        End Property
+
         Public Overridable Sub Assign(ByVal info As ObjectInfoArgs)
             If info Is Nothing Then Return
             _cache = info._cache
@@ -126,6 +133,10 @@ Namespace DevExpress.Utils.Drawing
         Inherits StyleObjectInfoArgs
 
         Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal cache As GraphicsCache)
+            MyBase.New(cache, Rectangle.Empty, Nothing, ObjectState.Normal)
         End Sub
 
         Public Sub New(ByVal cache As GraphicsCache, ByVal bounds As Rectangle, ByVal style As ViewStyle)

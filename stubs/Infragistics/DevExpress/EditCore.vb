@@ -295,7 +295,8 @@ Namespace DevExpress.XtraEditors.Registrator
                 New String() {"TimeEdit", "TimeEdit", "Repository.RepositoryItemTimeEdit", "ViewInfo.TimeEditViewInfo", "Drawing.TimeEditPainter"}, _
                 New String() {"CalcEdit", "CalcEdit", "Repository.RepositoryItemCalcEdit", "ViewInfo.CalcEditViewInfo", "Drawing.ButtonEditPainter"}, _
                 New String() {"PopupContainerEdit", "PopupContainerEdit", "Repository.RepositoryItemPopupContainerEdit", "ViewInfo.PopupContainerEditViewInfo", "Drawing.ButtonEditPainter"}, _
-                New String() {"ColorEdit", "ColorEdit", "Repository.RepositoryItemColorEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}}
+                New String() {"ColorEdit", "ColorEdit", "Repository.RepositoryItemColorEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"DateEdit", "DateEdit", "Repository.RepositoryItemDateEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}}
                 Dim editorType As Type = asm.GetType("DevExpress.XtraEditors." & entry(1))
                 Dim itemType As Type = asm.GetType("DevExpress.XtraEditors." & entry(2))
                 Dim viewInfoType As Type = asm.GetType("DevExpress.XtraEditors." & entry(3))
@@ -329,13 +330,76 @@ Namespace DevExpress.XtraEditors.Repository
 
         Public Event PropertiesChanged As EventHandler
 
+        Private _styles As New List(Of ViewStyle)()
+        Private _editFormat As New FormatInfo()
+
+        ''' <summary>Creates the item's styles from its style defaults (OnStyleCreate keeps each).</summary>
         Public Sub New()
             Dim defaults As StyleDefaults() = GetStyleDefaults()
-            _style = New ViewStyle(defaults(0).Name)
-            defaults(0).AssignTo(_style)
-            AddHandler _style.Changed, AddressOf OnStyleChanged
+            For i As Integer = 0 To defaults.Length - 1
+                Dim style As ViewStyle = CreateStyleFromDefault(defaults, i)
+                _styles.Add(style)
+                OnStyleCreate(style, i)
+                AddHandler style.Changed, AddressOf OnStyleChanged
+            Next
             AddHandler _displayFormat.Changed, AddressOf OnStyleChanged
+            AddHandler _editFormat.Changed, AddressOf OnStyleChanged
         End Sub
+
+        Private Function CreateStyleFromDefault(ByVal defaults As StyleDefaults(), ByVal index As Integer) As ViewStyle
+            Dim style As New ViewStyle(defaults(index).Name)
+            defaults(index).AssignTo(style)
+            Return style
+        End Function
+
+        ''' <summary>A new style with the initial values of style index.</summary>
+        Protected Function CreateStyleFromDefault(ByVal index As Integer) As ViewStyle
+            Return CreateStyleFromDefault(GetStyleDefaults(), index)
+        End Function
+
+        ''' <summary>Keeps a style made from the defaults (index 0: Style).</summary>
+        Protected Overridable Sub OnStyleCreate(ByVal style As ViewStyle, ByVal defaultIndex As Integer)
+            If defaultIndex = 0 Then _style = style
+        End Sub
+
+        ''' <summary>Lets go of the item's styles.</summary>
+        Protected Overridable Sub DestroyStyles()
+            For Each style As ViewStyle In _styles
+                DestroyStyle(style)
+            Next
+        End Sub
+
+        Protected Sub DestroyStyle(ByVal style As ViewStyle)
+            If style IsNot Nothing Then RemoveHandler style.Changed, AddressOf OnStyleChanged
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then DestroyStyles()
+            MyBase.Dispose(disposing)
+        End Sub
+
+        ''' <summary>The format of the value while it is edited.</summary>
+        Public Overridable ReadOnly Property EditFormat() As FormatInfo
+            Get
+                Return _editFormat
+            End Get
+        End Property
+
+        ''' <summary>Whether a value stands for no value.</summary>
+        Protected Friend Overridable Function IsNullValue(ByVal editValue As Object) As Boolean
+            Return editValue Is Nothing OrElse TypeOf editValue Is DBNull
+        End Function
+
+        ''' <summary>The text edited for a value that stands for no value.</summary>
+        Protected Overridable Function GetNullEditText(ByVal editValue As Object) As String
+            Return String.Empty
+        End Function
+
+        ''' <summary>The sender of the item's events: its editor, or the item itself.</summary>
+        Protected Function GetEventSender() As Object
+            If OwnerEdit IsNot Nothing Then Return OwnerEdit
+            Return Me
+        End Function
 
         <Browsable(False)> _
         Public Overridable ReadOnly Property EditorTypeName() As String
@@ -448,8 +512,12 @@ Namespace DevExpress.XtraEditors.Repository
             End Get
         End Property
 
+        ''' <summary>The initial values of the item's styles: Style, StyleDisabled, StyleFocused.</summary>
         Protected Overridable Function GetStyleDefaults() As StyleDefaults()
-            Return New StyleDefaults() {New StyleDefaults("Style", SystemColors.WindowText, SystemColors.Window, HorzAlignment.Default, VertAlignment.Center, StyleOptions.StyleEnabled, False, False, True, String.Empty)}
+            Return New StyleDefaults() { _
+                New StyleDefaults("Style", SystemColors.WindowText, SystemColors.Window, HorzAlignment.Default, VertAlignment.Center, StyleOptions.StyleEnabled, False, False, True, String.Empty), _
+                New StyleDefaults("StyleDisabled", SystemColors.GrayText, SystemColors.Control, HorzAlignment.Default, VertAlignment.Center, StyleOptions.StyleEnabled, False, False, True, "Style"), _
+                New StyleDefaults("StyleFocused", SystemColors.WindowText, SystemColors.Window, HorzAlignment.Default, VertAlignment.Center, StyleOptions.StyleEnabled, False, False, True, "Style")}
         End Function
 
         Public Overridable Sub Assign(ByVal item As RepositoryItem)

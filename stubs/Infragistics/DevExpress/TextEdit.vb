@@ -77,6 +77,12 @@ Namespace DevExpress.Utils.Paint
             DrawImage(info.Graphics, image, bounds, New Rectangle(Point.Empty, image.Size), enabled)
         End Sub
 
+        ''' <summary>The size of a text in a font, wrapped at maxWidth (0: no wrapping).</summary>
+        Public Function CalcTextSize(ByVal g As Graphics, ByVal text As String, ByVal font As Font, ByVal format As StringFormat, ByVal maxWidth As Integer) As SizeF
+            If maxWidth > 0 Then Return g.MeasureString(text, font, maxWidth, format)
+            Return g.MeasureString(text, font, New PointF(0, 0), format)
+        End Function
+
         Public Sub FillRectangle(ByVal g As Graphics, ByVal brush As Brush, ByVal bounds As Rectangle)
             g.FillRectangle(brush, bounds)
         End Sub
@@ -357,21 +363,30 @@ Namespace DevExpress.XtraEditors
             End Try
         End Sub
 
-        ''' <summary>The text typed into the mask box becomes the edit value (through ParseEditorValue).</summary>
+        ''' <summary>The text typed into the mask box becomes the edit value (as text until validated).</summary>
         Private Sub OnMaskBox_ValueChanged(ByVal sender As Object, ByVal e As EventArgs)
             If _lockMaskBox <> 0 Then Return
             _lockMaskBox += 1
             Try
                 IsModified = True
-                ParseEditorValue()
+                EditValue = _maskBox.EditValue
             Finally
                 _lockMaskBox -= 1
             End Try
         End Sub
 
-        ''' <summary>Takes the edit value from the typed text.</summary>
+        ''' <summary>Turns a typed value into the edit value (the text itself for a text editor).</summary>
         Protected Overridable Sub ParseEditorValue()
-            EditValue = _maskBox.EditValue
+        End Sub
+
+        ''' <summary>On leaving, a typed value is parsed into the edit value.</summary>
+        Protected Overrides Sub OnValidating(ByVal e As CancelEventArgs)
+            If IsModified Then
+                ParseEditorValue()
+                IsModified = False
+                UpdateMaskBoxDisplayText()
+            End If
+            MyBase.OnValidating(e)
         End Sub
 
         Private Sub OnMaskBox_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)

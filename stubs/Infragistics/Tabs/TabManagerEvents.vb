@@ -111,6 +111,16 @@ Namespace Infragistics.Win.UltraWinTabs
             End Property
         End Class
 
+        Private Sub SelectingTabItem(ByVal tab As ITabItem, ByRef cancel As Boolean)
+            Dim args As New SelectedTabItemChangingEventArgs(tab)
+            RaiseEvent SelectedTabItemChanging(Me, args)
+            cancel = args.Cancel
+        End Sub
+
+        Private Sub SelectedTabItemSet(ByVal previous As ITabItem)
+            RaiseEvent SelectedTabItemChanged(Me, New SelectedTabItemChangedEventArgs(Me.SelectedTabItem, previous))
+        End Sub
+
         Public Event SelectedTabItemChanging As EventHandler(Of SelectedTabItemChangingEventArgs)
         Public Event SelectedTabItemChanged As EventHandler(Of SelectedTabItemChangedEventArgs)
         Public Event TabItemMoving As EventHandler(Of TabItemMovingEventArgs)

@@ -79,8 +79,8 @@ End Namespace
 
 Namespace Infragistics.Win.UltraWinTabControl
 
-    ''' <summary>The visible tabs of a tab control, in their visible order; the control's VisibleTabsCollectionWrapper
-    ''' keeps the list.</summary>
+    ''' <summary>The tabs of a tab control in their visible order (the control's VisibleTabsCollectionWrapper keeps the
+    ''' list, hidden tabs included); its count, items and index count the visible tabs only.</summary>
     Public Class VisibleTabsCollection
         Implements IEnumerable
 
@@ -103,34 +103,43 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Get
         End Property
 
+        ''' <summary>The tabs of the list that are visible, in order (hidden tabs keep their place in the list).</summary>
+        Private Function Shown() As ArrayList
+            Dim tabs As New ArrayList()
+            For Each tab As UltraTab In Me._list
+                If tab.Visible Then tabs.Add(tab)
+            Next
+            Return tabs
+        End Function
+
         Public ReadOnly Property Count() As Integer
             Get
-                Return Me._list.Count
+                Return Me.Shown().Count
             End Get
         End Property
 
         Default Public ReadOnly Property Item(ByVal index As Integer) As UltraTab
             Get
-                Return CType(Me._list(index), UltraTab)
+                Return CType(Me.Shown()(index), UltraTab)
             End Get
         End Property
 
         Public Function IndexOf(ByVal tab As UltraTab) As Integer
-            Return Me._list.IndexOf(tab)
+            Return Me.Shown().IndexOf(tab)
         End Function
 
         Public Function Contains(ByVal tab As UltraTab) As Boolean
-            Return Me._list.Contains(tab)
+            Return Me.IndexOf(tab) >= 0
         End Function
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Me._list.GetEnumerator()
+            Return Me.Shown().GetEnumerator()
         End Function
 
         ''' <summary>The first visible tab that is enabled.</summary>
         Public ReadOnly Property FirstSelectableTab() As UltraTab
             Get
-                For Each tab As UltraTab In Me._list
+                For Each tab As UltraTab In Me.Shown()
                     If tab.Enabled Then Return tab
                 Next
                 Return Nothing
@@ -139,8 +148,9 @@ Namespace Infragistics.Win.UltraWinTabControl
 
         Public ReadOnly Property LastSelectableTab() As UltraTab
             Get
-                For i As Integer = Me._list.Count - 1 To 0 Step -1
-                    Dim tab As UltraTab = CType(Me._list(i), UltraTab)
+                Dim tabs As ArrayList = Me.Shown()
+                For i As Integer = tabs.Count - 1 To 0 Step -1
+                    Dim tab As UltraTab = CType(tabs(i), UltraTab)
                     If tab.Enabled Then Return tab
                 Next
                 Return Nothing

@@ -118,10 +118,11 @@ Namespace Infragistics.Win.UltraWinTabControl
             End Get
         End Property
 
-        ''' <summary>True when the tabs come from a data source (a bound tab strip).</summary>
-        Friend Overridable ReadOnly Property IsBound() As Boolean
+        ''' <summary>True when the tabs come from a data source (a tab strip bound to a list).</summary>
+        Friend ReadOnly Property IsBound() As Boolean
             Get
-                Return False
+                Dim strip As UltraTabStripControl = TryCast(Me, UltraTabStripControl)
+                Return strip IsNot Nothing AndAlso strip.List IsNot Nothing
             End Get
         End Property
 
@@ -351,11 +352,16 @@ Namespace Infragistics.Win.UltraWinTabControl
 
 #Region "Pages"
 
-        ''' <summary>A new page for the tab, added to the control's controls.</summary>
+        ''' <summary>A new page for the tab (the caller adds it to the controls); for no tab, the page of the shared
+        ''' controls.</summary>
         Friend Function CreateTabPage(ByVal tab As UltraTab) As UltraTabPageControl
+            If tab Is Nothing Then
+                Dim sharedPage As New UltraTabSharedControlsPage()
+                sharedPage.InitializeTabControl(Me)
+                Return sharedPage
+            End If
             Dim page As New UltraTabPageControl()
-            page.Tab = tab
-            If TypeOf Me Is UltraTabControl Then Me.Controls.Add(page)
+            page.InitializeTab(tab)
             Return page
         End Function
 

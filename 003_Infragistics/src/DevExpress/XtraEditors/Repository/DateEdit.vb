@@ -464,7 +464,7 @@ Namespace DevExpress.XtraEditors
 			End Set
 		End Property
 		<Browsable(False)> _
-		Public Overrides ReadOnly Property Text() As String
+		Public Shadows ReadOnly Property Text() As String
 			Get
 				Return MyBase.Text
 			End Get

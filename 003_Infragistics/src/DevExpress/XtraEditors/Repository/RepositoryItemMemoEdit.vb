@@ -62,7 +62,7 @@ Namespace DevExpress.XtraEditors.Repository
 			End Get
 		End Property
 		<Browsable(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-		Public Overrides ReadOnly Property AutoHeight() As Boolean
+		Public Shadows ReadOnly Property AutoHeight() As Boolean
 			Get
 				Return False
 			End Get

@@ -425,7 +425,12 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		End Function
 
 		Friend Shared Function RedrawWindowApi(ByVal hWnd As IntPtr, ByVal rectUpdate As IntPtr, ByVal hrgnUpdate As IntPtr, ByVal flags As UInteger) As Boolean
-			Return RedrawWindow(hWnd, rectUpdate, hrgnUpdate, flags)
+			' user32's RedrawWindow is not to be had here: the window's control repaints itself and its children.
+			Dim control As Control = Control.FromHandle(hWnd)
+			If control Is Nothing Then Return False
+			control.Invalidate(True)
+			control.Update()
+			Return True
 		End Function
 
 		<DllImport("user32.dll")> _

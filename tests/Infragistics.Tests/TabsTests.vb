@@ -1,0 +1,137 @@
+' Tests of the control suite's tabs family (003): the example form, a tab control driven through its actions, then the
+' rules the family rests on: tab selection and order, tab group moves, and the resolution of tab settings.
+Imports Infragistics.Win
+Imports Infragistics.Win.UltraWinTabControl
+Imports Infragistics.Win.UltraWinTabbedMdi
+
+Namespace InfragisticsTests
+
+    Public Class TabsTests
+
+        Private Shared Function NewTabControl(ByVal ParamArray names As String()) As UltraTabControl
+            Dim tabControl As New UltraTabControl()
+            tabControl.Size = New Size(300, 200)
+            For Each name As String In names
+                tabControl.Tabs.Add(name, name)
+            Next
+            Return tabControl
+        End Function
+
+        Private Shared Function NewMdiParent(ByVal documents As Integer, ByRef manager As UltraTabbedMdiManager) As Form
+            Dim parent As New Form()
+            parent.IsMdiContainer = True
+            parent.ClientSize = New Size(500, 350)
+            manager = New UltraTabbedMdiManager()
+            manager.MdiParent = parent
+            parent.Show()
+            For i As Integer = 1 To documents
+                Dim child As New Form()
+                child.Text = "Document " & i.ToString()
+                child.MdiParent = parent
+                child.Show()
+            Next
+            Application.DoEvents()
+            Return parent
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_SelectsTabsAndGroupsTheMdiChildren()
+            Using form As Form = InfragisticsExample.TabsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim status As String = form.Controls("Status").Text
+                Assert.Contains("Tab control: Details", status)
+                Assert.Contains("Tab strip: Week", status)
+                Assert.Contains("MDI: 2 tab groups", status)
+                Dim tabControl As UltraTabControl = CType(form.Controls("TabControl"), UltraTabControl)
+                Assert.True(tabControl.Tabs("Details").TabPage.Visible)
+                Assert.False(tabControl.Tabs("General").TabPage.Visible)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraTabControl_PerformAction_SelectsNextAndPreviousTabsAndShowsTheirPages()
+            Dim tabControl As UltraTabControl = NewTabControl("A", "B", "C")
+            Using form As New Form()
+                form.Controls.Add(tabControl)
+                form.Show()
+                Application.DoEvents()
+                tabControl.SelectedTab = tabControl.Tabs("A")
+                Assert.True(tabControl.PerformAction(UltraTabControlAction.SelectNextTab))
+                Assert.Same(tabControl.Tabs("B"), tabControl.SelectedTab)
+                Assert.True(tabControl.Tabs("B").TabPage.Visible)
+                Assert.True(tabControl.PerformAction(UltraTabControlAction.SelectLastTab))
+                Assert.Same(tabControl.Tabs("C"), tabControl.SelectedTab)
+                Assert.True(tabControl.PerformAction(UltraTabControlAction.SelectPreviousTab))
+                Assert.Same(tabControl.Tabs("B"), tabControl.SelectedTab)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SelectedTabChanging_CancelKeepsTheSelectedTab()
+            Dim tabControl As UltraTabControl = NewTabControl("A", "B")
+            Using form As New Form()
+                form.Controls.Add(tabControl)
+                form.Show()
+                Application.DoEvents()
+                tabControl.SelectedTab = tabControl.Tabs("A")
+                AddHandler tabControl.SelectedTabChanging, Sub(s, e) e.Cancel = True
+                tabControl.SelectedTab = tabControl.Tabs("B")
+                Assert.Same(tabControl.Tabs("A"), tabControl.SelectedTab)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub VisibleIndex_MovesTheTabInTheVisibleOrder_AndHiddenTabsAreSkipped()
+            Dim tabControl As UltraTabControl = NewTabControl("A", "B", "C")
+            Using form As New Form()
+                form.Controls.Add(tabControl)
+                form.Show()
+                Application.DoEvents()
+                tabControl.Tabs("C").VisibleIndex = 0
+                Assert.Equal(New String() {"C", "A", "B"}, tabControl.VisibleTabs.Cast(Of UltraTab)().Select(Function(t) t.Key).ToArray())
+                tabControl.Tabs("A").Visible = False
+                Assert.Equal(-1, tabControl.Tabs("A").VisibleIndex)
+                Assert.Equal(1, tabControl.Tabs("B").VisibleIndex)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TabbedMdi_ChildFormsBecomeTabs_AndMoveBetweenGroups()
+            Dim manager As UltraTabbedMdiManager = Nothing
+            Using parent As Form = NewMdiParent(3, manager)
+                Assert.Equal(1, manager.TabGroups.Count)
+                Assert.Equal(3, manager.TabGroups(0).Tabs.Count)
+                Dim third As MdiTab = manager.TabFromForm(parent.MdiChildren(2))
+                Dim newGroup As MdiTabGroup = third.MoveToNewGroup()
+                Assert.Equal(2, manager.TabGroups.Count)
+                Assert.Same(newGroup, third.TabGroup)
+                Assert.Equal(2, manager.TabGroups(0).Tabs.Count)
+                ' Moving the only tab back empties its group, which goes away.
+                Assert.True(third.MoveToGroup(manager.TabGroups(0)))
+                Assert.Equal(1, manager.TabGroups.Count)
+                Assert.Equal(3, manager.TabGroups(0).Tabs.Count)
+                manager.Dispose()
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub MdiTabSettingsResolved_TabOverridesGroupOverridesManager()
+            Dim manager As UltraTabbedMdiManager = Nothing
+            Using parent As Form = NewMdiParent(2, manager)
+                Dim first As MdiTab = manager.TabFromForm(parent.MdiChildren(0))
+                Dim second As MdiTab = manager.TabFromForm(parent.MdiChildren(1))
+                manager.TabSettings.AllowClose = DefaultableBoolean.False
+                Assert.False(first.SettingsResolved.AllowClose)
+                first.TabGroup.TabSettings.AllowClose = DefaultableBoolean.True
+                Assert.True(second.SettingsResolved.AllowClose)
+                second.Settings.AllowClose = DefaultableBoolean.False
+                Assert.False(second.SettingsResolved.AllowClose)
+                Assert.True(first.SettingsResolved.AllowClose)
+                manager.Dispose()
+            End Using
+        End Sub
+
+    End Class
+
+End Namespace
