@@ -159,7 +159,9 @@ namespace Garviria.Base
 			ReindexProgress pProgress = pData.Progress;
 			try
 			{
-				while (!pProgress.Visible)
+				// Visible turns true before the window's handle exists; until InvokeRequired does, the reports
+				// and the close would run on this thread, against a window still being shown.
+				while (!pProgress.Visible || !pProgress.InvokeRequired)
 				{
 					Thread.Sleep(100);
 				}
