@@ -451,6 +451,48 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub LookUpDataFilter_AutoFilterKeepsTheRecordsStartingWithThePrefix()
+            Dim table As New System.Data.DataTable()
+            table.Columns.Add("Name", GetType(String))
+            For Each name As String In New String() {"Apple", "Banana", "blueberry", "Cherry"}
+                table.Rows.Add(name)
+            Next
+            Dim item As New DevExpress.XtraEditors.Repository.RepositoryItemLookUpEdit()
+            item.DataSource = table
+            item.DisplayMember = "Name"
+            item.SearchMode = DevExpress.XtraEditors.Controls.SearchMode.AutoFilter
+            Dim filter As New DevExpress.XtraEditors.ListControls.LookUpDataFilter(item)
+            ' Matching ignores case: "B" keeps Banana and blueberry, and rows map back to their records.
+            filter.FilterPrefix = "B"
+            Assert.Equal(2, filter.RowCount)
+            Assert.Equal(2, filter.GetRecordIndex(1))
+            filter.FilterPrefix = "bl"
+            Assert.Equal(1, filter.RowCount)
+            Assert.Equal(2, filter.GetRecordIndex(0))
+            ' An empty prefix removes the filter.
+            filter.FilterPrefix = ""
+            Assert.Equal(4, filter.RowCount)
+        End Sub
+
+        <Fact>
+        Public Sub ImageComboBoxEdit_HoldsTheItemsValue_AndFindsTheItemByIt()
+            Using edit As New ImageComboBoxEdit()
+                Dim red As New DevExpress.XtraEditors.Controls.ImageComboBoxItem("Red", 1, 0)
+                Dim green As New DevExpress.XtraEditors.Controls.ImageComboBoxItem("Green", 2, 1)
+                edit.Properties.Items.Add(red)
+                edit.Properties.Items.Add(green)
+                ' An item given as the value is replaced by the value it stands for.
+                edit.EditValue = green
+                Assert.Equal(2, edit.EditValue)
+                Assert.Same(green, edit.SelectedItem)
+                edit.SelectedItem = red
+                Assert.Equal(1, edit.EditValue)
+                edit.SelectedItem = Nothing
+                Assert.Null(edit.EditValue)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub SyncSocketStream_WritesAndReadsAMessageOverLoopback()
             Dim listener As New TcpListener(IPAddress.Loopback, 0)
             listener.Start()

@@ -9,6 +9,7 @@ Namespace DevExpress.Utils.Drawing
 
         Private _graphics As Graphics
         Private _brushes As New Dictionary(Of Color, SolidBrush)()
+        Private _fonts As New Dictionary(Of KeyValuePair(Of Font, FontStyle), Font)()
 
         Public Sub New(ByVal graphics As Graphics)
             _graphics = graphics
@@ -43,11 +44,27 @@ Namespace DevExpress.Utils.Drawing
             _graphics.FillRectangle(GetSolidBrush(color), bounds)
         End Sub
 
+        ''' <summary>The font in the given style (made once a cache, disposed with it).</summary>
+        Public Function GetFont(ByVal font As Font, ByVal style As FontStyle) As Font
+            If font.Style = style Then Return font
+            Dim key As New KeyValuePair(Of Font, FontStyle)(font, style)
+            Dim result As Font = Nothing
+            If Not _fonts.TryGetValue(key, result) Then
+                result = New Font(font, style)
+                _fonts.Add(key, result)
+            End If
+            Return result
+        End Function
+
         Public Sub Dispose() Implements IDisposable.Dispose
             For Each brush As SolidBrush In _brushes.Values
                 brush.Dispose()
             Next
             _brushes.Clear()
+            For Each font As Font In _fonts.Values
+                font.Dispose()
+            Next
+            _fonts.Clear()
         End Sub
     End Class
 

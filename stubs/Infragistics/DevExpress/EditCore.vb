@@ -296,7 +296,9 @@ Namespace DevExpress.XtraEditors.Registrator
                 New String() {"CalcEdit", "CalcEdit", "Repository.RepositoryItemCalcEdit", "ViewInfo.CalcEditViewInfo", "Drawing.ButtonEditPainter"}, _
                 New String() {"PopupContainerEdit", "PopupContainerEdit", "Repository.RepositoryItemPopupContainerEdit", "ViewInfo.PopupContainerEditViewInfo", "Drawing.ButtonEditPainter"}, _
                 New String() {"ColorEdit", "ColorEdit", "Repository.RepositoryItemColorEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}, _
-                New String() {"DateEdit", "DateEdit", "Repository.RepositoryItemDateEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}}
+                New String() {"DateEdit", "DateEdit", "Repository.RepositoryItemDateEdit", "ViewInfo.PopupBaseEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"LookUpEdit", "LookUpEdit", "Repository.RepositoryItemLookUpEdit", "ViewInfo.LookUpEditViewInfo", "Drawing.ButtonEditPainter"}, _
+                New String() {"ImageComboBoxEdit", "ImageComboBoxEdit", "Repository.RepositoryItemImageComboBox", "ViewInfo.ImageComboBoxEditViewInfo", "Drawing.ImageComboBoxEditPainter"}}
                 Dim editorType As Type = asm.GetType("DevExpress.XtraEditors." & entry(1))
                 Dim itemType As Type = asm.GetType("DevExpress.XtraEditors." & entry(2))
                 Dim viewInfoType As Type = asm.GetType("DevExpress.XtraEditors." & entry(3))

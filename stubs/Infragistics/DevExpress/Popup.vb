@@ -620,10 +620,14 @@ Namespace DevExpress.XtraEditors.Popup
 
         Public Sub New(ByVal ownerEdit As ComboBoxEdit)
             MyBase.New(ownerEdit)
-            _listBox = New PopupListBox(Me)
+            _listBox = CreateListBox()
             AddHandler _listBox.SelectedIndexChanged, Sub(s, e) OwnerEdit.OnPopupSelectedIndexChanged()
             Controls.Add(_listBox)
         End Sub
+
+        Protected Overridable Function CreateListBox() As PopupListBox
+            Return New PopupListBox(Me)
+        End Function
 
         Public Shadows ReadOnly Property OwnerEdit() As ComboBoxEdit
             Get

@@ -30,7 +30,7 @@ Namespace DevExpress.Utils
     End Enum
 
     ''' <summary>A named set of the colours, font and alignment an element is drawn with; Changed follows each change.</summary>
-    Public Class ViewStyle
+    Partial Public Class ViewStyle
         Public Shared ReadOnly DefaultStyleOptions As StyleOptions = StyleOptions.StyleEnabled
 
         Private _name As String = String.Empty

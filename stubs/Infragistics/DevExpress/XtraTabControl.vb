@@ -9,10 +9,17 @@ Imports DevExpress.XtraTab.ViewInfo
 Namespace DevExpress.XtraTab
 
     Public Interface IXtraTab
+        ReadOnly Property Images() As ImageList
     End Interface
 
     Public Interface IXtraTabPage
         ReadOnly Property TabControl() As IXtraTab
+        Property Image() As Image
+        Property ImageIndex() As Integer
+        ReadOnly Property HeaderStyle() As ViewStyle
+        ReadOnly Property HeaderPressedStyle() As ViewStyle
+        ReadOnly Property HeaderHotTrackedStyle() As ViewStyle
+        ReadOnly Property HeaderDisabledStyle() As ViewStyle
     End Interface
 
     Public Delegate Sub TabPageChangedEventHandler(ByVal sender As Object, ByVal e As TabPageChangedEventArgs)
@@ -73,6 +80,7 @@ Namespace DevExpress.XtraTab
         Private _styles As New Dictionary(Of String, ViewStyle)()
         Private _viewInfo As BaseTabControlViewInfo
         Private _painter As New BaseTabPainter()
+        Private _images As New ImageList()
 
         Public Event SelectedPageChanged As TabPageChangedEventHandler
 
@@ -81,6 +89,13 @@ Namespace DevExpress.XtraTab
             _viewInfo = New BaseTabControlViewInfo(Me)
             SetStyle(ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.ResizeRedraw, True)
         End Sub
+
+        ''' <summary>The images the pages' image indexes pick from.</summary>
+        Public ReadOnly Property Images() As ImageList Implements IXtraTab.Images
+            Get
+                Return _images
+            End Get
+        End Property
 
         Public ReadOnly Property TabPages() As XtraTabPageCollection
             Get
@@ -198,10 +213,32 @@ Namespace DevExpress.XtraTab.ViewInfo
         Private _owner As XtraTabControl
         Private _headers As New List(Of KeyValuePair(Of XtraTabPage, Rectangle))()
         Private _pageClient As Rectangle
+        Private _headerInfo As BaseTabHeaderViewInfo
 
         Public Sub New(ByVal owner As XtraTabControl)
             _owner = owner
         End Sub
+
+        Public Sub New(ByVal tabControl As IXtraTab)
+            Me.New(TryCast(tabControl, XtraTabControl))
+        End Sub
+
+        ''' <summary>The layout of the headers, when a paint style's registrator made one.</summary>
+        Public Property HeaderInfo() As BaseTabHeaderViewInfo
+            Get
+                Return _headerInfo
+            End Get
+            Set(ByVal value As BaseTabHeaderViewInfo)
+                _headerInfo = value
+            End Set
+        End Property
+
+        ''' <summary>The page area with its frame: the page client area and the line around it.</summary>
+        Public ReadOnly Property PageBounds() As Rectangle
+            Get
+                Return Rectangle.Inflate(_pageClient, 1, 1)
+            End Get
+        End Property
 
         Public ReadOnly Property TabControl() As XtraTabControl
             Get
@@ -248,6 +285,43 @@ Namespace DevExpress.XtraTab.Drawing
 
     ''' <summary>Paints a tab control plainly: header rectangles with their captions, and the page client area.</summary>
     Public Class BaseTabPainter
+        Private _tabControl As IXtraTab
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal tabControl As IXtraTab)
+            _tabControl = tabControl
+        End Sub
+
+        ''' <summary>Whether r lies in the area being painted.</summary>
+        Protected Function IsNeedDrawRect(ByVal e As TabDrawArgs, ByVal r As Rectangle) As Boolean
+            Return Not r.IsEmpty AndAlso e.Bounds.IntersectsWith(r)
+        End Function
+
+        ''' <summary>Takes the graphics' clip into account before native drawing (nothing to do for plain GDI+ drawing).</summary>
+        Protected Overridable Sub UpdateClipRegion(ByVal g As Graphics)
+        End Sub
+
+        ''' <summary>Fills the page client area in the page style's back colour.</summary>
+        Protected Overridable Sub DrawPageClient(ByVal e As TabDrawArgs)
+            If Not IsNeedDrawRect(e, e.ViewInfo.PageClientBounds) Then Return
+            e.Cache.FillRectangle(SystemColors.Control, e.ViewInfo.PageClientBounds)
+        End Sub
+
+        ''' <summary>Draws a page's header: its back in the header style, then its image and text.</summary>
+        Protected Overridable Sub DrawHeaderPage(ByVal e As TabDrawArgs, ByVal pInfo As BaseTabPageViewInfo)
+            pInfo.Style.FillRectangle(e.Graphics, pInfo.Bounds)
+            e.Graphics.DrawRectangle(SystemPens.ControlDark, pInfo.Bounds)
+            DrawHeaderPageImageText(e, pInfo)
+        End Sub
+
+        ''' <summary>Draws a page header's image in its image rectangle and its caption in its text rectangle.</summary>
+        Protected Overridable Sub DrawHeaderPageImageText(ByVal e As TabDrawArgs, ByVal pInfo As BaseTabPageViewInfo)
+            If pInfo.Page.Image IsNot Nothing AndAlso Not pInfo.Image.IsEmpty Then e.Graphics.DrawImage(pInfo.Page.Image, pInfo.Image)
+            Dim page As Control = TryCast(pInfo.Page, Control)
+            If page IsNot Nothing AndAlso Not pInfo.Text.IsEmpty Then pInfo.Style.DrawString(e.Graphics, page.Text, pInfo.Text)
+        End Sub
 
         Public Overridable Sub Draw(ByVal e As TabDrawArgs)
             Dim control As XtraTabControl = e.ViewInfo.TabControl

@@ -59,22 +59,22 @@ Namespace DevExpress.XtraTab
         Return TabControl
       End Get
     End Property
-    Public Overridable ReadOnly Property HeaderStyle() As ViewStyle
+    Public Overridable ReadOnly Property HeaderStyle() As ViewStyle Implements IXtraTabPage.HeaderStyle
       Get
         Return GetStyle(HeaderStyleName)
       End Get
     End Property
-    Public Overridable ReadOnly Property HeaderPressedStyle() As ViewStyle
+    Public Overridable ReadOnly Property HeaderPressedStyle() As ViewStyle Implements IXtraTabPage.HeaderPressedStyle
       Get
         Return GetStyle(HeaderPressedStyleName)
       End Get
     End Property
-    Public Overridable ReadOnly Property HeaderHotTrackedStyle() As ViewStyle
+    Public Overridable ReadOnly Property HeaderHotTrackedStyle() As ViewStyle Implements IXtraTabPage.HeaderHotTrackedStyle
       Get
         Return GetStyle(HeaderHotTrackedStyleName)
       End Get
     End Property
-    Public Overridable ReadOnly Property HeaderDisabledStyle() As ViewStyle
+    Public Overridable ReadOnly Property HeaderDisabledStyle() As ViewStyle Implements IXtraTabPage.HeaderDisabledStyle
       Get
         Return GetStyle(HeaderDisabledStyleName)
       End Get
@@ -110,7 +110,7 @@ Namespace DevExpress.XtraTab
       Return Nothing
     End Function
     <System.ComponentModel.DefaultValue(CType(Nothing, String))> _
-    Public Overridable Property Image() As Image
+    Public Overridable Property Image() As Image Implements IXtraTabPage.Image
       Get
         Return _image
       End Get
@@ -143,7 +143,7 @@ Namespace DevExpress.XtraTab
       End Set
     End Property
     <System.ComponentModel.DefaultValue(-1)> _
-    Public Overridable Property ImageIndex() As Integer
+    Public Overridable Property ImageIndex() As Integer Implements IXtraTabPage.ImageIndex
       Get
         Return _imageIndex
       End Get
