@@ -1,5 +1,5 @@
-' Example of the control suite's tree family (003): the scroll bar, progress bar, pager, print document and print
-' preview controls, each created on a form and driven through its own code.
+' Example of the control suite's tree family (003): the tree (nodes and columns), scroll bar, progress bar, pager,
+' print document and print preview controls, each created on a form and driven through its own code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Tree [--close]
 Imports System.Drawing.Printing
 Imports Infragistics.Win.UltraWinScrollBar
@@ -100,8 +100,36 @@ Namespace InfragisticsExample
                                        End Try
                                    End Sub
             form.Tag = document
+            AddTree(form)
             Return form
         End Function
+
+        ''' <summary>
+        ''' An UltraTree of nodes with two columns, when the assembly holds the tree (a build with
+        ''' -p:InfragisticsTreeAll=true); bound late, so the example builds either way.
+        ''' </summary>
+        Private Sub AddTree(ByVal form As Form)
+            Dim treeType As Type = GetType(UltraProgressBar).Assembly.GetType("Infragistics.Win.UltraWinTree.UltraTree")
+            If treeType Is Nothing Then Return
+            Dim tree As Object = Activator.CreateInstance(treeType)
+            tree.Name = "Tree"
+            tree.Location = New Point(320, 10)
+            tree.Size = New Size(310, 126)
+            Dim columnSet As Object = tree.ColumnSettings.ColumnSets.Add("Files")
+            columnSet.Columns.Add("Name").Text = "Name"
+            columnSet.Columns.Add("Size").Text = "Size"
+            tree.NodeLevelOverrides(1).ColumnSet = columnSet
+            Dim root As Object = tree.Nodes.Add("Documents", "Documents")
+            For Each name As String In New String() {"Letter.txt", "Budget.xls", "Notes.doc"}
+                Dim node As Object = root.Nodes.Add(name, name)
+                node.SetCellValue(columnSet.Columns("Name"), name)
+                node.SetCellValue(columnSet.Columns("Size"), (name.Length * 3).ToString() & " KB")
+            Next
+            tree.Nodes.Add("Pictures", "Pictures").Nodes.Add("Holiday.jpg", "Holiday.jpg")
+            root.Expanded = True
+            root.Nodes(1).Selected = True
+            form.Controls.Add(CType(tree, Control))
+        End Sub
 
         ''' <summary>
         ''' The print system's part (no printer or spooler here): runs the document's page loop as PrintDocument.Print

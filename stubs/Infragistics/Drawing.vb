@@ -359,6 +359,10 @@ Namespace Infragistics.Win
         End Class
 
         Public NotInheritable Class TreeView
+            Public Shared Function DrawBackground(ByVal a As Boolean, ByRef drawParams As UIElementDrawParams, ByVal rect As Rectangle, ByVal clipRect As Rectangle) As Boolean
+                Return False
+            End Function
+
             Public Shared Function DrawExpansionIndicator(ByVal expanded As Boolean, ByRef drawParams As UIElementDrawParams, ByVal rect As Rectangle, ByVal clipRect As Rectangle) As Boolean
                 Return False
             End Function

@@ -1,4 +1,4 @@
-' Tests of the control suite's tree family (003): the scroll bar, progress bar, pager and print document, one
+' Tests of the control suite's tree family (003): the tree, scroll bar, progress bar, pager and print document, one
 ' short test a control, then the rules they rest on.
 Imports System.Drawing.Printing
 Imports Infragistics.Win
@@ -35,6 +35,90 @@ Namespace InfragisticsTests
                 Assert.Contains(GetType(UltraPrintPreviewControl), types)
                 Assert.Contains(GetType(UltraPrintPreviewThumbnail), types)
                 Assert.StartsWith("Printed 3 pages", form.Controls("PrintStatus").Text)
+                ' The tree (in a build that holds it) shows its root nodes, the first expanded into its three files.
+                Dim tree As Object = form.Controls("Tree")
+                If tree IsNot Nothing Then
+                    Assert.Equal(2, CInt(tree.Nodes.Count))
+                    Assert.True(CBool(tree.Nodes(0).Expanded))
+                    Assert.Equal(3, CInt(tree.Nodes(0).Nodes.Count))
+                    Assert.Equal("Budget.xls", CStr(tree.SelectedNodes(0).Text))
+                End If
+            End Using
+        End Sub
+
+        ''' <summary>Counts a tree event's raisings and cancels the first ones asked (bound late, like the tree).</summary>
+        Private Class TreeEventRecorder
+            Public Count As Integer
+            Public CancelFirst As Integer
+
+            Public Sub Handle(ByVal sender As Object, ByVal e As EventArgs)
+                Me.Count += 1
+                Dim cancelable As System.ComponentModel.CancelEventArgs = TryCast(e, System.ComponentModel.CancelEventArgs)
+                If cancelable IsNot Nothing AndAlso Me.Count <= Me.CancelFirst Then cancelable.Cancel = True
+            End Sub
+
+            Public Shared Function Hook(ByVal tree As Object, ByVal eventName As String, Optional ByVal cancelFirst As Integer = 0) As TreeEventRecorder
+                Dim recorder As New TreeEventRecorder()
+                recorder.CancelFirst = cancelFirst
+                Dim info As Reflection.EventInfo = tree.GetType().GetEvent(eventName)
+                info.AddEventHandler(tree, [Delegate].CreateDelegate(info.EventHandlerType, recorder, GetType(TreeEventRecorder).GetMethod("Handle")))
+                Return recorder
+            End Function
+        End Class
+
+        ''' <summary>The tree, when the assembly holds it (built with -p:InfragisticsTreeAll=true).</summary>
+        Private Shared Function NewTree() As Object
+            Dim treeType As Type = GetType(UltraProgressBar).Assembly.GetType("Infragistics.Win.UltraWinTree.UltraTree")
+            If treeType Is Nothing Then Return Nothing
+            Return Activator.CreateInstance(treeType)
+        End Function
+
+        <Fact>
+        Public Sub UltraTree_Expansion_CanBeCancelledAndShowsTheChildNodes()
+            Dim tree As Object = NewTree()
+            If tree Is Nothing Then Return
+            Dim root As Object = tree.Nodes.Add("root", "Root")
+            Dim child As Object = root.Nodes.Add("child", "Child")
+            Dim other As Object = tree.Nodes.Add("other", "Other")
+            Using form As Form = ShowOnForm(CType(tree, Control))
+                Dim before As TreeEventRecorder = TreeEventRecorder.Hook(tree, "BeforeExpand", 1)
+                Dim after As TreeEventRecorder = TreeEventRecorder.Hook(tree, "AfterExpand")
+                ' BeforeExpand refuses the first expansion; the second goes through and AfterExpand follows.
+                root.Expanded = True
+                Assert.False(CBool(root.Expanded))
+                Assert.Same(other, root.NextVisibleNode)
+                root.Expanded = True
+                Assert.True(CBool(root.Expanded))
+                Assert.Equal(2, before.Count)
+                Assert.Equal(1, after.Count)
+                Assert.Same(child, root.NextVisibleNode)
+                Assert.Same(other, child.NextVisibleNode)
+                ' Collapsing the parent of the active node makes the parent active.
+                tree.ActiveNode = child
+                root.Expanded = False
+                Assert.Same(root, tree.ActiveNode)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraTree_Selection_ExtendsAndCanBeCancelled()
+            Dim tree As Object = NewTree()
+            If tree Is Nothing Then Return
+            Dim first As Object = tree.Nodes.Add("first", "First")
+            Dim second As Object = tree.Nodes.Add("second", "Second")
+            Using form As Form = ShowOnForm(CType(tree, Control))
+                Dim before As TreeEventRecorder = TreeEventRecorder.Hook(tree, "BeforeSelect")
+                Dim after As TreeEventRecorder = TreeEventRecorder.Hook(tree, "AfterSelect")
+                first.Selected = True
+                second.Selected = True
+                Assert.Equal(2, CInt(tree.SelectedNodes.Count))
+                Assert.Equal(2, after.Count)
+                ' A cancelled BeforeSelect leaves the selection as it was.
+                before.CancelFirst = before.Count + 1
+                first.Selected = False
+                Assert.True(CBool(first.Selected))
+                Assert.Equal(2, CInt(tree.SelectedNodes.Count))
+                Assert.Equal(2, after.Count)
             End Using
         End Sub
 

@@ -6,6 +6,8 @@ Namespace Infragistics.Win.Layout
         [Default]
         None
         AllowAll
+        AllowOriginXChange
+        AllowOriginYChange
     End Enum
 
 End Namespace

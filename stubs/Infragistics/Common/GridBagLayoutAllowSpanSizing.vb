@@ -6,6 +6,8 @@ Namespace Infragistics.Win.Layout
         [Default]
         None
         AllowAll
+        AllowSpanXChange
+        AllowSpanYChange
     End Enum
 
 End Namespace

@@ -4,17 +4,34 @@
 Namespace Infragistics.Win
 
     Public MustInherit Class HeaderUIElementBase
-        Inherits UIElement
+        Inherits AdjustableUIElement
 
         Private ReadOnly _isSortable As Boolean
         Private ReadOnly _isPressable As Boolean
 
         Protected Sub New(ByVal parent As UIElement, ByVal isSortable As Boolean, ByVal isPressable As Boolean)
-            MyBase.New(parent)
+            MyBase.New(parent, False, False)
             Me._isSortable = isSortable
             Me._isPressable = isPressable
         End Sub
 
+        Protected Overridable ReadOnly Property ActiveThemeMouseTracking() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Protected Overridable ReadOnly Property RequiresSeparator() As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+
+        Protected Overridable ReadOnly Property HeaderStyle() As HeaderStyle
+            Get
+                Return HeaderStyle.Default
+            End Get
+        End Property
     End Class
 
 End Namespace

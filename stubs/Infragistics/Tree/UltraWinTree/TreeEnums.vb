@@ -1,14 +1,7 @@
-' Stand-in for the control vendor's enums of the tree (Infragistics.Win.UltraWinTree) and of the core ones only the
-' tree uses, not in the code base. Written from the tree's callers; compiled only with the tree (see App.vbproj).
+' Stand-in for the control vendor's enums of the tree (Infragistics.Win.UltraWinTree) and of the core layout ones only
+' the tree uses, not in the code base. Written from the tree's callers; compiled only with the tree (see App.vbproj).
 
 Namespace Infragistics.Win
-
-    Public Enum HeaderStyle
-        [Default]
-        Standard
-        WindowsXPCommand
-        XPThemed
-    End Enum
 
     Public Enum LayoutSizing
         [Default]

@@ -211,7 +211,7 @@ Namespace Infragistics.Win.UltraWinTree
         Public Sub Remove(ByVal value As UltraTreeColumnSet)
             ' The handler is detached first, so the removed set no longer forwards its changes to
             ' this collection.
-            RemoveHandler value.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler value.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.InternalRemove(value)
 
             ' Remove always notifies, even when called for each item in turn.
@@ -316,7 +316,7 @@ Namespace Infragistics.Win.UltraWinTree
             Me.InternalInsert(index, columnSet)
             ' The handler is attached for every inserted set, so its property changes bubble up
             ' through OnSubObjectPropChanged as ColumnSets changes.
-            AddHandler columnSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             ' The control passed here may still be Nothing when the collection was created without
             ' one. InitControl passes the control to all sets later.
             columnSet.InitControl(Me.owningControl)
@@ -328,7 +328,7 @@ Namespace Infragistics.Win.UltraWinTree
         End Sub
 
         Private Sub RemoveHelper(ByVal columnSet As UltraTreeColumnSet, ByVal notify As Boolean)
-            RemoveHandler columnSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.InternalRemove(columnSet)
 
             If notify Then
@@ -375,7 +375,7 @@ Namespace Infragistics.Win.UltraWinTree
 
                 columnSet.InitControl(Me.owningControl)
 
-                AddHandler columnSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Next
 
 

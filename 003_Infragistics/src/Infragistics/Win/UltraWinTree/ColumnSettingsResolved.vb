@@ -49,11 +49,11 @@ Namespace Infragistics.Win.UltraWinTree
         ''' The column's layout info wins, then the column set, then the control-wide settings. When
         ''' all are Default, cells cannot be resized.
         ''' </summary>
-        Friend ReadOnly Property AllowCellSizing() As Layout.LayoutSizing
+        Friend ReadOnly Property AllowCellSizing() As LayoutSizing
             Get
-                Dim colResolved As Layout.LayoutSizing = Me.column.LayoutInfo.AllowCellSizing
-                Dim setResolved As Layout.LayoutSizing = If(Me.ColumnSet Is Nothing, Nothing, Me.ColumnSet.AllowCellSizing)
-                Dim settingsResolved As Layout.LayoutSizing = If(Me.ColumnSettings Is Nothing, Nothing, Me.ColumnSettings.AllowCellSizing)
+                Dim colResolved As LayoutSizing = Me.column.LayoutInfo.AllowCellSizing
+                Dim setResolved As LayoutSizing = If(Me.ColumnSet Is Nothing, Nothing, Me.ColumnSet.AllowCellSizing)
+                Dim settingsResolved As LayoutSizing = If(Me.ColumnSettings Is Nothing, Nothing, Me.ColumnSettings.AllowCellSizing)
 
                 If colResolved <> LayoutSizing.Default Then Return colResolved
                 If setResolved <> LayoutSizing.Default Then Return setResolved
@@ -68,9 +68,9 @@ Namespace Infragistics.Win.UltraWinTree
         ''' </summary>
         Friend ReadOnly Property AllowLabelSizing() As LayoutSizing
             Get
-                Dim colResolved As Layout.LayoutSizing = Me.column.LayoutInfo.AllowLabelSizing
-                Dim setResolved As Layout.LayoutSizing = If(Me.ColumnSet Is Nothing, Nothing, Me.ColumnSet.AllowLabelSizing)
-                Dim settingsResolved As Layout.LayoutSizing = If(Me.ColumnSettings Is Nothing, Nothing, Me.ColumnSettings.AllowLabelSizing)
+                Dim colResolved As LayoutSizing = Me.column.LayoutInfo.AllowLabelSizing
+                Dim setResolved As LayoutSizing = If(Me.ColumnSet Is Nothing, Nothing, Me.ColumnSet.AllowLabelSizing)
+                Dim settingsResolved As LayoutSizing = If(Me.ColumnSettings Is Nothing, Nothing, Me.ColumnSettings.AllowLabelSizing)
 
                 If colResolved <> LayoutSizing.Default Then Return colResolved
                 If setResolved <> LayoutSizing.Default Then Return setResolved

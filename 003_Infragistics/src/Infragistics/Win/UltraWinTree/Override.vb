@@ -250,7 +250,7 @@ Namespace Infragistics.Win.UltraWinTree
             Dim i As Int32
             For i = 0 To Me.m_appearanceHolders.Length - 1
                If Not Me.m_appearanceHolders(i) Is Nothing Then
-                  RemoveHandler Me.m_appearanceHolders(i).SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                  RemoveHandler Me.m_appearanceHolders(i).SubObjectPropChanged, Me.SubObjectPropChangeHandler
                   Me.m_appearanceHolders(i).Reset()
                   Me.m_appearanceHolders(i) = Nothing
                End If
@@ -260,7 +260,7 @@ Namespace Infragistics.Win.UltraWinTree
          ' The column set is only detached here, not reset, because it may belong to the tree's
          ' shared collection.
          If Not Me.m_columnSet Is Nothing Then
-            RemoveHandler Me.m_columnSet.SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+            RemoveHandler Me.m_columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.m_columnSet = Nothing
          End If
 
@@ -429,7 +429,7 @@ Namespace Infragistics.Win.UltraWinTree
                   ' Each appearance is copied as a clone, so later edits to this override's
                   ' appearances do not alter the source's.
                   Me.m_appearanceHolders(i) = cloneOverride.m_appearanceHolders(i).Clone()
-                  AddHandler cloneOverride.m_appearanceHolders(i).Appearance.SubObjectPropChanged, New PropChangeEventHandler(AddressOf cloneOverride.SubObjectPropChangeHandler)
+                  AddHandler cloneOverride.m_appearanceHolders(i).Appearance.SubObjectPropChanged, cloneOverride.SubObjectPropChangeHandler
                Else
                   Me.m_appearanceHolders(i) = Nothing
                End If
@@ -475,7 +475,7 @@ Namespace Infragistics.Win.UltraWinTree
 
             Me.m_appearanceHolders(CInt(index)) = New AppearanceHolder
 
-            AddHandler Me.m_appearanceHolders(CInt(index)).SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+            AddHandler Me.m_appearanceHolders(CInt(index)).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
          End If
 
@@ -499,7 +499,7 @@ Namespace Infragistics.Win.UltraWinTree
             If Me.AppearanceHolders(CInt(index)) Is Nothing Then
                Me.m_appearanceHolders(CInt(index)) = New AppearanceHolder
 
-               AddHandler Me.m_appearanceHolders(CInt(index)).SubObjectPropChanged, New PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+               AddHandler Me.m_appearanceHolders(CInt(index)).SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
 
@@ -1514,12 +1514,12 @@ Namespace Infragistics.Win.UltraWinTree
          If Me.m_appearanceHolders IsNot Nothing Then
             For Each appHolder As AppearanceHolder In m_appearanceHolders
                If appHolder IsNot Nothing Then
-                  AddHandler appHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                  AddHandler appHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                End If
             Next
          End If
          If Not Me.m_columnSet Is Nothing Then
-            AddHandler m_columnSet.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+            AddHandler m_columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.m_columnSet.InitControl(Me.treeControl)
          End If
          ' Gives derived classes a hook after the base wiring is complete.
@@ -2033,7 +2033,7 @@ Namespace Infragistics.Win.UltraWinTree
                ' The handler on the previous column set is removed before replacing it. A set that
                ' is no longer used would otherwise keep raising changes on this override.
                If Not Me.m_columnSet Is Nothing Then
-                  RemoveHandler Me.m_columnSet.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                  RemoveHandler Me.m_columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                End If
                Me.m_columnSet = Value
                If Not Me.m_columnSet Is Nothing Then
@@ -2042,7 +2042,7 @@ Namespace Infragistics.Win.UltraWinTree
                      ' owner. Otherwise the getter or InitControl binds it later.
                      Me.m_columnSet.InitControl(Me.treeControl)
                   End If
-                  AddHandler Me.m_columnSet.SubObjectPropChanged, New Infragistics.Shared.PropChangeEventHandler(AddressOf Me.SubObjectPropChangeHandler)
+                  AddHandler Me.m_columnSet.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                End If
                ' An explicit assignment also discards any pending index, so a later read cannot
                ' overwrite this value with the set at the stored position.

@@ -1,4 +1,4 @@
-#If Not Debug Then
+#If True Then
 
 #Region "Imports Statements"
 

@@ -335,7 +335,7 @@ Namespace Infragistics.Win.UltraWinTree
 
                                     If Not changedColumn Is Nothing AndAlso changedColumn.Visible Then
                                         ' The last argument is true only for a SpanY change.
-                                        Infragistics.Win.UltraWinTree.GridBagLayoutDragManager.EnsureItemDoesntOverlap(changedColumn, True, True, propId = PropertyIds.SpanY)
+                                        Me.GridBagLayoutDragManager.EnsureItemDoesntOverlap(changedColumn, True, True, propId = PropertyIds.SpanY)
                                     End If
                                 End If
                             End If

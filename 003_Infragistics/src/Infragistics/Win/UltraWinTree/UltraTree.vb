@@ -32,20 +32,20 @@ Namespace Infragistics.Win.UltraWinTree
 
         Private element As UltraTreeUIElement
 
-        Private borderStyle As UIElementBorderStyle
+        Private _borderStyle As UIElementBorderStyle
         Private _nodes As TreeNodesCollection
 
         Private overrideObj As Override
 
-        Private subObjectPropChangeHandler As Infragistics.Shared.SubObjectPropChangeEventHandler
+        Private _subObjectPropChangeHandler As Infragistics.Shared.SubObjectPropChangeEventHandler
 
         Private nextNodeIndex As Integer
 
         Private _activeNode As UltraTreeNode
         Private hotTrackingNode As UltraTreeNode
-        Private indent As Integer
+        Private _indent As Integer
         Private initialSelection As SelectedNodesCollection
-        Private selectedNodes As SelectedNodesCollection
+        Private _selectedNodes As SelectedNodesCollection
         Private pivotItem As UltraTreeNode
         Private scrollable As Scrollbar
 
@@ -54,27 +54,27 @@ Namespace Infragistics.Win.UltraWinTree
 
         Private showLines As Boolean
         Private showRootLines As Boolean
-        Private nodeConnectorColor As Color
+        Private _nodeConnectorColor As Color
         Private nodeConnectorStyle As NodeConnectorStyle
         Private expansionIndicatorColor As Color
-        Private hideSelection As Boolean
+        Private _hideSelection As Boolean
 
-        Private imageList As System.Windows.Forms.ImageList
+        Private _imageList As System.Windows.Forms.ImageList
 
         Private leftImagesSize As System.Drawing.Size
         Private rightImagesSize As System.Drawing.Size
-        Private nodeLevelOverrides As NodeLevelOverridesCollection
+        Private _nodeLevelOverrides As NodeLevelOverridesCollection
         Private pathSeparator As System.String
         Private appearanceHolder As AppearanceHolder
 
-        Private appearances As AppearancesCollection
+        Private _appearances As AppearancesCollection
 
-        Private scrollbarControl As ScrollbarControl
+        Private _scrollbarControl As ScrollbarControl
         Private recalcVScrollbars As Boolean
         Private recalcHScrollbars As Boolean
 
         Private keyActionMappings As TreeKeyActionMappings
-        Private topNode As UltraTreeNode
+        Private _topNode As UltraTreeNode
 
 
         Friend labelEditNode As LabelEditNodeBase
@@ -126,7 +126,7 @@ Namespace Infragistics.Win.UltraWinTree
 
         Private isOnNodePropertyEditor As Boolean
 
-        Private imageTransparentColor As Color
+        Private _imageTransparentColor As Color
 
         'keep flag to we know if we are already in this kind of
         'operation
@@ -158,15 +158,15 @@ Namespace Infragistics.Win.UltraWinTree
         ''' </summary>
         Private editorControlForm As WeakReference
 
-        Private hasPainted As Boolean
+        Private _hasPainted As Boolean
 
         'We need a list of the allocated columns for the tree
         '
-        Private columnSettings As UltraTreeColumnSettings
+        Private _columnSettings As UltraTreeColumnSettings
 
         Private selectedColumn As UltraTreeNodeColumn
 
-        Private gridBagLayoutDragManager As UltraTreeGridBagLayoutDragManager
+        Private _gridBagLayoutDragManager As UltraTreeGridBagLayoutDragManager
 
 #Region "NAS 8.2 - Printing"
         Private spanResizeCursorVert As System.Windows.Forms.Cursor
@@ -186,7 +186,7 @@ Namespace Infragistics.Win.UltraWinTree
 
 #End Region 'NAS 9.1 - UltraTreeNodeExpansionStyle
 
-        Private defaultCellEditor As EditorWithText
+        Private _defaultCellEditor As EditorWithText
 
         Private propertyDescriptorManager As PropertyDescriptorManager
 

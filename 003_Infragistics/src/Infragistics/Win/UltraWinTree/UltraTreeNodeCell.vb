@@ -50,7 +50,7 @@ Namespace Infragistics.Win.UltraWinTree
                 ' appearance edits are forwarded up through this cell.
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' The holder is attached to the tree's Appearances only once the cell can reach
@@ -67,7 +67,7 @@ Namespace Infragistics.Win.UltraWinTree
             Set(ByVal Value As AppearanceBase)
                 If Me.appearanceHolder Is Nothing Then
                     Me.appearanceHolder = New AppearanceHolder
-                    AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                    AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 ' This is a reference comparison, so assigning the same appearance object again
@@ -626,7 +626,7 @@ Namespace Infragistics.Win.UltraWinTree
             ' Hooks a deserialized holder the same way the Appearance getter hooks one created at
             ' run time, so its changes are forwarded too.
             If Not Me.appearanceHolder Is Nothing Then
-                AddHandler Me.appearanceHolder.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             Me.OnDeserialization()
@@ -880,7 +880,7 @@ Namespace Infragistics.Win.UltraWinTree
             Dim cell As UltraTreeNodeCell = New UltraTreeNodeCell(Me.Node, column)
             ' Every cell held by the collection is hooked so its changes are forwarded.
             ' RemoveHelper unhooks it again.
-            AddHandler cell.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Dim retVal As Int32 = Me.InternalAdd(cell)
 
             cell.InitNodeAndColumn(Me._node, column)
@@ -893,7 +893,7 @@ Namespace Infragistics.Win.UltraWinTree
         End Function
 
         Private Sub InsertHelper(ByVal index As Int32, ByVal cell As UltraTreeNodeCell, ByVal notify As Boolean)
-            AddHandler cell.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            AddHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.InternalInsert(index, cell)
 
             If notify Then
@@ -904,7 +904,7 @@ Namespace Infragistics.Win.UltraWinTree
         Private Sub RemoveHelper(ByVal cell As UltraTreeNodeCell, ByVal notify As Boolean)
             ' Unhooking first means a removed cell no longer raises changes through this
             ' collection.
-            RemoveHandler cell.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+            RemoveHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.InternalRemove(cell)
 
             If notify Then
@@ -983,7 +983,7 @@ Namespace Infragistics.Win.UltraWinTree
 
             If Nothing Is cell Then
                 cell = New UltraTreeNodeCell(Me._node, _node.DataColumns(index))
-                AddHandler cell.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+                AddHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.List(index) = cell
             End If
 

@@ -191,7 +191,7 @@ Namespace Infragistics.Win.UltraWinTree
 				' code that must not create it checks the field instead of this property.
 				If Me._cellInsets Is Nothing Then
 					Me._cellInsets = New Infragistics.Win.Layout.Insets
-					AddHandler Me._cellInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._cellInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._cellInsets
@@ -235,7 +235,7 @@ Namespace Infragistics.Win.UltraWinTree
 			Get
 				If Me._labelInsets Is Nothing Then
 					Me._labelInsets = New Infragistics.Win.Layout.Insets
-					AddHandler Me._labelInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+					AddHandler Me._labelInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				Return Me._labelInsets
@@ -1216,11 +1216,11 @@ Namespace Infragistics.Win.UltraWinTree
 		''' </summary>
 		Private Sub OnDeserialization(ByVal sender As Object) Implements IDeserializationCallback.OnDeserialization
 			If Nothing IsNot Me._cellInsets Then
-				AddHandler Me._cellInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me._cellInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			If Nothing IsNot Me._labelInsets Then
-				AddHandler Me._labelInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				AddHandler Me._labelInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			' The overridable hook is called only after both handlers are attached.
@@ -1241,13 +1241,13 @@ Namespace Infragistics.Win.UltraWinTree
 			' CellInsets then creates and hooks a fresh instance rather than returning the
 			' disposed one.
 			If Nothing IsNot Me._cellInsets Then
-				RemoveHandler Me._cellInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me._cellInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me._cellInsets.Dispose()
 				Me._cellInsets = Nothing
 			End If
 
 			If Nothing IsNot Me._labelInsets Then
-				RemoveHandler Me._labelInsets.SubObjectPropChanged, AddressOf Me.SubObjectPropChangeHandler
+				RemoveHandler Me._labelInsets.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me._labelInsets.Dispose()
 				Me._labelInsets = Nothing
 			End If
