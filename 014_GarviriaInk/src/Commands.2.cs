@@ -11,9 +11,23 @@ namespace Garviria.Ink {
     public CutCommand() : base() {}
   }
 
+  /// <summary>
+  /// The ink turns a quarter turn, 90 degrees, when built with no argument.
+  /// </summary>
   public class RotateInkCommand : Command
   {
+    float fAngle = 90f;
+
     public RotateInkCommand() : base() {}
+
+    public RotateInkCommand(float angle) : base() {
+      this.fAngle = angle;
+    }
+
+    public float Angle {
+      get { return this.fAngle; }
+      set { this.fAngle = value; }
+    }
   }
 
 	public class CopyCommand : Command

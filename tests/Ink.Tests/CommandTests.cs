@@ -1,5 +1,7 @@
 using System;
 using System.Drawing;
+using System.Drawing.Imaging;
+using System.IO;
 using System.Windows.Forms;
 using Garviria.Ink;
 using Garviria.Ink.Dialogs;
@@ -185,12 +187,38 @@ namespace Ink.Tests
             editor.DrawLine();
             editor.SelectInk();
             Rectangle before = editor.Scribble.Ink.Strokes.GetBoundingBox();
-            // RotateInkCommand carries no angle and the editor doesn't route it: the host calls
-            // the rotation directly.
-            editor.Scribble.RotateInk(90f, new System.Collections.ArrayList { 0 });
+            Execute(new RotateInkCommand());
             Rectangle after = editor.Scribble.Ink.Strokes.GetBoundingBox();
             Assert.InRange(after.Height, before.Width - 2, before.Width + 2);
             Assert.InRange(after.Width, before.Height - 2, before.Height + 2);
+            Execute(new UndoCommand());
+            Rectangle back = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            Assert.InRange(back.X, before.X - 2, before.X + 2);
+            Assert.InRange(back.Y, before.Y - 2, before.Y + 2);
+            Assert.InRange(back.Width, before.Width - 2, before.Width + 2);
+        }
+
+        [Fact]
+        public void InsertPicturePutsTheChosenFileOnThePage()
+        {
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
+            using (Bitmap bitmap = new Bitmap(4, 4))
+                bitmap.Save(file, ImageFormat.Png);
+            using (DialogAnswer answer = new DialogAnswer(DialogResult.OK, delegate(Form f)
+                {
+                    // Mono's own file dialog: its file-name box is the editable combo box.
+                    foreach (Control c in f.Controls)
+                        if (c.GetType() == typeof(ComboBox) && ((ComboBox)c).DropDownStyle == ComboBoxStyle.DropDown)
+                            c.Text = file;
+                    ((Button)f.AcceptButton).PerformClick();
+                }))
+            {
+                Execute(new InsertPictureCommand());
+            }
+            Assert.IsType<PictureElement>(Assert.Single(target.Page.DrawElements));
+            Execute(new UndoCommand());
+            Assert.Empty(target.Page.DrawElements);
+            File.Delete(file);
         }
 
         [Fact]

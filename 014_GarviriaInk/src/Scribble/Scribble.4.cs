@@ -759,6 +759,7 @@ namespace Garviria.Ink.Scribble
 				return true;
 			}
 			else if (command is InsertPictureCommand || 
+				command is RotateInkCommand ||
 				command is InsertTextCommand || 
 				command is InsertElementCommand ||
 				command is FitToPageCommand ||
@@ -897,6 +898,10 @@ namespace Garviria.Ink.Scribble
 			else if (command is InsertPageCommand)
 			{
 				InsertPage(this.PageIndex);
+			}
+			else if (command is RotateInkCommand)
+			{
+				this.RotateInk(((RotateInkCommand)command).Angle, new ArrayList(new int[] { this.PageIndex }));
 			}
 			else if (command is ChangeStationeryCommand)
 			{
