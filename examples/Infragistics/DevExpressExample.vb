@@ -1,7 +1,7 @@
 ' Example of the other vendor's editors in the control suite (003): the simple button driving the progress bar,
 ' check and radio editors, a picture editor, list and checked list boxes, a data navigator, the combo, MRU, time,
-' calculator, color, date and popup container editors, the tab page on its tab control, and the GenuineChannels
-' sync socket stream sending a line over a loopback connection.
+' calculator, color, date and popup container editors, the tab page on its tab control, the tree list print
+' designer frame, and the GenuineChannels sync socket stream sending a line over a loopback connection.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe DevExpress [--close]
 Imports System.Net
 Imports System.Net.Sockets
@@ -17,7 +17,7 @@ Namespace InfragisticsExample
         Public Function BuildForm() As Form
             Dim form As New Form()
             form.Text = "DevExpress editors"
-            form.ClientSize = New Size(640, 420)
+            form.ClientSize = New Size(1210, 420)
 
             ' Each click of the button steps the progress bar, which shows its position as a percentage.
             Dim progress As New ProgressBarControl()
@@ -221,6 +221,18 @@ Namespace InfragisticsExample
             channel.Text = SendOverLoopback("Hello over GenuineTcp")
             tabs.TabPages(1).Controls.Add(New Label() With {.Text = channel.Text, .AutoSize = True, .Location = New Point(8, 8)})
             form.Controls.Add(channel)
+
+            ' The tree list print designer frame on a tree list printed with page headers and horizontal lines:
+            ' its check boxes show those options, and checking one writes it back to the tree list.
+            Dim printed As New DevExpress.XtraTreeList.TreeList()
+            printed.PrintOptions = DevExpress.XtraTreeList.PrintOptionsFlags.PrintPageHeader Or DevExpress.XtraTreeList.PrintOptionsFlags.PrintHorzLines
+            Dim printing As New DevExpress.XtraTreeList.Frames.TreeListPrinting()
+            printing.Name = "TreeListPrinting"
+            printing.Location = New Point(640, 10)
+            printing.Size = printing.UserControlSize
+            printing.InitFrame(New DevExpress.XtraTreeList.Design.XtraFrameTreeListInit(printed))
+            form.Controls.Add(printing)
+            AddHandler form.Shown, Sub(s, e) CType(printing.Controls.Find("chbVertLines", True)(0), CheckEdit).Checked = True
             Return form
         End Function
 

@@ -38,6 +38,8 @@ Namespace InfragisticsTests
                 Assert.True(containerEdit.IsPopupOpen)
                 Assert.Same(containerEdit, containerEdit.Properties.PopupControl.OwnerEdit)
                 Assert.Equal("Hello over GenuineTcp (21 sent, 21 received)", form.Controls("ChannelStatus").Text)
+                Dim printing As DevExpress.XtraTreeList.Frames.TreeListPrinting = CType(form.Controls("TreeListPrinting"), DevExpress.XtraTreeList.Frames.TreeListPrinting)
+                Assert.Equal(DevExpress.XtraTreeList.PrintOptionsFlags.PrintPageHeader Or DevExpress.XtraTreeList.PrintOptionsFlags.PrintHorzLines Or DevExpress.XtraTreeList.PrintOptionsFlags.PrintVertLines, printing.InitInfo.EditingTreeList.PrintOptions)
             End Using
         End Sub
 

@@ -18,10 +18,14 @@ Namespace DevExpress.Utils.Paint
     Partial Public Class XPaint
         Private Shared _graphics As New XPaint()
 
-        Public Shared ReadOnly Property Graphics() As XPaint
+        ''' <summary>The painter in use; printing swaps in its own.</summary>
+        Public Shared Property Graphics() As XPaint
             Get
                 Return _graphics
             End Get
+            Set(ByVal value As XPaint)
+                _graphics = value
+            End Set
         End Property
 
         Public Overridable Sub DrawString(ByVal g As Graphics, ByVal text As String, ByVal font As Font, ByVal brush As Brush, ByVal bounds As Rectangle, ByVal format As StringFormat)
@@ -317,6 +321,7 @@ Namespace DevExpress.XtraEditors.Repository
     <ToolboxItem(False), DesignTimeVisible(False)> _
     Partial Public Class RepositoryItem
         Inherits Component
+        Implements ISupportInitialize
 
         Private _ownerEdit As BaseEdit
         Private _lockUpdate As Integer
@@ -547,11 +552,11 @@ Namespace DevExpress.XtraEditors.Repository
             If _lockUpdate = 0 Then OnPropertiesChanged()
         End Sub
 
-        Public Sub BeginInit()
+        Public Sub BeginInit() Implements ISupportInitialize.BeginInit
             _loading = True
         End Sub
 
-        Public Sub EndInit()
+        Public Sub EndInit() Implements ISupportInitialize.EndInit
             _loading = False
             OnPropertiesChanged()
         End Sub

@@ -100,7 +100,9 @@ Namespace DevExpress.Utils.Frames
         Public Sub New(ByVal bannerIndex As Integer)
             _bannerIndex = bannerIndex
             pnlMain = New Panel()
+            pnlMain.Dock = DockStyle.Fill
             lbCaption = New Label()
+            lbCaption.Dock = DockStyle.Top
         End Sub
 
         Public ReadOnly Property InitInfo() As Object
@@ -224,7 +226,7 @@ Namespace DevExpress.XtraTreeList
 
     ''' <summary>A tree of nodes under columns, with its styles and view and print options; paints its rows plainly.</summary>
     <ToolboxItem(False)> _
-    Public Class TreeList
+    Partial Public Class TreeList
         Inherits Control
         Implements ISupportInitialize
         Private _columns As New TreeListColumnCollection(Me)
@@ -275,9 +277,9 @@ Namespace DevExpress.XtraTreeList
         End Property
 
         ''' <summary>The view styles by name.</summary>
-        Public ReadOnly Property Styles() As StyleHashtable
+        Public ReadOnly Property Styles() As ViewStyleHashtable
             Get
-                Return New StyleHashtable(_styles)
+                Return New ViewStyleHashtable(_styles)
             End Get
         End Property
 
@@ -398,7 +400,7 @@ Namespace DevExpress.XtraTreeList
     End Class
 
     ''' <summary>Styles by name; AddReplace puts a style under a name, replacing any there.</summary>
-    Public Class StyleHashtable
+    Public Class ViewStyleHashtable
         Implements IEnumerable
         Private _table As Hashtable
 
@@ -462,9 +464,18 @@ Namespace DevExpress.XtraTreeList.Columns
         Private _rowFooterSummaryStrFormat As String = String.Empty
         Private _allNodesSummary As Boolean
 
-        Public Sub New(ByVal caption As String)
+        Private _treeList As TreeList
+
+        Public Sub New(ByVal treeList As TreeList, ByVal caption As String)
+            _treeList = treeList
             _caption = caption
         End Sub
+
+        Public ReadOnly Property TreeList() As TreeList
+            Get
+                Return _treeList
+            End Get
+        End Property
 
         Public ReadOnly Property Caption() As String
             Get
@@ -534,7 +545,7 @@ Namespace DevExpress.XtraTreeList.Columns
         End Property
 
         Public Function Add(ByVal caption As String) As TreeListColumn
-            Dim column As New TreeListColumn(caption)
+            Dim column As New TreeListColumn(_treeList, caption)
             List.Add(column)
             _treeList.LayoutChanged()
             Return column
