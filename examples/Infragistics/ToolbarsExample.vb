@@ -1,6 +1,7 @@
 ' Example of the control suite's toolbars family (003): an UltraToolbarsManager on a form with a main menu (a popup
 ' menu tool), a toolbar of buttons, state buttons in an option set, a combo box, a text box, a list, a font list and
-' a label, and a task pane toolbar with task pane tools; then a tool is clicked through its element.
+' a label, and a task pane toolbar with task pane tools; then a tool is clicked through its element, and the image
+' editor form is opened with its text tool and Bold pressed in its text toolbar.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Toolbars [--close]
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinToolbars
@@ -97,6 +98,7 @@ Namespace InfragisticsExample
                                        ' Let the dock areas lay out their toolbars first.
                                        Application.DoEvents()
                                        ClickNewButton(form)
+                                       OpenTextTool(form)
                                    End Sub
             Return form
         End Function
@@ -111,6 +113,16 @@ Namespace InfragisticsExample
             Dim manager As UltraToolbarsManager = FindManager(form)
             Dim element As ButtonToolUIElement = FindButton(manager.Toolbars("Standard").UIElement, "New")
             If element IsNot Nothing Then element.PerformClick()
+        End Sub
+
+        ''' <summary>Opens the image editor with its text tool and presses Bold in its text toolbar.</summary>
+        Public Sub OpenTextTool(ByVal owner As Form)
+            Dim editor As New frmImageEditor()
+            editor.Show(owner)
+            editor.ImageEditor.EditMode = UltraImageEditor.ImageEditMode.DrawText
+            DirectCast(editor.TextToolbar.Controls("cmdBold"), Button).PerformClick()
+            Dim font As Font = editor.ImageEditor.DrawingFont
+            Console.WriteLine("Text tool font: " & font.Name & " " & font.Size & " " & font.Style.ToString())
         End Sub
 
         Private Function FindButton(ByVal element As UIElement, ByVal key As String) As ButtonToolUIElement

@@ -106,7 +106,65 @@ Namespace Infragistics.Win
                     Return Color.FromArgb(250, 249, 245)
                 End Get
             End Property
+
+            Public ReadOnly Property DropDownButtonGradientLight() As Color
+                Get
+                    Return Color.FromArgb(250, 249, 245)
+                End Get
+            End Property
+
+            Public ReadOnly Property DropDownButtonGradientDark() As Color
+                Get
+                    Return Color.FromArgb(224, 223, 214)
+                End Get
+            End Property
         End Class
+    End Class
+
+    ''' <summary>The Office 2003 tool colours, read as shared members of the Office 2003 colour table.</summary>
+    Partial Public NotInheritable Class Office2003Colors
+
+        Public Shared ReadOnly Property ToolBorder() As Color
+            Get
+                Return Office2003ColorTable.Colors.ToolBorder
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ToolbarGradientLight() As Color
+            Get
+                Return Office2003ColorTable.Colors.ToolbarGradientLight
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property ToolbarGradientDark() As Color
+            Get
+                Return Office2003ColorTable.Colors.ToolbarGradientDark
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HighlightNotPressedGradientLight() As Color
+            Get
+                Return Office2003ColorTable.Colors.HighlightNotPressedGradientLight
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HighlightNotPressedGradientDark() As Color
+            Get
+                Return Office2003ColorTable.Colors.HighlightNotPressedGradientDark
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HighlightMouseDownGradientLight() As Color
+            Get
+                Return Office2003ColorTable.Colors.HighlightMouseDownGradientLight
+            End Get
+        End Property
+
+        Public Shared ReadOnly Property HighlightMouseDownGradientDark() As Color
+            Get
+                Return Office2003ColorTable.Colors.HighlightMouseDownGradientDark
+            End Get
+        End Property
     End Class
 
     ''' <summary>The explorer bar theme parts (no theme renderer here: XPThemes.Explorer draws nothing).</summary>

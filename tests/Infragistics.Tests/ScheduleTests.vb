@@ -232,6 +232,11 @@ Namespace InfragisticsTests
                 Application.DoEvents()
                 Assert.Equal(Monday, CDate(combo.Value).Date)
                 Assert.Equal(Monday, info.ActiveDay.Date)
+                ' A press on the drop down button at the right drops the month calendar down.
+                Dim dropDowns As Integer = 0
+                AddHandler combo.AfterDropDown, Sub(sender, args) dropDowns += 1
+                MiscControlsTests.SendMouse(combo, "OnMouseDown", 172, 11)
+                Assert.Equal(1, dropDowns)
             End Using
         End Sub
 

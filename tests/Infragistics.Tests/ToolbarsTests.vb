@@ -132,6 +132,38 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub TextToolbar_BoldAndSizeReachTheImageEditorsDrawingFont()
+            Using editor As New frmImageEditor()
+                editor.ImageEditor.EditMode = UltraImageEditor.ImageEditMode.DrawText
+                Dim toolbar As Form = editor.TextToolbar
+                Assert.True(toolbar.Visible)
+
+                DirectCast(toolbar.Controls("cmdBold"), Button).PerformClick()
+                Assert.True(editor.ImageEditor.DrawingFont.Bold)
+                toolbar.Controls("cboFontSize").Text = "14"
+                Assert.Equal(14.0F, editor.ImageEditor.DrawingFont.Size)
+                Assert.True(editor.ImageEditor.DrawingFont.Bold)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TextToolbar_StartsFromTheEditorsFont_WithoutCallingBack()
+            Using editor As New frmImageEditor()
+                editor.ImageEditor.DrawingFont = New Font(FontFamily.GenericSansSerif, 12, FontStyle.Italic)
+                Dim changes As Integer = 0
+                AddHandler editor.ImageEditor.DrawingFontChanged, Sub(s, e) changes += 1
+                editor.ImageEditor.EditMode = UltraImageEditor.ImageEditMode.DrawText
+                Assert.Equal(0, changes)
+
+                ' The toolbar keeps the font's style: Bold is added to Italic.
+                DirectCast(editor.TextToolbar.Controls("cmdBold"), Button).PerformClick()
+                Assert.Equal(1, changes)
+                Assert.Equal(FontStyle.Bold Or FontStyle.Italic, editor.ImageEditor.DrawingFont.Style)
+                Assert.Equal(12.0F, editor.ImageEditor.DrawingFont.Size)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub SaveAndLoad_TheLayoutComesBack()
             Dim path As String = System.IO.Path.GetTempFileName()
             Try

@@ -10,6 +10,15 @@ Namespace Infragistics.Win
             MyBase.New(parentElement, owner, editor, ownerContext)
         End Sub
 
+        ''' <summary>The side the drop-down button sits on: the editor's button alignment.</summary>
+        Public ReadOnly Property ButtonAlignment() As ButtonAlignment
+            Get
+                Dim dropDownEditor As EditorWithTextAndDropDownBase = TryCast(Me.Editor, EditorWithTextAndDropDownBase)
+                If dropDownEditor Is Nothing Then Return Infragistics.Win.ButtonAlignment.Right
+                Return dropDownEditor.ButtonAlignment
+            End Get
+        End Property
+
         Protected Overrides Function PositionDropDownButton(ByVal oldElements As UIElementsCollection, ByVal rect As Rectangle) As Rectangle
             If Me.Editor Is Nothing OrElse Not Me.Editor.SupportsDropDown OrElse Not Me.IncludeEditElements Then Return rect
             Dim displayStyle As ButtonDisplayStyle = ButtonDisplayStyle.Always

@@ -5,8 +5,27 @@ Namespace Infragistics.Win
 
     Public Class EditorWithTextUIElement
         Inherits EmbeddableUIElementBase
+        Implements ISupportsActiveBorders
 
         Private _textRect As Rectangle
+
+        ''' <summary>The display style the owner gives the element.</summary>
+        Public ReadOnly Property DisplayStyle() As EmbeddableElementDisplayStyle Implements ISupportsActiveBorders.DisplayStyle
+            Get
+                Return Me.Owner.GetDisplayStyle(Me.OwnerContext)
+            End Get
+        End Property
+
+        Private ReadOnly Property MouseIsOver() As Boolean Implements ISupportsActiveBorders.IsMouseOver
+            Get
+                Return Me.IsMouseOver
+            End Get
+        End Property
+
+        ''' <summary>The owner's appearance of the editor's buttons.</summary>
+        Public Sub ResolveButtonAppearance(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags) Implements ISupportsActiveBorders.ResolveButtonAppearance
+            Me.Owner.ResolveAppearance(Me.OwnerContext, appearance, requestedProps, EmbeddableEditorArea.Button, Me.IsMouseOver)
+        End Sub
 
         Public Sub New(ByVal parentElement As UIElement, ByVal owner As EmbeddableEditorOwnerBase, ByVal editor As EmbeddableEditorBase, ByVal ownerContext As Object)
             MyBase.New(parentElement, owner, editor, ownerContext)

@@ -148,6 +148,22 @@ Namespace Infragistics.Win
             Return args.EatMessage
         End Function
 
+        ''' <summary>Raised when the mouse goes up on one of the element's parts.</summary>
+        Public Event MouseUp As EmbeddableMouseEventHandler
+
+        ''' <summary>Tells the listeners of a mouse up on one of the element's parts (a button when isButton); True
+        ''' when one of them handled it.</summary>
+        Public Function RaiseMouseUpEvent(ByVal element As UIElement, ByVal e As MouseEventArgs, ByVal isButton As Boolean) As Boolean
+            Dim args As New EmbeddableMouseEventArgs(e, isButton)
+            RaiseEvent MouseUp(Me, args)
+            Return args.Handled
+        End Function
+
+        ''' <summary>Tells the owner of a double click on one of the element's parts (a button when isButton).</summary>
+        Public Sub RaiseDoubleClickEvent(ByVal element As UIElement, ByVal isButton As Boolean)
+            If Me._owner IsNot Nothing Then Me._owner.OnEditorDoubleClick(Me, New EmbeddableClickEventArgs(isButton))
+        End Sub
+
         Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
             Dim args As New EmbeddableMouseDownEventArgs(Me, False, e)
             RaiseEvent MouseDown(Me, args)

@@ -139,7 +139,7 @@ Namespace Infragistics.Win
     End Class
 
     ''' <summary>The Office 2003 navigation pane colours, read as shared members.</summary>
-    Public NotInheritable Class Office2003Colors
+    Partial Public NotInheritable Class Office2003Colors
         Private Sub New()
         End Sub
 

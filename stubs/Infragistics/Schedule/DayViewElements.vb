@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's day view elements that no file holds (the group and heading areas, the day
 ' column with its time slots and appointments, the all-day event, the hour label and the group scroll button) and
-' for the calendar combo's drop down button element. Written from their callers in the DayView and CalendarCombo
+' the place of the calendar combo's drop down button. Written from their callers in the DayView and CalendarCombo
 ' elements and UltraDayView; they lay out the elements the files hold and paint plainly.
 Imports System.ComponentModel
 
@@ -336,46 +336,6 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
             Dim view As UltraDayView = TryCast(Me.Control, UltraDayView)
             If view IsNot Nothing AndAlso e.Button = MouseButtons.Left Then
                 view.GroupScrollPosition += If(Me._left, -1, 1)
-                Return True
-            End If
-            Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
-        End Function
-
-    End Class
-
-End Namespace
-
-' The suite's own DropDownButtonUIElement.vb, which holds this element, stays out: this stand-in serves.
-Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
-
-    ''' <summary>The calendar combo's drop down button: pressing it drops the month calendar down or closes it.</summary>
-    Public Class CalendarDropDownButtonUIElement
-        Inherits DropDownButtonUIElement
-
-        Private _pushed As Boolean
-
-        Public Sub New(ByVal parent As UIElement)
-            MyBase.New(parent)
-        End Sub
-
-        ''' <summary>Whether the button shows pressed (while the calendar drops down).</summary>
-        Public Property Pushed() As Boolean
-            Get
-                Return Me._pushed
-            End Get
-            Set(ByVal value As Boolean)
-                If Me._pushed = value Then Return
-                Me._pushed = value
-                Me.Invalidate()
-            End Set
-        End Property
-
-        Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
-            Dim editorElement As EmbeddableUIElementBase = TryCast(Me.GetAncestor(GetType(EmbeddableUIElementBase)), EmbeddableUIElementBase)
-            If editorElement IsNot Nothing AndAlso e.Button = MouseButtons.Left Then
-                Dim editor As EmbeddableEditorBase = editorElement.Editor
-                If Not editor.IsInEditMode Then editor.EnterEditMode(editorElement)
-                If editor.IsDroppedDown Then editor.CloseUp() Else editor.DropDown()
                 Return True
             End If
             Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
