@@ -104,14 +104,9 @@ Namespace InfragisticsExample
             Return form
         End Function
 
-        ''' <summary>
-        ''' An UltraTree of nodes with two columns, when the assembly holds the tree (a build with
-        ''' -p:InfragisticsTreeAll=true); bound late, so the example builds either way.
-        ''' </summary>
+        ''' <summary>An UltraTree of nodes with two columns.</summary>
         Private Sub AddTree(ByVal form As Form)
-            Dim treeType As Type = GetType(UltraProgressBar).Assembly.GetType("Infragistics.Win.UltraWinTree.UltraTree")
-            If treeType Is Nothing Then Return
-            Dim tree As Object = Activator.CreateInstance(treeType)
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
             tree.Name = "Tree"
             tree.Location = New Point(320, 10)
             tree.Size = New Size(310, 126)
@@ -128,7 +123,7 @@ Namespace InfragisticsExample
             tree.Nodes.Add("Pictures", "Pictures").Nodes.Add("Holiday.jpg", "Holiday.jpg")
             root.Expanded = True
             root.Nodes(1).Selected = True
-            form.Controls.Add(CType(tree, Control))
+            form.Controls.Add(tree)
         End Sub
 
         ''' <summary>

@@ -35,18 +35,16 @@ Namespace InfragisticsTests
                 Assert.Contains(GetType(UltraPrintPreviewControl), types)
                 Assert.Contains(GetType(UltraPrintPreviewThumbnail), types)
                 Assert.StartsWith("Printed 3 pages", form.Controls("PrintStatus").Text)
-                ' The tree (in a build that holds it) shows its root nodes, the first expanded into its three files.
-                Dim tree As Object = form.Controls("Tree")
-                If tree IsNot Nothing Then
-                    Assert.Equal(2, CInt(tree.Nodes.Count))
-                    Assert.True(CBool(tree.Nodes(0).Expanded))
-                    Assert.Equal(3, CInt(tree.Nodes(0).Nodes.Count))
-                    Assert.Equal("Budget.xls", CStr(tree.SelectedNodes(0).Text))
-                End If
+                ' The tree shows its root nodes, the first expanded into its three files.
+                Dim tree As Infragistics.Win.UltraWinTree.UltraTree = CType(form.Controls("Tree"), Infragistics.Win.UltraWinTree.UltraTree)
+                Assert.Equal(2, tree.Nodes.Count)
+                Assert.True(tree.Nodes(0).Expanded)
+                Assert.Equal(3, tree.Nodes(0).Nodes.Count)
+                Assert.Equal("Budget.xls", tree.SelectedNodes(0).Text)
             End Using
         End Sub
 
-        ''' <summary>Counts a tree event's raisings and cancels the first ones asked (bound late, like the tree).</summary>
+        ''' <summary>Counts a tree event's raisings and cancels the first ones asked (by the event's name).</summary>
         Private Class TreeEventRecorder
             Public Count As Integer
             Public CancelFirst As Integer
@@ -66,17 +64,9 @@ Namespace InfragisticsTests
             End Function
         End Class
 
-        ''' <summary>The tree, when the assembly holds it (built with -p:InfragisticsTreeAll=true).</summary>
-        Private Shared Function NewTree() As Object
-            Dim treeType As Type = GetType(UltraProgressBar).Assembly.GetType("Infragistics.Win.UltraWinTree.UltraTree")
-            If treeType Is Nothing Then Return Nothing
-            Return Activator.CreateInstance(treeType)
-        End Function
-
         <Fact>
         Public Sub UltraTree_Expansion_CanBeCancelledAndShowsTheChildNodes()
-            Dim tree As Object = NewTree()
-            If tree Is Nothing Then Return
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
             Dim root As Object = tree.Nodes.Add("root", "Root")
             Dim child As Object = root.Nodes.Add("child", "Child")
             Dim other As Object = tree.Nodes.Add("other", "Other")
@@ -102,8 +92,7 @@ Namespace InfragisticsTests
 
         <Fact>
         Public Sub UltraTree_Selection_ExtendsAndCanBeCancelled()
-            Dim tree As Object = NewTree()
-            If tree Is Nothing Then Return
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
             Dim first As Object = tree.Nodes.Add("first", "First")
             Dim second As Object = tree.Nodes.Add("second", "Second")
             Using form As Form = ShowOnForm(CType(tree, Control))

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's tree columns (Infragistics.Win.UltraWinTree): UltraTreeNodeColumn,
 ' UltraTreeColumnSet and UltraTreeColumnSettings, the settings ColumnSettingsResolved and ColumnSetSettingsResolved
-' resolve. Written from those callers; only the members they use. Compiled only with -p:InfragisticsTreeAll=true.
+' resolve. Written from those callers; only the members they use. Compiled with the Tree family.
 Imports Infragistics.Shared
 
 Namespace Infragistics.Win.UltraWinTree

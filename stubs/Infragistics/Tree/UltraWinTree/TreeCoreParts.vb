@@ -1,6 +1,6 @@
 ' Stand-in parts of the control vendor's core classes (Infragistics.Shared, Infragistics.Win; the rest is
 ' stubs/Infragistics/*.vb and Common) that only the tree's files use: the hooks they override and the design-time
-' editor of keyed collections. Written from UltraWinTree's callers; compiled only with -p:InfragisticsTreeAll=true.
+' editor of keyed collections. Written from UltraWinTree's callers; compiled with the Tree family.
 Imports System.ComponentModel
 
 Namespace Infragistics.Shared

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's tree elements and helpers (Infragistics.Win.UltraWinTree) that UltraTree's files
 ' build on: the node, node area, header area and scroll bar elements, the scroll bar holder, the visible-nodes
 ' manager, the event manager, the column metrics and the column drag manager. Written from those callers; only the
-' members they use. Compiled only with -p:InfragisticsTreeAll=true (see App.vbproj).
+' members they use. Compiled with the Tree family.
 Imports Infragistics.Shared
 Imports Infragistics.Win.UltraWinScrollBar
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's grid-bag layout drag and resize support (Infragistics.Win.Layout) and the tree's
 ' column set layout manager, written from UltraWinTree's callers (UltraTree.3.vb, UltraTreeNodeLayoutInfo.vb, the
-' cell and header elements); only the members they use. Compiled only with -p:InfragisticsTreeAll=true.
+' cell and header elements); only the members they use. Compiled with the Tree family.
 Imports Infragistics.Shared
 
 Namespace Infragistics.Win.Layout

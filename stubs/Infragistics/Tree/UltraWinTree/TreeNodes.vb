@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's tree nodes (Infragistics.Win.UltraWinTree): UltraTreeNode, its collections and
 ' the selected nodes, with expansion, selection, levels and visible order. Written from UltraTree's files; only the
-' members they use. Compiled only with -p:InfragisticsTreeAll=true (see App.vbproj).
+' members they use. Compiled with the Tree family.
 Imports Infragistics.Shared
 
 Namespace Infragistics.Win.UltraWinTree

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's tree object model (Infragistics.Win.UltraWinTree) that is not in the code base:
 ' the node, its collections, the columns and column sets, the selected nodes, the visible-nodes manager, the editor
 ' owner and the elements the tree's own files build on. Written from UltraTree's files; only the members they call.
-' Compiled only with -p:InfragisticsTreeAll=true (see App.vbproj).
+' Compiled with the Tree family.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 

@@ -1,6 +1,6 @@
 ' Stand-in for more members of the control vendor's UltraTree (Infragistics.Win.UltraWinTree) that its own files
 ' do not hold: the event keys, the active and top node, the overrides, the scroll bars, the metrics versions and the
-' key actions. Written from the tree's callers; compiled only with -p:InfragisticsTreeAll=true (see App.vbproj).
+' key actions. Written from the tree's callers; compiled with the Tree family.
 Imports Infragistics.Shared
 Imports Infragistics.Win.UltraWinScrollBar
 
