@@ -22,12 +22,8 @@ Namespace Infragistics.Win
         Protected Overrides Function PositionDropDownButton(ByVal oldElements As UIElementsCollection, ByVal rect As Rectangle) As Rectangle
             If Me.Editor Is Nothing OrElse Not Me.Editor.SupportsDropDown OrElse Not Me.IncludeEditElements Then Return rect
             Dim displayStyle As ButtonDisplayStyle = ButtonDisplayStyle.Always
-            Dim alignment As ButtonAlignment = ButtonAlignment.Right
             Dim dropDownEditor As EditorWithTextAndDropDownBase = TryCast(Me.Editor, EditorWithTextAndDropDownBase)
-            If dropDownEditor IsNot Nothing Then
-                If Not dropDownEditor.IncludeDropDownButton Then Return rect
-                alignment = dropDownEditor.ButtonAlignment
-            End If
+            If dropDownEditor IsNot Nothing AndAlso Not dropDownEditor.IncludeDropDownButton Then Return rect
             Dim editor As EditorWithCombo = TryCast(Me.Editor, EditorWithCombo)
             If editor IsNot Nothing Then displayStyle = editor.ButtonDisplayStyle
             If displayStyle = ButtonDisplayStyle.Never Then Return rect
@@ -35,7 +31,7 @@ Namespace Infragistics.Win
             Dim width As Integer = Math.Min(SystemInformation.VerticalScrollBarWidth, rect.Width)
             Dim button As ComboDropDownButtonUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(ComboDropDownButtonUIElement), True), ComboDropDownButtonUIElement)
             If button Is Nothing Then button = New ComboDropDownButtonUIElement(Me)
-            If alignment = ButtonAlignment.Left Then
+            If Me.ButtonAlignment = ButtonAlignment.Left Then
                 button.Rect = New Rectangle(rect.X, rect.Y, width, rect.Height)
                 rect = New Rectangle(rect.X + width, rect.Y, rect.Width - width, rect.Height)
             Else

@@ -111,7 +111,6 @@ Namespace DevExpress.XtraTreeList
 
     Partial Public Class TreeList
         Private _printingCell As ViewInfo.CellInfo
-        Private _viewInfo As ViewInfo.TreeListViewInfo
         Private _previewLineCount As Integer = 1
 
         ''' <summary>The cell being printed, while one is.</summary>
@@ -128,10 +127,10 @@ Namespace DevExpress.XtraTreeList
             Return (PrintOptions And flag) <> 0
         End Function
 
+        ''' <summary>The layout for the tree list's font and preview lines as they are now.</summary>
         Public ReadOnly Property ViewInfo() As ViewInfo.TreeListViewInfo
             Get
-                If _viewInfo Is Nothing Then _viewInfo = New ViewInfo.TreeListViewInfo(Me)
-                Return _viewInfo
+                Return New ViewInfo.TreeListViewInfo(Me)
             End Get
         End Property
 
@@ -162,12 +161,10 @@ Namespace DevExpress.XtraTreeList.ViewInfo
 
     ''' <summary>The tree list's layout: one text line and padding a row, as the tree list paints them.</summary>
     Public Class TreeListViewInfo
-        Private _treeList As TreeList
         Public ReadOnly RC As New RowsCalculation()
         Public ReadOnly SummaryFooterInfo As New SummaryFooterInfo()
 
         Public Sub New(ByVal treeList As TreeList)
-            _treeList = treeList
             Dim line As Integer = treeList.Font.Height
             RC.minRowHeight = line + 4
             RC.previewRowHeight = line * treeList.PreviewLineCount + 4
@@ -177,13 +174,13 @@ Namespace DevExpress.XtraTreeList.ViewInfo
 
         Public ReadOnly Property RowHeight() As Integer
             Get
-                Return _treeList.Font.Height + 4
+                Return RC.minRowHeight
             End Get
         End Property
 
         Public ReadOnly Property ColumnPanelHeight() As Integer
             Get
-                Return _treeList.Font.Height + 4
+                Return RC.minRowHeight
             End Get
         End Property
 
