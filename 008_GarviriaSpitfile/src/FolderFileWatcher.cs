@@ -57,6 +57,10 @@ namespace Garviria.Spitfile
         public FolderFileWatcher(string folderPath, string filter)
         {
             fFolderPath = folderPath;
+            // Under Mono the inotify watcher loses a file that arrives by a rename from a name outside
+            // the filter (the side files); Mono's managed watcher, chosen by this setting, sees it.
+            if (Type.GetType("Mono.Runtime") != null)
+                Environment.SetEnvironmentVariable("MONO_MANAGED_WATCHER", "1");
             fWatcher = new FileSystemWatcher(folderPath, filter);
             // Watches names, writes and creation times only, so attribute-only or size-only
             // changes raise no events.

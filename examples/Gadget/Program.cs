@@ -1,7 +1,9 @@
 // Does the part of the desktop gadget's script: opens the task store, lists today's tasks,
-// completes the first open one and shows the list again.
+// completes the first open one, shows the list again and deletes that task; with --watch it polls
+// the store's change queues, as the gadget does to refresh its list, and prints each change.
 using System;
 using System.Globalization;
+using System.Threading;
 using Garviria.Gadget;
 
 class Program
@@ -18,6 +20,20 @@ class Program
 	static void Main(string[] args)
 	{
 		ISyncDatabase tasks = new SyncDatabase();
+		if (args.Length > 0 && args[0] == "--watch")
+		{
+			for (DateTime end = DateTime.Now.AddSeconds(args.Length > 1 ? int.Parse(args[1]) : 60); DateTime.Now < end; Thread.Sleep(250))
+			{
+				ISyncItem task;
+				while ((task = tasks.GetNextCreated()) != null)
+					Console.WriteLine("Created: " + task.GetValue());
+				while ((task = tasks.GetNextUpdated()) != null)
+					Console.WriteLine("Updated: {0} {1}", task.GetValue(), task.GetProp("CompletionStatus"));
+				while ((task = tasks.GetNextDeleted()) != null)
+					Console.WriteLine("Deleted: " + task.GetValue());
+			}
+			return;
+		}
 		if (tasks.Count() == 0)
 		{
 			// An empty store gets a task due today, as the gadget's "new task" box would add.
@@ -35,13 +51,19 @@ class Program
 			ISyncItem task = tasks.GetItemByIndex(i);
 			if (task.GetProp("CompletionStatus") == "Completed")
 				continue;
+			// A second apart, as a user's clicks are: the store merges changes to one file that come
+			// within a quarter of a second, so a watching gadget would see only the last.
+			Thread.Sleep(1000);
 			task.SetProp("CompletionStatus", "Completed");
 			task.Complete();
 			tasks.SaveItem(task);
 			Console.WriteLine("Completed: " + task.GetValue());
+			Console.WriteLine("Today's tasks:");
+			Show(tasks);
+			Thread.Sleep(1000);
+			tasks.DeleteItem(task.Id);
+			Console.WriteLine("Deleted: " + task.GetValue());
 			break;
 		}
-		Console.WriteLine("Today's tasks:");
-		Show(tasks);
 	}
 }

@@ -11,9 +11,6 @@ static class Isolation
 	{
 		Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", Path.Combine(Work, "registry"));
 		Environment.SetEnvironmentVariable("XDG_CONFIG_HOME", Path.Combine(Work, "config"));
-		// Mono's inotify watcher drops a file that arrives by a rename from a name outside the filter
-		// (Spitfile's side files); its polling watcher sees the file itself.
-		Environment.SetEnvironmentVariable("MONO_MANAGED_WATCHER", "1");
 		Environment.SetEnvironmentVariable("PRINTER_STUB_DIR", Path.Combine(Work, "stub"));
 		string root = AppDomain.CurrentDomain.BaseDirectory;
 		while (!File.Exists(Path.Combine(root, "Garviria.sln")))

@@ -4,7 +4,6 @@ using System.Drawing;
 using System.Globalization;
 using System.IO;
 using System.Reflection;
-using System.Threading;
 using Garviria.Gadget;
 using Garviria.Spitfile;
 using Xunit;
@@ -26,11 +25,6 @@ public class StoreTests
 		return new Hashtable { { "Note", note } };
 	}
 
-	static void WaitFor(ManualResetEvent signal)
-	{
-		Assert.True(signal.WaitOne(15000), "no change event");
-	}
-
 	[Fact]
 	public void OutpatientResourcesHoldEveryImage()
 	{
@@ -49,25 +43,33 @@ public class StoreTests
 		using (var writer = new Database(id))
 		using (var reader = new Database(id))
 		{
-			// A new file arrives by a rename from its side file, which the watcher may report as an
-			// update of that name rather than a creation: either brings the record in.
-			var created = new ManualResetEvent(false);
-			DatabaseFileChangedEventArgs seen = null;
-			reader.Created += (s, e) => { seen = e; created.Set(); };
-			reader.Updated += (s, e) => { seen = e; created.Set(); };
+			var seen = new System.Collections.Concurrent.BlockingCollection<string>();
+			reader.Created += (s, e) => seen.Add("Created " + e.Filename + " " + e.InternalChange);
+			reader.Updated += (s, e) => seen.Add("Updated " + e.Filename + " " + e.InternalChange);
+			reader.Deleted += (s, e) => seen.Add("Deleted " + e.Filename + " " + e.InternalChange);
+			string next;
 
+			// A new file arrives by a rename from its side file.
 			writer["Shopping.xml"] = Record("Shopping", "food", "weekly");
-			WaitFor(created);
-			Assert.False(seen.InternalChange);
-
+			Assert.True(seen.TryTake(out next, 15000));
+			Assert.Equal("Created Shopping.xml False", next);
 			var note = (IDictionary)reader["shopping.xml"]["Note"];
 			Assert.Equal("Shopping", note["Name"]);
 			Assert.Equal(new object[] { "food", "weekly" }, ((ArrayList)note["Tag"]).ToArray());
 			Assert.Equal("Oslo", ((IDictionary)note["Place"])["City"]);
 			Assert.Equal("note", ((IDictionary)note["attributes"])["Kind"]);
 
-			// A delete leaves a tombstone that a store opened later skips.
+			writer["Shopping.xml"] = Record("Groceries", "food", "weekly");
+			Assert.True(seen.TryTake(out next, 15000));
+			Assert.Equal("Updated Shopping.xml False", next);
+			Assert.Equal("Groceries", ((IDictionary)reader["shopping.xml"]["Note"])["Name"]);
+
+			// A delete leaves a tombstone, which another store takes as the delete and a store
+			// opened later skips.
 			writer["Shopping.xml"] = null;
+			Assert.True(seen.TryTake(out next, 15000));
+			Assert.Equal("Deleted Shopping.xml False", next);
+			Assert.Empty(reader.Files);
 		}
 		using (var later = new Database(id))
 			Assert.Empty(later.Files);
