@@ -290,7 +290,10 @@ namespace PrinterFixer
                     // IsValid checks the name against printers Windows knows; an unknown name
                     // makes it false rather than throwing.
                     PrintDocument pd = new PrintDocument();
-                    pd.PrinterSettings.PrinterName = printerKey;
+                    // Mono's printing throws for a name that no print queue holds, after keeping the
+                    // name, so IsValid then reads false as on Windows.
+                    try { pd.PrinterSettings.PrinterName = printerKey; }
+                    catch ( NullReferenceException ) { }
                     if ( pd.PrinterSettings.IsValid )
                         logText += "Windows reports that the printer is valid: \"" + printerKey + "\"" + Environment.NewLine;
                     else
@@ -466,7 +469,8 @@ namespace PrinterFixer
                 PrintDocument pd = new PrintDocument();
                 // Validity is checked against the app name while the install below uses
                 // printerKey, so for PlanPlus these two names differ.
-                pd.PrinterSettings.PrinterName = app;
+                try { pd.PrinterSettings.PrinterName = app; }
+                catch ( NullReferenceException ) { }
                 if ( !pd.PrinterSettings.IsValid )
                 {
 
@@ -613,9 +617,9 @@ namespace PrinterFixer
                         bool exists = false;
                         foreach ( String iPrinter in PrinterSettings.InstalledPrinters )
                         {
-                            // The comparison is exact and case-sensitive, so a key differing only
-                            // in case from an installed printer name is deleted.
-                            if ( iPrinter == rrPrinter )
+                            // Registry key names are case-insensitive (Mono's come back in lower
+                            // case), so the comparison ignores case.
+                            if ( String.Compare(iPrinter, rrPrinter, true) == 0 )
                             {
                                 exists = true;
                                 break;
@@ -647,7 +651,7 @@ namespace PrinterFixer
                     bool exists = false;
                     foreach ( String iPrinter in PrinterSettings.InstalledPrinters )
                     {
-                        if ( iPrinter == rrPrinter )
+                        if ( String.Compare(iPrinter, rrPrinter, true) == 0 )
                         {
                             exists = true;
                             break;
