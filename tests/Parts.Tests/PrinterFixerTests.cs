@@ -28,7 +28,13 @@ public class PrinterFixerTests
 	public void DiagnoseFixCopyAndExit()
 	{
 		using (var apps = Registry.LocalMachine.CreateSubKey(@"SOFTWARE\Garviria Labs\GoBinder\Applications"))
+		{
 			apps.SetValue("GoBinder 2006", "");
+			apps.SetValue("Backpack", "");
+		}
+		// GoBinder's printer is installed, Backpack's is missing.
+		Directory.CreateDirectory(Path.Combine(Work, "stub"));
+		File.WriteAllText(Path.Combine(Work, "stub", "printers"), "Garviria GoBinder\n");
 		using (var printer = Registry.LocalMachine.CreateSubKey(@"SYSTEM\CurrentControlSet\Control\Print\Printers\Garviria GoBinder"))
 		{
 			printer.SetValue("Attributes", 0x240);
@@ -47,20 +53,26 @@ public class PrinterFixerTests
 		Assert.Contains("The Garviria Capture Port does NOT exist.", log.Text);
 		Assert.Equal("Error", Get<Label>(form, "labelPrintDriverKey").Text);
 		Assert.Equal("Warning", Get<Label>(form, "labelKeepPrintedDocuments").Text);
+		Assert.Contains("Windows reports that the printer is valid: \"Garviria GoBinder\"", log.Text);
+		Assert.Contains("Windows reports the printer is INVALID: \"Blackboard Backpack\"", log.Text);
+		Assert.Equal("Error", Get<Label>(form, "labelPrinterValid").Text);
 		Assert.True(Get<Button>(form, "buttonFix").Enabled);
 
-		// Mono's printing layer throws for any printer that is not a CUPS queue (and a CUPS queue
-		// can't have a space in its name), so the printer install step is left out of the fix here.
-		form.GetType().GetField("fValidPrinter").SetValue(form, true);
 		Click(form, "buttonFix_Click");
+		Assert.Contains("Re-installed the Blackboard Backpack Printer.", log.Text);
 		Assert.Contains("Set the registry value for the Garviria Capture Port", log.Text);
 		Assert.Contains("Set the registry value for Garviria GoBinder \"Printer Driver\".", log.Text);
 		Assert.Equal("Fixed", Get<Label>(form, "labelCapturePort").Text);
 		Assert.False(Get<Button>(form, "buttonFix").Enabled);
 		using (var ports = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Windows NT\CurrentVersion\Ports"))
 			Assert.NotNull(ports.GetValue("Garviria Capture Port"));
-		// The net.exe stand-in restarted the spooler.
+		// The net.exe stand-in restarted the spooler; the clean-up kept the installed printer's key.
 		Assert.Equal("running", File.ReadAllText(Path.Combine(Work, "stub", "spooler")).Trim());
+		Assert.NotNull(Registry.LocalMachine.OpenSubKey(@"SYSTEM\CurrentControlSet\Control\Print\Printers\Garviria GoBinder"));
+
+		Click(form, "buttonDiagnose_Click");
+		Assert.Contains("Windows reports that the printer is valid: \"Blackboard Backpack\"", log.Text);
+		Assert.Equal("OK", Get<Label>(form, "labelPrinterValid").Text);
 
 		Click(form, "buttonCopyLog_Click");
 		Assert.Equal(log.Text, Clipboard.GetText());
