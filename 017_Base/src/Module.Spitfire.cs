@@ -522,7 +522,8 @@ internal static partial class Module
 	{
 		if (pType == typeof(DBNull) || pvtValue.m_pValue == null)
 			return DBNull.Value;
-		if (pType.IsInstanceOfType(pvtValue.m_pValue))
+		// The engine keeps a date (type 7) as a DateTime, which is not converted to a double.
+		if (pType.IsInstanceOfType(pvtValue.m_pValue) || pvtValue.m_pValue is DateTime)
 			return pvtValue.m_pValue;
 		return Convert.ChangeType(pvtValue.m_pValue, pType, System.Globalization.CultureInfo.InvariantCulture);
 	}

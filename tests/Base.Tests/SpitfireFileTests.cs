@@ -153,6 +153,33 @@ public class SpitfireFileTests : IDisposable
 		Assert.Empty(db.Query("SELECT * WHERE BaseTests.Title = ?", "Oat milk"));
 	}
 
+	// A date stored where its field is registered is read, as it is, where it is not: another
+	// application domain stands for the process that stored it.
+	[Fact]
+	public void ADateStoredUnderAFieldUnknownHereIsQueried()
+	{
+		string path = Path.Combine(fFolder, "dates.spf");
+		AppDomain writer = AppDomain.CreateDomain("writer", null, AppDomain.CurrentDomain.SetupInformation);
+		writer.SetData("path", path);
+		writer.DoCallBack(StoreDate);
+		AppDomain.Unload(writer);
+
+		Database db = OpenFile(path, false).OpenDatabase("User", null);
+		Row row = (Row)Assert.Single(db.Query("SELECT * WHERE BaseTests.Title = ?", "Dentist"));
+		FieldId start = FieldId.FromName("BaseTests.Start");
+		Assert.Equal(new DateTime(2005, 3, 3, 14, 0, 0), start.FieldType.GetMethod("GetValue").Invoke(row[start], null));
+	}
+
+	static void StoreDate()
+	{
+		SpitfireFile file = new SpitfireFile();
+		file.Create((string)AppDomain.CurrentDomain.GetData("path"));
+		Item item = Note("Dentist", null);
+		item.Row[FieldId.Register(NoteType, "BaseTests.Start", typeof(DateTime))] = new DateTime(2005, 3, 3, 14, 0, 0);
+		file.OpenDatabase("User", null).SaveItem(item);
+		file.Close();
+	}
+
 	[Fact]
 	public void DeletedItemsGoToTheTrashWhilePurgedOnesAreGoneAndTransferredOnesCopied()
 	{

@@ -73,7 +73,21 @@ internal class CPageMgr
 		try
 		{
 			// No sharing: a second open of the same file, here or in another program, fails.
-			return new FileStream(pFilename, mode, bReadOnly ? FileAccess.Read : FileAccess.ReadWrite, FileShare.None);
+			FileStream pFile = new FileStream(pFilename, mode, bReadOnly ? FileAccess.Read : FileAccess.ReadWrite, FileShare.None);
+			// Mono keeps to FileShare.None only inside one process: a lock on the file keeps other programs out.
+			if (!bReadOnly)
+			{
+				try
+				{
+					pFile.Lock(0, Int64.MaxValue);
+				}
+				catch
+				{
+					pFile.Close();
+					throw;
+				}
+			}
+			return pFile;
 		}
 		catch (DirectoryNotFoundException)
 		{
