@@ -618,6 +618,8 @@ namespace Garviria.Data
 
 		private static SqlNode Field(string name)
 		{
+			// Item's fields (DottedType...) register when its class first loads.
+			System.Runtime.CompilerServices.RuntimeHelpers.RunClassConstructor(typeof(Item).TypeHandle);
 			FieldId id = FieldId.FromName(name);
 			if (id == null)
 				throw new SqlSyntaxException(String.Format("No field is named {0}.", name));
