@@ -99,26 +99,36 @@ namespace Upgrade.Tests
 			}
 		}
 
-		// Job 3: the password prompt accepts the folder's password and refuses another.
+		// Job 3: the password prompt, shown while the changes are reported, asks again after a wrong
+		// password and opens the protected folder with the right one.
 		[Fact]
-		public void PasswordPromptRefusesAWrongPassword()
+		public void PasswordPromptAsksAgainAfterAWrongPassword()
 		{
-			using (EnterPassword prompt = new EnterPassword())
+			SyncSettings settings = new SyncSettings();
+			settings.Write(null, ConfigurationControl.SettingPath, Paths.Sample);
+			settings.Write(null, ConfigurationControl.SettingNotes, true);
+			string[] typed = { "guess", "secret" };
+			int tries = 0;
+			Timer timer = new Timer();
+			timer.Interval = 50;
+			timer.Tick += delegate
 			{
-				prompt.set_PasswordHash(3936019390u); // the hash of "secret", as the sample stores it
-				prompt.Show();
-				TextBox password = Paths.Find<TextBox>(prompt);
-				Button ok = (Button)Paths.Find(prompt, "OK");
+				foreach (Form prompt in Application.OpenForms)
+				{
+					if (prompt.Text == "Enter Password" && prompt.Visible && Paths.Find<TextBox>(prompt).Text == "" && tries < typed.Length)
+					{
+						Paths.Find<TextBox>(prompt).Text = typed[tries++];
+						((Button)Paths.Find(prompt, "OK")).PerformClick();
+						return;
+					}
+				}
+			};
+			timer.Start();
+			ArrayList items = new TestImportSession(settings).Run(new SpPlanPlusImport());
+			timer.Dispose();
 
-				password.Text = "guess";
-				ok.PerformClick();
-				Assert.Equal(DialogResult.None, prompt.DialogResult);
-				Assert.Equal("", password.Text);
-
-				password.Text = "secret";
-				ok.PerformClick();
-				Assert.Equal(DialogResult.OK, prompt.DialogResult);
-			}
+			Assert.Equal(2, tries);
+			Assert.NotNull(Find(items, "Item.Note", "Diary"));
 		}
 
 		// Job 4: the import session reads every object of the chosen kinds from the older database

@@ -5,8 +5,9 @@ using System.Windows.Forms;
 namespace Upgrade
 {
 	/// <summary>
-	/// Modal password prompt. OK and Cancel carry DialogResult values and act as accept and cancel
-	/// buttons, so Enter returns OK (once the password is right) and Escape returns Cancel.
+	/// Modal password prompt. OK and Cancel act as accept and cancel buttons, so Enter returns OK
+	/// (once the password is right: Mono closes a modal form as soon as a button sets its
+	/// DialogResult) and Escape returns Cancel.
 	/// </summary>
 	public class EnterPassword : System.Windows.Forms.Form
 	{
@@ -39,11 +40,12 @@ namespace Upgrade
 		{
 			if (HashPassword(fPassword.Text) != m_ulPasswordHash)
 			{
-				this.DialogResult = System.Windows.Forms.DialogResult.None;
 				this.fInstructions.Text = "The password is incorrect. Enter your password to continue:";
 				fPassword.Text = "";
 				fPassword.Focus();
 			}
+			else
+				this.DialogResult = System.Windows.Forms.DialogResult.OK;
 		}
 
 		/// <summary>
@@ -112,7 +114,6 @@ namespace Upgrade
 			// fOK
 			// 
 			this.fOK.Anchor = (System.Windows.Forms.AnchorStyles.Bottom | System.Windows.Forms.AnchorStyles.Right);
-			this.fOK.DialogResult = System.Windows.Forms.DialogResult.OK;
 			this.fOK.FlatStyle = System.Windows.Forms.FlatStyle.System;
 			this.fOK.Location = new System.Drawing.Point(152, 88);
 			this.fOK.Name = "fOK";
