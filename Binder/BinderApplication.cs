@@ -190,7 +190,17 @@ namespace Garviria.Binder
                 return;
             }
             if (database != null)
-                OpenDatabase(database);
+            {
+                // The error stays here, with the database open before: Spitfire's exceptions don't cross the channel.
+                try
+                {
+                    OpenDatabase(database);
+                }
+                catch (ApplicationException e)
+                {
+                    MessageBox.Show(fWindow, e.Message, ShortName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                }
+            }
             if (!faceless)
                 ShowWindow();
         }
@@ -280,6 +290,11 @@ namespace Garviria.Binder
                 foreach (BinderSyncJobConfiguration job in configuration.Jobs)
                     new ImportSession(fDatabase, job).Run();
                 fFile.Flush();
+            }
+            catch (Exception e) when (e is IOException || e is FormatException)
+            {
+                // The older database named is missing or of another kind.
+                MessageBox.Show(fWindow, e.Message, ShortName, MessageBoxButtons.OK, MessageBoxIcon.Error);
             }
             finally
             {

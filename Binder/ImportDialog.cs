@@ -23,10 +23,12 @@ namespace Garviria.Binder
             buttons.Height = ok.Height + 12;
             buttons.Controls.Add(cancel);
             buttons.Controls.Add(ok);
+            // Its own size, before docking and adding it change that.
+            Size size = configuration.Size;
             configuration.Dock = DockStyle.Fill;
             Controls.Add(configuration);
             Controls.Add(buttons);
-            ClientSize = new Size(configuration.Width, configuration.Height + buttons.Height);
+            ClientSize = new Size(size.Width, size.Height + buttons.Height);
             AcceptButton = ok;
             CancelButton = cancel;
             FormBorderStyle = FormBorderStyle.FixedDialog;

@@ -1,5 +1,7 @@
 using System;
 using System.Collections;
+using System.Security.Cryptography;
+using System.Text;
 using Garviria.Binder.UI;
 using Garviria.Data;
 using Garviria.Sync;
@@ -48,7 +50,10 @@ namespace Garviria.Binder
             ItemId itemId = (ItemId)fItemIds[databaseItemId];
             if (itemId == null)
             {
-                itemId = ItemId.NewItemId();
+                // Matching: the provider's id gives one global id at every import, so the item an
+                // earlier import made from it is updated.
+                using (MD5 md5 = MD5.Create())
+                    itemId = fJob.JobControl.Matching ? fDatabase.GetItemId(new Guid(md5.ComputeHash(Encoding.UTF8.GetBytes(fJob.ProviderType.FullName + "|" + databaseItemId)))) : ItemId.NewItemId();
                 fItemIds[databaseItemId] = itemId;
             }
             return itemId;

@@ -1,5 +1,6 @@
 using System;
 using System.IO;
+using System.Windows.Forms;
 using Garviria.PlugIn;
 
 namespace Garviria.Binder
@@ -43,7 +44,16 @@ namespace Garviria.Binder
             }
 
             BinderApplication application = new BinderApplication(faceless);
-            application.Start(database);
+            try
+            {
+                application.Start(database);
+            }
+            catch (ApplicationException e)
+            {
+                // The Spitfire file's own errors: not found, wrong format, version, already open.
+                MessageBox.Show(e.Message, BinderApplication.ShortName, MessageBoxButtons.OK, MessageBoxIcon.Error);
+                return 1;
+            }
             IpcServiceManager.RegisterService(CommandLineIpc.Value, new BinderCommandLine(application));
             IpcServiceManager.RegisterService(PalmIpc.Value, new GoBinder(application));
             application.Run();

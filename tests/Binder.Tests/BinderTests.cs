@@ -121,6 +121,29 @@ public class BinderTests
 		}
 	}
 
+	// A second program opening the database the binder holds is refused.
+	[Fact]
+	public void ADatabaseTheBinderHoldsCannotBeOpenedByAnotherProgram()
+	{
+		string database = Path.Combine(fFolder, "Held.gbd");
+		// (a folder of its own: the binder killed leaves its socket behind)
+		string temporary = Directory.CreateDirectory(Path.Combine(Isolation.Work, "held")).FullName;
+		using (Process running = StartBinder(temporary, "/noui \"" + database + "\""))
+		{
+			try
+			{
+				string served = Path.Combine(temporary, IpcServiceManager.PortName(CommandLineIpc.Value));
+				for (int i = 0; i < 300 && !File.Exists(served); i++)
+					Thread.Sleep(100);
+				Assert.Throws<Garviria.Base.SpitfireFile.FileAlreadyOpenException>(() => new Garviria.Base.SpitfireFile().Open(database));
+			}
+			finally
+			{
+				running.Kill();
+			}
+		}
+	}
+
 	// Job 3: the upgrade plug-in in the folder is initialised and, with an older database
 	// registered, asks once the database is open and the window idle; Yes sends ShowImportCommand,
 	// which shows its provider's configuration control, and OK imports into the open database.
@@ -170,6 +193,46 @@ public class BinderTests
 		Assert.False(UserSettings.ReadBool("Upgrade", "RunWizard", true));
 		Assert.IsType<Upgrade.ConfigurationControl>(shown);
 		Assert.Contains("Item.Action.Task", added);
+	}
+
+	// A second import of the same older database updates the items the first one made.
+	[Fact]
+	public void ASecondImportUpdatesTheItemsOfTheFirst()
+	{
+		using (RegistryKey key = Registry.CurrentUser.CreateSubKey(@"Software\Garviria\GoBinder"))
+			key.SetValue("Filename", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Sample.pln"));
+		BinderApplication binder = new BinderApplication(true);
+		binder.Start(Path.Combine(fFolder, "Twice.gbd"));
+		// (a quit that an earlier test's binder left is taken here, not by the dialog's loop)
+		Application.DoEvents();
+		int[] counts = new int[2];
+		for (int i = 0; i < 2; i++)
+		{
+			System.Windows.Forms.Timer timer = new System.Windows.Forms.Timer();
+			timer.Interval = 50;
+			timer.Tick += delegate
+			{
+				foreach (Form form in Application.OpenForms)
+				{
+					if (form is ImportDialog && form.Visible)
+					{
+						timer.Stop();
+						((Button)Find(form, "Clear All")).PerformClick();
+						((CheckBox)Find(form, "Appointments")).Checked = true;
+						((CheckBox)Find(form, "Tasks")).Checked = true;
+						((Button)Find(form, "OK")).PerformClick();
+						return;
+					}
+				}
+			};
+			timer.Start();
+			binder.ExecuteCommand(new Garviria.Binder.UI.ShowImportCommand(Upgrade.SpPlanPlusImport.GetImportDisplayName()));
+			timer.Dispose();
+			counts[i] = binder.Database.Query("SELECT *").Count;
+		}
+		binder.Disconnected();
+		// the appointment and the task, once each
+		Assert.Equal(new int[] { 2, 2 }, counts);
 	}
 
 	static Control Find(Control parent, string text)
