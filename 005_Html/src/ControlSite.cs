@@ -72,6 +72,9 @@ internal static partial class Module
 		HostedBrowser browser = new HostedBrowser(control, null);
 		browser.Dock = DockStyle.Fill;
 		control.Controls.Add(browser);
+		// Mono's text box takes back its one-line height when its window is made: the control lays
+		// it out again once it is shown.
+		browser.VisibleChanged += delegate { control.PerformLayout(); };
 
 		CControlSite* site = (CControlSite*) Marshal.AllocHGlobal(sizeof(CControlSite)).ToPointer();
 		site->browser = browser.Pointer;

@@ -21,7 +21,7 @@ static class Program
 	static void Main(string[] args)
 	{
 		Form form = new Form();
-		form.Size = new Size(800, 600);
+		form.Size = new Size(960, 600);
 		WebBrowser browser = new WebBrowser();
 		browser.Dock = DockStyle.Fill;
 		ToolStrip tools = new ToolStrip();
@@ -37,9 +37,12 @@ static class Program
 		Button(tools, "Home", delegate { browser.GoHome(); });
 		ToolStripTextBox address = new ToolStripTextBox();
 		address.Size = new Size(300, 25);
+		// Under Mono a tool-strip text box is as wide as its text box's text: give both boxes their width.
+		address.TextBox.MinimumSize = address.TextBox.MaximumSize = new Size(300, 0);
 		address.KeyDown += delegate(object sender, KeyEventArgs e) { if (e.KeyCode == Keys.Enter) browser.Navigate(address.Text); };
 		tools.Items.Add(address);
 		ToolStripTextBox find = new ToolStripTextBox();
+		find.TextBox.MinimumSize = find.TextBox.MaximumSize = new Size(100, 0);
 		tools.Items.Add(find);
 		Button(tools, "Find", delegate
 		{

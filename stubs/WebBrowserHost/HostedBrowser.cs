@@ -131,6 +131,7 @@ namespace WebBrowserHost
 			if (source != null)
 			{
 				document = new HostedDocument(document.Url, source, this);
+				Select(0, 0);
 				Text = document.Text;
 				if (parent == null)
 				{
@@ -445,6 +446,9 @@ namespace WebBrowserHost
 		private void SetDocument(string url, string source)
 		{
 			document = new HostedDocument(url, source, this);
+			// Mono's text box throws when its text is replaced while a selection spans lines and
+			// the view is scrolled: the selection goes first.
+			Select(0, 0);
 			Text = document.Text;
 			DisposeFrames();
 			foreach (string frameUrl in document.FrameUrls)
