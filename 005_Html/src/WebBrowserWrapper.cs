@@ -24,14 +24,17 @@ partial class WebBrowserWrapper : IWebBrowser
 
     public virtual void Navigate(string url, BrowserNavigateConstants flags, string targetFrameName, byte[] postData, string headers)
     {
+        Browser.Navigate2(url, flags, targetFrameName, postData, headers);
     }
 
     public virtual void Navigate(string url, BrowserNavigateConstants flags, string targetFrameName, byte[] postData)
     {
+        Navigate(url, flags, targetFrameName, postData, null);
     }
 
     public virtual void Navigate(string url, BrowserNavigateConstants flags, string targetFrameName)
     {
+        Navigate(url, flags, targetFrameName, (byte[]) null);
     }
 
     /// <summary>
@@ -73,7 +76,8 @@ partial class WebBrowserWrapper : IWebBrowser
 
     public virtual string GetSource()
     {
-        return null;
+        WebBrowserHost.HostedDocument document = Browser.Document;
+        return (document != null) ? document.Source : null;
     }
 
     /// <summary>

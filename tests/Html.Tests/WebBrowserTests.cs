@@ -114,6 +114,20 @@ public class WebBrowserTests : IDisposable
 	}
 
 	[Fact]
+	public void FrameNavigatesAndGivesItsSource()
+	{
+		Load(Page("framed.html", "<html><body>Outer<iframe src=\"first.html\"></iframe></body></html>"));
+		IWebBrowser frame = browser.Frames[0];
+		Assert.Contains("First page", frame.GetSource());
+
+		events.Clear();
+		frame.Navigate(second);
+		WaitFor("Complete second.html");
+		Assert.Equal(File.ReadAllText(Path.Combine(folder, "second.html")), frame.GetSource());
+		Assert.Contains("Outer", browser.GetSource());
+	}
+
+	[Fact]
 	public void SelectAllMakesCopyEnabled()
 	{
 		Load(first);
