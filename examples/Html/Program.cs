@@ -5,7 +5,8 @@ using Garviria.Html;
 using WebBrowser = Garviria.Html.WebBrowser;
 
 // A caller of Garviria.Html: a window with the browser control, an address box, and buttons to go
-// back and forward, reload, stop, go home, find text, save, print and capture the page as EMF.
+// back and forward, reload, stop, go home, find text, save, print and capture the page as EMF, and
+// to send the page's first frame to the address and show that frame's source.
 // Run: HtmlExample [address]
 static class Program
 {
@@ -21,7 +22,7 @@ static class Program
 	static void Main(string[] args)
 	{
 		Form form = new Form();
-		form.Size = new Size(960, 600);
+		form.Size = new Size(1100, 600);
 		WebBrowser browser = new WebBrowser();
 		browser.Dock = DockStyle.Fill;
 		ToolStrip tools = new ToolStrip();
@@ -51,6 +52,12 @@ static class Program
 		});
 		Button(tools, "Save As", delegate { browser.Execute(Command.SaveAs, ExecuteOption.PromptUser); });
 		Button(tools, "Print", delegate { browser.Execute(Command.Print, ExecuteOption.PromptUser); });
+		Button(tools, "Frame", delegate { if (browser.Frames.Count > 0) browser.Frames[0].Navigate(address.Text); });
+		Button(tools, "Frame Source", delegate
+		{
+			if (browser.Frames.Count > 0)
+				MessageBox.Show(form, browser.Frames[0].GetSource(), "Source of the first frame");
+		});
 		Button(tools, "EMF", delegate
 		{
 			using (SaveFileDialog dialog = new SaveFileDialog())
