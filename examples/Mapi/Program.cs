@@ -23,7 +23,17 @@ namespace Garviria.Examples.Mapi
 					Console.WriteLine("Profile: {0}{1}", row[MapiFields.Field_PR_DISPLAY_NAME], true.Equals(row[MapiFields.Field_PR_DEFAULT_PROFILE]) ? " (default)" : "");
 			}
 
-			using (MapiSession session = MapiSession.MapiLogonEx(profileName, null, LogonFlags.Default))
+			MapiSession session;
+			try
+			{
+				session = MapiSession.MapiLogonEx(profileName, null, LogonFlags.Default);
+			}
+			catch (MapiException e)
+			{
+				Console.Error.WriteLine(e.Message);
+				return 1;
+			}
+			using (session)
 			{
 				using (MapiTable stores = session.GetMsgStoresTable())
 				{
