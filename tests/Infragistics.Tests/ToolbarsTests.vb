@@ -30,6 +30,87 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        ''' <summary>Clicks the middle of an element, through its control's mouse handlers.</summary>
+        Private Shared Sub ClickElement(ByVal element As UIElement)
+            Dim x As Integer = element.Rect.X + element.Rect.Width \ 2
+            Dim y As Integer = element.Rect.Y + element.Rect.Height \ 2
+            MiscControlsTests.SendMouse(element.Control, "OnMouseDown", x, y)
+            MiscControlsTests.SendMouse(element.Control, "OnMouseUp", x, y)
+        End Sub
+
+        ''' <summary>A member the suite keeps Friend.</summary>
+        Private Shared Function GetFriend(ByVal target As Object, ByVal name As String) As Object
+            Return target.GetType().GetProperty(name, Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public).GetValue(target, Nothing)
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_ClickingFile_ShowsItsMenuOnTheScreen_AndOpenClicks()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim file As PopupMenuTool = DirectCast(manager.Toolbars("MainMenu").Tools("File"), PopupMenuTool)
+                ClickElement(manager.Toolbars("MainMenu").UIElement.GetDescendant(GetType(PopupToolUIElement)))
+                Application.DoEvents()
+                Assert.True(file.IsOpen)
+
+                ' The menu is a window of its own over the form: the screen there shows what it draws.
+                Dim popup As Control = DirectCast(GetFriend(GetFriend(file, "MenuAgent"), "PopupControl"), Control)
+                Assert.True(popup.IsHandleCreated)
+                Dim bounds As Rectangle = popup.Bounds
+                Using drawn As New Bitmap(bounds.Width, bounds.Height), shown As New Bitmap(bounds.Width, bounds.Height)
+                    popup.DrawToBitmap(drawn, New Rectangle(Point.Empty, bounds.Size))
+                    Using g As Graphics = Graphics.FromImage(shown)
+                        g.CopyFromScreen(bounds.Location, Point.Empty, bounds.Size)
+                    End Using
+                    Dim same As Integer = 0
+                    For x As Integer = 0 To bounds.Width - 1 Step 3
+                        For y As Integer = 0 To bounds.Height - 1 Step 3
+                            If drawn.GetPixel(x, y) = shown.GetPixel(x, y) Then same += 1
+                        Next
+                    Next
+                    Assert.True(same > 0.9 * ((bounds.Width + 2) \ 3) * ((bounds.Height + 2) \ 3), "the menu is not on the screen")
+                End Using
+
+                ' Its second item is Open.
+                Dim area As UIElement = DirectCast(GetFriend(popup, "UIElement"), UIElement).GetDescendant(GetType(PopupMenuItemAreaUIElement))
+                ClickElement(area.ChildElements(1))
+                Application.DoEvents()
+                Assert.Equal("Clicked: Open", form.Controls("status").Text)
+                Assert.False(file.IsOpen)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_StandardToolbar_ShowsAllEightTools_ButtonsWithoutImagesByTheirCaptions()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim standard As UltraToolbar = manager.Toolbars("Standard")
+                Dim shown As New List(Of String)()
+                For Each element As UIElement In standard.UIElement.ChildElements
+                    Dim tool As ToolBase = TryCast(element.PrimaryContext, ToolBase)
+                    If tool IsNot Nothing AndAlso element.Rect.Right <= standard.UIElement.Rect.Right Then shown.Add(tool.Key)
+                Next
+                Assert.Equal(New String() {"New", "Bold", "AlignLeft", "AlignRight", "Zoom", "Find", "Font", "Label"}, shown.ToArray())
+
+                Dim newButton As ButtonToolUIElement = DirectCast(standard.UIElement.GetDescendant(GetType(ButtonToolUIElement)), ButtonToolUIElement)
+                Assert.Equal("&New", newButton.Text)
+                Assert.Null(newButton.Image)
+
+                ' A tool whose image resolves shows it instead of its caption.
+                Dim images As New ImageList()
+                images.Images.Add(New Bitmap(16, 16))
+                manager.ImageListSmall = images
+                standard.Tools("New").SharedProps.AppearancesSmall.AppearanceOnToolbar.Image = 0
+                standard.UIElement.DirtyChildElements()
+                newButton = DirectCast(standard.UIElement.GetDescendant(GetType(ButtonToolUIElement)), ButtonToolUIElement)
+                Assert.NotNull(newButton.Image)
+                Assert.Equal(String.Empty, newButton.Text)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub ToolInstances_ShareTheRootToolsSettings()
             Using form As New Form()

@@ -545,13 +545,10 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me._tool = tool
             Me.PrimaryContext = tool
             Me.Text = If(tool.InstanceDisplaysText, tool.CaptionResolved, String.Empty)
+            Me.HotkeyPrefix = System.Drawing.Text.HotkeyPrefix.Show
             Me.Vertical = tool.IsVertical
             If tool.InstanceDisplaysImage Then
-                Dim appearance As New AppearanceData()
-                Dim flags As AppearancePropFlags = AppearancePropFlags.Image
-                tool.ResolveAppearance(appearance, flags, False, False)
-                Dim image As Image = appearance.GetImage(tool.ImageList)
-                Me.Image = If(image, tool.DefaultImage)
+                Me.Image = tool.GetResolvedImage()
                 Me.ScaledImageSize = tool.ImageSizeToolbarResolved
             Else
                 Me.Image = Nothing

@@ -506,9 +506,11 @@ Namespace Infragistics.Win.UltraWinToolbars
             Get
                 Dim cp As CreateParams = MyBase.CreateParams
                 Const WS_POPUP As Integer = &H80000000
+                Const WS_CHILD As Integer = &H40000000
                 Const WS_EX_TOOLWINDOW As Integer = &H80
                 Const WS_EX_TOPMOST As Integer = &H8
-                cp.Style = cp.Style Or WS_POPUP
+                ' A top-level window: without a parent a child window is never shown.
+                cp.Style = (cp.Style And Not WS_CHILD) Or WS_POPUP
                 cp.ExStyle = cp.ExStyle Or WS_EX_TOOLWINDOW Or WS_EX_TOPMOST
                 Return cp
             End Get
@@ -517,9 +519,10 @@ Namespace Infragistics.Win.UltraWinToolbars
         ''' <summary>Shows the control as a top-level popup at bounds (screen).</summary>
         Friend Sub ShowPopup(ByVal bounds As Rectangle, ByVal owner As Control)
             Me._owner = owner
-            Me.CreateControl()
             Me.Bounds = bounds
             Me.Visible = True
+            ' Made visible first: a hidden control makes no window.
+            Me.CreateControl()
             Me.GetControlUIElement().DirtyChildElements()
             Me.Invalidate()
         End Sub

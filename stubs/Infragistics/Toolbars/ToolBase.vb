@@ -584,7 +584,8 @@ Namespace Infragistics.Win.UltraWinToolbars
                         Return Not Me.OwnerIsMenuInternal
                     Case Else
                         If Me.OwnerIsMenuInternal Then Return Me.DefaultInstanceDisplaysImageOnMenus
-                        Return Me.DefaultInstanceDisplaysImageOnToolbars
+                        ' A tool without an image shows its caption instead.
+                        Return Me.DefaultInstanceDisplaysImageOnToolbars AndAlso Me.GetResolvedImage() IsNot Nothing
                 End Select
             End Get
         End Property
@@ -696,7 +697,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 If Not Me.ShouldSerializeWidthProperties Then Return Me.CalculateLogicalSizeOfToolInstance().Width
                 If Me._instanceProps IsNot Nothing AndAlso Me._instanceProps.ShouldSerializeWidth() Then Return Me._instanceProps.Width
                 If Me.SharedProps.ShouldSerializeWidth() Then Return Me.SharedProps.Width
-                Return Me.DefaultSize.Width
+                Return Me.CalculateLogicalSizeOfToolInstance().Width
             End Get
         End Property
 
@@ -910,6 +911,14 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         Protected Friend Overridable Function GetColorRemapTable(ByVal image As Object, ByVal isOnToolbar As Boolean) As System.Drawing.Imaging.ColorMap()
             Return Nothing
+        End Function
+
+        ''' <summary>The image the tool shows: its appearance's image, else its default image.</summary>
+        Friend Function GetResolvedImage() As Image
+            Dim appearance As New AppearanceData()
+            Dim flags As AppearancePropFlags = AppearancePropFlags.Image
+            Me.ResolveAppearance(appearance, flags, False, False)
+            Return If(appearance.GetImage(Me.ImageList), Me.DefaultImage)
         End Function
 
         Protected Friend Overridable ReadOnly Property DefaultImage() As System.Drawing.Image
