@@ -102,7 +102,10 @@ Namespace InfragisticsExample
             Place(form, masked, 290, 214, 160, 22)
             masked.Text = "5551234567"
 
-            status.Text = String.Format("Calculator: {0}; masked: {1}; combo: {2}; check: {3}", calculator.Text, masked.Text, combo.Text, check.Checked)
+            Dim showStatus As Action = Sub() status.Text = String.Format("Calculator: {0}; masked: {1}; combo: {2}; check: {3}", calculator.Text, masked.Text, combo.Text, check.Checked)
+            showStatus()
+            ' What is typed into the masked edit shows in the status line (its Text).
+            AddHandler masked.TextChanged, Sub(sender As Object, e As EventArgs) showStatus()
             Return form
         End Function
 

@@ -212,6 +212,63 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_CalculatorDropDown_OpensAtItsSizeWithItsButtons_AndOKPutsTheResultInTheEditor()
+            Using form As Form = InfragisticsExample.EditorsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dropDown As UltraCalculatorDropDown = DirectCast(form.Controls("CalculatorDropDown"), UltraCalculatorDropDown)
+                dropDown.Focus()
+                Application.DoEvents()
+                ' The drop-down button sits at the right end of the control.
+                MiscControlsTests.SendMouse(dropDown, "OnMouseDown", dropDown.Width - 6, dropDown.Height \ 2)
+                MiscControlsTests.SendMouse(dropDown, "OnMouseUp", dropDown.Width - 6, dropDown.Height \ 2)
+                Application.DoEvents()
+                Assert.True(dropDown.IsDroppedDown)
+
+                Dim host As CalcDropDownHost = Application.OpenForms.OfType(Of Form)().SelectMany(Function(f) f.Controls.OfType(Of CalcDropDownHost)()).Single()
+                Assert.Equal(New Size(264, 250), dropDown.DropDownSize)
+                Assert.Equal(dropDown.DropDownSize, host.Size)
+                Dim buttons As List(Of CalcDropDownHostButtonUIElement) = DirectCast(host.GetType().GetProperty("ControlUIElement", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(host, Nothing), UIElement).ChildElements.OfType(Of CalcDropDownHostButtonUIElement)().ToList()
+                Assert.Equal(New String() {"OK", "Cancel"}, buttons.Select(Function(b) b.Text).ToArray())
+                Assert.True(host.ClientRectangle.Contains(buttons(1).Rect))
+
+                For Each key As String In New String() {"1", "2", "+", "3", "="}
+                    dropDown.PushButton(key)
+                Next
+                Dim ok As Rectangle = buttons(0).Rect
+                MiscControlsTests.SendMouse(host, "OnMouseDown", ok.X + ok.Width \ 2, ok.Y + ok.Height \ 2)
+                MiscControlsTests.SendMouse(host, "OnMouseUp", ok.X + ok.Width \ 2, ok.Y + ok.Height \ 2)
+                Application.DoEvents()
+                Assert.False(dropDown.IsDroppedDown)
+                Assert.Equal(15D, Convert.ToDecimal(dropDown.Value))
+                Assert.Equal("15", dropDown.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TypingIntoTheMaskedEdit_SetsItsText()
+            Using form As Form = InfragisticsExample.EditorsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim masked As UltraMaskedEdit = DirectCast(form.Controls("MaskedEdit"), UltraMaskedEdit)
+                ' One edit box, the one its editor types through.
+                Dim box As TextBox = masked.Controls.OfType(Of TextBox)().Single()
+                masked.Focus()
+                Application.DoEvents()
+                box.SelectAll()
+                Dim keyPress As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                For Each c As Char In "21x2y5"
+                    keyPress.Invoke(box, New Object() {New KeyPressEventArgs(c)})
+                Next
+                Assert.Equal("(212) 5__-____", box.Text)
+                form.Controls("TextEditor").Focus()
+                Application.DoEvents()
+                Assert.Equal("(212) 5  -    ", masked.Text)
+                Assert.Equal("2125", masked.GetText(MaskMode.Raw))
+            End Using
+        End Sub
+
 #End Region
 
 #Region "Calculator arithmetic"

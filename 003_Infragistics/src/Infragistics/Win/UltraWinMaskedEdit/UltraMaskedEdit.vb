@@ -114,15 +114,17 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
         ' a private version of the editor to be used internally
         '
         Private _externalEditor As EditorWithMask = Nothing
+        ' The next three take no initializer: the base constructor reads DefaultSize, which creates
+        ' them, and an initializer would drop them after it.
         ''' <summary>
         ''' Owned and disposed by this control. Its event handlers are attached in MaskEditor and
         ''' removed in Dispose.
         ''' </summary>
-        Private _internalEditor As EditorWithMask = Nothing
+        Private _internalEditor As EditorWithMask
 
-        Private _editorOwnerInfo As EmbeddableEditorOwnerBase = Nothing
+        Private _editorOwnerInfo As EmbeddableEditorOwnerBase
 
-        Private element As Infragistics.Win.UltraWinMaskedEdit.MaskedEditControlUIElement = Nothing
+        Private element As Infragistics.Win.UltraWinMaskedEdit.MaskedEditControlUIElement
 
         Private _autoSize As Boolean = True
         Private _borderStyle As UIElementBorderStyle = UIElementBorderStyle.Default

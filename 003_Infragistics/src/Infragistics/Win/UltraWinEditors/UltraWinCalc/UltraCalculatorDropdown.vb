@@ -106,6 +106,30 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
 #End Region ' Events
 
+#Region "Constructor"
+
+        ''' <summary>
+        ''' Initializes a new UltraCalculatorDropDown. The drop-down starts at its default size:
+        ''' the calculator (256 x 216) inside a pad of 4, with the OK and Cancel buttons (22 high)
+        ''' a pad below it.
+        ''' </summary>
+        Public Sub New()
+            MyBase.New()
+
+            Try
+                Me.licenseValue = TryCast(System.ComponentModel.LicenseManager.Validate(GetType(UltraCalculatorDropDown), Me), UltraLicense)
+            Catch ex As System.IO.FileNotFoundException
+                'Microsoft uses FileNotFoundException to indicate no OleTypeLibConverter was found. At this time do nothing.
+            End Try
+
+            Me.InitializeComponent()
+
+            Me.defaultDropDownSize = New Size(256 + 2 * 4, 216 + 3 * 4 + 22)
+            Me.dropDownSizeValue = Me.defaultDropDownSize
+        End Sub
+
+#End Region ' Constructor
+
 #Region "UltraCalculatorDropDown Events"
 
 #Region "UltraCalculatorDropDown Events  (Moved Over from Editor)"
