@@ -112,6 +112,39 @@ public class LibraryTests
 		}
 	}
 
+	// Without system conduits the first user's call uninstalls the desktop account's conduit; the
+	// users after it are disabled all the same.
+	[Fact]
+	public void UninstallingFromEachUserDisablesEveryUsersConduit()
+	{
+		using (PalmState state = new PalmState("version 2", "user 7 Alice", "user 9 Bob", "conduit Garv 1 2 GarviriaConduit.dll Garviria Garviria data.dat GarvDB", "perm 7 Garv 0", "perm 9 Garv 0")) {
+			Installer installer = new Installer();
+			foreach (User user in Garviria.Palm.Desktop.Users)
+				installer.UninstallUser(user.Id, "Garv", new string[0], null);
+			installer.Commit();
+
+			Assert.False(Conduits.IsConduitInstalled("Garv"));
+			Assert.False(Installer.IsEnabled(7, "Garv"));
+			Assert.False(Installer.IsEnabled(9, "Garv"));
+		}
+	}
+
+	// The installer records the undo of an install before it installs: undoing one that failed
+	// uninstalls what isn't there.
+	[Fact]
+	public void ARollbackAfterAFailedInstallLeavesTheDesktopAsItWas()
+	{
+		using (PalmState state = new PalmState(Desktop)) {
+			string[] before = state.Lines;
+			Installer installer = new Installer();
+			Assert.Throws<ApplicationException>(() => installer.InstallSystem(Info(), Conduits.SyncPreference.Sync, "Ga", new[] { "memo" }, new string[0], null));
+
+			installer.Rollback();
+
+			Assert.Equal(before, state.Lines);
+		}
+	}
+
 	[Fact]
 	public void ADatabaseFileIsQueuedForInstallAndCancelled()
 	{

@@ -149,6 +149,9 @@ namespace Garviria.Palm
 		/// <param name="pCreator">The string-representation of the conduit's creator code</param>
 		/// <exception cref="System.ApplicationException">A call to the Manager library failed.</exception>
 		public static unsafe void UninstallConduit(string pCreator) {
+			// What isn't installed is uninstalled already.
+			if ( !IsConduitInstalled(pCreator) )
+				return;
 			int nResult;
 			fixed ( byte* creator = Module.Ansi(pCreator) )
 				nResult = Module.CmRemoveConduitByCreatorID((sbyte*)creator);
@@ -163,6 +166,9 @@ namespace Garviria.Palm
 		/// <param name="pCreator">The string-representation of the conduit's creator code</param>
 		/// <exception cref="System.ApplicationException">A call to the Manager library failed.</exception>
 		public static unsafe void UninstallSystemConduit(string pCreator) {
+			// What isn't installed is uninstalled already.
+			if ( !IsSystemConduitInstalled(pCreator) )
+				return;
 			int nResult;
 			fixed ( byte* creator = Module.Ansi(pCreator) )
 				nResult = Module.CmRemoveSystemConduitByCreatorID((sbyte*)creator);

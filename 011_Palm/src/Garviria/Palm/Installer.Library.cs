@@ -10,7 +10,9 @@ namespace Garviria.Palm {
 			if (progress != null)
 				progress(0, 100);
 
-			DisableConduit(palmUserId, creatorId);
+			// An earlier user's call may have uninstalled the desktop account's conduit already, when
+			// DisableConduit does nothing: DoNothing is set, and journaled, all the same.
+			EnableConduit(palmUserId, creatorId, Conduits.SyncPreference.DoNothing);
 
 			// Enable the Palm Desktop conduits again
 			if (progress != null)
