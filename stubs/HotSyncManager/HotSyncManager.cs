@@ -3,15 +3,15 @@
 //   HotSyncManager <creator id>
 // The handheld is the folder PALM_HANDHELD names (see SyncManager.c; its file "user" holds the
 // handheld user's name); the desktop's users, conduits and sync preferences are those of the
-// Palm desktop stand-in (PALM_DESKTOP_STATE, read through Garviria.Palm); the users' desktop data
-// lies under PALM_DESKTOP_DATA (default ~/PalmDesktop), one folder per user. The conduit's
-// assembly is its registered DLL name, beside this program unless the name is a full path. The
-// exit code is OpenConduit's result.
+// Palm desktop stand-in (PALM_DESKTOP_STATE), read through its library as the manager does, so
+// this program carries none of the suite's assemblies; the users' desktop data lies under
+// PALM_DESKTOP_DATA (default ~/PalmDesktop), one folder per user. The conduit's assembly is its
+// registered DLL name, beside this program unless the name is a full path (an installed conduit's
+// folder, with the assemblies it uses). The exit code is OpenConduit's result.
 using System;
 using System.IO;
 using System.Reflection;
 using System.Runtime.InteropServices;
-using Garviria.Palm;
 
 static class HotSyncManager
 {
@@ -30,7 +30,35 @@ static class HotSyncManager
 		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 260)] public string PathName;
 	}
 
+	/// <summary>
+	/// A conduit's registration (CmConduitType of the Palm desktop's library).
+	/// </summary>
+	[StructLayout(LayoutKind.Sequential, CharSet = CharSet.Ansi)]
+	struct ConduitRecord
+	{
+		public uint Creator;
+		public int Type;
+		public int Priority;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 256)] public string Name;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 256)] public string Title;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 256)] public string Directory;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 256)] public string File;
+		[MarshalAs(UnmanagedType.ByValTStr, SizeConst = 256)] public string Remote;
+	}
+
+	const string Desktop = "ManagedPalmInternal.dll";
+	[DllImport(Desktop)] static extern int UmGetIDFromName(string name, out uint id);
+	[DllImport(Desktop)] static extern int UmGetUserTempSyncPreferences(uint id, uint creator, out int action);
+	[DllImport(Desktop)] static extern int UmGetUserPermSyncPreferences(uint id, uint creator, out int action);
+	[DllImport(Desktop)] static extern int CmConvertStringToCreatorID(string text, out uint creator);
+	[DllImport(Desktop)] static extern ushort CmGetLibVersion();
+	[DllImport(Desktop)] static extern int CmGetConduitByCreator(string creator, out IntPtr handle);
+	[DllImport(Desktop)] static extern int CmGetSystemConduitByCreator(string creator, out ConduitRecord info);
+	[DllImport(Desktop)] static extern IntPtr GlobalFree(IntPtr handle);
+
 	const int eFast = 0, eHHtoPC = 2, ePCtoHH = 3, eDoNothing = 6;
+	// The user manager's sync actions.
+	const int aDesktopOverwritesHandheld = 1, aHandheldOverwritesDesktop = 2, aDoNothing = 3;
 
 	[UnmanagedFunctionPointer(CallingConvention.Cdecl)]
 	delegate void ProgressFunction([MarshalAs(UnmanagedType.LPStr)] string text);
@@ -47,32 +75,40 @@ static class HotSyncManager
 			handheld = Path.Combine(Environment.GetEnvironmentVariable("HOME"), ".palmhandheld");
 		string user = File.ReadAllLines(Path.Combine(handheld, "user"))[0].Split('\t')[0];
 
-		Conduits.ConduitInfo info = Conduits.GetConduitInfo(creator);
-		if (info == null && Conduits.AreSystemConduitsSupported)
-			info = Conduits.GetSystemConduitInfo(creator);
-		if (info == null) {
+		ConduitRecord info;
+		IntPtr handle;
+		uint creatorId, userId;
+		if (CmGetConduitByCreator(creator, out handle) >= 0) {
+			info = (ConduitRecord)Marshal.PtrToStructure(handle, typeof(ConduitRecord));
+			GlobalFree(handle);
+		} else if (CmGetLibVersion() < 3 || CmGetSystemConduitByCreator(creator, out info) < 0) {
 			Console.Error.WriteLine("No conduit is installed for '{0}'.", creator);
 			return 1;
 		}
+		CmConvertStringToCreatorID(creator, out creatorId);
+		if (UmGetIDFromName(user, out userId) < 0) {
+			Console.Error.WriteLine("The handheld's user '{0}' is no user of this desktop.", user);
+			return 1;
+		}
 
-		Conduits.SyncPreference preference = Conduits.GetTemporarySyncPreference(Desktop.IdOfUser(user), Conduits.CreatorCode(creator));
-		if (preference == Conduits.SyncPreference.None)
-			preference = Conduits.GetPermanentSyncPreference(Desktop.IdOfUser(user), Conduits.CreatorCode(creator));
+		int action;
+		if (UmGetUserTempSyncPreferences(userId, creatorId, out action) < 0 && UmGetUserPermSyncPreferences(userId, creatorId, out action) < 0)
+			action = 0;
 
 		string data = Environment.GetEnvironmentVariable("PALM_DESKTOP_DATA");
 		if (string.IsNullOrEmpty(data))
 			data = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PalmDesktop");
 		SyncProperties properties = new SyncProperties();
-		properties.SyncType = preference == Conduits.SyncPreference.DoNothing ? eDoNothing
-			: preference == Conduits.SyncPreference.HandheldOverwritesDesktop ? eHHtoPC
-			: preference == Conduits.SyncPreference.DesktopOvewritesHandheld ? ePCtoHH : eFast;
-		properties.Creator = unchecked((uint)Conduits.CreatorCode(creator));
+		properties.SyncType = action == aDoNothing ? eDoNothing
+			: action == aHandheldOverwritesDesktop ? eHHtoPC
+			: action == aDesktopOverwritesHandheld ? ePCtoHH : eFast;
+		properties.Creator = creatorId;
 		properties.UserName = user;
-		properties.PathName = Path.Combine(Path.Combine(data, user), info.DataSubdirectory ?? "");
-		properties.LocalName = info.DataFilename ?? "";
+		properties.PathName = Path.Combine(Path.Combine(data, user), info.Directory);
+		properties.LocalName = info.File;
 		Directory.CreateDirectory(properties.PathName);
 
-		string dll = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, info.DllName);
+		string dll = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, info.Name);
 		Type conduit = Assembly.LoadFrom(dll).GetType("Conduit", true);
 
 		IntPtr name = Marshal.AllocHGlobal(256);

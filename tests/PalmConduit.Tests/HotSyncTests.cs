@@ -82,7 +82,9 @@ public class HotSyncTests : IDisposable
 		Directory.Delete(work, true);
 	}
 
-	string HotSync()
+	// The binder that a HotSync starts writes to the HotSync's output too: reading it to its end
+	// waits for that binder to end as well.
+	string HotSync(string palm = null, string temporary = null)
 	{
 		ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "HotSyncManager.exe") + "\" Garv");
 		start.UseShellExecute = false;
@@ -90,7 +92,9 @@ public class HotSyncTests : IDisposable
 		start.RedirectStandardError = true;
 		start.EnvironmentVariables["PALM_DESKTOP_STATE"] = Path.Combine(work, "state");
 		start.EnvironmentVariables["PALM_DESKTOP_DATA"] = Path.Combine(work, "desktop");
-		start.EnvironmentVariables["PALM_HANDHELD"] = handheld;
+		start.EnvironmentVariables["PALM_HANDHELD"] = palm ?? handheld;
+		if (temporary != null)
+			start.EnvironmentVariables["TMPDIR"] = temporary;
 		using (Process process = Process.Start(start)) {
 			string error = null;
 			process.ErrorDataReceived += delegate(object sender, DataReceivedEventArgs e) { error += e.Data + "\n"; };
@@ -139,6 +143,40 @@ public class HotSyncTests : IDisposable
 		Assert.Contains("record\t1\t0\t0\t" + Hex("Buy milk"), memo);
 		Assert.Contains("appinfo\t010203", File.ReadAllText(Path.Combine(handheld, "GarvDB.db")));
 		Assert.Contains("3 memos read", File.ReadAllText(Path.Combine(handheld, "hotsync.log")));
+	}
+
+	// The binder's side, as Binder.exe serves it: with none running (its service is looked for in
+	// a temporary folder of its own), the conduit starts the binder installed beside it, faceless on
+	// the conduit's data file, and the binder keeps the handheld database GarvDB in step.
+	[Fact]
+	public void AHotSyncStartsTheBinderWhichKeepsTheHandheldsRecordsAsItems()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		string header = "name\tGarvDB\ncreator\tGarv\ntype\tDATA\nversion\t1\n";
+		File.WriteAllText(Path.Combine(handheld, "GarvDB.db"), header + "record\t1\t64\t0\t" + Hex("Buy milk") + "\nrecord\t2\t16\t1\t" + Hex("Call Bob") + "\n");
+		string second = Path.Combine(work, "second"), third = Path.Combine(work, "third");
+		foreach (string palm in new[] { second, third }) {
+			Directory.CreateDirectory(palm);
+			File.WriteAllText(Path.Combine(palm, "user"), "Alice\n");
+		}
+
+		Assert.Contains("OpenConduit: 0x0", HotSync(handheld, temporary).Split('\n'));
+		Assert.Contains("GoBinder: GarvDB: record 2 becomes an item.", File.ReadAllText(Path.Combine(handheld, "hotsync.log")));
+		Assert.True(File.Exists(Path.Combine(work, "desktop", "Alice", "Garviria", "Notes.gbd")));
+
+		// A second handheld, with no such database yet, receives both records.
+		Assert.Contains("OpenConduit: 0x0", HotSync(second, temporary).Split('\n'));
+		string records = File.ReadAllText(Path.Combine(second, "GarvDB.db"));
+		Assert.Contains("record\t1\t0\t0\t" + Hex("Buy milk"), records);
+		Assert.Contains("record\t2\t16\t1\t" + Hex("Call Bob"), records);
+
+		// Changed and deleted there, then synced again: a third handheld gets what the binder holds.
+		File.WriteAllText(Path.Combine(second, "GarvDB.db"), header + "record\t1\t64\t0\t" + Hex("Buy oat milk") + "\nrecord\t2\t128\t1\t" + Hex("Call Bob") + "\n");
+		Assert.Contains("OpenConduit: 0x0", HotSync(second, temporary).Split('\n'));
+		Assert.Contains("OpenConduit: 0x0", HotSync(third, temporary).Split('\n'));
+		records = File.ReadAllText(Path.Combine(third, "GarvDB.db"));
+		Assert.Contains("record\t1\t0\t0\t" + Hex("Buy oat milk"), records);
+		Assert.DoesNotContain(Hex("Call Bob"), records);
 	}
 
 	[Fact]
