@@ -36,7 +36,7 @@ static class Program
 				info.Title = "Garviria";
 				string[] replaced = args.Length > 3 ? args[3].Split(new char[] { ',' }, StringSplitOptions.RemoveEmptyEntries) : new string[0];
 				string[] databases = new string[Math.Max(0, args.Length - 4)];
-				Array.Copy(args, 4, databases, 0, databases.Length);
+				Array.Copy(args, Math.Min(4, args.Length), databases, 0, databases.Length);
 				if (Conduits.AreSystemConduitsSupported && Conduits.IsSystemAccessAllowed())
 					installer.InstallSystem(info, Conduits.SyncPreference.Sync, creator, replaced, databases, progress);
 				else
