@@ -860,7 +860,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             If Me.ShouldSerializeCellAppearance Then
-                Utils.SerializeProperty(info, "_cellAppearanceHolder", Me._cellAppearanceHolder)
+                Utils.SerializeProperty(info, "CellAppearanceHolder", Me._cellAppearanceHolder)
             End If
 
             If Me.ShouldSerializeCellMultiLine Then
@@ -1010,7 +1010,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If 0 <> vl.InternalID AndAlso Not Me._band Is Nothing AndAlso _
                         Not Me._band.Layout Is Nothing AndAlso _
                         Me._band.Layout.ValueLists.Contains(vl) Then
-                        Utils.SerializeProperty(info, "_valueListId", vl.InternalID)
+                        Utils.SerializeProperty(info, "ValueListId", vl.InternalID)
                     Else
                         Utils.SerializeProperty(info, "ValueList", vl)
                     End If
@@ -1018,7 +1018,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' With no resolved value list, a previously loaded id or control name is
                     ' written back, so an unresolved reference survives a save.
                     If Me._valueListId <> 0 Then
-                        Utils.SerializeProperty(info, "_valueListId", Me._valueListId)
+                        Utils.SerializeProperty(info, "ValueListId", Me._valueListId)
                     ElseIf Not Me._valueListControlName Is Nothing Then
                         Utils.SerializeProperty(info, "ValueListControl", Me._valueListControlName)
                     End If
@@ -1066,7 +1066,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' AS 4/8/02
             If Me.ShouldSerializeCellButtonAppearance() Then
-                Utils.SerializeProperty(info, "_cellButtonAppearanceHolder", Me._cellButtonAppearanceHolder)
+                Utils.SerializeProperty(info, "CellButtonAppearanceHolder", Me._cellButtonAppearanceHolder)
             End If
 
 
@@ -1084,9 +1084,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim ctrl As System.Windows.Forms.Control = Me.EditorControl
 
                 If Not ctrl Is Nothing Then
-                    Utils.SerializeProperty(info, "_editorControlName", ctrl.Name)
+                    Utils.SerializeProperty(info, "EditorControlName", ctrl.Name)
                 ElseIf Not Me._editorControlName Is Nothing Then
-                    Utils.SerializeProperty(info, "_editorControlName", Me._editorControlName)
+                    Utils.SerializeProperty(info, "EditorControlName", Me._editorControlName)
                 End If
             End If
 

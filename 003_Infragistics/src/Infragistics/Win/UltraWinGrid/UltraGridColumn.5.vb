@@ -48,11 +48,11 @@ Namespace Infragistics.Win.UltraWinGrid
                         ' cannot be read then keeps the value Reset gave it, not a zero or
                         ' Nothing.
                         Me._sortIndicator = CType(Utils.DeserializeProperty(entry, GetType(SortIndicator), Me._sortIndicator), SortIndicator)
-                    Case "_cellAppearanceHolder"
+                    Case "CellAppearanceHolder"
                         ' Appearance holders fall back to Nothing, not the current holder, so an
                         ' unreadable entry leaves no appearance holder at all.
                         Me._cellAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
-                    Case "_cellButtonAppearanceHolder"
+                    Case "CellButtonAppearanceHolder"
                         Me._cellButtonAppearanceHolder = CType(Utils.DeserializeProperty(entry, GetType(AppearanceHolder), Nothing), AppearanceHolder)
                     Case "Format"
                         Me._format = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me._format), System.String)
@@ -176,7 +176,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Case "ValueListControl"
                         Me._valueListControlName = CType(Utils.DeserializeProperty(entry, GetType(System.String), Me._valueListControlName), System.String)
                     ' Kept as an id alongside ValueList, not as a reference.
-                    Case "_valueListId"
+                    Case "ValueListId"
                         Me._valueListId = CType(Utils.DeserializeProperty(entry, GetType(System.Int32), Me._valueListId), Integer)
                     Case "VertScrollBar"
                         Me.VertScrollBar = CType(Utils.DeserializeProperty(entry, GetType(Boolean), Me.VertScrollBar), Boolean)
@@ -202,7 +202,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         Me._allowRowFiltering = CType(Utils.DeserializeProperty(entry, GetType(DefaultableBoolean), Me._allowRowFiltering), DefaultableBoolean)
                     Case "AllowRowSummaries"
                         Me._allowRowSummaries = CType(Utils.DeserializeProperty(entry, GetType(AllowRowSummaries), Me._allowRowSummaries), AllowRowSummaries)
-                    Case "_editorControlName"
+                    Case "EditorControlName"
                         Me._editorControlName = CType(Utils.DeserializeProperty(entry, GetType(String), Me._editorControlName), String)
                     Case "RowLayoutColumnInfo"
 
