@@ -1,6 +1,9 @@
 ' Tests of the control suite's grid family (003): the grid, the drop down and the combo, one short test a control,
-' then the rules they rest on: binding rows and columns from a data source, sorting, filtering, value lists.
+' then the rules they rest on: binding rows and columns from a data source, sorting, filtering, value lists; then
+' the example's grid as a user meets it: its elements, clicks, typing, sorting, drop downs and a saved layout.
 Imports System.Data
+Imports System.IO
+Imports System.Runtime.Serialization
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
 
@@ -30,6 +33,145 @@ Namespace InfragisticsTests
                 form.Show()
                 Application.DoEvents()
                 Assert.Equal("4 people; oldest: Ola of Bergen; combo: Bergen", form.Controls("GridStatus").Text)
+            End Using
+        End Sub
+
+        ''' <summary>The example's form, shown; its grid, combo and drop down are found by name.</summary>
+        Private Shared Function ShowExample() As Form
+            Dim form As Form = InfragisticsExample.GridExample.BuildForm()
+            form.Show()
+            Application.DoEvents()
+            Return form
+        End Function
+
+        Private Shared Function Center(ByVal element As UIElement) As Point
+            Dim r As Rectangle = element.Rect
+            Return New Point(r.X + r.Width \ 2, r.Y + r.Height \ 2)
+        End Function
+
+        ''' <summary>A left click at the element's centre, on the control it is drawn on.</summary>
+        Private Shared Sub Click(ByVal control As Control, ByVal element As UIElement)
+            Dim p As Point = Center(element)
+            MiscControlsTests.SendMouse(control, "OnMouseDown", p.X, p.Y)
+            MiscControlsTests.SendMouse(control, "OnMouseUp", p.X, p.Y)
+            Application.DoEvents()
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ShowsTheHeadersAndEachPersonsCellsUnderThem()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+                Dim lastBottom As Integer = 0
+                For Each row As UltraGridRow In grid.Rows
+                    For Each key As String In New String() {"Name", "City", "Age"}
+                        Dim header As UIElement = band.Columns(key).Header.GetUIElement()
+                        Dim cell As UIElement = row.Cells(key).GetUIElement()
+                        Assert.IsType(Of CellUIElement)(cell)
+                        Assert.True(cell.Rect.Top >= header.Rect.Bottom - 1 AndAlso grid.ClientRectangle.Contains(cell.Rect))
+                        Assert.True(cell.Rect.Left >= header.Rect.Left - 1 AndAlso cell.Rect.Right <= header.Rect.Right + 1, key)
+                        Assert.Equal(row.Cells(key).Text, DirectCast(cell.GetDescendant(GetType(TextUIElement)), TextUIElement).Text)
+                    Next
+                    Assert.True(row.GetUIElement().Rect.Top >= lastBottom - 1)
+                    lastBottom = row.GetUIElement().Rect.Bottom
+                Next
+                Assert.Equal("Bergen", grid.Rows(0).Cells("City").Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_AClickOnACellActivatesItsRowAndWhatIsTypedThereGoesToTheRecord()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim ola As UltraGridRow = grid.Rows(0)
+                Click(grid, ola.Cells("Name").GetUIElement())
+                Assert.Same(ola, grid.ActiveRow)
+                Assert.True(ola.Cells("Name").IsInEditMode)
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                textBox.Text = "Olav"
+                Click(grid, grid.Rows(2).Cells("Age").GetUIElement())
+                Assert.Same(grid.Rows(2), grid.ActiveRow)
+                Assert.Equal("Olav", CType(grid.DataSource, DataTable).Rows(1)("Name"))
+                Assert.Equal("Olav", DirectCast(ola.Cells("Name").GetUIElement().GetDescendant(GetType(TextUIElement)), TextUIElement).Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_AHeaderClickSortsByItsColumnAndTheNextClickTheOtherWay()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
+                Click(grid, name.Header.GetUIElement())
+                Assert.Equal("Ingrid,Kari,Ola,Per", Names(grid.Rows))
+                Assert.Equal(SortIndicator.None, grid.DisplayLayout.Bands(0).Columns("Age").SortIndicator)
+                Assert.Equal("Ingrid", DirectCast(grid.Rows(0).Cells("Name").GetUIElement().GetDescendant(GetType(TextUIElement)), TextUIElement).Text)
+                Click(grid, name.Header.GetUIElement())
+                Assert.Equal("Per,Ola,Kari,Ingrid", Names(grid.Rows))
+                Assert.Equal(SortIndicator.Descending, name.SortIndicator)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleCombo_DropsDownItsRowsAndAClickOnOnePicksIt()
+            Using form As Form = ShowExample()
+                Dim combo As UltraCombo = DirectCast(form.Controls("CityCombo"), UltraCombo)
+                combo.ToggleDropdown()
+                Application.DoEvents()
+                Assert.True(combo.IsDroppedDown)
+                Dim trondheim As UIElement = combo.Rows(2).GetUIElement()
+                Assert.NotNull(combo.Rows(0).GetUIElement())
+                Assert.True(trondheim.Control.Visible AndAlso trondheim.Control.ClientRectangle.Contains(trondheim.Rect))
+                Click(trondheim.Control, trondheim)
+                Assert.False(combo.IsDroppedDown)
+                Assert.Equal("TRD", combo.Value)
+                Assert.Equal("Trondheim", combo.Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ACityCellDropsDownTheCitiesOfItsDropDown()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim dropDown As UltraDropDown = DirectCast(form.Controls("CityDropDown"), UltraDropDown)
+                Dim city As UltraGridCell = grid.Rows(0).Cells("City")
+                Click(grid, city.GetUIElement())
+                Assert.True(city.EditorResolved.DropDown())
+                Application.DoEvents()
+                Assert.True(dropDown.IsDroppedDown AndAlso dropDown.Visible)
+                Assert.Equal(3, (From r As UltraGridRow In dropDown.Rows Where r.GetUIElement() IsNot Nothing).Count())
+                Click(dropDown, dropDown.Rows(0).GetUIElement())
+                Click(grid, grid.Rows(1).Cells("Age").GetUIElement())
+                Assert.Equal("OSL", CType(grid.DataSource, DataTable).Rows(1)("City"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DisplayLayout_SavedAndLoadedKeepsAColumnsCellAppearance()
+            Dim saved As New MemoryStream()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Age")
+                age.CellAppearance.BackColor = Color.Yellow
+                grid.DisplayLayout.Save(saved)
+                ' The column saves its appearance under the name layouts saved before have it under.
+                Dim entries As New SerializationInfo(GetType(UltraGridColumn), New FormatterConverter())
+                DirectCast(age, ISerializable).GetObjectData(entries, New StreamingContext())
+                Dim names As New List(Of String)()
+                For Each entry As SerializationEntry In entries
+                    names.Add(entry.Name)
+                Next
+                Assert.Contains("CellAppearanceHolder", names)
+            End Using
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                saved.Position = 0
+                grid.DisplayLayout.Load(saved)
+                Assert.Equal(Color.Yellow, grid.DisplayLayout.Bands(0).Columns("Age").CellAppearance.BackColor)
+                Assert.False(grid.DisplayLayout.Bands(0).Columns("Name").HasCellAppearance)
+                Application.DoEvents()
+                Dim drawn As New AppearanceData()
+                grid.Rows(0).Cells("Age").GetUIElement().ResolveAppearance(drawn, AppearancePropFlags.BackColor)
+                Assert.Equal(Color.Yellow, drawn.BackColor)
             End Using
         End Sub
 

@@ -31,18 +31,22 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
-        ''' <summary>The headers the region shows: band zero's visible headers in order, each at its origin.</summary>
+        ''' <summary>The headers the region shows: band zero's visible headers in order, each at its origin (in the grid,
+        ''' from the region's origin).</summary>
         Friend ReadOnly Property VisibleHeaders() As VisibleHeadersCollection
             Get
                 Dim result As New VisibleHeadersCollection()
                 If Me.Layout Is Nothing OrElse Me.Layout.Bands.Count = 0 Then Return result
                 Dim band As UltraGridBand = Me.Layout.Bands(0)
-                Dim x As Integer = Me.GetBandOrigin(band) + band.RowSelectorExtent
+                Dim x As Integer = Me.Origin + Me.GetBandOrigin(band)
                 Dim headers As HeadersCollection = band.OrderedHeaders
                 Dim first As Boolean = True
                 For i As Integer = 0 To headers.Count - 1
                     Dim header As HeaderBase = headers(i)
+                    header.FirstItem = False
+                    header.LastItem = False
                     If header.Hidden Then Continue For
+                    ' The first header's origin and extent take in the row selectors.
                     header.SetOrigin(x)
                     header.FirstItem = first
                     first = False
@@ -66,7 +70,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim width As Integer = band.RowSelectorExtent
             Dim headers As HeadersCollection = band.OrderedHeaders
             For i As Integer = 0 To headers.Count - 1
-                If Not headers(i).Hidden Then width += headers(i).Extent
+                If Not headers(i).Hidden Then width += headers(i).GetActualWidth(False)
             Next
             Return width
         End Function

@@ -100,13 +100,39 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
+    ''' <summary>The columns of a band; saved with its band as the columns themselves (each saves its settings).</summary>
+    <Serializable()> _
     Public Class ColumnsCollection
         Inherits Infragistics.Shared.KeyedSubObjectsCollectionBase
+        Implements System.Runtime.Serialization.ISerializable, System.Runtime.Serialization.IDeserializationCallback
 
         Private _band As UltraGridBand
+        Private _deserializedColumns As UltraGridColumn()
 
         Public Sub New(ByVal band As UltraGridBand)
             Me._band = band
+        End Sub
+
+        ''' <summary>The columns read back (added once the whole layout is read); they get their band when it is given
+        ''' them (InitBand).</summary>
+        Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            Me._deserializedColumns = DirectCast(info.GetValue("Columns", GetType(UltraGridColumn())), UltraGridColumn())
+        End Sub
+
+        Private Sub OnDeserialization(ByVal sender As Object) Implements System.Runtime.Serialization.IDeserializationCallback.OnDeserialization
+            If Me._deserializedColumns Is Nothing Then Return
+            For Each column As UltraGridColumn In Me._deserializedColumns
+                Me.InternalAdd(column)
+            Next
+            Me._deserializedColumns = Nothing
+        End Sub
+
+        Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
+            Dim columns As New List(Of UltraGridColumn)()
+            For i As Integer = 0 To Me.Count - 1
+                columns.Add(Me(i))
+            Next
+            info.AddValue("Columns", columns.ToArray())
         End Sub
 
         Public ReadOnly Property Band() As UltraGridBand
@@ -213,8 +239,11 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
+    ''' <summary>The columns a band sorts by; saved as their keys, matched to the band's columns when loaded.</summary>
+    <Serializable()> _
     Public Class SortedColumnsCollection
         Inherits Infragistics.Shared.SubObjectsCollectionBase
+        Implements System.Runtime.Serialization.ISerializable
 
         Private _band As UltraGridBand
         Private _sortVersion As Integer
@@ -222,6 +251,18 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Public Sub New(ByVal band As UltraGridBand)
             Me._band = band
+        End Sub
+
+        Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            Me.InitDuringDeserialization(DirectCast(info.GetValue("ColumnKeys", GetType(String())), String()))
+        End Sub
+
+        Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
+            Dim keys As New List(Of String)()
+            For i As Integer = 0 To Me.Count - 1
+                keys.Add(Me(i).Key)
+            Next
+            info.AddValue("ColumnKeys", keys.ToArray())
         End Sub
 
         Public ReadOnly Property Band() As UltraGridBand

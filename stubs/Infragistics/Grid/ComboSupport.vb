@@ -23,6 +23,13 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return Me._combo
             End Get
         End Property
+
+        ''' <summary>Draws the combo's rows (its grid element, which takes this control's mouse input).</summary>
+        Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            Me._combo.ResetFirstDrawFlag()
+            Me._combo.GridElement.Draw(e.Graphics, e.ClipRectangle, False, AlphaBlendMode.Standard)
+            MyBase.OnPaint(e)
+        End Sub
     End Class
 
     ''' <summary>Which of an UltraCombo's events are enabled and which are in progress.</summary>

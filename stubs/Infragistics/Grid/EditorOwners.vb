@@ -57,6 +57,31 @@ Namespace Infragistics.Win.UltraWinGrid
             Return row.GetCellValue(Me.column)
         End Function
 
+        ''' <summary>The control the grid's cells are drawn on.</summary>
+        Public Overrides Function GetControl(ByVal ownerContext As Object) As Control
+            Dim row As UltraGridRow = GetRow(ownerContext)
+            If row Is Nothing OrElse row.Layout Is Nothing OrElse row.Layout.Grid Is Nothing Then Return Nothing
+            Return row.Layout.Grid.ControlForGridDisplay
+        End Function
+
+        ''' <summary>True when the cell may not be changed (its activation, or the drop downs, whose cells only pick a row).</summary>
+        Public Overrides Function IsReadOnly(ByVal ownerContext As Object) As Boolean
+            Dim row As UltraGridRow = GetRow(ownerContext)
+            If row Is Nothing OrElse Me.column Is Nothing Then Return True
+            If TypeOf row.Layout.Grid Is UltraDropDownBase Then Return True
+            Return row.GetCellActivationResolved(Me.column) <> Activation.AllowEdit
+        End Function
+
+        ''' <summary>A left click on a cell's editor makes the cell active first (in a drop down it picks the row, and the
+        ''' editor is not entered); the click goes on into the editor only when the cell became the active cell.</summary>
+        Public Overrides Sub OnEditorMouseDown(ByVal embeddableElem As EmbeddableUIElementBase, ByVal e As EmbeddableMouseDownEventArgs)
+            Dim row As UltraGridRow = GetRow(embeddableElem.OwnerContext)
+            If row Is Nothing OrElse Me.column Is Nothing OrElse e.MouseArgs.Button <> MouseButtons.Left Then Return
+            If embeddableElem.IsInEditMode Then Return
+            Dim activated As Boolean = CellUIElementBase.ActivateCell(row, Me.column)
+            If Not activated OrElse TypeOf row.Layout.Grid Is UltraDropDownBase Then e.EatMessage = True
+        End Sub
+
     End Class
 
     Public Class EmbeddableEditorOwnerWithGridColumnInfo

@@ -2,7 +2,8 @@
 ' row and a column scroll region, card captions and label areas, the card area's scroll region, the data error
 ' icon, the swap and sort indicator and row summaries buttons, summary values and footers, special row
 ' separators, the row selector header and the row preview. Not in the code base; written from the callers in 003's
-' UltraWinGrid folder (each element is made by its parent with the parent's context).
+' UltraWinGrid folder (each element is made by its parent with the parent's context). The intersection lays out the
+' headers and rows of its row scroll region in its column scroll region.
 Imports Infragistics.Shared
 Imports Infragistics.Win
 
@@ -29,6 +30,81 @@ Namespace Infragistics.Win.UltraWinGrid
         Public ReadOnly Property ColScrollRegion() As ColScrollRegion
             Get
                 Return Me._colScrollRegion
+            End Get
+        End Property
+
+        ''' <summary>The element's scroll regions are its contexts.</summary>
+        Public Overrides Function GetContext(ByVal type As Type, ByVal checkParentElementContexts As Boolean) As Object
+            If type.IsInstanceOfType(Me._rowScrollRegion) Then Return Me._rowScrollRegion
+            If type.IsInstanceOfType(Me._colScrollRegion) Then Return Me._colScrollRegion
+            Return MyBase.GetContext(type, checkParentElementContexts)
+        End Function
+
+        ''' <summary>For each row the row scroll region shows, from its top: the band's headers when the visible row has
+        ''' them (BandHeadersUIElement), then the row's element (made by the row, kept for the same row), both from the
+        ''' band's origin in the column scroll region across the band's extent.</summary>
+        Protected Overrides Sub PositionChildElements()
+            Dim oldElements As UIElementsCollection = Me.childElementsCollection
+            Me.childElementsCollection = Nothing
+            Dim rsr As RowScrollRegion = Me._rowScrollRegion
+            Dim csr As ColScrollRegion = Me._colScrollRegion
+            If rsr IsNot Nothing AndAlso csr IsNot Nothing AndAlso rsr.Layout IsNot Nothing Then
+                Dim area As Rectangle = Me.Rect
+                Dim rows As VisibleRowsCollection = rsr.VisibleRows
+                For i As Integer = 0 To rows.Count - 1
+                    Dim vr As VisibleRow = rows(i)
+                    Dim gridRow As UltraGridRow = vr.Row
+                    Dim band As UltraGridBand = vr.Band
+                    If gridRow Is Nothing OrElse band Is Nothing Then Continue For
+                    Dim left As Integer = csr.Origin + csr.GetBandOrigin(band) - csr.Position
+                    Dim width As Integer = csr.GetBandExtent(band)
+                    If vr.HasHeader Then
+                        Dim headersElement As BandHeadersUIElement = Nothing
+                        If oldElements IsNot Nothing Then
+                            For Each old As UIElement In oldElements
+                                Dim candidate As BandHeadersUIElement = TryCast(old, BandHeadersUIElement)
+                                If candidate IsNot Nothing AndAlso candidate.Band Is band Then
+                                    headersElement = candidate
+                                    Exit For
+                                End If
+                            Next
+                            If headersElement IsNot Nothing Then oldElements.Remove(headersElement)
+                        End If
+                        If headersElement Is Nothing Then headersElement = New BandHeadersUIElement(Me)
+                        headersElement.InitializeBand(band, False, gridRow.ParentCollection, gridRow.ParentRow)
+                        headersElement.Rect = New Rectangle(left, rsr.Origin + vr.GetTop(), width, band.GetTotalHeaderHeight())
+                        Me.ChildElements.Add(headersElement)
+                    End If
+                    Dim rowElement As UIElement = Nothing
+                    If oldElements IsNot Nothing Then
+                        For Each old As UIElement In oldElements
+                            If gridRow.IsUIElementCompatible(Me, old) AndAlso gridRow.HasSameContext(Me, old) Then
+                                rowElement = old
+                                Exit For
+                            End If
+                        Next
+                        If rowElement IsNot Nothing Then oldElements.Remove(rowElement)
+                    End If
+                    If rowElement Is Nothing Then rowElement = gridRow.CreateRowUIElement(Me)
+                    If rowElement Is Nothing Then Continue For
+                    gridRow.InitializeUIElement(rowElement)
+                    Dim rowRect As New Rectangle(left, rsr.Origin + vr.GetTopOfRow(False), width, gridRow.BaseHeight)
+                    gridRow.AdjustUIElementRect(rowRect)
+                    If Not rowRect.IntersectsWith(area) Then
+                        rowElement.Dispose()
+                        Continue For
+                    End If
+                    rowElement.Rect = rowRect
+                    Me.ChildElements.Add(rowElement)
+                Next
+            End If
+            If oldElements IsNot Nothing Then oldElements.DisposeElements()
+        End Sub
+
+        ''' <summary>Draws its rows and headers clipped to the intersection.</summary>
+        Protected Overrides ReadOnly Property ClipChildren() As Boolean
+            Get
+                Return True
             End Get
         End Property
     End Class

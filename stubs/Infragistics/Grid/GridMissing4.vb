@@ -24,11 +24,15 @@ Namespace Infragistics.Win.UltraWinGrid
     End Class
 
     Partial Public Class CellUIElementBase
-        ''' <summary>Gets the column's editor element for the cell (reusing the previous one when the editor allows).</summary>
+        ''' <summary>Gets the column's editor element for the cell (reusing the previous one when the editor allows): when the
+        ''' cell shows its editor (the display styles other than plain text) or is being edited; the cell then leaves the
+        ''' drawing of its value to the editor (FullEditorDisplay). Nothing when the cell draws its text itself.</summary>
         Friend Function GetEmbeddableEditorElementHelper(ByVal column As UltraGridColumn, ByVal row As UltraGridRow, ByVal rsr As RowScrollRegion, ByVal csr As ColScrollRegion, ByVal cell As UltraGridCell, ByVal previous As EmbeddableUIElementBase) As EmbeddableUIElementBase
             If column Is Nothing OrElse row Is Nothing Then Return Nothing
             Dim editor As EmbeddableEditorBase = column.GetEditor(row)
             If editor Is Nothing Then Return Nothing
+            If Me.cellDisplayStyle = CellDisplayStyle.PlainText AndAlso Not (cell IsNot Nothing AndAlso cell.IsInEditMode) Then Return Nothing
+            Me.cellDisplayStyle = CellDisplayStyle.FullEditorDisplay
             Return editor.GetEmbeddableElement(Me, column.EditorOwnerInfo, row, previous)
         End Function
 
@@ -157,9 +161,21 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>The height the visible columns' cells need: the tallest cell font, with the cell borders and padding above
+        ''' and below it and the pixel each side that the cell's editor keeps inside the cell.</summary>
         Friend ReadOnly Property MinHeightRequiredByColumns() As Integer
             Get
-                Return 0
+                Dim height As Integer = 0
+                For Each column As UltraGridColumn In Me
+                    If column.Hidden OrElse column.Band Is Nothing OrElse column.Layout Is Nothing Then Continue For
+                    Dim appData As New AppearanceData()
+                    Dim context As New ResolveAppearanceContext(GetType(UltraGridCell), AppearancePropFlags.FontData)
+                    context.IsCellOnly = True
+                    column.ResolveAppearance(appData, context)
+                    Dim borders As Integer = column.Layout.GetBorderThickness(column.Band.BorderStyleCellResolved)
+                    height = Math.Max(height, column.Layout.CalculateFontHeight(appData) + 2 * (borders + column.Band.CellPaddingResolved + 1))
+                Next
+                Return height
             End Get
         End Property
 

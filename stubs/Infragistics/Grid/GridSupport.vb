@@ -42,8 +42,12 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.InternalClear()
         End Sub
 
+        ''' <summary>Gives the loaded bands (and so their columns) the layout.</summary>
         Friend Sub InitLayout(ByVal layout As UltraGridLayout, ByVal calledFromEndInit As Boolean)
             Me._layout = layout
+            For i As Integer = 0 To Me.Count - 1
+                Me(i).InitLayout(layout, calledFromEndInit)
+            Next
         End Sub
     End Class
 

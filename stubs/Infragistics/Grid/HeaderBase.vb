@@ -114,9 +114,10 @@ Namespace Infragistics.Win.UltraWinGrid
             Me._origin = origin
         End Sub
 
+        ''' <summary>The width of the header, with the row selectors left of it when it is the first.</summary>
         Friend Overridable ReadOnly Property Extent() As Integer
             Get
-                Return Me.GetActualWidth(False)
+                Return Me.GetActualWidth(False) + Me.RowSelectorExtent
             End Get
         End Property
 
@@ -312,10 +313,10 @@ Namespace Infragistics.Win.UltraWinGrid
         End Property
 
         ''' <summary>The left of the header on the screen of the column scroll region (its origin less the region's scroll
-        ''' position, with the row selectors when asked).</summary>
+        ''' position; right of the row selectors unless they are asked for).</summary>
         Friend Function GetOnScreenOrigin(ByVal csr As ColScrollRegion, ByVal includeRowSelector As Boolean) As Integer
             Dim origin As Integer = Me.Origin - If(csr Is Nothing, 0, csr.Position)
-            If includeRowSelector Then origin -= Me.RowSelectorExtent
+            If Not includeRowSelector Then origin += Me.RowSelectorExtent
             Return origin
         End Function
 

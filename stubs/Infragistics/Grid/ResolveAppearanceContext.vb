@@ -1,10 +1,11 @@
 ' Stand-in for the control vendor's ResolveAppearanceContext (Infragistics.Win.UltraWinGrid), which is not in the code
 ' base. Written from the callers in 003's UltraWinGrid folder: what an appearance is being resolved for (the kind of
-' object and its state) and which properties are still to be resolved.
+' object and its state) and which properties are still to be resolved. A value: the callers copy it to resolve some
+' properties on the side.
 
 Namespace Infragistics.Win.UltraWinGrid
 
-    Public Class ResolveAppearanceContext
+    Public Structure ResolveAppearanceContext
         Public ObjectType As Type
         Public UnresolvedProps As AppearancePropFlags
         Public Context As Object
@@ -30,7 +31,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.ObjectType = objectType
             Me.UnresolvedProps = requestedProps
         End Sub
-    End Class
+    End Structure
 
     Public Delegate Sub ItemNotInListEventHandler(ByVal sender As Object, ByVal e As Infragistics.Win.UltraWinEditors.ValidationErrorEventArgs)
 

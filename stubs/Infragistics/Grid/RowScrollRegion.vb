@@ -133,7 +133,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>Scrolls so that the row shows (making it the first row when it is above or below the region).</summary>
         Public Sub ScrollRowIntoView(ByVal row As UltraGridRow)
-            If row Is Nothing Then Return
+            ' A region not laid out yet has no height to scroll in.
+            If row Is Nothing OrElse Me.Extent <= 0 Then Return
             Dim rows As VisibleRowsCollection = Me.VisibleRows
             Dim vr As VisibleRow = rows.GetAssociatedVisibleRow(row)
             If vr IsNot Nothing AndAlso Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then Return
@@ -197,6 +198,12 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend Overrides Sub CheckIfSizeChanged()
             Me.SetDestroyVisibleRows()
+        End Sub
+
+        ''' <summary>A region of another height shows other rows.</summary>
+        Friend Overrides Sub SetOriginAndExtent(ByVal origin As Integer, ByVal extent As Integer)
+            If extent <> Me.Extent Then Me._visibleRowsDirty = True
+            MyBase.SetOriginAndExtent(origin, extent)
         End Sub
 
         Friend Overrides Function WillScrollbarBeShown(ByVal assumeRowScrollbarsVisible As ScrollbarVisibility) As Boolean

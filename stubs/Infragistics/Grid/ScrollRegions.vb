@@ -76,8 +76,8 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Nothing
         End Function
 
-        ''' <summary>Gives the visible regions equal shares of the length, one after the other.</summary>
-        Friend Sub SplitLength(ByVal length As Integer)
+        ''' <summary>Gives the visible regions equal shares of the length, one after the other from start.</summary>
+        Friend Sub SplitLength(ByVal length As Integer, Optional ByVal start As Integer = 0)
             Dim visible As New List(Of ScrollRegionBase)()
             For i As Integer = 0 To Me.Count - 1
                 Dim r As ScrollRegionBase = DirectCast(Me.GetItem(i), ScrollRegionBase)
@@ -85,9 +85,9 @@ Namespace Infragistics.Win.UltraWinGrid
             Next
             If visible.Count = 0 Then Return
             Dim share As Integer = length \ visible.Count
-            Dim origin As Integer = 0
+            Dim origin As Integer = start
             For i As Integer = 0 To visible.Count - 1
-                Dim extent As Integer = If(i = visible.Count - 1, length - origin, share)
+                Dim extent As Integer = If(i = visible.Count - 1, start + length - origin, share)
                 visible(i).SetOriginAndExtent(origin, extent)
                 origin += extent
             Next
@@ -133,9 +133,11 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.DirtyAllVisibleRows(False)
         End Sub
 
+        ''' <summary>Makes every region's visible rows again; a region showing the first row keeps showing the first row
+        ''' (the rows may have been sorted), the others (all when scrollToTop) go back to it.</summary>
         Friend Sub DirtyAllVisibleRows(ByVal scrollToTop As Boolean)
             For i As Integer = 0 To Me.Count - 1
-                If scrollToTop Then Me(i).FirstRow = Nothing
+                If scrollToTop OrElse Me(i).ScrollOffset = 0 Then Me(i).FirstRow = Nothing
                 Me(i).SetDestroyVisibleRows()
             Next
         End Sub
@@ -185,7 +187,11 @@ Namespace Infragistics.Win.UltraWinGrid
             Me._initializingMetrics = True
             Try
                 Dim grid As UltraGridBase = If(Me.Layout Is Nothing, Nothing, Me.Layout.Grid)
-                If grid IsNot Nothing Then Me.SplitLength(grid.ClientSize.Width)
+                If grid IsNot Nothing Then
+                    ' Across the grid's data area: the grid element inside its borders.
+                    Dim area As Rectangle = grid.GridElement.RectInsideBorders
+                    Me.SplitLength(area.Width, area.Left)
+                End If
                 For i As Integer = 0 To Me.Count - 1
                     Me(i).Invalidate()
                 Next

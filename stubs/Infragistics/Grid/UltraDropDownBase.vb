@@ -1,7 +1,8 @@
 ' Stand-in for the control vendor's UltraDropDownBase (Infragistics.Win.UltraWinGrid), which is not in the code base:
 ' the base of UltraCombo and UltraDropDown, a grid whose rows serve as a value list. Each row stands for the value of
 ' its ValueMember column and shows the text of its DisplayMember column (the first column when either is not set);
-' as an IValueList it turns values into texts and back, keeps a selected row, and drops down for its owner. Written
+' as an IValueList it turns values into texts and back, keeps a selected row, and drops down for its owner (its rows
+' shown under the owner's cell by the drop-down manager, where a click on a row picks it). Written
 ' from the callers in 003's UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
@@ -118,9 +119,9 @@ Namespace Infragistics.Win.UltraWinGrid
         Protected Overridable Sub FireAfterDropDown()
         End Sub
 
-        ''' <summary>True when the drop down may go ahead (no handler cancelled it).</summary>
+        ''' <summary>True when a handler cancelled the drop down.</summary>
         Protected Overridable Function FireBeforeDropDown() As Boolean
-            Return True
+            Return False
         End Function
 
         Protected Overridable Sub FireRowSelected(ByVal e As RowSelectedEventArgs)
@@ -136,16 +137,60 @@ Namespace Infragistics.Win.UltraWinGrid
             If owner Is Me._owner Then Me._owner = Nothing
         End Sub
 
+        ''' <summary>Shows the list's rows (ControlForGridDisplay) under the owner's cell area, as wide as the area or the
+        ''' band and as high as its headers and rows (eight at most).</summary>
         Private Function DropDown(ByVal cellAreaInScreenCoords As Rectangle, ByVal index As Integer, ByVal text As String) As Boolean Implements IValueList.DropDown
             If Me._droppedDown Then Return True
-            If Not Me.FireBeforeDropDown() Then Return False
+            If Me.FireBeforeDropDown() Then Return False
             Me.SelectedItemIndex = index
             Me._droppedDown = True
+            Dim ownerControl As Control = If(Me._owner Is Nothing, Nothing, Me._owner.Control)
+            Dim display As Control = Me.ControlForGridDisplay
+            If ownerControl IsNot Nothing AndAlso display IsNot ownerControl Then
+                Me._dropDownOwnerControl = ownerControl
+                If Not DropDownManager.DropDown(ownerControl, display, Nothing, AddressOf Me.OnDropDownClosed, cellAreaInScreenCoords, Me.GetDropDownSize(cellAreaInScreenCoords.Width), New Point(cellAreaInScreenCoords.Left, cellAreaInScreenCoords.Bottom), False) Then
+                    Me._dropDownOwnerControl = Nothing
+                    Me._droppedDown = False
+                    Return False
+                End If
+            End If
+            ' Laid out at its dropped down size, then scrolled to the selected row.
+            Me.GridElement.VerifyChildElements(True)
+            Me.ScrollSelectedRowIntoView(False)
             Me.FireAfterDropDown()
             Return True
         End Function
 
+        Private _dropDownOwnerControl As Control
+
+        ''' <summary>The size of the dropped down list: the band's width (at least minWidth), its headers and up to eight rows.</summary>
+        Private Function GetDropDownSize(ByVal minWidth As Integer) As Size
+            Dim layout As UltraGridLayout = Me.DisplayLayout
+            Dim borders As Integer = 2 * layout.GetBorderThickness(layout.BorderStyleResolved)
+            If layout.Bands.Count = 0 Then Return New Size(minWidth, borders)
+            Dim band As UltraGridBand = layout.Bands(0)
+            Dim rows As Integer = Math.Max(1, Math.Min(8, Me.Rows.VisibleRowCount))
+            Dim width As Integer = Math.Max(minWidth, layout.ColScrollRegions(0).GetBandExtent(band) + borders)
+            Dim height As Integer = borders + If(band.ColHeadersVisible, band.GetTotalHeaderHeight(), 0) + rows * band.RowHeightResolved
+            Return New Size(width, height)
+        End Function
+
+        Private Sub OnDropDownClosed(ByVal sender As Object, ByVal e As EventArgs)
+            Me._dropDownOwnerControl = Nothing
+            Me.OnClosedUp()
+        End Sub
+
+        ''' <summary>Closes the dropped down list; the owner is told (OnCloseUp) and takes the selected row.</summary>
         Public Sub CloseUp() Implements IValueList.CloseUp
+            If Not Me._droppedDown Then Return
+            If Me._dropDownOwnerControl IsNot Nothing AndAlso DropDownManager.IsDroppedDown(Me._dropDownOwnerControl) Then
+                DropDownManager.CloseDropDown(Me._dropDownOwnerControl)
+                Return
+            End If
+            Me.OnClosedUp()
+        End Sub
+
+        Private Sub OnClosedUp()
             If Not Me._droppedDown Then Return
             Me._droppedDown = False
             Me.FireAfterCloseUp()

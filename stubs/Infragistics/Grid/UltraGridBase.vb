@@ -11,6 +11,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public MustInherit Class UltraGridBase
         Inherits Infragistics.Win.UltraControlBase
+        Implements Infragistics.Win.UltraWinGrid.Design.IGridDesignInfo
 
         Private _displayLayout As UltraGridLayout
         Private _dataSource As Object
@@ -150,7 +151,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>True while the grid is in a designer.</summary>
         <Browsable(False)> _
-        Public Shadows ReadOnly Property DesignMode() As Boolean
+        Public Shadows ReadOnly Property DesignMode() As Boolean Implements Infragistics.Win.UltraWinGrid.Design.IGridDesignInfo.DesignMode
             Get
                 Return MyBase.DesignMode
             End Get
@@ -198,8 +199,14 @@ Namespace Infragistics.Win.UltraWinGrid
             End Set
         End Property
 
+        ''' <summary>The grid has been drawn: from now on layout changes dirty its elements.</summary>
         Friend Sub ResetFirstDrawFlag()
-            Me._firstDraw = True
+            Me._firstDraw = False
+        End Sub
+
+        Protected Overrides Sub OnPaint(ByVal pe As PaintEventArgs)
+            Me.ResetFirstDrawFlag()
+            MyBase.OnPaint(pe)
         End Sub
 
 #End Region
@@ -326,19 +333,22 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Protected Overrides ReadOnly Property ControlUIElement() As ControlUIElementBase
             Get
+                Return Me.GridElement
+            End Get
+        End Property
+
+        ''' <summary>The grid's main element, drawn on ControlForGridDisplay (not through ControlUIElement, which the drop
+        ''' downs route back here through the layout).</summary>
+        Friend ReadOnly Property GridElement() As UltraGridUIElement
+            Get
                 If Me._element Is Nothing Then Me._element = New UltraGridUIElement(Me)
                 Return Me._element
             End Get
         End Property
 
-        ''' <summary>The grid's main element.</summary>
-        Friend ReadOnly Property GridElement() As UltraGridUIElement
-            Get
-                Return DirectCast(Me.ControlUIElement, UltraGridUIElement)
-            End Get
-        End Property
-
+        ''' <summary>Lays the grid's elements out again (its row scroll regions find their rows again) and redraws it.</summary>
         Friend Sub DirtyGridElement()
+            If Me._displayLayout IsNot Nothing Then Me._displayLayout.RowScrollRegions.DirtyAllVisibleRows()
             If Me._element IsNot Nothing Then Me._element.DirtyChildElements(True)
             If Me.IsHandleCreated Then MyBase.Invalidate()
         End Sub

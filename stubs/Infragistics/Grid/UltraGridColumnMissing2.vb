@@ -132,8 +132,9 @@ Namespace Infragistics.Win.UltraWinGrid
             Return -1
         End Function
 
+        ''' <summary>The least width the column may be sized to: its own MinWidth setting (0: none).</summary>
         Friend Function GetMinWidth() As Integer
-            Return Math.Max(8, Me.MinWidth)
+            Return Me._minWidth
         End Function
     End Class
 

@@ -610,28 +610,35 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>True when elem is of the kind of element the row shows in (a RowUIElement).</summary>
         Friend Overridable Function IsUIElementCompatible(ByVal parent As UIElement, ByVal elem As UIElement) As Boolean
-            Return False
+            Return TypeOf elem Is RowUIElement
         End Function
 
+        ''' <summary>True when elem shows this row.</summary>
         Friend Overridable Function HasSameContext(ByVal parent As UIElement, ByVal elem As UIElement) As Boolean
-            Return False
+            Dim rowElement As RowUIElementBase = TryCast(elem, RowUIElementBase)
+            Return rowElement IsNot Nothing AndAlso rowElement.contextRow Is Me
         End Function
 
+        ''' <summary>The width of the row's selector: the band's.</summary>
         Friend Overridable ReadOnly Property RowSelectorExtentResolved() As Integer
             Get
-                Return 0
+                Return If(Me._band Is Nothing, 0, Me._band.RowSelectorExtent)
             End Get
         End Property
 
         Friend Overridable Sub AdjustUIElementRect(ByRef elemRect As Rectangle)
         End Sub
 
+        ''' <summary>A new element to show the row in.</summary>
         Friend Overridable Function CreateRowUIElement(ByVal parent As UIElement) As UIElement
-            Return Nothing
+            Return New RowUIElement(parent)
         End Function
 
+        ''' <summary>Makes elem (from CreateRowUIElement) show this row.</summary>
         Friend Overridable Sub InitializeUIElement(ByVal elem As UIElement)
+            DirectCast(elem, RowUIElement).InitializeRow(Me)
         End Sub
 
         ''' <summary>The editor owner of the column's cells (the row is the owner context).</summary>
@@ -691,8 +698,13 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>The element showing the row where the scroll regions meet (Nothing when the row is not shown there).</summary>
         Public Overrides Function [GetUIElement](ByVal rsr As RowScrollRegion, ByVal csr As ColScrollRegion, ByVal verifyElements As Boolean) As UIElement
-            Return Nothing
+            Dim gridElement As UIElement = If(Me.Layout Is Nothing, Nothing, Me.Layout.GetUIElement(verifyElements))
+            If gridElement Is Nothing Then Return Nothing
+            Dim intersection As UIElement = gridElement.GetDescendant(GetType(RowColRegionIntersectionUIElement), New Object() {rsr, csr})
+            If intersection Is Nothing Then Return Nothing
+            Return intersection.GetDescendant(GetType(RowUIElementBase), New Object() {Me})
         End Function
 
         Friend Overrides ReadOnly Property PivotOnRowScrollRegion() As Boolean
