@@ -53,6 +53,49 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        ''' <summary>The element of a pane's tab, in whichever control under parent shows it (host).</summary>
+        Private Shared Function FindTab(ByVal parent As Control, ByVal pane As DockablePaneBase, ByRef host As Control) As Infragistics.Win.UIElement
+            For Each c As Control In parent.Controls
+                Dim owner As Infragistics.Win.IUltraControlElement = TryCast(c, Infragistics.Win.IUltraControlElement)
+                If owner IsNot Nothing AndAlso owner.MainUIElement IsNot Nothing Then
+                    host = c
+                    Dim tab As Infragistics.Win.UIElement = owner.MainUIElement.GetDescendant(GetType(Infragistics.Win.UltraWinTabs.TabItemUIElement), pane)
+                    If tab IsNot Nothing Then Return tab
+                End If
+                Dim inner As Infragistics.Win.UIElement = FindTab(c, pane, host)
+                If inner IsNot Nothing Then Return inner
+            Next
+            Return Nothing
+        End Function
+
+        <Fact>
+        Public Sub ExampleForm_MouseOverAndClickOnTheDockTabs_SelectsAGroupsPane_AndSlidesTheUnpinnedPaneOut()
+            Using form As Form = InfragisticsExample.DockExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraDockManager = CType(CType(form.Tag, Object())(0), UltraDockManager)
+                Dim classes As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Classes", True)(0))
+                Dim output As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Output", True)(0))
+                Dim host As Control = Nothing
+
+                ' The mouse enters the group's Classes tab, then clicks it: the program lives and the tab's pane shows.
+                Dim tab As Infragistics.Win.UIElement = FindTab(form, classes, host)
+                Dim x As Integer = tab.Rect.X + tab.Rect.Width \ 2, y As Integer = tab.Rect.Y + tab.Rect.Height \ 2
+                MiscControlsTests.SendMouse(host, "OnMouseMove", x, y)
+                MiscControlsTests.SendMouse(host, "OnMouseDown", x, y)
+                MiscControlsTests.SendMouse(host, "OnMouseUp", x, y)
+                Application.DoEvents()
+                Assert.True(classes.Control.Visible)
+
+                ' The mouse over the unpinned Output tab slides its pane out.
+                tab = FindTab(form, output, host)
+                MiscControlsTests.SendMouse(host, "OnMouseMove", tab.Rect.X + 4, tab.Rect.Y + 4)
+                Application.DoEvents()
+                Assert.Same(output, manager.FlyoutPane)
+                Assert.True(output.Control.Visible)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub DockControls_TabGroupHoldsThePanesAndShowsTheSelectedOne()
             Dim manager As UltraDockManager = Nothing

@@ -260,7 +260,6 @@ Namespace Infragistics.Win.UltraWinTabs
             Me._hotTrackTabItem = tab
             If element IsNot Nothing Then element.Invalidate()
             Me.MouseEnterTab(tab)
-            Me.MouseHoverTab(element, tab, True)
             Dim provider As ITabProvider = Me.TabProvider
             If provider IsNot Nothing AndAlso provider.AutoSelect Then Me.AutoSelectTab(tab)
         End Sub
