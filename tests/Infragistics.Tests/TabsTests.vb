@@ -50,6 +50,22 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_TabRowsArePaintedInTheControlsBackColor()
+            Using form As Form = InfragisticsExample.TabsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                For Each name As String In New String() {"TabControl", "TabStrip"}
+                    Dim control As Control = form.Controls(name)
+                    Using shot As New Bitmap(control.Width, control.Height)
+                        control.DrawToBitmap(shot, New Rectangle(Point.Empty, control.Size))
+                        ' Right of the last tab, in the tabs' row.
+                        Assert.Equal(control.BackColor.ToArgb(), shot.GetPixel(control.Width - 4, 6).ToArgb())
+                    End Using
+                Next
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub UltraTabControl_PerformAction_SelectsNextAndPreviousTabsAndShowsTheirPages()
             Dim tabControl As UltraTabControl = NewTabControl("A", "B", "C")
             Using form As New Form()

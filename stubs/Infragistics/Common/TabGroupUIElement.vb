@@ -34,6 +34,11 @@ Namespace Infragistics.Win.UltraWinTabs
             Dim provider As ITabProvider = Me._tabManager.TabProvider
             If provider IsNot Nothing Then provider.ResolveClientAreaAppearance(appearance, requestedProps)
             MyBase.InitAppearance(appearance, requestedProps)
+            ' Where the appearance gives no back colour, the strip takes its control's (the control paints no background).
+            If (requestedProps And AppearancePropFlags.BackColor) <> 0 AndAlso Me.Control IsNot Nothing Then
+                appearance.BackColor = Me.Control.BackColor
+                requestedProps = requestedProps And Not AppearancePropFlags.BackColor
+            End If
         End Sub
     End Class
 
