@@ -50,6 +50,26 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ClickOnANavigationPaneHeader_SelectsAndShowsItsGroup()
+            Using form As Form = InfragisticsExample.ExplorerBarExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim pane As UltraExplorerBar = CType(form.Controls("NavigationPane"), UltraExplorerBar)
+                Dim contacts As UltraExplorerBarGroup = pane.Groups("Contacts")
+                Dim header As UIElement = pane.UIElement.GetDescendant(GetType(UltraExplorerBarGroupHeaderUIElement), contacts)
+                Dim x As Integer = header.Rect.X + header.Rect.Width \ 2, y As Integer = header.Rect.Y + header.Rect.Height \ 2
+                MiscControlsTests.SendMouse(pane, "OnMouseDown", x, y)
+                MiscControlsTests.SendMouse(pane, "OnMouseUp", x, y)
+                Assert.Same(contacts, pane.SelectedGroup)
+                Assert.Contains("Selected Contacts", form.Controls("Status").Text)
+                ' The current group area lays out the group's items.
+                pane.Refresh()
+                Assert.Same(contacts, pane.NavigationCurrentGroupAreaUIElement.Group)
+                Assert.NotNull(contacts.Items(0).UIElement)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub UltraExplorerBar_MouseClickOnItem_ActivatesItAndFiresItemClick()
             Dim bar As UltraExplorerBar = NewBar("A", "B")
             Dim clicked As UltraExplorerBarItem = Nothing

@@ -42,6 +42,8 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 If value Then
                     Me._activateableGroupsDirty = True
                     Me._groupPositionsDirty = True
+                    ' Elements laid out for the old set (a navigation pane's current group) are laid out again.
+                    LaidOutElements.DirtyAll(Me._explorerBar.UIElement)
                 End If
             End Set
         End Property

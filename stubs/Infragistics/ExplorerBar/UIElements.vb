@@ -40,9 +40,25 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             End Get
         End Property
 
+        ''' <summary>A left button press on a navigation pane's header (outside the group area, where the control's
+        ''' GroupFromPoint does not look) is kept by the header itself, until the release.</summary>
+        Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
+            Dim groupElement As GroupUIElement = TryCast(Me.Parent, GroupUIElement)
+            If e.Button <> MouseButtons.Left OrElse groupElement Is Nothing OrElse Not groupElement.IsInNavigationGroupHeaderArea Then Return False
+            Me._buttonState = UIElementButtonState.MouseDown
+            captureMouseForElement = Me
+            Return True
+        End Function
+
         ''' <summary>A left button release goes to the control's selection manager, which clicks the header
-        ''' the button was pressed on (expanding or selecting its group).</summary>
+        ''' the button was pressed on (expanding or selecting its group); a navigation pane's header pressed
+        ''' and released clicks its group (selects it) itself.</summary>
         Protected Overrides Function OnMouseUp(ByVal e As MouseEventArgs) As Boolean
+            If Me._buttonState = UIElementButtonState.MouseDown Then
+                Me._buttonState = Me.HeaderState
+                If Me.Rect.Contains(e.X, e.Y) AndAlso Me.Group IsNot Nothing Then Me.Group.DoHeaderClick()
+                Return True
+            End If
             Return ItemUIElementBase.ReleaseToSelectionManager(Me, e)
         End Function
 
