@@ -46,6 +46,32 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ADayClickedInTheMultiMonthView_IsTheActiveAndSelectedDay()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim view As UltraMonthViewMulti = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraMonthViewMulti Then view = CType(c, UltraMonthViewMulti)
+                Next
+                ' A point on the day a week after the active one.
+                Dim target As DateTime = view.CalendarInfo.ActiveDay.Date.AddDays(7)
+                Dim at As Point = Point.Empty
+                For y As Integer = 0 To view.Height - 1 Step 3
+                    For x As Integer = 0 To view.Width - 1 Step 3
+                        Dim d As Day = view.GetDayFromPoint(x, y)
+                        If d IsNot Nothing AndAlso d.Date = target AndAlso at.IsEmpty Then at = New Point(x + 2, y + 2)
+                    Next
+                Next
+                MiscControlsTests.SendMouse(view, "OnMouseDown", at.X, at.Y)
+                MiscControlsTests.SendMouse(view, "OnMouseUp", at.X, at.Y)
+                Assert.Equal(target, view.CalendarInfo.ActiveDay.Date)
+                Assert.True(view.CalendarInfo.SelectedDateRanges.Exists(target))
+                Assert.Equal(1, view.CalendarInfo.SelectedDateRanges.SelectedDaysCount)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub CalendarInfo_Defaults_OfferEveryDayFromToday()
             Dim info As New UltraCalendarInfo()
             Assert.True(info.MinDate < DateTime.Today AndAlso DateTime.Today < info.MaxDate)

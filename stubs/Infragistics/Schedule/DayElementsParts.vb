@@ -146,6 +146,15 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
             End Get
         End Property
 
+        ''' <summary>A left button press on the day makes it the calendar info's active day and, where days can be
+        ''' selected, the selected day.</summary>
+        Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
+            If e.Button <> MouseButtons.Left Then Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
+            Me.monthViewControl.CalendarInfo.ActiveDay = Me.Day
+            If Me.monthViewControl.SelectTypeDay <> SelectType.None Then Me.monthViewControl.SelectItem(Me.Day, True, True)
+            Return True
+        End Function
+
     End Class
 
 End Namespace
