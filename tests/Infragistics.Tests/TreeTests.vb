@@ -44,6 +44,34 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_ClickOnASignExpandsItsNode_ClickOnANodeSelectsIt_AndCellsShowTheirValues()
+            Using form As Form = InfragisticsExample.TreeExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim tree As Infragistics.Win.UltraWinTree.UltraTree = CType(form.Controls("Tree"), Infragistics.Win.UltraWinTree.UltraTree)
+                Dim pictures As Infragistics.Win.UltraWinTree.UltraTreeNode = tree.Nodes(1)
+                Dim notes As Infragistics.Win.UltraWinTree.UltraTreeNode = tree.Nodes(0).Nodes(2)
+                Dim sign As UIElement = tree.UIElement.GetDescendant(GetType(Infragistics.Win.UltraWinTree.ExpansionIndicatorUIElement), pictures)
+                MiscControlsTests.SendMouse(tree, "OnMouseDown", sign.Rect.X + 4, sign.Rect.Y + 4)
+                MiscControlsTests.SendMouse(tree, "OnMouseUp", sign.Rect.X + 4, sign.Rect.Y + 4)
+                Assert.True(pictures.Expanded)
+
+                Dim area As UIElement = tree.UIElement.GetDescendant(GetType(Infragistics.Win.UltraWinTree.NodeSelectableAreaUIElement), notes)
+                MiscControlsTests.SendMouse(tree, "OnMouseDown", area.Rect.X + 4, area.Rect.Y + 4)
+                MiscControlsTests.SendMouse(tree, "OnMouseUp", area.Rect.X + 4, area.Rect.Y + 4)
+                Assert.Same(notes, tree.ActiveNode)
+                Assert.Equal(1, tree.SelectedNodes.Count)
+                Assert.Same(notes, tree.SelectedNodes(0))
+
+                ' The node's cells are the family's cell elements, their editors showing the cells' values.
+                Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = tree.ColumnSettings.ColumnSets("Files").Columns("Size")
+                Dim cell As UIElement = area.GetDescendant(GetType(Infragistics.Win.UltraWinTree.UltraTreeNodeCellUIElement), New Object() {notes, size})
+                Dim editorElement As EmbeddableUIElementBase = CType(cell.GetDescendant(GetType(EmbeddableUIElementBase)), EmbeddableUIElementBase)
+                Assert.Equal("27 KB", editorElement.Owner.GetValue(editorElement.OwnerContext))
+            End Using
+        End Sub
+
         ''' <summary>Counts a tree event's raisings and cancels the first ones asked (by the event's name).</summary>
         Private Class TreeEventRecorder
             Public Count As Integer

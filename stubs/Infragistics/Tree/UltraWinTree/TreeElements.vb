@@ -251,8 +251,8 @@ Namespace Infragistics.Win.UltraWinTree
     End Class
 
     ''' <summary>
-    ''' The element of one node, drawn plainly: indented by level, an expansion sign when it has child nodes, its text
-    ''' (highlighted when selected) and, under a column set, its cells' text at the columns' places.
+    ''' The element of one node, indented by level: the node's expansion sign when it has child nodes, and its
+    ''' selectable area (its text, highlighted when selected, and, under a column set, its cells at the columns' places).
     ''' </summary>
     Public Class TreeNodeUIElement
         Inherits UIElement
@@ -266,36 +266,21 @@ Namespace Infragistics.Win.UltraWinTree
             node.UIElement = Me
         End Sub
 
-        Protected Overrides Sub DrawForeground(ByRef drawParams As UIElementDrawParams)
+        Protected Overrides Sub PositionChildElements()
+            Me.ChildElements.Clear()
             Dim tree As UltraTree = Me._node.Control
             If tree Is Nothing Then Return
-            Dim g As Graphics = drawParams.Graphics
             Dim x As Integer = Me.Rect.Left + 2 + Me._node.Level * tree.Indent
-            Dim midY As Integer = Me.Rect.Top + Me.Rect.Height \ 2
             If Me._node.HasExpansionIndicator Then
-                Dim box As New Rectangle(x, midY - 4, 8, 8)
-                g.DrawRectangle(SystemPens.ControlDark, box)
-                g.DrawLine(SystemPens.ControlText, box.Left + 2, midY, box.Right - 2, midY)
-                If Not Me._node.Expanded Then g.DrawLine(SystemPens.ControlText, box.Left + 4, box.Top + 2, box.Left + 4, box.Bottom - 2)
+                Dim sign As New ExpansionIndicatorUIElement(Me)
+                Dim size As Integer = ExpansionIndicatorUIElement.PreferredIndicatorSize
+                sign.Rect = New Rectangle(x, Me.Rect.Top + (Me.Rect.Height - size) \ 2, size, size)
+                Me.ChildElements.Add(sign)
             End If
             x += 12
-            Dim columnSet As UltraTreeColumnSet = Me._node.DisplayColumnSetResolved
-            Dim textWidth As Integer = If(columnSet Is Nothing, Me.Rect.Right - x, Math.Max(60, 120 - Me._node.Level * tree.Indent))
-            Dim textRect As New Rectangle(x, Me.Rect.Top, textWidth, Me.Rect.Height)
-            Dim textBrush As Brush = SystemBrushes.ControlText
-            If Me._node.Selected AndAlso Not (tree.HideSelection AndAlso Not tree.ContainsFocus) Then
-                g.FillRectangle(SystemBrushes.Highlight, textRect)
-                textBrush = SystemBrushes.HighlightText
-            End If
-            TextRenderer.DrawText(g, Me._node.Text, tree.Font, textRect, If(textBrush Is SystemBrushes.HighlightText, SystemColors.HighlightText, SystemColors.ControlText), TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
-            If Me._node.IsActive AndAlso tree.ContainsFocus Then ControlPaint.DrawFocusRectangle(g, textRect)
-            If columnSet Is Nothing Then Return
-            Dim cellX As Integer = Me.Rect.Left + Me._node.Level * tree.Indent + 2 + 12 + 120
-            For Each column As UltraTreeNodeColumn In columnSet.VisibleColumns
-                Dim width As Integer = column.Metrics.HeaderMetrics.DefaultHeaderSize.Width + 40
-                TextRenderer.DrawText(g, Me._node.GetCellText(column), tree.Font, New Rectangle(cellX, Me.Rect.Top, width, Me.Rect.Height), SystemColors.ControlText, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
-                cellX += width
-            Next
+            Dim area As New NodeSelectableAreaUIElement(Me, Me._node)
+            area.Rect = New Rectangle(x, Me.Rect.Top, Math.Max(0, Me.Rect.Right - x), Me.Rect.Height)
+            Me.ChildElements.Add(area)
         End Sub
 
         Public ReadOnly Property Node() As UltraTreeNode
@@ -303,6 +288,31 @@ Namespace Infragistics.Win.UltraWinTree
                 Return Me._node
             End Get
         End Property
+    End Class
+
+    ''' <summary>The expansion sign of a node: it shows the node's expanded state, and a click on it toggles it.</summary>
+    Public Class ExpansionIndicatorUIElement
+        Inherits Infragistics.Win.ExpansionIndicatorUIElement
+
+        Public Sub New(ByVal parent As UIElement)
+            MyBase.New(parent)
+        End Sub
+
+        Private ReadOnly Property Node() As UltraTreeNode
+            Get
+                Return TryCast(Me.GetContext(GetType(UltraTreeNode), True), UltraTreeNode)
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsOpen() As Boolean
+            Get
+                Return Me.Node IsNot Nothing AndAlso Me.Node.Expanded
+            End Get
+        End Property
+
+        Protected Overrides Sub Toggle()
+            If Me.Node IsNot Nothing Then Me.Node.Expanded = Not Me.Node.Expanded
+        End Sub
     End Class
 
     Partial Public Class NodeSelectableAreaUIElement
@@ -319,6 +329,53 @@ Namespace Infragistics.Win.UltraWinTree
                 Return Me._node
             End Get
         End Property
+
+        ''' <summary>The width the node's text takes; under a column set the cells follow it.</summary>
+        Private ReadOnly Property TextWidth() As Integer
+            Get
+                If Me._node.DisplayColumnSetResolved Is Nothing Then Return Me.Rect.Width
+                Return Math.Max(60, 120 - Me._node.Level * Me._node.Control.Indent)
+            End Get
+        End Property
+
+        ''' <summary>Under a column set, a cell a visible column, side by side after the text's place.</summary>
+        Protected Overrides Sub PositionChildElements()
+            Me.ChildElements.Clear()
+            Dim columnSet As UltraTreeColumnSet = Me._node.DisplayColumnSetResolved
+            If columnSet Is Nothing Then Return
+            Dim cellX As Integer = Me.Rect.Left + 120
+            For Each column As UltraTreeNodeColumn In columnSet.VisibleColumns
+                Dim width As Integer = column.Metrics.HeaderMetrics.DefaultHeaderSize.Width + 40
+                Dim cell As New UltraTreeNodeCellUIElement(Me, column)
+                cell.Rect = New Rectangle(cellX, Me.Rect.Top, width, Me.Rect.Height)
+                Me.ChildElements.Add(cell)
+                cellX += width
+            Next
+        End Sub
+
+        ''' <summary>The node's text, highlighted when the node is selected.</summary>
+        Protected Overrides Sub DrawForeground(ByRef drawParams As UIElementDrawParams)
+            Dim tree As UltraTree = Me._node.Control
+            If tree Is Nothing Then Return
+            Dim g As Graphics = drawParams.Graphics
+            Dim textRect As New Rectangle(Me.Rect.Left, Me.Rect.Top, Me.TextWidth, Me.Rect.Height)
+            Dim textColor As Color = SystemColors.ControlText
+            If Me._node.Selected AndAlso Not (tree.HideSelection AndAlso Not tree.ContainsFocus) Then
+                g.FillRectangle(SystemBrushes.Highlight, textRect)
+                textColor = SystemColors.HighlightText
+            End If
+            TextRenderer.DrawText(g, Me._node.Text, tree.Font, textRect, textColor, TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis)
+            If Me._node.IsActive AndAlso tree.ContainsFocus Then ControlPaint.DrawFocusRectangle(g, textRect)
+        End Sub
+
+        ''' <summary>A left button press makes the node the active one and selects it.</summary>
+        Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
+            Dim tree As UltraTree = Me._node.Control
+            If e.Button <> MouseButtons.Left OrElse tree Is Nothing Then Return False
+            tree.ActiveNode = Me._node
+            CType(tree, ISelectionManager).SelectItem(Me._node, True)
+            Return True
+        End Function
     End Class
 
     Partial Public Class ColumnHeaderAreaUIElement

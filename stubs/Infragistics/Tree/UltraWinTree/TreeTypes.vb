@@ -167,8 +167,9 @@ Namespace Infragistics.Win.UltraWinTree
     Partial Public Class UltraTreeEditorOwner
         Inherits EmbeddableEditorOwnerBase
 
-        ''' <summary>The value an editor shows for its owner context: a cell's value or a node's text.</summary>
+        ''' <summary>The value an editor shows for its owner context: a cell's value (the cell element's) or a node's text.</summary>
         Public Overrides Function GetValue(ByVal ownerContext As Object) As Object
+            If TypeOf ownerContext Is UltraTreeNodeCellUIElement Then ownerContext = CType(ownerContext, UltraTreeNodeCellUIElement).Cell
             Dim cell As UltraTreeNodeCell = TryCast(ownerContext, UltraTreeNodeCell)
             If cell IsNot Nothing Then Return cell.Value
             Dim node As UltraTreeNode = TryCast(ownerContext, UltraTreeNode)
