@@ -44,6 +44,22 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ClosesWithoutAnException_AfterItsFirstTabIsClicked()
+            Dim form As Form = InfragisticsExample.DevExpressExample.BuildForm()
+            form.Show()
+            Application.DoEvents()
+            Dim tabs As XtraTabControl = Nothing
+            For Each c As Control In form.Controls
+                If TypeOf c Is XtraTabControl Then tabs = CType(c, XtraTabControl)
+            Next
+            MiscControlsTests.SendMouse(tabs, "OnMouseDown", 5, 5)
+            Assert.Equal("Selected General after Channels", form.Controls("TabStatus").Text)
+            ' Closing removes the pages one by one; the selection moves off each page that goes.
+            form.Close()
+            Assert.True(form.IsDisposed)
+        End Sub
+
+        <Fact>
         Public Sub ProgressBarControl_Position_StaysWithinMinimumAndMaximum()
             Dim progress As New ProgressBarControl()
             progress.Properties.Minimum = 10

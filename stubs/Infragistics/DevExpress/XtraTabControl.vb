@@ -159,13 +159,14 @@ Namespace DevExpress.XtraTab
             If page.TabControl Is Me Then page.SetTabControl(Nothing)
             Controls.Remove(page)
             If page Is _selected Then
-                _selected = Nothing
+                ' The page removed is the previous page of the one selected in its place.
                 For Each p As XtraTabPage In _pages
                     If p.PageVisible AndAlso p.PageEnabled Then
                         SelectedTabPage = p
                         Exit For
                     End If
                 Next
+                If _selected Is page Then _selected = Nothing
             End If
             LayoutChanged()
         End Sub
