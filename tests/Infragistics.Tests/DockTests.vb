@@ -78,14 +78,17 @@ Namespace InfragisticsTests
                 Dim output As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Output", True)(0))
                 Dim host As Control = Nothing
 
-                ' The mouse enters the group's Classes tab, then clicks it: the program lives and the tab's pane shows.
+                ' The mouse enters the group's Classes tab, then clicks it: the program lives and the tab's pane shows
+                ' in the group's area in place of the Solution pane.
                 Dim tab As Infragistics.Win.UIElement = FindTab(form, classes, host)
                 Dim x As Integer = tab.Rect.X + tab.Rect.Width \ 2, y As Integer = tab.Rect.Y + tab.Rect.Height \ 2
                 MiscControlsTests.SendMouse(host, "OnMouseMove", x, y)
                 MiscControlsTests.SendMouse(host, "OnMouseDown", x, y)
                 MiscControlsTests.SendMouse(host, "OnMouseUp", x, y)
                 Application.DoEvents()
-                Assert.True(classes.Control.Visible)
+                Dim area As Control = classes.Control.Parent.Parent
+                Assert.True(classes.Control.Parent.Bounds.IntersectsWith(area.ClientRectangle))
+                Assert.False(form.Controls.Find("Solution", True)(0).Parent.Bounds.IntersectsWith(area.ClientRectangle))
 
                 ' The mouse over the unpinned Output tab slides its pane out.
                 tab = FindTab(form, output, host)
