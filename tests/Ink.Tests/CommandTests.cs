@@ -59,6 +59,21 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void CopiedTextIsPastedAndTheEditorLives()
+        {
+            Execute(new InsertTextCommand("copy me"));
+            TextElement text = (TextElement)target.Page.DrawElements[0];
+            editor.Scribble.Selection = ElementSelection.CreateSelection(target.Page, text, 0, 4);
+            Execute(new CopyCommand());
+            // Mono's clipboard takes the formats over at the next idle.
+            Application.DoEvents();
+            Assert.Contains("copy", (string)Clipboard.GetData(DataFormats.Rtf));
+            editor.Scribble.SelectNone();
+            Execute(new PasteCommand());
+            Assert.Equal("copycopy me\r\n", text.GetPlainText());
+        }
+
+        [Fact]
         public void ZOrderCommandsReorderTheElements()
         {
             RectangleElement first = AddRectangle(1000);

@@ -92,7 +92,8 @@ namespace Garviria.Ink.Scribble
       {
         Stream stream = new MemoryStream();
         ExportToHtml( stream );
-        return stream;
+        stream.Position = 0;
+        return new System.IO.StreamReader( stream, new ASCIIEncoding() ).ReadToEnd();
       }
       else if( format == DataFormats.Rtf )
       {
@@ -106,7 +107,8 @@ namespace Garviria.Ink.Scribble
         {
           Stream stream = new MemoryStream();
           ExportToRtf( stream );
-          return stream;
+          stream.Position = 0;
+          return new System.IO.StreamReader( stream, new ASCIIEncoding() ).ReadToEnd();
         }
       }
       else if( format == DataFormats.UnicodeText || format == DataFormats.StringFormat )
