@@ -156,6 +156,21 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void AFlagAppliedToInkIsKeptThroughSaveAndLoad()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new ApplyFlagCommand(editor.Toolbar.Flags[0]));
+            MemoryStream stream = new MemoryStream();
+            target.Document.Save(stream, false);
+            stream.Position = 0;
+            Document reloaded = new Document();
+            reloaded.Load(stream);
+            DrawElement group = (DrawElement)reloaded.Pages[0].DrawElements[0];
+            Assert.Equal(editor.Toolbar.Flags[0].TypeName, group.GetFlags()[0].TypeName);
+        }
+
+        [Fact]
         public void EditHyperlinkTurnsTheSelectedTextIntoALink()
         {
             Execute(new InsertTextCommand("site"));

@@ -150,9 +150,9 @@ namespace Garviria.Ink.EditOperations {
 				{
 					foreach(Stroke stroke in strokes)
 					{
-						// Ink drawn with MaskPen counts as not yet flagged, so a selection that
-						// contains such ink always leads to flagging.
-						if(stroke.DrawingAttributes.RasterOperation == RasterOperation.MaskPen)
+						// Loose ink not drawn with MaskPen (the highlighter) counts as not yet
+						// flagged, so a selection that contains pen ink always leads to flagging.
+						if(stroke.DrawingAttributes.RasterOperation != RasterOperation.MaskPen)
 						{
 							return true;
 						}
