@@ -510,6 +510,41 @@ namespace Microsoft.Ink
             return (float)count / points.Count;
         }
 
+        /// <summary>
+        /// The fraction of the stroke's length inside the rectangle, each segment clipped to it;
+        /// a stroke of one point (or none long) by its points.
+        /// </summary>
+        internal float FractionInside(RectangleF r)
+        {
+            float total = 0, inside = 0;
+            for (int i = 0; i + 1 < points.Count; i++)
+            {
+                PointF a = points[i], b = points[i + 1];
+                float dx = b.X - a.X, dy = b.Y - a.Y, t0 = 0, t1 = 1;
+                float length = Distance(a, b);
+                total += length;
+                // The part of a-b from t0 to t1 lies on the inner side of each of the four edges.
+                if (Clip(-dx, a.X - r.Left, ref t0, ref t1) && Clip(dx, r.Right - a.X, ref t0, ref t1) &&
+                    Clip(-dy, a.Y - r.Top, ref t0, ref t1) && Clip(dy, r.Bottom - a.Y, ref t0, ref t1))
+                    inside += (t1 - t0) * length;
+            }
+            if (total == 0)
+                return FractionInside(delegate(PointF p) { return r.Contains(p); });
+            return inside / total;
+        }
+
+        static bool Clip(float p, float q, ref float t0, ref float t1)
+        {
+            if (p == 0)
+                return q >= 0;
+            float t = q / p;
+            if (p < 0)
+                t0 = Math.Max(t0, t);
+            else
+                t1 = Math.Min(t1, t);
+            return t0 <= t1;
+        }
+
         internal void Write(BinaryWriter w)
         {
             w.Write(id);
@@ -826,14 +861,15 @@ namespace Microsoft.Ink
         }
 
         /// <summary>
-        /// Strokes with at least the given percentage of their points in the rectangle.
+        /// Strokes with at least the given percentage of their length (their segments clipped to
+        /// the rectangle) in the rectangle.
         /// </summary>
         public Strokes HitTest(Rectangle selectionRectangle, float percentIntersect)
         {
             RectangleF r = selectionRectangle;
             Strokes result = new Strokes(this);
             foreach (Stroke s in strokes)
-                if (s.FractionInside(delegate(PointF p) { return r.Contains(p); }) * 100 >= Math.Max(percentIntersect, 1e-3f))
+                if (s.FractionInside(r) * 100 >= Math.Max(percentIntersect, 1e-3f))
                     result.Add(s);
             return result;
         }

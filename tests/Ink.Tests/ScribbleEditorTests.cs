@@ -72,6 +72,16 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void TheEraserRemovesAStrokeItCrossesBetweenTwoPoints()
+        {
+            DrawLine();
+            container.StylusMode = new EraserMode();
+            // Down across the line's first segment, halfway between its points (100,100) and (200,150).
+            Input.Drag(Scribble, new Point(150, 105), new Point(150, 125), new Point(150, 145));
+            Assert.Equal(0, Scribble.Ink.Strokes.Count);
+        }
+
+        [Fact]
         public void UndoAndRedoADeletion()
         {
             DrawLine();
