@@ -1481,7 +1481,7 @@ namespace Garviria.Ink.Scribble
 					new Graphics.EnumerateMetafileProc(OnEnumMetafileBeautify);
 				try {
 				graphics.EnumerateMetafile(fMetafile, clipRectangle, srcRect, GraphicsUnit.Pixel, proc);
-				} catch (NotImplementedException) { graphics.DrawImage(fMetafile, clipRectangle, srcRect, GraphicsUnit.Pixel); }
+				} catch (NotImplementedException) { graphics.DrawImage(fMetafile, clipRectangle); }
 				if (fHitTermOffsets.Length > 0)
 				{
 					DrawHighlights(graphics, fHitTermOffsets, clipRectangle);
