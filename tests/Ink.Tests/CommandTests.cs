@@ -59,6 +59,21 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void CopiedTextIsPastedAndTheEditorLives()
+        {
+            Execute(new InsertTextCommand("copy me"));
+            TextElement text = (TextElement)target.Page.DrawElements[0];
+            editor.Scribble.Selection = ElementSelection.CreateSelection(target.Page, text, 0, 4);
+            Execute(new CopyCommand());
+            // Mono's clipboard takes the formats over at the next idle.
+            Application.DoEvents();
+            Assert.Contains("copy", (string)Clipboard.GetData(DataFormats.Rtf));
+            editor.Scribble.SelectNone();
+            Execute(new PasteCommand());
+            Assert.Equal("copycopy me\r\n", text.GetPlainText());
+        }
+
+        [Fact]
         public void ZOrderCommandsReorderTheElements()
         {
             RectangleElement first = AddRectangle(1000);
@@ -138,6 +153,21 @@ namespace Ink.Tests
             Execute(new ApplyFlagCommand(editor.Toolbar.Flags[0]));
             DrawElement text = (DrawElement)target.Page.DrawElements[0];
             Assert.Equal(editor.Toolbar.Flags[0].TypeName, text.GetFlags()[0].TypeName);
+        }
+
+        [Fact]
+        public void AFlagAppliedToInkIsKeptThroughSaveAndLoad()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new ApplyFlagCommand(editor.Toolbar.Flags[0]));
+            MemoryStream stream = new MemoryStream();
+            target.Document.Save(stream, false);
+            stream.Position = 0;
+            Document reloaded = new Document();
+            reloaded.Load(stream);
+            DrawElement group = (DrawElement)reloaded.Pages[0].DrawElements[0];
+            Assert.Equal(editor.Toolbar.Flags[0].TypeName, group.GetFlags()[0].TypeName);
         }
 
         [Fact]
