@@ -59,17 +59,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim left As Integer = csr.Origin + csr.GetBandOrigin(band) - csr.Position
                     Dim width As Integer = csr.GetBandExtent(band)
                     If vr.HasHeader Then
-                        Dim headersElement As BandHeadersUIElement = Nothing
-                        If oldElements IsNot Nothing Then
-                            For Each old As UIElement In oldElements
-                                Dim candidate As BandHeadersUIElement = TryCast(old, BandHeadersUIElement)
-                                If candidate IsNot Nothing AndAlso candidate.Band Is band Then
-                                    headersElement = candidate
-                                    Exit For
-                                End If
-                            Next
-                            If headersElement IsNot Nothing Then oldElements.Remove(headersElement)
-                        End If
+                        ' The band's header is the headers element's context.
+                        Dim headersElement As BandHeadersUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(BandHeadersUIElement), True, band.Header), BandHeadersUIElement)
                         If headersElement Is Nothing Then headersElement = New BandHeadersUIElement(Me)
                         headersElement.InitializeBand(band, False, gridRow.ParentCollection, gridRow.ParentRow)
                         headersElement.Rect = New Rectangle(left, rsr.Origin + vr.GetTop(), width, band.GetTotalHeaderHeight())
