@@ -118,6 +118,14 @@ namespace Garviria.Binder
             }
         }
 
+        /// <summary>
+        /// Writes the database to its file, as closing it would.
+        /// </summary>
+        public void Flush()
+        {
+            fFile.Flush();
+        }
+
         void CloseDatabase()
         {
             if (fFile == null)

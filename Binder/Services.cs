@@ -1,6 +1,7 @@
 using System;
 using System.Collections;
 using System.IO;
+using System.Linq;
 using Garviria.Data;
 using Garviria.Palm;
 using Garviria.PlugIn;
@@ -36,10 +37,11 @@ namespace Garviria.Binder
     /// </summary>
     internal sealed class GoBinder : MarshalByRefObject, IGoBinder
     {
-        // The items that hold the handheld's records, keyed by the handheld database's name and
-        // the record's id there: the record's bytes as they are, its category and private flag.
+        // The items that hold the handheld's records, keyed by the Palm user, the handheld database's
+        // name and the record's id there: the record's bytes as they are, its category and private flag.
         static readonly DottedType DottedTypeHandheldRecord = new DottedType("Item.HandheldRecord");
         static readonly FieldId FieldDatabaseName = FieldId.Register(DottedTypeHandheldRecord, "Handheld.Database", typeof(string));
+        static readonly FieldId FieldUserName = FieldId.Register(DottedTypeHandheldRecord, "Handheld.User", typeof(string));
         static readonly FieldId FieldRecordId = FieldId.Register(DottedTypeHandheldRecord, "Handheld.RecordId", typeof(int));
         static readonly FieldId FieldCategoryIndex = FieldId.Register(DottedTypeHandheldRecord, "Handheld.CategoryIndex", typeof(int));
         static readonly FieldId FieldPrivate = FieldId.Register(DottedTypeHandheldRecord, "Handheld.Private", typeof(bool));
@@ -61,8 +63,10 @@ namespace Garviria.Binder
         /// Keeps the handheld database that the conduit's registration names in step with the open
         /// database: a record the binder doesn't hold becomes an item, a dirty one updates its item,
         /// a deleted one removes its item and leaves the handheld, and an item with no record on this
-        /// handheld is added to it. Where the settings carry a one-way action, that side replaces the
-        /// other. Each step goes to the HotSync log. Runs on the caller's thread, so that what the
+        /// handheld is added to it; a record that has no item by its id takes an equal item of the
+        /// user's other handheld. Where the settings carry a one-way action (for this HotSync only, or
+        /// else for good), that side replaces the other. The database is then written to its file.
+        /// Each step goes to the HotSync log. Runs on the caller's thread, so that what the
         /// handheld throws (a cancel, a lost connection) reaches the conduit as it is.
         /// </summary>
         public void Synchronize(IHandheld handheld, IDictionary settings)
@@ -77,7 +81,8 @@ namespace Garviria.Binder
                 handheld.LogEvent(PalmLogEventType.Warning, true, String.Format("{0}: the conduit '{1}' names no handheld database.", BinderApplication.ShortName, creator));
                 return;
             }
-            object action = settings[Ipc.PermanentSyncSetting];
+            object action = settings.Contains(Ipc.TemporarySyncSetting) ? settings[Ipc.TemporarySyncSetting] : settings[Ipc.PermanentSyncSetting];
+            string user = (string)settings[Ipc.UserNameSetting];
             bool desktopWins = DesktopOverwritesHandheld.Equals(action);
             bool handheldWins = HandheldOverwritesDesktop.Equals(action);
             handheld.LogEvent(PalmLogEventType.Text, true, String.Format("{0}: {1} with {2}{3}", BinderApplication.ShortName, name, fApplication.CurrentDatabasePath,
@@ -86,7 +91,7 @@ namespace Garviria.Binder
             Database database = fApplication.Database;
             // by record id, so that items go to a handheld in the order of their records
             SortedList items = new SortedList();
-            foreach (Row row in database.Query("SELECT * WHERE Handheld.Database = ?", name))
+            foreach (Row row in database.Query("SELECT * WHERE Handheld.Database = ? AND Handheld.User = ?", name, user))
             {
                 Item item = database.GetItem((ItemId)row[Item.FieldItemId]);
                 int id = (int)item.Row[FieldRecordId];
@@ -105,7 +110,8 @@ namespace Garviria.Binder
             {
                 IDictionary catalog = records.Catalog();
                 Hashtable kept = new Hashtable();
-                foreach (int id in records.GetRecordIdListInDatabaseOrder())
+                IList ids = records.GetRecordIdListInDatabaseOrder();
+                foreach (int id in ids)
                 {
                     DatabaseRecord record = (DatabaseRecord)catalog[id];
                     Item item = (Item)items[id];
@@ -125,14 +131,22 @@ namespace Garviria.Binder
                     if (item != null && !record.Dirty)
                         continue;
                     record = records.ReadRecord(id);
+                    if (item == null)
+                        item = FindEqual(items, ids, record);
                     bool added = item == null;
                     if (added)
                     {
                         item = new Item(DottedTypeHandheldRecord);
                         item.Row[FieldDatabaseName] = name;
-                        item.Row[FieldRecordId] = id;
-                        items[id] = item;
+                        item.Row[FieldUserName] = user;
                     }
+                    else if ((int)item.Row[FieldRecordId] != id)
+                    {
+                        Log(handheld, name, "record {0} is the item of record {1} of another handheld", id, item.Row[FieldRecordId]);
+                        items.Remove(item.Row[FieldRecordId]);
+                    }
+                    item.Row[FieldRecordId] = id;
+                    items[id] = item;
                     item.Row[FieldCategoryIndex] = record.CategoryIndex;
                     item.Row[FieldPrivate] = record.Private;
                     item.Row[FieldData] = new TempBlob(new MemoryStream(record.Data));
@@ -155,6 +169,22 @@ namespace Garviria.Binder
                     Log(handheld, name, "the item of record {0} is added to the handheld as record {1}", id, newId);
                 }
             }
+            fApplication.Flush();
+        }
+
+        /// <summary>
+        /// The item, held by no record id of this handheld, whose fields equal the record's.
+        /// </summary>
+        static Item FindEqual(SortedList items, IList ids, DatabaseRecord record)
+        {
+            foreach (DictionaryEntry entry in items)
+            {
+                Item item = (Item)entry.Value;
+                if (!ids.Contains(entry.Key) && (int)item.Row[FieldCategoryIndex] == record.CategoryIndex && (bool)item.Row[FieldPrivate] == record.Private
+                    && ReadData((Blob)item.Row[FieldData]).SequenceEqual(record.Data))
+                    return item;
+            }
+            return null;
         }
 
         /// <summary>

@@ -143,8 +143,8 @@ static partial class Module
 {
 	/// <summary>
 	/// The user's settings for the binder: the managed settings the installer keeps for the user,
-	/// and, when asked, who the user is, the conduit's creator and the user's permanent sync
-	/// action for it.
+	/// and, when asked, who the user is, the conduit's creator and the user's permanent and
+	/// next-HotSync-only sync actions for it.
 	/// </summary>
 	public static unsafe System.Collections.IDictionary GetUserSettings(uint dwUserId, uint dwCreatorId, uint dwCardNumber, bool bFirstDeviceSync, bool bFirstDeviceDesktopSync, bool bGetUserInfo)
 	{
@@ -157,7 +157,12 @@ static partial class Module
 			int action;
 			if (UmGetUserPermSyncPreferences(dwUserId, dwCreatorId, &action) >= 0)
 				pSettings[Garviria.PlugIn.Ipc.PermanentSyncSetting] = action;
+			if (UmGetUserTempSyncPreferences(dwUserId, dwCreatorId, &action) >= 0)
+				pSettings[Garviria.PlugIn.Ipc.TemporarySyncSetting] = action;
 		}
 		return pSettings;
 	}
+
+	[DllImport("UserData.dll"), SuppressUnmanagedCodeSecurity]
+	public static unsafe extern int UmGetUserTempSyncPreferences(uint p0, uint p1, int* p2);
 }

@@ -179,6 +179,102 @@ public class HotSyncTests : IDisposable
 		Assert.DoesNotContain(Hex("Call Bob"), records);
 	}
 
+	// A handheld folder of the user with the records of GarvDB given as "id\ttext", dirty.
+	string Palm(string folder, string user, params string[] records)
+	{
+		string palm = Directory.CreateDirectory(Path.Combine(work, folder)).FullName;
+		File.WriteAllText(Path.Combine(palm, "user"), user + "\n");
+		File.WriteAllText(Path.Combine(palm, "GarvDB.db"), "name\tGarvDB\ncreator\tGarv\ntype\tDATA\nversion\t1\n"
+			+ string.Concat(records.Select(r => "record\t" + r.Split('\t')[0] + "\t64\t0\t" + Hex(r.Split('\t')[1]) + "\n")));
+		return palm;
+	}
+
+	static string[] Records(string palm)
+	{
+		return File.ReadAllLines(Path.Combine(palm, "GarvDB.db")).Where(l => l.StartsWith("record\t")).ToArray();
+	}
+
+	// A binder with its window on the database, serving in the temporary folder, on the Palm desktop's state.
+	Process StartBinder(string temporary, string database)
+	{
+		ProcessStartInfo start = new ProcessStartInfo("mono", "\"" + Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Binder.exe") + "\" \"" + database + "\"");
+		start.UseShellExecute = false;
+		start.EnvironmentVariables["TMPDIR"] = temporary;
+		start.EnvironmentVariables["PALM_DESKTOP_STATE"] = Path.Combine(work, "state");
+		Process binder = Process.Start(start);
+		string served = Path.Combine(temporary, IpcServiceManager.PortName(PalmIpc.Value));
+		for (int i = 0; i < 300 && !File.Exists(served); i++)
+			System.Threading.Thread.Sleep(100);
+		return binder;
+	}
+
+	// A one-off "handheld overwrites desktop", which the HotSync manager keeps apart from the
+	// permanent action, drops the item whose record the handheld no longer has.
+	[Fact]
+	public void AnActionForTheNextHotSyncOnlyIsCarriedOut()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		string palm = Palm("a", "Alice", "1\tBuy milk", "2\tCall Bob");
+		HotSync(palm, temporary);
+		File.WriteAllText(Path.Combine(palm, "GarvDB.db"), "name\tGarvDB\ncreator\tGarv\ntype\tDATA\nversion\t1\nrecord\t1\t0\t0\t" + Hex("Buy milk") + "\n");
+		File.AppendAllText(Path.Combine(work, "state"), "temp\t7\tGarv\t2\n");
+
+		Assert.Contains("OpenConduit: 0x0", HotSync(palm, temporary).Split('\n'));
+		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Buy milk") }, Records(palm));
+	}
+
+	// Two Palm users sync into one running binder: each keeps their own items.
+	[Fact]
+	public void TwoUsersKeepTheirOwnItemsInOneRunningBinder()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		File.AppendAllText(Path.Combine(work, "state"), "user\t8\tBob\n");
+		string alice = Palm("a", "Alice", "1\tAlice one", "2\tAlice two"), bob = Palm("b", "Bob", "1\tBob one", "3\tBob two");
+		string second = Palm("c", "Alice");
+		using (Process binder = StartBinder(temporary, Path.Combine(work, "Binder.gbd"))) {
+			try {
+				HotSync(alice, temporary);
+				HotSync(bob, temporary);
+				HotSync(second, temporary);
+			} finally {
+				binder.Kill();
+			}
+		}
+		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Bob one"), "record\t3\t0\t0\t" + Hex("Bob two") }, Records(bob));
+		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Alice one"), "record\t2\t0\t0\t" + Hex("Alice two") }, Records(second));
+	}
+
+	// A second handheld of the user receives the records under ids of its own; the first's next
+	// HotSync finds its records in the items and neither handheld's records double.
+	[Fact]
+	public void ASecondHandheldOfTheUserDoublesNoRecord()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		string first = Palm("a", "Alice", "11\tBuy milk", "12\tCall Bob"), second = Palm("b", "Alice");
+		foreach (string palm in new[] { first, second, first, second })
+			Assert.Contains("OpenConduit: 0x0", HotSync(palm, temporary).Split('\n'));
+		Assert.Equal(new[] { "record\t11\t0\t0\t" + Hex("Buy milk"), "record\t12\t0\t0\t" + Hex("Call Bob") }, Records(first));
+		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Buy milk"), "record\t2\t0\t0\t" + Hex("Call Bob") }, Records(second));
+	}
+
+	// The items a HotSync brings are in the file at once: a binder killed after it has them when
+	// started again (by the next HotSync, from another temporary folder: the killed one's socket stays).
+	[Fact]
+	public void TheItemsOfAHotSyncOutliveAKilledBinder()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		string palm = Palm("a", "Alice", "1\tBuy milk", "2\tCall Bob"), second = Palm("b", "Alice");
+		using (Process binder = StartBinder(temporary, Path.Combine(work, "desktop", "Alice", "Garviria", "Notes.gbd"))) {
+			try {
+				Assert.Contains("OpenConduit: 0x0", HotSync(palm, temporary).Split('\n'));
+			} finally {
+				binder.Kill();
+			}
+		}
+		Assert.Contains("OpenConduit: 0x0", HotSync(second, Directory.CreateDirectory(Path.Combine(work, "tmp2")).FullName).Split('\n'));
+		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Buy milk"), "record\t2\t0\t0\t" + Hex("Call Bob") }, Records(second));
+	}
+
 	[Fact]
 	public void ACancelOnTheHandheldSurfacesAsItsException()
 	{
