@@ -1,5 +1,5 @@
-// Does the part of the desktop gadget's script: opens the task store, lists today's tasks,
-// completes the first open one, shows the list again and deletes that task; with --watch it polls
+// Does the part of the desktop gadget's script: opens the task store, adds a task due today, lists
+// today's tasks, completes the task added, shows the list again and deletes it; with --watch it polls
 // the store's change queues, as the gadget does to refresh its list, and prints each change.
 using System;
 using System.Globalization;
@@ -34,36 +34,27 @@ class Program
 			}
 			return;
 		}
-		if (tasks.Count() == 0)
-		{
-			// An empty store gets a task due today, as the gadget's "new task" box would add.
-			ISyncItem task = new SyncItem();
-			task.SetValue(args.Length > 0 ? args[0] : "Call the dentist");
-			task.SetProp("PriorityLevel", "High");
-			task.SetProp("EndUtcDateTimeNullable", DateTime.Today.ToString(CultureInfo.InvariantCulture));
-			tasks.SaveItem(task);
-		}
+		// The task given, due today, as the gadget's "new task" box would add it.
+		ISyncItem added = new SyncItem();
+		added.SetValue(args.Length > 0 ? args[0] : "Call the dentist");
+		added.SetProp("PriorityLevel", "High");
+		added.SetProp("EndUtcDateTimeNullable", DateTime.Today.ToString(CultureInfo.InvariantCulture));
+		tasks.SaveItem(added);
 		Console.WriteLine("Today's tasks:");
 		Show(tasks);
 
-		for (int i = 0; i < tasks.Count(); i++)
-		{
-			ISyncItem task = tasks.GetItemByIndex(i);
-			if (task.GetProp("CompletionStatus") == "Completed")
-				continue;
-			// A second apart, as a user's clicks are: the store merges changes to one file that come
-			// within a quarter of a second, so a watching gadget would see only the last.
-			Thread.Sleep(1000);
-			task.SetProp("CompletionStatus", "Completed");
-			task.Complete();
-			tasks.SaveItem(task);
-			Console.WriteLine("Completed: " + task.GetValue());
-			Console.WriteLine("Today's tasks:");
-			Show(tasks);
-			Thread.Sleep(1000);
-			tasks.DeleteItem(task.Id);
-			Console.WriteLine("Deleted: " + task.GetValue());
-			break;
-		}
+		// A second apart, as a user's clicks are: the store merges changes to one file that come
+		// within a quarter of a second, so a watching gadget would see only the last.
+		Thread.Sleep(1000);
+		added = tasks.GetItemById(added.Id);
+		added.SetProp("CompletionStatus", "Completed");
+		added.Complete();
+		tasks.SaveItem(added);
+		Console.WriteLine("Completed: " + added.GetValue());
+		Console.WriteLine("Today's tasks:");
+		Show(tasks);
+		Thread.Sleep(1000);
+		tasks.DeleteItem(added.Id);
+		Console.WriteLine("Deleted: " + added.GetValue());
 	}
 }
