@@ -60,6 +60,8 @@ namespace WebBrowserHost
 			self = GCHandle.Alloc(this);
 			Multiline = true;
 			ReadOnly = true;
+			// A match that Find selects shows while the find box has the focus.
+			HideSelection = false;
 			ScrollBars = ScrollBars.Vertical;
 			BackColor = SystemColors.Window;
 		}
@@ -492,7 +494,8 @@ namespace WebBrowserHost
 			{
 				return false;
 			}
-			int start = Text.IndexOf(text, SelectionStart + SelectionLength, StringComparison.CurrentCultureIgnoreCase);
+			// Mono counts line breaks extra in SelectionLength (after a select all it runs past the text).
+			int start = Text.IndexOf(text, Math.Min(SelectionStart + SelectionLength, Text.Length), StringComparison.CurrentCultureIgnoreCase);
 			if (start < 0)
 			{
 				start = Text.IndexOf(text, StringComparison.CurrentCultureIgnoreCase);
