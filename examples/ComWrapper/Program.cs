@@ -20,9 +20,17 @@ namespace Garviria.Examples.ComWrapper
 			message.AddTo("bob@example.com");
 			message.AddTo("carol@example.com");
 			message.AddCc("dave@example.com");
-			using (FileStream stream = File.OpenRead(path))
+			try
 			{
-				message.AddAttachment(Path.GetFileName(path), stream);
+				using (FileStream stream = File.OpenRead(path))
+				{
+					message.AddAttachment(Path.GetFileName(path), stream);
+				}
+			}
+			catch (IOException e)
+			{
+				Console.Error.WriteLine(e.Message);
+				return 1;
 			}
 
 			Console.WriteLine("From: {0}", message.From);
