@@ -266,10 +266,26 @@ Namespace Infragistics.Win.UltraWinGrid
                 Dim layout As UltraGridLayout = grid.DisplayLayout
                 Dim area As Rectangle = Me.RectInsideBorders
                 layout.RowScrollRegions.SplitLength(area.Height, area.Top)
-                layout.ColScrollRegions.SplitLength(area.Width, area.Left)
+                ' A row scroll region with rows out of view has its scroll bar in a strip at the right.
+                Dim barWidth As Integer = 0
+                For i As Integer = 0 To layout.RowScrollRegions.Count - 1
+                    If Not layout.RowScrollRegions(i).Hidden AndAlso layout.RowScrollRegions(i).WillScrollbarBeShown() Then barWidth = SystemInformation.VerticalScrollBarWidth
+                Next
+                layout.ColScrollRegions.SplitLength(area.Width - barWidth, area.Left)
                 For i As Integer = 0 To layout.RowScrollRegions.Count - 1
                     Dim rsr As RowScrollRegion = layout.RowScrollRegions(i)
                     If rsr.Hidden Then Continue For
+                    Dim bar As RowScrollbarUIElement = Nothing
+                    If barWidth > 0 AndAlso rsr.WillScrollbarBeShown() Then
+                        rsr.ScrollbarRect = New Rectangle(area.Right - barWidth, rsr.Origin, barWidth, rsr.Extent)
+                        bar = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(RowScrollbarUIElement), True, rsr), RowScrollbarUIElement)
+                        If bar Is Nothing Then bar = New RowScrollbarUIElement(Me, rsr.ScrollBarInfo)
+                        bar.Initialize(rsr, rsr.ScrollBarInfo)
+                        bar.Rect = rsr.ScrollbarRect
+                        Me.ChildElements.Add(bar)
+                    Else
+                        rsr.ScrollbarRect = Rectangle.Empty
+                    End If
                     For j As Integer = 0 To layout.ColScrollRegions.Count - 1
                         Dim csr As ColScrollRegion = layout.ColScrollRegions(j)
                         If csr.Hidden Then Continue For
@@ -322,6 +338,23 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Overrides Function GetContext(ByVal type As Type, ByVal checkParentElementContexts As Boolean) As Object
             If type.IsInstanceOfType(Me.Grid) Then Return Me.Grid
             Return MyBase.GetContext(type, checkParentElementContexts)
+        End Function
+
+        ''' <summary>The grid's key mappings, its state and its key actions.</summary>
+        Protected Overrides ReadOnly Property KeyActionMappings() As KeyActionMappingsBase
+            Get
+                Return Me.Grid.GetKeyActionMappings()
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property CurrentState() As Long
+            Get
+                Return Me.Grid.GetCurrentState()
+            End Get
+        End Property
+
+        Protected Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+            Return Me.Grid.PerformKeyAction(actionCode, shiftKeyDown, ctlKeyDown)
         End Function
 
         ''' <summary>Every element of the grid lays out again (the rows, cells and headers show the data as it is now).</summary>

@@ -38,6 +38,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 If value IsNot Me._firstRow Then
                     Me._firstRow = value
                     Me.SetDestroyVisibleRows()
+                    ' The grid's element lays its rows (and the scroll bar) out again from the new first row.
+                    If Me.Layout IsNot Nothing AndAlso Me.Layout.Grid IsNot Nothing Then Me.Layout.Grid.GridElement.DirtyChildElements(True)
                 End If
             End Set
         End Property
@@ -188,11 +190,36 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>Gives the scroll bar its range: a position a row, a page the rows shown in full, at the first row shown.</summary>
         Protected Overrides Sub ResetScrollInfo()
+            Dim total As Integer = 0
+            Dim row As UltraGridRow = If(Me.Layout Is Nothing, Nothing, Me.Layout.Rows.GetFirstVisibleRow())
+            While row IsNot Nothing
+                total += 1
+                row = row.GetNextVisibleRow()
+            End While
+            Dim shown As Integer = 0
+            For Each vr As VisibleRow In Me.VisibleRows
+                If Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then shown += 1
+            Next
+            shown = Math.Max(1, Math.Min(shown, total))
+            Me.ScrollBarInfo.Initialize(0, Math.Max(0, total - shown), 1, shown)
+            Me.ScrollBarInfo.Value = Math.Min(Me._scrollOffset, Math.Max(0, total - shown))
         End Sub
 
+        ''' <summary>A scroll of the bar makes the row at the bar's position the first row shown; other scrolls (the keys')
+        ''' scroll by a row or a page.</summary>
         Friend Overrides Function OnScroll(ByVal scrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo, ByVal scrollType As ScrollEventType, ByVal exitEditMode As Boolean, ByVal invalidateRegion As Boolean) As Boolean
-            Me.KybdScroll(scrollType)
+            If scrollBar Is Nothing Then
+                Me.KybdScroll(scrollType)
+            ElseIf scrollType <> ScrollEventType.EndScroll AndAlso Me.Layout IsNot Nothing Then
+                Dim row As UltraGridRow = Me.Layout.Rows.GetFirstVisibleRow()
+                For i As Integer = 1 To scrollBar.Value
+                    If row Is Nothing OrElse row.GetNextVisibleRow() Is Nothing Then Exit For
+                    row = row.GetNextVisibleRow()
+                Next
+                Me.FirstRow = row
+            End If
             Return True
         End Function
 
@@ -210,7 +237,10 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Not Me.IsFirstScrollableRowVisible OrElse Not Me.IsLastScrollableRowVisible
         End Function
 
+        ''' <summary>Shows the scroll bar while it has a rectangle (given by the data area), with its range as it is now.</summary>
         Friend Overrides Sub PositionScrollbar(ByVal resetScrollInfo As Boolean)
+            If Me.ScrollbarRect.IsEmpty OrElse Me.Layout Is Nothing Then Return
+            Me.ShowScrollbar(True, True)
         End Sub
 
         Public Overrides ReadOnly Property IsActiveScrollRegion() As Boolean

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraGrid (Infragistics.Win.UltraWinGrid), which is not in the code base: the grid
 ' control on UltraGridBase, with its selection (rows and cells), the row actions (delete the selected rows, update the
-' active row), the grid events (fired by id through FireEvent), and its print helper. Written from the callers in
-' 003's UltraWinGrid folder; only the members they use.
+' active row), the key actions (moving the active row and cell) and the wheel, the grid events (fired by id through
+' FireEvent), and its print helper. Written from the callers in 003's UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win
@@ -100,7 +100,36 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' could not be performed.</summary>
         Public Function PerformAction(ByVal action As UltraGridAction, ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
             Dim row As UltraGridRow = Me.ActiveRow
+            Dim cell As UltraGridCell = Me.ActiveCell
             Select Case action
+                Case UltraGridAction.NextCell, UltraGridAction.NextCellByTab, UltraGridAction.NextCellInBand, UltraGridAction.PrevCell, UltraGridAction.PrevCellByTab, UltraGridAction.PrevCellInBand
+                    If cell Is Nothing Then Return False
+                    Dim forward As Boolean = action = UltraGridAction.NextCell OrElse action = UltraGridAction.NextCellByTab OrElse action = UltraGridAction.NextCellInBand
+                    ' Past the row's last (first) cell: the first (last) cell of the next (previous) row.
+                    Dim target As UltraGridCell = Me.DisplayLayout.GetNextCell(forward, cell.Row, cell, False, False, False, False, False)
+                    Dim otherRow As UltraGridRow = If(forward, cell.Row.GetNextVisibleRow(), cell.Row.GetPrevVisibleRow())
+                    If target Is Nothing AndAlso otherRow IsNot Nothing Then target = Me.DisplayLayout.GetNextCell(forward, otherRow, Nothing, False, False, False, False, False)
+                    If target Is Nothing Then Return False
+                    Me.ActiveCell = target
+                Case UltraGridAction.AboveCell, UltraGridAction.BelowCell, UltraGridAction.PageUpCell, UltraGridAction.PageDownCell, UltraGridAction.PageUpRow, UltraGridAction.PageDownRow
+                    If row Is Nothing Then Return False
+                    Dim down As Boolean = action = UltraGridAction.BelowCell OrElse action = UltraGridAction.PageDownCell OrElse action = UltraGridAction.PageDownRow
+                    ' A row, or a page: the rows the active row scroll region shows but one.
+                    Dim count As Integer = 1
+                    If action <> UltraGridAction.AboveCell AndAlso action <> UltraGridAction.BelowCell Then count = Math.Max(1, Me.ActiveRowScrollRegion.VisibleRows.Count - 1)
+                    Dim target As UltraGridRow = row
+                    For i As Integer = 1 To count
+                        Dim otherRow As UltraGridRow = If(down, target.GetNextVisibleRow(), target.GetPrevVisibleRow())
+                        If otherRow Is Nothing Then Exit For
+                        target = otherRow
+                    Next
+                    If target Is row Then Return False
+                    If cell IsNot Nothing Then Me.ActiveCell = target.Cells(cell.Column) Else Me.ActiveRow = target
+                Case UltraGridAction.FirstCellInGrid, UltraGridAction.LastCellInGrid
+                    Dim first As Boolean = action = UltraGridAction.FirstCellInGrid
+                    Dim target As UltraGridRow = If(first, Me.Rows.GetFirstVisibleRow(), Me.Rows.GetLastVisibleRow())
+                    If target Is Nothing Then Return False
+                    Me.ActiveCell = Me.DisplayLayout.GetNextCell(first, target, Nothing, False, False, False, False, False)
                 Case UltraGridAction.ExitEditMode
                     Return Me.ActiveCell Is Nothing OrElse Me.ActiveCell.ExitEditMode()
                 Case UltraGridAction.CommitRow, UltraGridAction.UndoRow
@@ -138,6 +167,70 @@ Namespace Infragistics.Win.UltraWinGrid
         Public Function PerformAction(ByVal action As UltraGridAction) As Boolean
             Return Me.PerformAction(action, False, False)
         End Function
+
+        Private _keyActionMappings As GridKeyActionMappings
+
+        ''' <summary>The keys the grid maps to its actions, in the states they apply in.</summary>
+        <Browsable(False)> _
+        Public ReadOnly Property KeyActionMappings() As GridKeyActionMappings
+            Get
+                If Me._keyActionMappings Is Nothing Then Me._keyActionMappings = New GridKeyActionMappings()
+                Return Me._keyActionMappings
+            End Get
+        End Property
+
+        Protected Friend Overrides Function GetKeyActionMappings() As KeyActionMappingsBase
+            Return Me.KeyActionMappings
+        End Function
+
+        Protected Friend Overrides Function PerformKeyAction(ByVal actionCode As [Enum], ByVal shiftKeyDown As Boolean, ByVal ctlKeyDown As Boolean) As Boolean
+            Return Me.PerformAction(CType(actionCode, UltraGridAction), shiftKeyDown, ctlKeyDown)
+        End Function
+
+        ''' <summary>The state the key mappings are matched against: the active row (first or last?), the active cell (first or
+        ''' last of its row?) and whether it is being edited.</summary>
+        <Browsable(False)> _
+        Public ReadOnly Property CurrentState() As UltraGridState
+            Get
+                Dim state As UltraGridState = 0
+                Dim row As UltraGridRow = Me.ActiveRow
+                If row IsNot Nothing Then
+                    state = state Or UltraGridState.Row
+                    If row.GetPrevVisibleRow() Is Nothing Then state = state Or UltraGridState.FirstRowInGrid
+                    If row.GetNextVisibleRow() Is Nothing Then state = state Or UltraGridState.LastRowInGrid
+                End If
+                Dim cell As UltraGridCell = Me.ActiveCell
+                If cell IsNot Nothing Then
+                    state = state Or UltraGridState.Cell
+                    If Me.DisplayLayout.GetNextCell(False, cell.Row, cell, False, False, False, False, False) Is Nothing Then state = state Or UltraGridState.CellFirst
+                    If Me.DisplayLayout.GetNextCell(True, cell.Row, cell, False, False, False, False, False) Is Nothing Then state = state Or UltraGridState.CellLast
+                    If cell.IsInEditMode Then state = state Or UltraGridState.InEdit
+                End If
+                Return state
+            End Get
+        End Property
+
+        Protected Friend Overrides Function GetCurrentState() As Long
+            Return CLng(Me.CurrentState)
+        End Function
+
+        ''' <summary>A key the grid maps in its state (Tab and the arrows too, also from the editor of the cell being edited)
+        ''' performs its action instead of moving the focus.</summary>
+        Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+            Dim e As New KeyEventArgs(keyData)
+            Me.GridElement.ProcessKeyDown(Me, e)
+            Return e.Handled OrElse MyBase.ProcessDialogKey(keyData)
+        End Function
+
+        ''' <summary>The wheel scrolls the rows of the active row scroll region as its scroll bar's arrows do.</summary>
+        Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
+            MyBase.OnMouseWheel(e)
+            Dim rsr As RowScrollRegion = Me.ActiveRowScrollRegion
+            If rsr Is Nothing OrElse Not rsr.WillScrollbarBeShown() Then Return
+            For i As Integer = 1 To (Math.Abs(e.Delta) \ 120) * SystemInformation.MouseWheelScrollLines
+                rsr.ScrollBarInfo.PerformAction(If(e.Delta < 0, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.SmallIncrement, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.SmallDecrement))
+            Next
+        End Sub
 
         ''' <summary>Makes the row at the currency manager's position the active row.</summary>
         Private _syncWithCurrencyManager As Boolean = True
