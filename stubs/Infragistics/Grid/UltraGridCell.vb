@@ -217,6 +217,12 @@ Namespace Infragistics.Win.UltraWinGrid
             Me._inCommitEditValue = True
             Try
                 Me.Value = editor.Value
+            Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is InvalidCastException OrElse TypeOf ex Is ArgumentException
+                ' A value the field can't take: the grid's data error, and the cell stays in edit mode.
+                stayInEditMode = True
+                Dim grid As UltraGrid = TryCast(Me.Layout.Grid, UltraGrid)
+                If fireDataError AndAlso grid IsNot Nothing Then grid.InternalHandleDataError(New DataErrorInfo(ex, editor.Value, Me.Row, Me, DataErrorSource.CellUpdate, ex.Message))
+                Return False
             Finally
                 Me._inCommitEditValue = False
             End Try
