@@ -407,6 +407,9 @@ Namespace Infragistics.Win.UltraWinGrid
                 If Me._band IsNot Nothing AndAlso Me._band.Columns.Exists(key) Then Me.InternalAdd(Me._band.Columns(key))
             Next
             If source._serializedColumnIDs IsNot Nothing Then Me._serializedColumnIDs = New ArrayList(source._serializedColumnIDs)
+            ' A loaded layout's sort is its column keys: they are matched to the band's columns now (nothing else matches
+            ' them until the band's columns change).
+            Me.VerifyColumns()
             Me.BumpSortVersion()
         End Sub
     End Class

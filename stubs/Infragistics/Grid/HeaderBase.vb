@@ -488,15 +488,26 @@ Namespace Infragistics.Win.UltraWinGrid
         End Class
     End Class
 
-    ''' <summary>The header of a column.</summary>
+    ''' <summary>The header of a column; saved with its column (its caption, position and fixed state).</summary>
+    <Serializable()> _
     Public Class ColumnHeader
         Inherits HeaderBase
+        Implements System.Runtime.Serialization.ISerializable
 
         Private _column As UltraGridColumn
         Friend proportionalResizeOverride As DefaultableBoolean = DefaultableBoolean.Default
 
         Public Sub New(ByVal column As UltraGridColumn)
             Me._column = column
+        End Sub
+
+        ''' <summary>The header read back; it gets its column when the column is given it (InitColumn).</summary>
+        Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
+            Me.DeserializeHelper(info, context)
+        End Sub
+
+        Private Sub ISerializable_GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
+            Me.GetObjectData(info, context)
         End Sub
 
         Public Overrides ReadOnly Property Column() As UltraGridColumn
