@@ -149,9 +149,10 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Me.GetNextCell(forward, row, cell, shift, ctl, a, b, c)
         End Function
 
-        ''' <summary>The row an UltraCombo key action moves to: the next or previous visible row from the active row.</summary>
+        ''' <summary>The row an UltraCombo key action moves to: the next or previous visible row from the selected row.</summary>
         Friend Function GetSelectableItem(ByVal action As UltraGridAction, ByVal shift As Boolean, ByVal control As Boolean) As GridItemBase
-            Dim active As UltraGridRow = If(Me.Grid Is Nothing, Nothing, Me.Grid.ActiveRow)
+            Dim dropDown As UltraDropDownBase = TryCast(Me.Grid, UltraDropDownBase)
+            Dim active As UltraGridRow = If(dropDown IsNot Nothing, dropDown.SelectedRow, If(Me.Grid Is Nothing, Nothing, Me.Grid.ActiveRow))
             Select Case action
                 Case UltraGridAction.NextRow, UltraGridAction.BelowRow
                     If active Is Nothing Then Return Me.Rows.GetFirstVisibleRow()

@@ -2,7 +2,8 @@
 ' the base of UltraCombo and UltraDropDown, a grid whose rows serve as a value list. Each row stands for the value of
 ' its ValueMember column and shows the text of its DisplayMember column (the first column when either is not set);
 ' as an IValueList it turns values into texts and back, keeps a selected row, and drops down for its owner (its rows
-' shown under the owner's cell by the drop-down manager, where a click on a row picks it). Written
+' shown under the owner's cell by the drop-down manager, where a click on a row picks it); as the selection manager of
+' the combo's keys, the row a key moves to becomes the selected row. Written
 ' from the callers in 003's UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
@@ -12,7 +13,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
     Public MustInherit Class UltraDropDownBase
         Inherits UltraGridBase
-        Implements IValueList
+        Implements IValueList, ISelectionManager
 
         Private _valueMember As String = String.Empty
         Private _displayMember As String = String.Empty
@@ -387,6 +388,98 @@ Namespace Infragistics.Win.UltraWinGrid
             If Me._selectedRow Is Nothing OrElse Me.ActiveRowScrollRegion Is Nothing Then Return
             Me.ActiveRowScrollRegion.ScrollRowIntoView(Me._selectedRow)
         End Sub
+
+#Region "Selection manager"
+
+        ' The keys of a combo pick a row through the row's selection strategy: the row becomes the active (selected) row.
+        Private Function ActivateItem(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.ActivateItem
+            Dim row As UltraGridRow = TryCast(item, UltraGridRow)
+            Return row IsNot Nothing AndAlso Me.OnActiveRowChange(row, True)
+        End Function
+
+        Private Function GetSelectionStrategy(ByVal item As ISelectableItem) As ISelectionStrategy Implements ISelectionManager.GetSelectionStrategy
+            Return New SelectionStrategySingle(Me)
+        End Function
+
+        Private Function SelectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectItem
+            Return Me.ActivateItem(item)
+        End Function
+
+        Private Function SelectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.SelectRange
+            Return Me.ActivateItem(item)
+        End Function
+
+        Private Function UnselectItem(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectItem
+            Return False
+        End Function
+
+        Private Function UnselectRange(ByVal item As ISelectableItem, ByVal clearExistingSelection As Boolean) As Boolean Implements ISelectionManager.UnselectRange
+            Return False
+        End Function
+
+        Private Function GetPivotItem(ByVal item As ISelectableItem) As ISelectableItem Implements ISelectionManager.GetPivotItem
+            Return Me._selectedRow
+        End Function
+
+        Private Function GetControl() As Control Implements ISelectionManager.GetControl
+            Return Me
+        End Function
+
+        Private Function IsItemSelectableWithCurrentSelection(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsItemSelectableWithCurrentSelection
+            Return item IsNot Nothing
+        End Function
+
+        Private Function IsMaxSelectedItemsExceeded(ByVal item As ISelectableItem) As Boolean Implements ISelectionManager.IsMaxSelectedItemsExceeded
+            Return False
+        End Function
+
+        Private Function ItemNearestPoint(ByVal point As Point, ByVal lastItem As ISelectableItem) As ISelectableItem Implements ISelectionManager.ItemNearestPoint
+            Return lastItem
+        End Function
+
+        Private Function DoesDragNeedScrollHorizontal(ByVal mouseLocation As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollHorizontal
+            Return False
+        End Function
+
+        Private Function DoesDragNeedScrollVertical(ByVal mouseLocation As Point, ByRef timerInterval As Integer) As Boolean Implements ISelectionManager.DoesDragNeedScrollVertical
+            Return False
+        End Function
+
+        Private Function OnDragStart(ByVal item As ISelectableItem, ByVal mousePosition As Point) As Boolean Implements ISelectionManager.OnDragStart
+            Return False
+        End Function
+
+        Private Sub ClearInitialSelection() Implements ISelectionManager.ClearInitialSelection
+        End Sub
+
+        Private Sub DoDragScrollHorizontal(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollHorizontal
+        End Sub
+
+        Private Sub DoDragScrollVertical(ByVal timerInterval As Integer) Implements ISelectionManager.DoDragScrollVertical
+        End Sub
+
+        Private Sub EnterSnakingMode(ByVal item As ISelectableItem) Implements ISelectionManager.EnterSnakingMode
+        End Sub
+
+        Private Sub OnDragEnd(ByVal cancelled As Boolean) Implements ISelectionManager.OnDragEnd
+        End Sub
+
+        Private Sub OnDragMove(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnDragMove
+        End Sub
+
+        Private Sub ISelectionManager_OnMouseUp(ByRef msginfo As MouseMessageInfo) Implements ISelectionManager.OnMouseUp
+        End Sub
+
+        Private Sub SetInitialSelection(ByVal item As ISelectableItem) Implements ISelectionManager.SetInitialSelection
+        End Sub
+
+        Private Sub SetPivotItem(ByVal item As ISelectableItem, ByVal isRangeSelect As Boolean) Implements ISelectionManager.SetPivotItem
+        End Sub
+
+        Private Sub TranslateItem(ByRef item As ISelectableItem) Implements ISelectionManager.TranslateItem
+        End Sub
+
+#End Region
 
         Friend Sub AccessibilityNotifyClientsInternal(ByVal accEvent As AccessibleEvents, ByVal childID As Integer)
             Me.AccessibilityNotifyClients(accEvent, childID)
