@@ -53,7 +53,12 @@ Namespace InfragisticsExample
             grid.Location = New Point(10, 10)
             grid.Size = New Size(400, 300)
             form.Controls.Add(grid)
-            grid.SetDataBinding(CreatePeople(), Nothing)
+            ' More people than the grid shows at once: the rest are reached by scrolling.
+            Dim people As DataTable = CreatePeople()
+            For i As Integer = 5 To 35
+                people.Rows.Add("Guest " & i.ToString("00"), "TRD", 14 + i)
+            Next
+            grid.SetDataBinding(people, Nothing)
             Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
             band.Columns("City").ValueList = dropDown
             band.SortedColumns.Add(band.Columns("Age"), True)
@@ -74,6 +79,8 @@ Namespace InfragisticsExample
             status.Location = New Point(10, 320)
             status.Size = New Size(600, 20)
             form.Controls.Add(status)
+            ' A value the cell's field can't take is the grid's data error: it shows here, and the cell stays in edit mode.
+            AddHandler grid.Error, Sub(s, e) status.Text = "Not taken: " & e.DataErrorInfo.ErrorText
             AddHandler form.Shown, Sub(s, e)
                                        Dim first As UltraGridRow = grid.Rows(0)
                                        status.Text = grid.Rows.Count & " people; oldest: " & first.Cells("Name").Text & " of " & first.Cells("City").Text & "; combo: " & combo.Text

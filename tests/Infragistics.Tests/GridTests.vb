@@ -32,7 +32,7 @@ Namespace InfragisticsTests
             Using form As Form = InfragisticsExample.GridExample.BuildForm()
                 form.Show()
                 Application.DoEvents()
-                Assert.Equal("4 people; oldest: Ola of Bergen; combo: Bergen", form.Controls("GridStatus").Text)
+                Assert.Equal("35 people; oldest: Ola of Bergen; combo: Bergen", form.Controls("GridStatus").Text)
             End Using
         End Sub
 
@@ -63,7 +63,7 @@ Namespace InfragisticsTests
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
                 Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
                 Dim lastBottom As Integer = 0
-                For Each row As UltraGridRow In grid.Rows
+                For Each row As UltraGridRow In grid.Rows.Cast(Of UltraGridRow)().Take(4)
                     For Each key As String In New String() {"Name", "City", "Age"}
                         Dim header As UIElement = band.Columns(key).Header.GetUIElement()
                         Dim cell As UIElement = row.Cells(key).GetUIElement()
@@ -102,11 +102,11 @@ Namespace InfragisticsTests
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
                 Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
                 Click(grid, name.Header.GetUIElement())
-                Assert.Equal("Ingrid,Kari,Ola,Per", Names(grid.Rows))
+                Assert.EndsWith("Guest 35,Ingrid,Kari,Ola,Per", Names(grid.Rows))
                 Assert.Equal(SortIndicator.None, grid.DisplayLayout.Bands(0).Columns("Age").SortIndicator)
-                Assert.Equal("Ingrid", DirectCast(grid.Rows(0).Cells("Name").GetUIElement().GetDescendant(GetType(TextUIElement)), TextUIElement).Text)
+                Assert.Equal("Guest 05", DirectCast(grid.Rows(0).Cells("Name").GetUIElement().GetDescendant(GetType(TextUIElement)), TextUIElement).Text)
                 Click(grid, name.Header.GetUIElement())
-                Assert.Equal("Per,Ola,Kari,Ingrid", Names(grid.Rows))
+                Assert.StartsWith("Per,Ola,Kari,Ingrid,Guest 35", Names(grid.Rows))
                 Assert.Equal(SortIndicator.Descending, name.SortIndicator)
             End Using
         End Sub
@@ -142,6 +142,100 @@ Namespace InfragisticsTests
                 Click(dropDown, dropDown.Rows(0).GetUIElement())
                 Click(grid, grid.Rows(1).Cells("Age").GetUIElement())
                 Assert.Equal("OSL", CType(grid.DataSource, DataTable).Rows(1)("City"))
+            End Using
+        End Sub
+
+        ''' <summary>A key as Windows Forms gives it to the focused control (a dialog key goes up to its parents).</summary>
+        Private Shared Sub SendKey(ByVal control As Control, ByVal key As Keys)
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            If CBool(GetType(Control).GetMethod("IsInputKey", flags).Invoke(control, New Object() {key})) OrElse Not CBool(GetType(Control).GetMethod("ProcessDialogKey", flags).Invoke(control, New Object() {key})) Then
+                GetType(Control).GetMethod("OnKeyDown", flags).Invoke(control, New Object() {New KeyEventArgs(key)})
+            End If
+            Application.DoEvents()
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ShowsAScrollBarWhoseArrowAndTheWheelReachTheLastRow()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim bar As UIElement = grid.Rows(0).GetUIElement().GetAncestor(GetType(DataAreaUIElement)).GetDescendant(GetType(RowScrollbarUIElement))
+                Assert.NotNull(bar)
+                Assert.Null(grid.Rows(34).GetUIElement())
+                Dim down As UIElement = (From e As UIElement In bar.ChildElements Where TypeOf e Is Infragistics.Win.UltraWinScrollBar.ScrollArrowUIElement AndAlso DirectCast(e, Infragistics.Win.UltraWinScrollBar.ScrollArrowUIElement).Direction = ScrollButton.Down).Single()
+                Click(grid, down)
+                Assert.Same(grid.Rows(1), grid.ActiveRowScrollRegion.FirstRow)
+                Assert.True(grid.Rows(1).GetUIElement().Rect.Top < grid.Rows(2).GetUIElement().Rect.Top)
+                Dim wheel As Reflection.MethodInfo = GetType(Control).GetMethod("OnMouseWheel", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                wheel.Invoke(grid, New Object() {New MouseEventArgs(MouseButtons.None, 0, 100, 100, -120 * 20)})
+                Application.DoEvents()
+                Dim last As UIElement = grid.Rows(34).GetUIElement()
+                Assert.True(last IsNot Nothing AndAlso grid.ClientRectangle.Contains(last.Rect))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_TabAndTheArrowsMoveTheActiveCellAndCtrlEndReachesTheLastRow()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Click(grid, grid.Rows(0).Cells("Name").GetUIElement())
+                SendKey(grid.Controls.OfType(Of TextBox)().Single(), Keys.Tab)
+                Assert.Same(grid.Rows(0).Cells("City"), grid.ActiveCell)
+                SendKey(grid, Keys.Down)
+                SendKey(grid, Keys.Right)
+                Assert.Same(grid.Rows(1).Cells("Age"), grid.ActiveCell)
+                SendKey(grid, Keys.Control Or Keys.End)
+                Assert.Same(grid.Rows(34), grid.ActiveRow)
+                Assert.True(grid.ClientRectangle.Contains(grid.Rows(34).GetUIElement().Rect))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_AnAgeThatIsNoNumberIsTheGridsDataErrorAndANumberIsThenTaken()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridCell = grid.Rows(0).Cells("Age")
+                Click(grid, age.GetUIElement())
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                textBox.Text = "abc"
+                Click(grid, grid.Rows(2).Cells("Name").GetUIElement())
+                Assert.StartsWith("Not taken: ", form.Controls("GridStatus").Text)
+                Assert.True(age.IsInEditMode)
+                textBox.Text = "52"
+                Click(grid, grid.Rows(2).Cells("Name").GetUIElement())
+                Assert.Equal(52, CType(grid.DataSource, DataTable).Rows(1)("Age"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub DisplayLayout_SavedWithACaptionAWidthAndASortOrderLoadsThemIntoAFreshGrid()
+            Dim saved As New MemoryStream()
+            Using form As Form = ShowExample()
+                Dim band As UltraGridBand = DirectCast(form.Controls("PeopleGrid"), UltraGrid).DisplayLayout.Bands(0)
+                band.Columns("Name").Header.Caption = "Person"
+                band.Columns("Age").Width = 90
+                band.SortedColumns.Clear()
+                band.SortedColumns.Add(band.Columns("Name"), False)
+                band.Layout.Save(saved)
+            End Using
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                saved.Position = 0
+                grid.DisplayLayout.Load(saved)
+                Dim band As UltraGridBand = grid.DisplayLayout.Bands(0)
+                Assert.Equal("Person", band.Columns("Name").Header.Caption)
+                Assert.Equal(90, band.Columns("Age").Width)
+                Assert.Equal("Name", band.SortedColumns(0).Key)
+                Assert.Equal("Guest 05", grid.Rows(0).Cells("Name").Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleCombo_DownSelectsTheNextCity()
+            Using form As Form = ShowExample()
+                Dim combo As UltraCombo = DirectCast(form.Controls("CityCombo"), UltraCombo)
+                SendKey(combo, Keys.Down)
+                Assert.Equal("TRD", combo.Value)
+                Assert.Equal("Trondheim", combo.Text)
             End Using
         End Sub
 
