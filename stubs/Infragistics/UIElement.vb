@@ -99,6 +99,7 @@ Namespace Infragistics.Win
         Protected Friend rectValue As Rectangle
         Protected Friend childElementsCollection As UIElementsCollection
         Private _childrenDirty As Boolean = True
+        Private _dirtyRecursive As Boolean
         Private _enabled As Boolean = True
         Private _primaryContext As Object
         Private _accessible As AccessibleObject
@@ -292,8 +293,10 @@ Namespace Infragistics.Win
             Me.DirtyChildElements(True)
         End Sub
 
+        ''' <summary>The children lay out again; with invalidate the refresh is recursive: the children kept lay themselves out too.</summary>
         Public Overridable Sub DirtyChildElements(ByVal invalidate As Boolean)
             Me._childrenDirty = True
+            If invalidate Then Me._dirtyRecursive = True
             If invalidate Then Me.Invalidate()
         End Sub
 
@@ -304,6 +307,8 @@ Namespace Infragistics.Win
         Public Sub VerifyChildElements(ByVal recursive As Boolean)
             If Me._childrenDirty Then
                 Me._childrenDirty = False
+                Dim deep As Boolean = Me._dirtyRecursive
+                Me._dirtyRecursive = False
                 Dim ce As ControlUIElementBase = Me.ControlElement
                 Dim creation As IUIElementCreationFilter = If(ce Is Nothing OrElse ce.UltraControl Is Nothing, Nothing, ce.UltraControl.CreationFilter)
                 If creation Is Nothing OrElse Not creation.BeforeCreateChildElements(Me) Then
@@ -313,6 +318,7 @@ Namespace Infragistics.Win
                 If Me.childElementsCollection IsNot Nothing Then
                     For Each child As UIElement In Me.childElementsCollection
                         child.parentElement = Me
+                        If deep Then child._childrenDirty = True : child._dirtyRecursive = True
                     Next
                 End If
             End If

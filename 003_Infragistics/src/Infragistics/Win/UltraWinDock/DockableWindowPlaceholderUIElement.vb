@@ -21,8 +21,6 @@ Namespace Infragistics.Win.UltraWinDock
 		End Sub
 
 		Friend Sub Initialize(ByVal pane As DockableControlPane)
-			' Another pane (a tab group's newly selected one) is shown in the area anew.
-			If pane IsNot Me.pane Then Me.DirtyChildElements(False)
 			Me.PrimaryContext = pane
 			Me.pane = pane
 		End Sub

@@ -210,8 +210,7 @@ Namespace Infragistics.Win.UltraWinDock
             End If
 
             ' The control area is always added last and gets whatever is left after the caption
-            ' was removed. It lays its panes out again with the pane (a tab group's selected tab may have changed).
-            Me.ControlAreaElement.DirtyChildElements(False)
+            ' was removed.
             Me.ControlAreaElement.Rect = workRect
             Me.ChildElements.Add(Me.ControlAreaElement)
         End Sub
