@@ -54,20 +54,52 @@ Namespace InfragisticsTests
                 For Each c As Control In form.Controls
                     If TypeOf c Is UltraMonthViewMulti Then view = CType(c, UltraMonthViewMulti)
                 Next
-                ' A point on the day a week after the active one.
+                ' The day a week after the active one.
                 Dim target As DateTime = view.CalendarInfo.ActiveDay.Date.AddDays(7)
-                Dim at As Point = Point.Empty
-                For y As Integer = 0 To view.Height - 1 Step 3
-                    For x As Integer = 0 To view.Width - 1 Step 3
-                        Dim d As Day = view.GetDayFromPoint(x, y)
-                        If d IsNot Nothing AndAlso d.Date = target AndAlso at.IsEmpty Then at = New Point(x + 2, y + 2)
-                    Next
-                Next
-                MiscControlsTests.SendMouse(view, "OnMouseDown", at.X, at.Y)
-                MiscControlsTests.SendMouse(view, "OnMouseUp", at.X, at.Y)
+                ClickDay(view, target)
                 Assert.Equal(target, view.CalendarInfo.ActiveDay.Date)
                 Assert.True(view.CalendarInfo.SelectedDateRanges.Exists(target))
                 Assert.Equal(1, view.CalendarInfo.SelectedDateRanges.SelectedDaysCount)
+            End Using
+        End Sub
+
+        ''' <summary>A click on the day's point in the multi-month view.</summary>
+        Private Shared Sub ClickDay(ByVal view As UltraMonthViewMulti, ByVal target As DateTime)
+            Dim at As Point = Point.Empty
+            For y As Integer = 0 To view.Height - 1 Step 3
+                For x As Integer = 0 To view.Width - 1 Step 3
+                    Dim d As Day = view.GetDayFromPoint(x, y)
+                    If d IsNot Nothing AndAlso d.Date = target AndAlso at.IsEmpty Then at = New Point(x + 2, y + 2)
+                Next
+            Next
+            MiscControlsTests.SendMouse(view, "OnMouseDown", at.X, at.Y)
+            MiscControlsTests.SendMouse(view, "OnMouseUp", at.X, at.Y)
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TheDayClickedAndAnAppointmentAdded_ShowInTheDayWeekAndMonthViews()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim views As New Dictionary(Of Type, Control)()
+                For Each c As Control In form.Controls
+                    views(c.GetType()) = c
+                Next
+                Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
+                ' A day past the example's activities, then an appointment on it.
+                Dim target As DateTime = multi.CalendarInfo.ActiveDay.Date.AddDays(16)
+                ClickDay(multi, target)
+                Application.DoEvents()
+                Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
+                Application.DoEvents()
+
+                Dim dayView As UltraDayView = CType(views(GetType(UltraDayView)), UltraDayView)
+                Dim header As DayView.DayHeaderUIElement = CType(dayView.UIElement.GetDescendant(GetType(DayView.DayHeaderUIElement)), DayView.DayHeaderUIElement)
+                Assert.Equal(target, header.Date)
+                For Each view As Type In New Type() {GetType(UltraDayView), GetType(UltraWeekView), GetType(UltraMonthViewSingle)}
+                    Dim element As Infragistics.Win.UIElement = CType(views(view), Infragistics.Win.IUltraControlElement).MainUIElement
+                    Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
+                Next
             End Using
         End Sub
 
