@@ -50,19 +50,28 @@ Namespace InfragisticsTests
                 Application.DoEvents()
                 Assert.True(output.Pinned)
                 Assert.True(output.Control.Visible)
+                ' The pane's window sits in its new docking area's window, not in Mono's hidden holder.
+                Dim window As Control = output.Control.Parent
+                Dim getParent As Reflection.MethodInfo = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("GetParent", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic)
+                Assert.Equal(window.Parent.Handle, CType(getParent.Invoke(Nothing, New Object() {window.Handle, False}), IntPtr))
             End Using
         End Sub
 
         ''' <summary>The element of a pane's tab, in whichever control under parent shows it (host).</summary>
         Private Shared Function FindTab(ByVal parent As Control, ByVal pane As DockablePaneBase, ByRef host As Control) As Infragistics.Win.UIElement
+            Return FindElement(parent, GetType(Infragistics.Win.UltraWinTabs.TabItemUIElement), pane, host)
+        End Function
+
+        ''' <summary>The element of the type for a pane, in whichever control under parent shows it (host).</summary>
+        Private Shared Function FindElement(ByVal parent As Control, ByVal type As Type, ByVal pane As DockablePaneBase, ByRef host As Control) As Infragistics.Win.UIElement
             For Each c As Control In parent.Controls
                 Dim owner As Infragistics.Win.IUltraControlElement = TryCast(c, Infragistics.Win.IUltraControlElement)
                 If owner IsNot Nothing AndAlso owner.MainUIElement IsNot Nothing Then
                     host = c
-                    Dim tab As Infragistics.Win.UIElement = owner.MainUIElement.GetDescendant(GetType(Infragistics.Win.UltraWinTabs.TabItemUIElement), pane)
-                    If tab IsNot Nothing Then Return tab
+                    Dim found As Infragistics.Win.UIElement = owner.MainUIElement.GetDescendant(type, pane)
+                    If found IsNot Nothing Then Return found
                 End If
-                Dim inner As Infragistics.Win.UIElement = FindTab(c, pane, host)
+                Dim inner As Infragistics.Win.UIElement = FindElement(c, type, pane, host)
                 If inner IsNot Nothing Then Return inner
             Next
             Return Nothing
@@ -96,6 +105,41 @@ Namespace InfragisticsTests
                 Application.DoEvents()
                 Assert.Same(output, manager.FlyoutPane)
                 Assert.True(output.Control.Visible)
+            End Using
+        End Sub
+
+        ''' <summary>The pane dragged by its caption with the mouse to a point of the screen.</summary>
+        Private Shared Sub DragCaption(ByVal parent As Control, ByVal pane As DockablePaneBase, ByVal target As Point)
+            Dim host As Control = Nothing
+            Dim caption As Infragistics.Win.UIElement = FindElement(parent, GetType(PaneCaptionUIElement), pane, host)
+            Dim at As New Point(caption.Rect.X + caption.Rect.Width \ 3, caption.Rect.Y + caption.Rect.Height \ 2)
+            Cursor.Position = host.PointToScreen(at)
+            MiscControlsTests.SendMouse(host, "OnMouseDown", at.X, at.Y)
+            For Each p As Point In New Point() {Point.Add(Cursor.Position, New Size(20, 20)), target}
+                Cursor.Position = p
+                Dim client As Point = host.PointToClient(p)
+                MiscControlsTests.SendMouse(host, "OnMouseMove", client.X, client.Y)
+            Next
+            Dim last As Point = host.PointToClient(target)
+            MiscControlsTests.SendMouse(host, "OnMouseUp", last.X, last.Y)
+            Application.DoEvents()
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_SolutionDraggedOutOfTheDock_FloatsWhereDropped_AndDraggedOnLandsThere()
+            Using form As Form = InfragisticsExample.DockExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraDockManager = CType(CType(form.Tag, Object())(0), UltraDockManager)
+                Dim solution As DockableControlPane = manager.PaneFromControl(form.Controls.Find("Solution", True)(0))
+
+                DragCaption(form, solution, New Point(560, 700))
+                Assert.Equal(DockedState.Floating, solution.DockedState)
+                Dim window As Form = solution.Control.FindForm()
+                Assert.True(window.Bounds.Contains(560, 700))
+
+                DragCaption(window, solution, New Point(300, 600))
+                Assert.True(solution.Control.FindForm().Bounds.Contains(300, 600))
             End Using
         End Sub
 

@@ -224,10 +224,6 @@ Namespace Infragistics.Win.UltraWinDock
         End Sub
     End Class
 
-    Partial Friend Class DropInfo
-        Public DockState As DockedState
-    End Class
-
 End Namespace
 
 Namespace Infragistics.Win.UltraWinDock

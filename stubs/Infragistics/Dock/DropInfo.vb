@@ -13,6 +13,13 @@ Namespace Infragistics.Win.UltraWinDock
         Public PaneIndex As Integer
         Public PaneStyle As ChildPaneStyle
 
+        ''' <summary>Floating where the drop location is floating, docked elsewhere.</summary>
+        Public ReadOnly Property DockState() As DockedState
+            Get
+                Return If(Me.DockLocation = DockedLocation.Floating, DockedState.Floating, DockedState.Docked)
+            End Get
+        End Property
+
         ''' <summary>Back to "nowhere": no parent, sibling or index.</summary>
         Public Sub Reset()
             Me.DockLocation = DockedLocation.Floating
@@ -23,7 +30,6 @@ Namespace Infragistics.Win.UltraWinDock
             Me.NewSibling = Nothing
             Me.PaneIndex = -1
             Me.PaneStyle = ChildPaneStyle.HorizontalSplit
-            Me.DockState = DockedState.Docked
         End Sub
     End Class
 

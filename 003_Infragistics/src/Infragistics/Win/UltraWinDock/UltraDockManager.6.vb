@@ -948,6 +948,11 @@ Namespace Infragistics.Win.UltraWinDock
 
                     If newForm IsNot Nothing Then newForm.SuspendLayout()
 
+                    ' Mono leaves a window added to a parent without one in its hidden holder.
+                    If control.IsHandleCreated AndAlso Not newParent.IsHandleCreated Then
+                        Dim junk As IntPtr = newParent.Handle
+                    End If
+
                     newParent.Controls.Add(control)
 
                     If newForm IsNot Nothing Then
