@@ -613,6 +613,10 @@ Namespace Infragistics.Win
             Me.OnDoubleClick(False)
         End Sub
 
+        Friend Sub InternalMouseHover()
+            Me.OnMouseHover()
+        End Sub
+
         Friend Sub InternalCaptureAborted()
             Me.OnCaptureAborted()
         End Sub
@@ -696,6 +700,7 @@ Namespace Infragistics.Win
         Private ReadOnly _ultraControl As IUltraControl
         Friend drawing As Boolean
         Private _lastEntered As UIElement
+        Private WithEvents _hoverTimer As Timer
         Private _capture As UIElement
         Private _mouseDownElement As UIElement
         Private _hooked As Boolean
@@ -854,6 +859,11 @@ Namespace Infragistics.Win
         Private Sub ChangeEntered(ByVal over As UIElement)
             Dim old As UIElement = Me._lastEntered
             Me._lastEntered = over
+            ' Mono raises a control's MouseHover once per entry: each element entered gets its own hover time.
+            If Me._hoverTimer Is Nothing Then Me._hoverTimer = New Timer()
+            Me._hoverTimer.Stop()
+            Me._hoverTimer.Interval = SystemInformation.MouseHoverTime
+            If over IsNot Nothing Then Me._hoverTimer.Start()
             Dim e As UIElement = old
             While e IsNot Nothing
                 If over Is Nothing OrElse Not Me.IsAncestorOrSelf(e, over) Then
@@ -869,6 +879,16 @@ Namespace Infragistics.Win
                     If Me._ultraControl IsNot Nothing Then Me._ultraControl.FireMouseEnterElement(New UIElementEventArgs(e))
                 End If
                 e = e.Parent
+            End While
+        End Sub
+
+        ''' <summary>The mouse rests on the element entered: the hover goes to it and up its parents.</summary>
+        Private Sub HoverTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _hoverTimer.Tick
+            Me._hoverTimer.Stop()
+            Dim element As UIElement = Me._lastEntered
+            While element IsNot Nothing
+                element.InternalMouseHover()
+                element = element.Parent
             End While
         End Sub
 
@@ -894,6 +914,7 @@ Namespace Infragistics.Win
                 RemoveHandler Me._control.Resize, AddressOf Me.Control_Resize
                 Me._hooked = False
             End If
+            If Me._hoverTimer IsNot Nothing Then Me._hoverTimer.Dispose()
             MyBase.OnDispose()
         End Sub
     End Class

@@ -130,8 +130,9 @@ Namespace Infragistics.Win
             Me.Show(screenPoint)
         End Sub
 
+        ''' <summary>Shows the text below the pointer (a tip under it would take the mouse from the control).</summary>
         Public Sub Show()
-            Me.Show(Cursor.Position)
+            Me.Show(New Point(Cursor.Position.X, Cursor.Position.Y + SystemInformation.CursorSize.Height))
         End Sub
 
         Public Sub Show(ByVal screenPoint As Point, ByVal autoPopDelay As Integer, ByVal adjustForCursor As Boolean, ByVal keepOnScreen As Boolean, ByVal hideOnMouseMove As Boolean, ByVal excludeRect As Rectangle, ByVal adjustToExclude As Boolean, ByVal activate As Boolean)
