@@ -99,6 +99,7 @@ Namespace Infragistics.Win
         Protected Friend rectValue As Rectangle
         Protected Friend childElementsCollection As UIElementsCollection
         Private _childrenDirty As Boolean = True
+        Private _dirtyRecursive As Boolean
         Private _enabled As Boolean = True
         Private _primaryContext As Object
         Private _accessible As AccessibleObject
@@ -292,8 +293,10 @@ Namespace Infragistics.Win
             Me.DirtyChildElements(True)
         End Sub
 
+        ''' <summary>The children lay out again; with invalidate the refresh is recursive: the children kept lay themselves out too.</summary>
         Public Overridable Sub DirtyChildElements(ByVal invalidate As Boolean)
             Me._childrenDirty = True
+            If invalidate Then Me._dirtyRecursive = True
             If invalidate Then Me.Invalidate()
         End Sub
 
@@ -304,6 +307,8 @@ Namespace Infragistics.Win
         Public Sub VerifyChildElements(ByVal recursive As Boolean)
             If Me._childrenDirty Then
                 Me._childrenDirty = False
+                Dim deep As Boolean = Me._dirtyRecursive
+                Me._dirtyRecursive = False
                 Dim ce As ControlUIElementBase = Me.ControlElement
                 Dim creation As IUIElementCreationFilter = If(ce Is Nothing OrElse ce.UltraControl Is Nothing, Nothing, ce.UltraControl.CreationFilter)
                 If creation Is Nothing OrElse Not creation.BeforeCreateChildElements(Me) Then
@@ -313,6 +318,7 @@ Namespace Infragistics.Win
                 If Me.childElementsCollection IsNot Nothing Then
                     For Each child As UIElement In Me.childElementsCollection
                         child.parentElement = Me
+                        If deep Then child._childrenDirty = True : child._dirtyRecursive = True
                     Next
                 End If
             End If
@@ -607,6 +613,10 @@ Namespace Infragistics.Win
             Me.OnDoubleClick(False)
         End Sub
 
+        Friend Sub InternalMouseHover()
+            Me.OnMouseHover()
+        End Sub
+
         Friend Sub InternalCaptureAborted()
             Me.OnCaptureAborted()
         End Sub
@@ -690,6 +700,7 @@ Namespace Infragistics.Win
         Private ReadOnly _ultraControl As IUltraControl
         Friend drawing As Boolean
         Private _lastEntered As UIElement
+        Private WithEvents _hoverTimer As Timer
         Private _capture As UIElement
         Private _mouseDownElement As UIElement
         Private _hooked As Boolean
@@ -848,6 +859,11 @@ Namespace Infragistics.Win
         Private Sub ChangeEntered(ByVal over As UIElement)
             Dim old As UIElement = Me._lastEntered
             Me._lastEntered = over
+            ' Mono raises a control's MouseHover once per entry: each element entered gets its own hover time.
+            If Me._hoverTimer Is Nothing Then Me._hoverTimer = New Timer()
+            Me._hoverTimer.Stop()
+            Me._hoverTimer.Interval = SystemInformation.MouseHoverTime
+            If over IsNot Nothing Then Me._hoverTimer.Start()
             Dim e As UIElement = old
             While e IsNot Nothing
                 If over Is Nothing OrElse Not Me.IsAncestorOrSelf(e, over) Then
@@ -863,6 +879,16 @@ Namespace Infragistics.Win
                     If Me._ultraControl IsNot Nothing Then Me._ultraControl.FireMouseEnterElement(New UIElementEventArgs(e))
                 End If
                 e = e.Parent
+            End While
+        End Sub
+
+        ''' <summary>The mouse rests on the element entered: the hover goes to it and up its parents.</summary>
+        Private Sub HoverTimer_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles _hoverTimer.Tick
+            Me._hoverTimer.Stop()
+            Dim element As UIElement = Me._lastEntered
+            While element IsNot Nothing
+                element.InternalMouseHover()
+                element = element.Parent
             End While
         End Sub
 
@@ -888,6 +914,7 @@ Namespace Infragistics.Win
                 RemoveHandler Me._control.Resize, AddressOf Me.Control_Resize
                 Me._hooked = False
             End If
+            If Me._hoverTimer IsNot Nothing Then Me._hoverTimer.Dispose()
             MyBase.OnDispose()
         End Sub
     End Class
