@@ -81,6 +81,46 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        Private Declare Function XSetInputFocus Lib "libX11" (ByVal display As IntPtr, ByVal window As IntPtr, ByVal revertTo As Integer, ByVal time As IntPtr) As Integer
+        Private Declare Function XFlush Lib "libX11" (ByVal display As IntPtr) As Integer
+
+        ''' <summary>Gives the form's window the X input focus, as a window manager does (xdotool windowfocus).</summary>
+        Friend Shared Sub Focus(ByVal form As Form)
+            Dim display As IntPtr = CType(Type.GetType("System.Windows.Forms.XplatUIX11, System.Windows.Forms").GetField("DisplayHandle", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), IntPtr)
+            XSetInputFocus(display, form.Handle, 2, IntPtr.Zero)
+            XFlush(display)
+            Application.DoEvents()
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_Focused_FileOpens_EscapeClosesIt_ThenOpenClicks()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Focus(form)
+                Assert.Same(form, Form.ActiveForm)
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim file As PopupMenuTool = DirectCast(manager.Toolbars("MainMenu").Tools("File"), PopupMenuTool)
+                Dim fileElement As UIElement = manager.Toolbars("MainMenu").UIElement.GetDescendant(GetType(PopupToolUIElement))
+                Dim escape As Message = Message.Create(form.Handle, &H100, New IntPtr(Keys.Escape), IntPtr.Zero)
+                MiscControlsTests.SendMouse(fileElement.Control, "OnMouseMove", fileElement.Rect.X + 4, fileElement.Rect.Y + 4)
+                ClickElement(fileElement)
+                Assert.True(file.IsOpen)
+                ' The key as the application's message loop hands it to the manager's filter.
+                Assert.True(DirectCast(manager, IMessageFilter).PreFilterMessage(escape))
+                Assert.False(file.IsOpen)
+
+                ClickElement(fileElement)
+                Assert.True(file.IsOpen)
+                Dim popup As Control = DirectCast(GetFriend(GetFriend(file, "MenuAgent"), "PopupControl"), Control)
+                Dim area As UIElement = DirectCast(GetFriend(popup, "UIElement"), UIElement).GetDescendant(GetType(PopupMenuItemAreaUIElement))
+                ClickElement(area.ChildElements(1))
+                Application.DoEvents()
+                Assert.Equal("Clicked: Open", form.Controls("status").Text)
+                Assert.False(file.IsOpen)
+            End Using
+        End Sub
+
         <Fact>
         Public Sub ExampleForm_StandardToolbar_ShowsAllEightTools_ButtonsWithoutImagesByTheirCaptions()
             Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()

@@ -22,6 +22,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private _hidden As Boolean
         Private _showFullMenu As Boolean
         Private _owningControl As Control
+        Private _closing As Boolean
 
         Friend MustOverride ReadOnly Property ToolbarsManager() As UltraToolbarsManager
 
@@ -466,7 +467,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         ''' <summary>Closes the menu (and the submenus its items opened).</summary>
         Friend Sub CloseDropDown(ByVal delay As Boolean)
-            If Me._popupControl Is Nothing Then Return
+            ' The popup manager releases the toolbar's capture, which closes the open menus again.
+            If Me._popupControl Is Nothing OrElse Me._closing Then Return
+            Me._closing = True
             Me.CloseOpenSubmenuTools(Nothing, False)
             If Me.ToolbarsManager IsNot Nothing Then Me.ToolbarsManager.PopupManager.PopupClosed(Me, Me.PopupTool)
             Dim control As PopupControlBase = Me._popupControl
@@ -474,6 +477,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me._activeMenuItem = Nothing
             Me._menuItemsActivated = False
             control.ClosePopup()
+            Me._closing = False
             Me.OnPopupClosed(Me, EventArgs.Empty)
         End Sub
 

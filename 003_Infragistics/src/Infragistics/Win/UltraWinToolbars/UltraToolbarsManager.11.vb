@@ -738,7 +738,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
             Dim activeMenuItem As MenuItemBase
 
-            If Me.ToolbarListMenuAgent IsNot Nothing AndAlso Me.toolbarListMenuAgentField.IsOpen Then
+            If Me.ToolbarListMenuAgent IsNot Nothing AndAlso Me.ToolbarListMenuAgent.IsOpen Then
                 activeMenuItem = Me.ToolbarListMenuAgent.ActiveMenuItem
 
                 If activeMenuItem IsNot Nothing Then
