@@ -712,8 +712,11 @@ Namespace Infragistics.Win
             Return Me._upDown
         End Function
 
+        ''' <summary>The resize border: within three pixels of the right border (left-right sizing) or the bottom border (up-down sizing).</summary>
         Public Overrides Function PointInAdjustableArea(ByVal point As Point) As Boolean
-            Return Me.Rect.Contains(point)
+            If Not Me.Rect.Contains(point) Then Return False
+            Return (Me.SupportsLeftRightAdjustmentsFromPoint(point) AndAlso point.X >= Me.Rect.Right - 3) OrElse _
+                (Me.SupportsUpDownAdjustmentsFromPoint(point) AndAlso point.Y >= Me.Rect.Bottom - 3)
         End Function
 
         Public Overridable Function GetAdjustableCursor(ByVal point As Point) As Cursor
@@ -736,7 +739,8 @@ Namespace Infragistics.Win
         End Sub
 
         Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
-            If e.Button <> MouseButtons.Left Then Return False
+            ' A press outside the adjustable area is left to the element's parents.
+            If e.Button <> MouseButtons.Left OrElse Not adjustableArea Then Return False
             Me._dragStart = New Point(e.X, e.Y)
             Me.GetAdjustmentRange(Me._dragStart, Me._range)
             Me._dragging = True

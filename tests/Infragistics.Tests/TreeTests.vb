@@ -72,6 +72,28 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_ClickOnACell_SelectsItsNode_AndTheCellKeepsShowingItsValue()
+            Using form As Form = InfragisticsExample.TreeExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim tree As Infragistics.Win.UltraWinTree.UltraTree = CType(form.Controls("Tree"), Infragistics.Win.UltraWinTree.UltraTree)
+                Dim notes As Infragistics.Win.UltraWinTree.UltraTreeNode = tree.Nodes(0).Nodes(2)
+                Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = tree.ColumnSettings.ColumnSets("Files").Columns("Size")
+                Dim cell As UIElement = tree.UIElement.GetDescendant(GetType(Infragistics.Win.UltraWinTree.UltraTreeNodeCellUIElement), New Object() {notes, size})
+                Dim x As Integer = cell.Rect.X + cell.Rect.Width \ 2
+                Dim y As Integer = cell.Rect.Y + cell.Rect.Height \ 2
+                MiscControlsTests.SendMouse(tree, "OnMouseDown", x, y)
+                MiscControlsTests.SendMouse(tree, "OnMouseUp", x, y)
+                Assert.Same(notes, tree.ActiveNode)
+                Assert.Same(notes, tree.SelectedNodes(0))
+                ' The cell's editor shows the value instead of entering an edit mode that shows nothing.
+                Dim editorElement As EmbeddableUIElementBase = CType(cell.GetDescendant(GetType(EmbeddableUIElementBase)), EmbeddableUIElementBase)
+                Assert.False(editorElement.IsInEditMode)
+                Assert.Equal("27 KB", editorElement.Owner.GetValue(editorElement.OwnerContext))
+            End Using
+        End Sub
+
         ''' <summary>Counts a tree event's raisings and cancels the first ones asked (by the event's name).</summary>
         Private Class TreeEventRecorder
             Public Count As Integer

@@ -176,6 +176,11 @@ Namespace Infragistics.Win.UltraWinTree
             If node IsNot Nothing Then Return node.Text
             Return Nothing
         End Function
+
+        ''' <summary>A click on a cell's editor selects its node (through the cell's parents); it does not edit the cell.</summary>
+        Public Overrides Function EnterEditModeOnClick(ByVal ownerContext As Object) As Boolean
+            Return False
+        End Function
     End Class
 
     ''' <summary>Enables and disables the tree's events.</summary>
