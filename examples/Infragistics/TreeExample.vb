@@ -82,7 +82,7 @@ Namespace InfragisticsExample
 
             Dim status As New Label()
             status.Location = New Point(10, 116)
-            status.Size = New Size(600, 20)
+            status.Size = New Size(300, 20)
             status.Name = "PrintStatus"
             form.Controls.Add(status)
             AddHandler form.Shown, Sub(s, e)

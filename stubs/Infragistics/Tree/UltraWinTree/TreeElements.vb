@@ -243,6 +243,7 @@ Namespace Infragistics.Win.UltraWinTree
         Friend Sub OnVerticalScroll(ByVal sender As Object, ByVal e As ScrollEventArgs)
             Dim nodes As List(Of UltraTreeNode) = Me._tree.VisibleNodesArray
             If e.NewValue >= 0 AndAlso e.NewValue < nodes.Count Then Me._tree.TopNode = nodes(e.NewValue)
+            Me._tree.FireEvent(TreeEventIds.Scroll, New TreeScrollEventArgs(e))
         End Sub
 
         Friend Sub OnHorizontalScroll(ByVal sender As Object, ByVal e As ScrollEventArgs)
@@ -441,7 +442,17 @@ Namespace Infragistics.Win.UltraWinTree
                 y += rowHeight
                 node = node.NextVisibleNode
             End While
-            tree.ShowScrollBar(ScrollBarType.Vertical, node IsNot Nothing OrElse tree.TopNode IsNot tree.Nodes(0))
+            ' A node cut off at the bottom is not shown: the bar scrolls it into view.
+            tree.ShowScrollBar(ScrollBarType.Vertical, node IsNot Nothing OrElse y > Me.Rect.Bottom OrElse tree.TopNode IsNot tree.Nodes(0))
+            ' The bar's range: one value a visible node, a page the nodes shown whole, the top node's index its value.
+            Dim scroll As ScrollBarInfo = tree.ScrollbarControl.VerticalScroll
+            Dim whole As Integer = 0
+            For Each element As UIElement In Me.ChildElements
+                If TypeOf element Is TreeNodeUIElement AndAlso element.Rect.Bottom <= Me.Rect.Bottom Then whole += 1
+            Next
+            scroll.Maximum = Math.Max(0, tree.VisibleNodesArray.Count - 1)
+            scroll.LargeChange = Math.Max(1, whole)
+            If tree.TopNode IsNot Nothing Then scroll.Value = Math.Max(0, tree.TopNode.VisibleIndex)
         End Sub
     End Class
 

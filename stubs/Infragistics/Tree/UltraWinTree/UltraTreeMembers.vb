@@ -314,6 +314,15 @@ Namespace Infragistics.Win.UltraWinTree
             Me.ScrollbarControl.Show(scrollBar, show)
         End Sub
 
+        ''' <summary>The wheel steps the vertical bar, by the system's wheel lines a notch, as its arrows do.</summary>
+        Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
+            MyBase.OnMouseWheel(e)
+            If Not Me.IsScrollShown(ScrollBarType.Vertical) Then Return
+            For i As Integer = 1 To Math.Abs(e.Delta \ 120) * SystemInformation.MouseWheelScrollLines
+                Me.ScrollbarControl.VerticalScroll.PerformAction(If(e.Delta < 0, ScrollBarAction.SmallIncrement, ScrollBarAction.SmallDecrement))
+            Next
+        End Sub
+
         Friend Function GetScrollPosition(ByVal scrollBar As ScrollBarType) As Integer
             If scrollBar = ScrollBarType.Horizontal Then Return Me.ScrollbarControl.HorizontalScroll.Value
             Return Me.ScrollbarControl.VerticalScroll.Value
