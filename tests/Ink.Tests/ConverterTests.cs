@@ -99,6 +99,56 @@ namespace Ink.Tests
             }
         }
 
+        private static Bitmap Png(Document document)
+        {
+            MemoryStream stream = new MemoryStream();
+            Garviria.Ink.Converters.Image.ExportPage(document, 0, stream);
+            stream.Position = 0;
+            return new Bitmap(stream);
+        }
+
+        private static bool DarkIn(Bitmap bitmap, int top, int bottom)
+        {
+            for (int y = top; y < bottom; y++)
+                for (int x = 0; x < bitmap.Width; x++)
+                    if (bitmap.GetPixel(x, y).A == 255 && bitmap.GetPixel(x, y).GetBrightness() < 0.5f)
+                        return true;
+            return false;
+        }
+
+        [Fact]
+        public void JournalPageConvertsToAPictureAtItsSizeWithTextAndInk()
+        {
+            Microsoft.Ink.Ink ink = new Microsoft.Ink.Ink();
+            ink.CreateStroke(new Point[] { new Point(0, 0), new Point(1000, 500) });
+            string isf = Encoding.ASCII.GetString(ink.Save(Microsoft.Ink.PersistenceFormat.Base64InkSerializedFormat)).TrimEnd('\0');
+            string xml = "<JournalDocument DefaultPageWidth=\"21590\" DefaultPageHeight=\"27940\">"
+                + "<JournalPage Width=\"21590\" Height=\"27940\"><Content>"
+                + "<Drawing Left=\"1000\" Top=\"2000\" Width=\"3000\" Height=\"1500\"><InkObject>" + isf + "</InkObject></Drawing>"
+                + "<Text Left=\"1000\" Top=\"10000\" Width=\"10000\" Height=\"1000\">{\\rtf1 Journal text}</Text>"
+                + "</Content></JournalPage></JournalDocument>";
+
+            using (Bitmap bitmap = Png(Journal.ImportScribble(new MemoryStream(Encoding.UTF8.GetBytes(xml)), null)))
+            {
+                // A letter page at 96 dpi.
+                Assert.InRange(bitmap.Width, 810, 830);
+                Assert.InRange(bitmap.Height, 1050, 1070);
+                Assert.True(DarkIn(bitmap, 70, 140), "the ink");
+                Assert.True(DarkIn(bitmap, 360, 420), "the text");
+            }
+        }
+
+        [Fact]
+        public void PagePictureHoldsTheWholePageBelowTheScreensHeight()
+        {
+            StringBuilder text = new StringBuilder();
+            for (int line = 1; line <= 57; line++)
+                text.Append("line " + line + "\r\n");
+            using (Bitmap bitmap = Png(FromText(text.ToString())))
+                // The text fills the letter page, its last line in the picture's bottom rows.
+                Assert.True(DarkIn(bitmap, bitmap.Height - 40, bitmap.Height), "the last line");
+        }
+
         [Fact]
         public void ImageImportSetsThePagesBackground()
         {

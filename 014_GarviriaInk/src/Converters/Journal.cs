@@ -958,9 +958,10 @@ namespace Garviria.Ink.Converters
 
             // We use stationery dimensions to layout ink. It must fit.
             if (Math.Abs(page.Stationery.MinWidth - page.Width) > 1 || Math.Abs(page.Stationery.MinHeight - page.Height) > 1) {
-                page.Stationery = page.Stationery.Clone() as Stationery;
-                page.Stationery.MinWidth = page.Width;
-                page.Stationery.MinHeight = page.Height;
+                Stationery sized = page.Stationery.Clone() as Stationery;
+                sized.MinWidth = page.Width;
+                sized.MinHeight = page.Height;
+                page.Stationery = sized;
             }
 
             if( !xml.IsEmptyElement )

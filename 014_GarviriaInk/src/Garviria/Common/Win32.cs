@@ -449,13 +449,13 @@ namespace Garviria.Common
 		}
 
 		/// <summary>
-		/// A memory device context: its canvas is as large as the screen, so any bitmap up to that
-		/// size can be selected into it.
+		/// A memory device context: its canvas holds the screen and a page at its size (2048 pixels
+		/// a side), so any bitmap up to that size can be selected into it.
 		/// </summary>
 		public static IntPtr CreateCompatibleDC(IntPtr hdc)
 		{
 			Rectangle screen = Screen.PrimaryScreen != null ? Screen.PrimaryScreen.Bounds : new Rectangle(0, 0, 1024, 768);
-			return MakeDC(new Bitmap(Math.Max(screen.Width, 1024), Math.Max(screen.Height, 768), PixelFormat.Format32bppArgb));
+			return MakeDC(new Bitmap(Math.Max(screen.Width, 2048), Math.Max(screen.Height, 2048), PixelFormat.Format32bppArgb));
 		}
 
 		private static IntPtr MakeDC(Bitmap canvas)
