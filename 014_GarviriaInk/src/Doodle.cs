@@ -1859,7 +1859,7 @@ namespace Garviria.Ink
 				// Puts data object on clipboard.
 				//
 
-				Clipboard.SetDataObject(GetDataObject(), false);
+				Clipboard.SetDataObject(PlainDataObject(GetDataObject()), false);
 			}
 		}
 		// ---------------------------------------------------------------------
@@ -2405,6 +2405,19 @@ namespace Garviria.Ink
 		protected virtual IDataObject GetDataObject()
 		{
 			return EditStrokes.Copy(Selection);
+		}
+		// ---------------------------------------------------------------------
+
+		/// <summary>
+		/// A plain DataObject with the same formats and data: Mono's clipboard serves the strings
+		/// of any other data object serialized, so other programs would paste garbage.
+		/// </summary>
+		protected static DataObject PlainDataObject(IDataObject data)
+		{
+			DataObject plain = new DataObject();
+			foreach (string format in data.GetFormats())
+				plain.SetData(format, data.GetData(format));
+			return plain;
 		}
 		// ---------------------------------------------------------------------
 

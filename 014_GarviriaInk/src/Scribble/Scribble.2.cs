@@ -702,7 +702,7 @@ namespace Garviria.Ink.Scribble
                     ( Selection is ElementSelection &&
                     ( Selection as ElementSelection ).IsAllTextRanges ) )
                 {
-                    System.Windows.Forms.Clipboard.SetDataObject( GetDataObject() );
+                    System.Windows.Forms.Clipboard.SetDataObject( PlainDataObject( GetDataObject() ) );
                 }
                 else
                 {
@@ -779,7 +779,7 @@ namespace Garviria.Ink.Scribble
                         }
 
                         TextData rData = new TextData( (TextRange[]) trArray.ToArray( typeof( TextRange ) ) );
-                        System.Windows.Forms.Clipboard.SetDataObject( rData );
+                        System.Windows.Forms.Clipboard.SetDataObject( PlainDataObject( rData ) );
                     }
                     else
                     {
@@ -800,14 +800,14 @@ namespace Garviria.Ink.Scribble
 
                             if ( result == DialogResult.OK )
                             {
-                                System.Windows.Forms.Clipboard.SetDataObject( new TextData( dialog.ConvertedRtf, dialog.ConvertedText ) );
+                                System.Windows.Forms.Clipboard.SetDataObject( PlainDataObject( new TextData( dialog.ConvertedRtf, dialog.ConvertedText ) ) );
                             }
 
                             HideSelection = true;
                         }
                         else
                         {
-                            System.Windows.Forms.Clipboard.SetDataObject( new TextData( dialog.ConvertedRtf, dialog.ConvertedText ) );
+                            System.Windows.Forms.Clipboard.SetDataObject( PlainDataObject( new TextData( dialog.ConvertedRtf, dialog.ConvertedText ) ) );
                         }
                     }
                 }
