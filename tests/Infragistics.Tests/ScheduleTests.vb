@@ -63,6 +63,27 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_ASecondDayClickedInTheMultiMonthView_IsShownInTheDayView()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim multi As UltraMonthViewMulti = Nothing
+                Dim dayView As UltraDayView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraMonthViewMulti Then multi = CType(c, UltraMonthViewMulti)
+                    If TypeOf c Is UltraDayView Then dayView = CType(c, UltraDayView)
+                Next
+                Dim first As DateTime = multi.CalendarInfo.ActiveDay.Date.AddDays(3)
+                ClickDay(multi, first)
+                Application.DoEvents()
+                ClickDay(multi, first.AddDays(12))
+                Application.DoEvents()
+                Dim header As DayView.DayHeaderUIElement = CType(dayView.UIElement.GetDescendant(GetType(DayView.DayHeaderUIElement)), DayView.DayHeaderUIElement)
+                Assert.Equal(first.AddDays(12), header.Date)
+            End Using
+        End Sub
+
         ''' <summary>A click on the day's point in the multi-month view.</summary>
         Private Shared Sub ClickDay(ByVal view As UltraMonthViewMulti, ByVal target As DateTime)
             Dim at As Point = Point.Empty

@@ -147,11 +147,11 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
         End Property
 
         ''' <summary>A left button press on the day makes it the calendar info's active day and, where days can be
-        ''' selected, the selected day.</summary>
+        ''' selected, the selected day (selected first: a view that follows the active day reads the selection).</summary>
         Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
             If e.Button <> MouseButtons.Left Then Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
-            Me.monthViewControl.CalendarInfo.ActiveDay = Me.Day
             If Me.monthViewControl.SelectTypeDay <> SelectType.None Then Me.monthViewControl.SelectItem(Me.Day, True, True)
+            Me.monthViewControl.CalendarInfo.ActiveDay = Me.Day
             Return True
         End Function
 
