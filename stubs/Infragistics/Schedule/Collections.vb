@@ -560,7 +560,8 @@ Namespace Infragistics.Win.UltraWinSchedule
             While current < [end]
                 Dim nextTime As DateTime = current.AddMinutes(CInt(interval))
                 If nextTime > [end] Then nextTime = [end]
-                Dim slot As New TimeSlot(dayView, current.Add(timeZoneOffset), nextTime.Add(timeZoneOffset))
+                ' A slot ends on its last minute (8:00 to 8:29), as TimeSlot's TimeSpanned and ContainsTime read it.
+                Dim slot As New TimeSlot(dayView, current.Add(timeZoneOffset), nextTime.AddMinutes(-1).Add(timeZoneOffset))
                 slot.ParentCollection = Me
                 Me.InternalAdd(slot)
                 current = nextTime

@@ -118,7 +118,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             If args.Cancel OrElse Not Me.IsStateActive(UltraDayViewState.DraggingAppointments) Then Return
 
             Dim delta As TimeSpan = timeSlotElement.StartDateTime.Subtract(Me._appointmentDragData.OriginStartDateTime)
-            Dim slotLength As TimeSpan = timeSlotElement.EndDateTime.Subtract(timeSlotElement.StartDateTime)
+            Dim slotLength As TimeSpan = timeSlotElement.TimeSlot.TimeSpanned
 
             For Each obj As Object In Me.CalendarInfo.SelectedAppointments.All
                 Dim appt As Appointment = TryCast(obj, Appointment)
