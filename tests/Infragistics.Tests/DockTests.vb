@@ -128,6 +128,9 @@ Namespace InfragisticsTests
         <Fact>
         Public Sub ExampleForm_SolutionDraggedOutOfTheDock_FloatsWhereDropped_AndDraggedOnLandsThere()
             Using form As Form = InfragisticsExample.DockExample.BuildForm()
+                ' At the screen's corner, so that the drop points lie outside it wherever other forms stand.
+                form.StartPosition = FormStartPosition.Manual
+                form.Location = Point.Empty
                 form.Show()
                 Application.DoEvents()
                 Dim manager As UltraDockManager = CType(CType(form.Tag, Object())(0), UltraDockManager)

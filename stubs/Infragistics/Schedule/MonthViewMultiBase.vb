@@ -282,10 +282,10 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Select
             If target < info.MinDate OrElse target > info.MaxDate Then Return False
             Dim targetDay As Day = info.GetDay(target, True)
-            info.ActiveDay = targetDay
             If Not keep AndAlso Me.SelectTypeDay <> SelectType.None Then
                 Me.SelectItem(targetDay, True, True)
             End If
+            info.ActiveDay = targetDay
             Me.InternalEnsureVisible(targetDay.Month)
             Return True
         End Function
