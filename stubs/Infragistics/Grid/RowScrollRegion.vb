@@ -140,6 +140,19 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim rows As VisibleRowsCollection = Me.VisibleRows
             Dim vr As VisibleRow = rows.GetAssociatedVisibleRow(row)
             If vr IsNot Nothing AndAlso Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then Return
+            ' A row below the view comes in at its bottom: the first row shown is as many rows above it as fit in full.
+            Dim shown As Integer = 0
+            For Each visible As VisibleRow In rows
+                If Me.IsRowFullyVisible(ScrollbarVisibility.Check, visible) Then shown += 1
+            Next
+            Dim below As UltraGridRow = Me.FirstRow
+            While below IsNot Nothing AndAlso below IsNot row
+                below = below.GetNextVisibleRow()
+            End While
+            For i As Integer = 2 To If(below Is Nothing, 0, shown)
+                If row.GetPrevVisibleRow() Is Nothing Then Exit For
+                row = row.GetPrevVisibleRow()
+            Next
             Me.FirstRow = row
         End Sub
 
