@@ -417,19 +417,6 @@ Namespace Infragistics.Win.UltraWinGrid
             MyBase.New(parent, supportsLeftRightAdjustments, supportsUpDownAdjustments)
         End Sub
 
-        ''' <summary>Within three pixels of the right border (left-right sizing) or the bottom border (up-down sizing).</summary>
-        Public Overrides Function PointInAdjustableArea(ByVal point As Point) As Boolean
-            If Not Me.Rect.Contains(point) Then Return False
-            Return (Me.SupportsLeftRightAdjustmentsFromPoint(point) AndAlso point.X >= Me.Rect.Right - 3) OrElse _
-                (Me.SupportsUpDownAdjustmentsFromPoint(point) AndAlso point.Y >= Me.Rect.Bottom - 3)
-        End Function
-
-        ''' <summary>A press in the adjustable area starts sizing; elsewhere it is left to the click.</summary>
-        Protected Overrides Function OnMouseDown(ByVal e As MouseEventArgs, ByVal adjustableArea As Boolean, ByRef captureMouseForElement As UIElement) As Boolean
-            If Not adjustableArea Then Return False
-            Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
-        End Function
-
         Protected Overridable ReadOnly Property ActiveThemeMouseTracking() As Boolean
             Get
                 Return False

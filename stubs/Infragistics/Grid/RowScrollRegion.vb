@@ -141,20 +141,31 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim vr As VisibleRow = rows.GetAssociatedVisibleRow(row)
             If vr IsNot Nothing AndAlso Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then Return
             ' A row below the view comes in at its bottom: the first row shown is as many rows above it as fit in full.
-            Dim shown As Integer = 0
-            For Each visible As VisibleRow In rows
-                If Me.IsRowFullyVisible(ScrollbarVisibility.Check, visible) Then shown += 1
-            Next
             Dim below As UltraGridRow = Me.FirstRow
             While below IsNot Nothing AndAlso below IsNot row
                 below = below.GetNextVisibleRow()
             End While
-            For i As Integer = 2 To If(below Is Nothing, 0, shown)
-                If row.GetPrevVisibleRow() Is Nothing Then Exit For
-                row = row.GetPrevVisibleRow()
-            Next
-            Me.FirstRow = row
+            Me.FirstRow = If(below Is Nothing, row, RowsAbove(row, Me.FullyVisibleRowCount() - 1))
         End Sub
+
+        ''' <summary>The rows the region shows in full.</summary>
+        Private Function FullyVisibleRowCount() As Integer
+            Dim shown As Integer = 0
+            For Each vr As VisibleRow In Me.VisibleRows
+                If Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then shown += 1
+            Next
+            Return shown
+        End Function
+
+        ''' <summary>The visible row count rows above the row (the first row when there are fewer).</summary>
+        Private Shared Function RowsAbove(ByVal row As UltraGridRow, ByVal count As Integer) As UltraGridRow
+            For i As Integer = 1 To count
+                Dim prev As UltraGridRow = row.GetPrevVisibleRow()
+                If prev Is Nothing Then Exit For
+                row = prev
+            Next
+            Return row
+        End Function
 
         Friend Sub ScrollRowIntoView(ByVal row As UltraGridRow, ByVal scrollToTop As Boolean, ByVal force As Boolean)
             Me.ScrollRowIntoView(row)
@@ -175,14 +186,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim last As UltraGridRow = Me.GetLastVisibleRow()
                     If last IsNot Nothing AndAlso last IsNot first Then Me.FirstRow = last
                 Case ScrollEventType.LargeDecrement
-                    Dim n As Integer = Math.Max(1, Me.VisibleRows.Count - 1)
-                    Dim row As UltraGridRow = first
-                    For i As Integer = 1 To n
-                        Dim prev As UltraGridRow = row.GetPrevVisibleRow()
-                        If prev Is Nothing Then Exit For
-                        row = prev
-                    Next
-                    Me.FirstRow = row
+                    Me.FirstRow = RowsAbove(first, Math.Max(1, Me.VisibleRows.Count - 1))
                 Case ScrollEventType.First
                     Me.FirstRow = Me.Layout.Rows.GetFirstVisibleRow()
             End Select
@@ -211,11 +215,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 total += 1
                 row = row.GetNextVisibleRow()
             End While
-            Dim shown As Integer = 0
-            For Each vr As VisibleRow In Me.VisibleRows
-                If Me.IsRowFullyVisible(ScrollbarVisibility.Check, vr) Then shown += 1
-            Next
-            shown = Math.Max(1, Math.Min(shown, total))
+            Dim shown As Integer = Math.Max(1, Math.Min(Me.FullyVisibleRowCount(), total))
             Me.ScrollBarInfo.Initialize(0, Math.Max(0, total - shown), 1, shown)
             Me.ScrollBarInfo.Value = Math.Min(Me._scrollOffset, Math.Max(0, total - shown))
         End Sub
