@@ -165,6 +165,25 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void PictureLargerThanAPageConvertsWhole()
+        {
+            MemoryStream stream = new MemoryStream();
+            using (Bitmap bitmap = new Bitmap(3000, 1600))
+            {
+                using (Graphics g = Graphics.FromImage(bitmap))
+                    g.Clear(Color.Red);
+                bitmap.Save(stream, ImageFormat.Png);
+            }
+            stream.Position = 0;
+            Document document = WithPage();
+            Garviria.Ink.Converters.Image.ImportPage(document.Pages[0], stream, null);
+            document.Pages[0].UpdateSize();
+
+            using (Bitmap bitmap = Png(document))
+                Assert.Equal(Color.Red.ToArgb(), bitmap.GetPixel(2990, 800).ToArgb());
+        }
+
+        [Fact]
         public void IsfExportAndImportKeepTheStrokes()
         {
             Document document = WithPage();

@@ -163,9 +163,9 @@ namespace Garviria.Ink.Converters
 
 			IntPtr screen_hdc = Win32.GetDC(IntPtr.Zero);
 			{
+				IntPtr buffer_hbitmap = Win32.CreateCompatibleBitmap(screen_hdc, size.Width, size.Height);
 				IntPtr buffer_hdc = Win32.CreateCompatibleDC(screen_hdc);
 				{
-					IntPtr buffer_hbitmap = Win32.CreateCompatibleBitmap(screen_hdc, size.Width, size.Height);
 					// The screen DC is only needed to create a compatible DC and bitmap, so it is
 					// released straight after.
 					Win32.ReleaseDC(IntPtr.Zero, screen_hdc);
@@ -234,9 +234,9 @@ namespace Garviria.Ink.Converters
 
 			IntPtr screen_hdc = Win32.GetDC(IntPtr.Zero);
 			{
+				IntPtr buffer_hbitmap = Win32.CreateCompatibleBitmap(screen_hdc, size.Width, size.Height);
 				IntPtr buffer_hdc = Win32.CreateCompatibleDC(screen_hdc);
 				{
-					IntPtr buffer_hbitmap = Win32.CreateCompatibleBitmap(screen_hdc, size.Width, size.Height);
 					Win32.ReleaseDC(IntPtr.Zero, screen_hdc);
 
 					buffer_hbitmap = Win32.SelectObject(buffer_hdc, buffer_hbitmap);

@@ -374,6 +374,9 @@ namespace Garviria.Common
 		private static Graphics sMeasure = Graphics.FromImage(new Bitmap(1, 1));
 		private static IntPtr sStockFont;
 		private static IntPtr sStockBitmap;
+		// The size of the bitmap made last on the thread, which a memory context made next can hold.
+		[ThreadStatic]
+		private static Size sLastBitmap;
 		private static FieldInfo sNativeImage = typeof(Image).GetField("nativeObject", BindingFlags.Instance | BindingFlags.NonPublic);
 
 		static Win32()
@@ -449,13 +452,15 @@ namespace Garviria.Common
 		}
 
 		/// <summary>
-		/// A memory device context: its canvas holds the screen and a page at its size (2048 pixels
-		/// a side), so any bitmap up to that size can be selected into it.
+		/// A memory device context: its canvas holds the screen, a page at its size (2048 pixels
+		/// a side) and the bitmap made last on this thread, so any bitmap up to that size can be
+		/// selected into it.
 		/// </summary>
 		public static IntPtr CreateCompatibleDC(IntPtr hdc)
 		{
 			Rectangle screen = Screen.PrimaryScreen != null ? Screen.PrimaryScreen.Bounds : new Rectangle(0, 0, 1024, 768);
-			return MakeDC(new Bitmap(Math.Max(screen.Width, 2048), Math.Max(screen.Height, 2048), PixelFormat.Format32bppArgb));
+			return MakeDC(new Bitmap(Math.Max(Math.Max(screen.Width, 2048), sLastBitmap.Width),
+				Math.Max(Math.Max(screen.Height, 2048), sLastBitmap.Height), PixelFormat.Format32bppArgb));
 		}
 
 		private static IntPtr MakeDC(Bitmap canvas)
@@ -613,6 +618,7 @@ namespace Garviria.Common
 		public static IntPtr CreateCompatibleBitmap(IntPtr hdc, int nWidth, int nHeight)
 		{
 			Bitmap bitmap = new Bitmap(Math.Max(1, nWidth), Math.Max(1, nHeight), PixelFormat.Format32bppArgb);
+			sLastBitmap = bitmap.Size;
 			IntPtr handle = sNativeImage != null ? (IntPtr)sNativeImage.GetValue(bitmap) : IntPtr.Zero;
 			if (handle == IntPtr.Zero)
 				return NewHandle(bitmap);
