@@ -453,14 +453,16 @@ namespace Garviria.Common
 
 		/// <summary>
 		/// A memory device context: its canvas holds the screen, a page at its size (2048 pixels
-		/// a side) and the bitmap made last on this thread, so any bitmap up to that size can be
-		/// selected into it.
+		/// a side) and the bitmap made last on this thread since the last context, so any bitmap up
+		/// to that size can be selected into it.
 		/// </summary>
 		public static IntPtr CreateCompatibleDC(IntPtr hdc)
 		{
 			Rectangle screen = Screen.PrimaryScreen != null ? Screen.PrimaryScreen.Bounds : new Rectangle(0, 0, 1024, 768);
-			return MakeDC(new Bitmap(Math.Max(Math.Max(screen.Width, 2048), sLastBitmap.Width),
-				Math.Max(Math.Max(screen.Height, 2048), sLastBitmap.Height), PixelFormat.Format32bppArgb));
+			Size last = sLastBitmap;
+			sLastBitmap = Size.Empty;
+			return MakeDC(new Bitmap(Math.Max(Math.Max(screen.Width, 2048), last.Width),
+				Math.Max(Math.Max(screen.Height, 2048), last.Height), PixelFormat.Format32bppArgb));
 		}
 
 		private static IntPtr MakeDC(Bitmap canvas)
