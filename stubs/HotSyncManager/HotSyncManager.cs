@@ -50,6 +50,7 @@ static class HotSyncManager
 	[DllImport(Desktop)] static extern int UmGetIDFromName(string name, out uint id);
 	[DllImport(Desktop)] static extern int UmGetUserTempSyncPreferences(uint id, uint creator, out int action);
 	[DllImport(Desktop)] static extern int UmGetUserPermSyncPreferences(uint id, uint creator, out int action);
+	[DllImport(Desktop)] static extern int UmRemoveUserTempSyncPreferences(uint id, uint creator);
 	[DllImport(Desktop)] static extern int CmConvertStringToCreatorID(string text, out uint creator);
 	[DllImport(Desktop)] static extern ushort CmGetLibVersion();
 	[DllImport(Desktop)] static extern int CmGetConduitByCreator(string creator, out IntPtr handle);
@@ -122,6 +123,8 @@ static class HotSyncManager
 		Marshal.StructureToPtr(properties, pProperties, false);
 		int result = (int)conduit.GetMethod("OpenConduit").Invoke(null, new object[] { Marshal.GetFunctionPointerForDelegate(progress), pProperties });
 		GC.KeepAlive(progress);
+		// An action for the next HotSync only is used up.
+		UmRemoveUserTempSyncPreferences(userId, creatorId);
 		Console.WriteLine("OpenConduit: 0x{0:X}", result);
 		return result;
 	}
