@@ -1,7 +1,6 @@
 using System;
 using System.Collections;
 using System.IO;
-using System.Linq;
 using Garviria.Data;
 using Garviria.Palm;
 using Garviria.PlugIn;
@@ -63,8 +62,8 @@ namespace Garviria.Binder
         /// Keeps the handheld database that the conduit's registration names in step with the open
         /// database: a record the binder doesn't hold becomes an item, a dirty one updates its item,
         /// a deleted one removes its item and leaves the handheld, and an item with no record on this
-        /// handheld is added to it; a record that has no item by its id takes an equal item of the
-        /// user's other handheld. Where the settings carry a one-way action (for this HotSync only, or
+        /// handheld is added to it under the item's record id, which is the same on each of the user's
+        /// handhelds. Where the settings carry a one-way action (for this HotSync only, or
         /// else for good), that side replaces the other. The database is then written to its file.
         /// Each step goes to the HotSync log. Runs on the caller's thread, so that what the
         /// handheld throws (a cancel, a lost connection) reaches the conduit as it is.
@@ -110,8 +109,7 @@ namespace Garviria.Binder
             {
                 IDictionary catalog = records.Catalog();
                 Hashtable kept = new Hashtable();
-                IList ids = records.GetRecordIdListInDatabaseOrder();
-                foreach (int id in ids)
+                foreach (int id in records.GetRecordIdListInDatabaseOrder())
                 {
                     DatabaseRecord record = (DatabaseRecord)catalog[id];
                     Item item = (Item)items[id];
@@ -131,22 +129,15 @@ namespace Garviria.Binder
                     if (item != null && !record.Dirty)
                         continue;
                     record = records.ReadRecord(id);
-                    if (item == null)
-                        item = FindEqual(items, ids, record);
                     bool added = item == null;
                     if (added)
                     {
                         item = new Item(DottedTypeHandheldRecord);
                         item.Row[FieldDatabaseName] = name;
                         item.Row[FieldUserName] = user;
+                        item.Row[FieldRecordId] = id;
+                        items[id] = item;
                     }
-                    else if ((int)item.Row[FieldRecordId] != id)
-                    {
-                        Log(handheld, name, "record {0} is the item of record {1} of another handheld", id, item.Row[FieldRecordId]);
-                        items.Remove(item.Row[FieldRecordId]);
-                    }
-                    item.Row[FieldRecordId] = id;
-                    items[id] = item;
                     item.Row[FieldCategoryIndex] = record.CategoryIndex;
                     item.Row[FieldPrivate] = record.Private;
                     item.Row[FieldData] = new TempBlob(new MemoryStream(record.Data));
@@ -163,28 +154,11 @@ namespace Garviria.Binder
                     record.CategoryIndex = (int)item.Row[FieldCategoryIndex];
                     record.Private = (bool)item.Row[FieldPrivate];
                     record.Data = ReadData((Blob)item.Row[FieldData]);
-                    int newId = records.AddRecord(name, record);
-                    item.Row[FieldRecordId] = newId;
-                    database.SaveItem(item);
-                    Log(handheld, name, "the item of record {0} is added to the handheld as record {1}", id, newId);
+                    records.UpdateRecord(id, name, record);
+                    Log(handheld, name, "the item of record {0} is added to the handheld", id);
                 }
             }
             fApplication.Flush();
-        }
-
-        /// <summary>
-        /// The item, held by no record id of this handheld, whose fields equal the record's.
-        /// </summary>
-        static Item FindEqual(SortedList items, IList ids, DatabaseRecord record)
-        {
-            foreach (DictionaryEntry entry in items)
-            {
-                Item item = (Item)entry.Value;
-                if (!ids.Contains(entry.Key) && (int)item.Row[FieldCategoryIndex] == record.CategoryIndex && (bool)item.Row[FieldPrivate] == record.Private
-                    && ReadData((Blob)item.Row[FieldData]).SequenceEqual(record.Data))
-                    return item;
-            }
-            return null;
         }
 
         /// <summary>

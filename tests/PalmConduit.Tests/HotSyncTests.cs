@@ -244,7 +244,7 @@ public class HotSyncTests : IDisposable
 		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Alice one"), "record\t2\t0\t0\t" + Hex("Alice two") }, Records(second));
 	}
 
-	// A second handheld of the user receives the records under ids of its own; the first's next
+	// A second handheld of the user receives the records under the first's ids; the first's next
 	// HotSync finds its records in the items and neither handheld's records double.
 	[Fact]
 	public void ASecondHandheldOfTheUserDoublesNoRecord()
@@ -254,7 +254,22 @@ public class HotSyncTests : IDisposable
 		foreach (string palm in new[] { first, second, first, second })
 			Assert.Contains("OpenConduit: 0x0", HotSync(palm, temporary).Split('\n'));
 		Assert.Equal(new[] { "record\t11\t0\t0\t" + Hex("Buy milk"), "record\t12\t0\t0\t" + Hex("Call Bob") }, Records(first));
-		Assert.Equal(new[] { "record\t1\t0\t0\t" + Hex("Buy milk"), "record\t2\t0\t0\t" + Hex("Call Bob") }, Records(second));
+		Assert.Equal(Records(first), Records(second));
+	}
+
+	// The first handheld deletes one of three records, so the two left keep ids that an empty second
+	// handheld would give records of its own: round after round each handheld holds the two items once.
+	[Fact]
+	public void HandheldsWhoseRecordIdsOverlapHoldEachItemOnce()
+	{
+		string temporary = Directory.CreateDirectory(Path.Combine(work, "tmp")).FullName;
+		string first = Palm("a", "Alice", "1\tDave one", "2\tDave two", "3\tDave three"), second = Palm("b", "Alice");
+		HotSync(first, temporary);
+		File.WriteAllText(Path.Combine(first, "GarvDB.db"), File.ReadAllText(Path.Combine(first, "GarvDB.db")).Replace("record\t1\t0\t", "record\t1\t128\t"));
+		foreach (string palm in new[] { first, second, first, second, first, second })
+			Assert.Contains("OpenConduit: 0x0", HotSync(palm, temporary).Split('\n'));
+		Assert.Equal(new[] { "record\t2\t0\t0\t" + Hex("Dave two"), "record\t3\t0\t0\t" + Hex("Dave three") }, Records(first));
+		Assert.Equal(Records(first), Records(second));
 	}
 
 	// The items a HotSync brings are in the file at once: a binder killed after it has them when
