@@ -118,7 +118,11 @@ Namespace InfragisticsExample
         ''' <summary>Opens the image editor with its text tool and presses Bold in its text toolbar.</summary>
         Public Sub OpenTextTool(ByVal owner As Form)
             Dim editor As New frmImageEditor()
+            ' Beside the form, its text toolbar under it: over the form they would take the toolbars' clicks.
+            editor.StartPosition = FormStartPosition.Manual
+            editor.Location = New Point(owner.Right, owner.Top)
             editor.Show(owner)
+            editor.TextToolbar.Location = New Point(editor.Left, editor.Bottom)
             editor.ImageEditor.EditMode = UltraImageEditor.ImageEditMode.DrawText
             DirectCast(editor.TextToolbar.Controls("cmdBold"), Button).PerformClick()
             Dim font As Font = editor.ImageEditor.DrawingFont
