@@ -585,6 +585,18 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me._tool.OnToolClick()
             Me.InitializeElement(Me._tool)
         End Sub
+
+        ''' <summary>The mouse on the button shows its tool's tip (not while customizing); leaving hides it.</summary>
+        Protected Overrides Sub OnMouseEnter()
+            Dim manager As UltraToolbarsManager = Me._tool.ToolbarsManagerInControl
+            If manager IsNot Nothing AndAlso Not manager.Customizing Then Me._tool.DisplayToolTip()
+            MyBase.OnMouseEnter()
+        End Sub
+
+        Protected Overrides Sub OnMouseLeave()
+            Me._tool.HideToolTip()
+            MyBase.OnMouseLeave()
+        End Sub
     End Class
 
     ''' <summary>The check mark drawn on a menu item of a checked state button.</summary>
