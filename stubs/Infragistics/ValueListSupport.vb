@@ -271,6 +271,7 @@ Namespace Infragistics.Win
         Public Sub New(ByVal valueList As ValueList)
             Me._valueList = valueList
             Me.IntegralHeight = False
+            Me.Visible = False
         End Sub
 
         Public Property MaxDropDownItems() As Integer
@@ -282,7 +283,9 @@ Namespace Infragistics.Win
             End Set
         End Property
 
-        ''' <summary>Shows the list under the area set by SetListOriginAndExtent, or hides it.</summary>
+        ''' <summary>Shows the list in a popup over everything (DropDownManager) under the area set by
+        ''' SetListOriginAndExtent in its parent, the owner's control, with the keys going to it; or closes the
+        ''' popup, the keys going back to the owner's edit control. Hidden while not dropped down.</summary>
         Public Property DroppedDown() As Boolean
             Get
                 Return Me._droppedDown
@@ -291,15 +294,54 @@ Namespace Infragistics.Win
                 If value = Me._droppedDown Then Return
                 Me._droppedDown = value
                 If value Then
+                    Me._ownerControl = Me.Parent
+                    Me._indexAtDropDown = Me.SelectedIndex
+                    Dim area As Rectangle = Me._ownerControl.RectangleToScreen(Me._origin)
                     Dim rows As Integer = Math.Max(1, Math.Min(Me.Items.Count, Me._maxDropDownItems))
-                    Me.Bounds = New Rectangle(Me._origin.Left, Me._origin.Bottom, Math.Max(Me._origin.Width, 40), rows * Me.ItemHeight + 4)
-                    Me.Visible = True
-                    Me.BringToFront()
-                Else
-                    Me.Visible = False
+                    DropDownManager.DropDown(Me._ownerControl, Me, Nothing, AddressOf Me.OnPopupClosed, area, New Size(Math.Max(area.Width, 40), rows * Me.ItemHeight + 4), New Point(area.Left, area.Bottom), False)
+                    Me.Focus()
+                ElseIf DropDownManager.IsDroppedDown(Me._ownerControl) Then
+                    Dim focused As Boolean = Me.Focused
+                    DropDownManager.CloseDropDown(Me._ownerControl)
+                    Dim owner As IValueListOwner = Me._valueList.Owner
+                    If focused AndAlso owner IsNot Nothing AndAlso owner.EditControl IsNot Nothing Then owner.EditControl.Focus()
                 End If
             End Set
         End Property
+
+        Private _ownerControl As Control
+        Private _indexAtDropDown As Integer
+
+        ''' <summary>The popup closed (also when another window took the focus): the value list closes up.</summary>
+        Private Sub OnPopupClosed(ByVal sender As Object, ByVal e As EventArgs)
+            Me.Visible = False
+            CType(Me._valueList, IValueList).CloseUp()
+        End Sub
+
+        ''' <summary>A click on an item picks it: the list closes up and its owner takes the item.</summary>
+        Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            Dim index As Integer = Me.IndexFromPoint(e.Location)
+            If e.Button <> MouseButtons.Left OrElse index < 0 Then Return
+            Me.SelectedIndex = index
+            CType(Me._valueList, IValueList).CloseUp()
+        End Sub
+
+        ''' <summary>Escape closes up the list with the item selected when it dropped down.</summary>
+        Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+            MyBase.OnKeyDown(e)
+            If e.KeyCode <> Keys.Escape Then Return
+            Me.SelectedIndex = Me._indexAtDropDown
+            CType(Me._valueList, IValueList).CloseUp()
+            e.Handled = True
+        End Sub
+
+        ''' <summary>Draws an item's text (the list is owner-drawn).</summary>
+        Protected Overrides Sub OnDrawItem(ByVal e As DrawItemEventArgs)
+            e.DrawBackground()
+            If e.Index >= 0 Then TextRenderer.DrawText(e.Graphics, CType(Me.Items(e.Index), ValueListItem).DisplayString, Me.Font, e.Bounds, e.ForeColor, TextFormatFlags.VerticalCenter)
+            MyBase.OnDrawItem(e)
+        End Sub
 
         Public Sub SetListOriginAndExtent(ByVal area As Rectangle)
             Me._origin = area

@@ -122,6 +122,54 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ZoomsArrow_ShowsItsListBelowTheTool_AClickOn200SetsTheValue_EscapeCloses()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Focus(form)
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim zoom As ComboBoxTool = DirectCast(manager.Toolbars("Standard").Tools("Zoom"), ComboBoxTool)
+                Dim values As IValueList = zoom.ValueList
+                Dim arrow As UIElement = manager.Toolbars("Standard").UIElement.GetDescendant(GetType(EditorWithTextAndDropDownUIElementBase.ComboDropDownButtonUIElement))
+                ClickElement(arrow)
+                Application.DoEvents()
+
+                ' The list is a window of its own under the tool, its items drawn on the screen.
+                Dim list As ListBox = DirectCast(GetFriend(zoom.ValueList, "DropDown"), ListBox)
+                Assert.True(values.IsDroppedDown)
+                Assert.NotSame(form, list.FindForm())
+                Assert.Equal(arrow.Control.RectangleToScreen(arrow.Parent.Rect).Bottom, list.FindForm().Top)
+                Dim item As Rectangle = list.RectangleToScreen(list.GetItemRectangle(1))
+                Using shown As New Bitmap(item.Width, item.Height)
+                    Using g As Graphics = Graphics.FromImage(shown)
+                        g.CopyFromScreen(item.Location, Point.Empty, item.Size)
+                    End Using
+                    Dim dark As Integer = 0
+                    For x As Integer = 0 To item.Width - 1
+                        For y As Integer = 0 To item.Height - 1
+                            If shown.GetPixel(x, y).GetBrightness() < 0.3 Then dark += 1
+                        Next
+                    Next
+                    Assert.True(dark > 10, "the item 200% is not drawn")
+                End Using
+
+                Dim center As Rectangle = list.GetItemRectangle(1)
+                MiscControlsTests.SendMouse(list, "OnMouseDown", center.X + 5, center.Y + center.Height \ 2)
+                MiscControlsTests.SendMouse(list, "OnMouseUp", center.X + 5, center.Y + center.Height \ 2)
+                Application.DoEvents()
+                Assert.False(values.IsDroppedDown)
+                Assert.Equal(200, zoom.Value)
+
+                ClickElement(arrow)
+                Assert.True(values.IsDroppedDown)
+                list.GetType().GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(list, New Object() {New KeyEventArgs(Keys.Escape)})
+                Assert.False(values.IsDroppedDown)
+                Assert.False(list.Visible)
+                Assert.Equal(200, zoom.Value)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_StandardToolbar_ShowsAllEightTools_ButtonsWithoutImagesByTheirCaptions()
             Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
                 form.Show()

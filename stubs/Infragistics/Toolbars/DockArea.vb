@@ -308,6 +308,14 @@ Namespace Infragistics.Win.UltraWinToolbars
             Return Me.GetToolbarAtIndex(index).AccessibilityObject
         End Function
 
+        ''' <summary>A key the editor of the tool being edited takes (Alt+Down drops a combo down) is left to its text
+        ''' box: the form would take an arrow with Alt for a move to the next control.</summary>
+        Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+            Dim tool As ToolBase = If(Me._manager Is Nothing, Nothing, Me._manager.ToolBeingEdited)
+            If tool IsNot Nothing AndAlso tool.Editor IsNot Nothing AndAlso tool.Editor.IsInputKey(keyData) Then Return False
+            Return MyBase.ProcessDialogKey(keyData)
+        End Function
+
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             Dim element As UltraToolbarsDockAreaUIElement = Me.ControlElement
             If element Is Nothing Then
