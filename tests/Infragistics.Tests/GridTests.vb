@@ -214,7 +214,7 @@ Namespace InfragisticsTests
                 band.Columns("Name").Header.Caption = "Person"
                 band.Columns("Age").Width = 90
                 band.SortedColumns.Clear()
-                band.SortedColumns.Add(band.Columns("Name"), False)
+                band.SortedColumns.Add(band.Columns("Name"), True)
                 band.Layout.Save(saved)
             End Using
             Using form As Form = ShowExample()
@@ -225,7 +225,8 @@ Namespace InfragisticsTests
                 Assert.Equal("Person", band.Columns("Name").Header.Caption)
                 Assert.Equal(90, band.Columns("Age").Width)
                 Assert.Equal("Name", band.SortedColumns(0).Key)
-                Assert.Equal("Guest 05", grid.Rows(0).Cells("Name").Text)
+                Assert.Equal(SortIndicator.Descending, band.Columns("Name").SortIndicator)
+                Assert.Equal("Per", grid.Rows(0).Cells("Name").Text)
             End Using
         End Sub
 

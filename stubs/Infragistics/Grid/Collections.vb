@@ -239,7 +239,8 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
     End Class
 
-    ''' <summary>The columns a band sorts by; saved as their keys, matched to the band's columns when loaded.</summary>
+    ''' <summary>The columns a band sorts by; saved as the band's serialized column ids (with their sort direction and
+    ''' group-by), matched to the band's columns when loaded.</summary>
     <Serializable()> _
     Public Class SortedColumnsCollection
         Inherits Infragistics.Shared.SubObjectsCollectionBase
@@ -254,15 +255,15 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
-            Me.InitDuringDeserialization(DirectCast(info.GetValue("ColumnKeys", GetType(String())), String()))
+            Me.InitDuringDeserialization(DirectCast(info.GetValue("SerializedColumnIDs", GetType(SerializedColumnID())), SerializedColumnID()))
         End Sub
 
         Private Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext) Implements System.Runtime.Serialization.ISerializable.GetObjectData
-            Dim keys As New List(Of String)()
+            Dim ids As New List(Of SerializedColumnID)()
             For i As Integer = 0 To Me.Count - 1
-                keys.Add(Me(i).Key)
+                ids.Add(Me._band.GetSerializedColumnId(Me(i)))
             Next
-            info.AddValue("ColumnKeys", keys.ToArray())
+            info.AddValue("SerializedColumnIDs", ids.ToArray())
         End Sub
 
         Public ReadOnly Property Band() As UltraGridBand
@@ -373,17 +374,25 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>Keeps the loaded ids; the list is wrapped, not copied, as the formatter fills in its items after this.</summary>
         Friend Sub InitDuringDeserialization(ByVal columnKeys As IList)
-            Me._serializedColumnIDs = New ArrayList(columnKeys)
+            Me._serializedColumnIDs = ArrayList.Adapter(columnKeys)
         End Sub
 
-        ''' <summary>Matches loaded column keys to the band's columns, and drops columns no longer in the band.</summary>
+        ''' <summary>Matches loaded column ids (or keys) to the band's columns, a serialized id setting its column's sort
+        ''' indicator and group-by, and drops columns no longer in the band.</summary>
         Friend Sub VerifyColumns()
             If Me._band Is Nothing Then Return
             If Me._serializedColumnIDs IsNot Nothing Then
                 For Each key As Object In Me._serializedColumnIDs
+                    Dim id As SerializedColumnID = TryCast(key, SerializedColumnID)
                     Dim k As String = Convert.ToString(key)
-                    If Me._band.Columns.Exists(k) AndAlso Not Me.Contains(Me._band.Columns(k)) Then Me.InternalAdd(Me._band.Columns(k))
+                    Dim column As UltraGridColumn = If(id IsNot Nothing, Me._band.GetMatchingColumn(id), If(Me._band.Columns.Exists(k), Me._band.Columns(k), Nothing))
+                    If column Is Nothing OrElse Me.Contains(column) Then Continue For
+                    Me.InternalAdd(column)
+                    If id Is Nothing Then Continue For
+                    column.InternalSetIsGroupByColumn(id.IsGroupByColumn)
+                    column.InternalSetSortIndicator(id.SortIndicator)
                 Next
                 Me._serializedColumnIDs = Nothing
             End If
