@@ -190,6 +190,36 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleGrid_DownOnTheLastRowLeavesTheFocusInTheGridAndCtrlHomeReachesTheFirstRow()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Click(grid, grid.Rows(0).Cells("Name").GetUIElement())
+                SendKey(grid.Controls.OfType(Of TextBox)().Single(), Keys.Tab)
+                SendKey(grid, Keys.Control Or Keys.End)
+                SendKey(grid, Keys.Down)
+                Assert.True(grid.Focused)
+                SendKey(grid, Keys.Control Or Keys.Home)
+                Assert.Same(grid.Rows(0), grid.ActiveRow)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_APressFocusesTheGridAndTheCellLeftInEditByTheDataErrorKeepsTheKeyboard()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                form.ActiveControl = Nothing
+                Click(grid, grid.Rows(0).Cells("Age").GetUIElement())
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                Assert.True(textBox.Focused)
+                textBox.Text = "abc"
+                ' Mono gives a pressed control the focus, here the grid.
+                grid.Focus()
+                Click(grid, grid.Rows(2).Cells("Name").GetUIElement())
+                Assert.True(textBox.Focused)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleGrid_AnAgeThatIsNoNumberIsTheGridsDataErrorAndANumberIsThenTaken()
             Using form As Form = ShowExample()
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)

@@ -214,13 +214,26 @@ Namespace Infragistics.Win.UltraWinGrid
             Return CLng(Me.CurrentState)
         End Function
 
+        ''' <summary>A key the grid maps in its state is an input key, as the combo's mapped keys are: it stays the grid's
+        ''' even where its action can't be done (Down on the last row).</summary>
+        Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+            Return Me.KeyActionMappings.IsKeyMapped(keyData, CLng(Me.CurrentState)) OrElse MyBase.IsInputKey(keyData)
+        End Function
+
         ''' <summary>A key the grid maps in its state (Tab and the arrows too, also from the editor of the cell being edited)
         ''' performs its action instead of moving the focus.</summary>
         Protected Overrides Function ProcessDialogKey(ByVal keyData As Keys) As Boolean
+            Dim mapped As Boolean = Me.KeyActionMappings.IsKeyMapped(keyData, CLng(Me.CurrentState))
             Dim e As New KeyEventArgs(keyData)
             Me.GridElement.ProcessKeyDown(Me, e)
-            Return e.Handled OrElse MyBase.ProcessDialogKey(keyData)
+            Return e.Handled OrElse mapped OrElse MyBase.ProcessDialogKey(keyData)
         End Function
+
+        ''' <summary>A press on the grid focuses it (a cell it puts in edit mode then gives the focus to its editor).</summary>
+        Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+            If Not Me.ContainsFocus Then Me.Focus()
+            MyBase.OnMouseDown(e)
+        End Sub
 
         ''' <summary>The wheel scrolls the rows of the active row scroll region as its scroll bar's arrows do.</summary>
         Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)

@@ -222,6 +222,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 stayInEditMode = True
                 Dim grid As UltraGrid = TryCast(Me.Layout.Grid, UltraGrid)
                 If fireDataError AndAlso grid IsNot Nothing Then grid.InternalHandleDataError(New DataErrorInfo(ex, editor.Value, Me.Row, Me, DataErrorSource.CellUpdate, ex.Message))
+                ' The cell left in edit mode keeps the keyboard.
+                editor.Focus()
                 Return False
             Finally
                 Me._inCommitEditValue = False
