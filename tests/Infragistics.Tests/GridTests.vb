@@ -204,6 +204,45 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleGrid_EscapeRestoresTheCellF2TogglesEditModeAndAltDownDropsTheCitiesDown()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim dropDown As UltraDropDown = DirectCast(form.Controls("CityDropDown"), UltraDropDown)
+                Dim name As UltraGridCell = grid.Rows(0).Cells("Name")
+                Click(grid, name.GetUIElement())
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                textBox.Text = "zz"
+                SendKey(textBox, Keys.Escape)
+                Assert.False(name.IsInEditMode)
+                Assert.Equal("Ola", name.Text)
+                SendKey(grid, Keys.F2)
+                Assert.True(name.IsInEditMode)
+                SendKey(textBox, Keys.F2)
+                Assert.False(name.IsInEditMode)
+                SendKey(grid, Keys.Right)
+                SendKey(grid, Keys.Alt Or Keys.Down)
+                Assert.True(grid.Rows(0).Cells("City").IsInEditMode AndAlso dropDown.IsDroppedDown)
+                Click(dropDown, dropDown.Rows(0).GetUIElement())
+                Assert.Equal("Oslo", grid.Controls.OfType(Of TextBox)().Single().Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ACityCellsDropDownButtonMakesItTheActiveCellAndKeepsThePickBefore()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim dropDown As UltraDropDown = DirectCast(form.Controls("CityDropDown"), UltraDropDown)
+                Dim button As Type = GetType(EditorWithTextAndDropDownUIElementBase.ComboDropDownButtonUIElement)
+                Click(grid, grid.Rows(0).Cells("City").GetUIElement().GetDescendant(button))
+                Click(dropDown, dropDown.Rows(0).GetUIElement())
+                Click(grid, grid.Rows(2).Cells("City").GetUIElement().GetDescendant(button))
+                Assert.Same(grid.Rows(2).Cells("City"), grid.ActiveCell)
+                Assert.True(dropDown.IsDroppedDown)
+                Assert.Equal("OSL", CType(grid.DataSource, DataTable).Rows(1)("City"))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleGrid_APressFocusesTheGridAndTheCellLeftInEditByTheDataErrorKeepsTheKeyboard()
             Using form As Form = ShowExample()
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)

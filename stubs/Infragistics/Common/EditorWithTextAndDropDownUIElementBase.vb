@@ -68,6 +68,8 @@ Namespace Infragistics.Win
                     editor.CloseUp()
                     Return True
                 End If
+                ' The owner hears of the press first (a grid makes the button's cell its active cell, or eats it).
+                If Not element.IsInEditMode AndAlso element.RaiseMouseDownEvent(Me, e, True) Then Return True
                 If Not element.IsInEditMode AndAlso Not editor.EnterEditMode(element) Then Return True
                 editor.DropDown()
                 Return True

@@ -132,6 +132,18 @@ Namespace Infragistics.Win.UltraWinGrid
                     Me.ActiveCell = Me.DisplayLayout.GetNextCell(first, target, Nothing, False, False, False, False, False)
                 Case UltraGridAction.ExitEditMode
                     Return Me.ActiveCell Is Nothing OrElse Me.ActiveCell.ExitEditMode()
+                Case UltraGridAction.UndoCell
+                    ' The cell leaves edit mode with the value it had.
+                    Return cell IsNot Nothing AndAlso cell.ExitEditMode(True, False)
+                Case UltraGridAction.ToggleEditMode
+                    If cell Is Nothing Then Return False
+                    Return If(cell.IsInEditMode, cell.ExitEditMode(), cell.EnterEditMode())
+                Case UltraGridAction.EnterEditModeAndDropdown
+                    Return cell IsNot Nothing AndAlso cell.EnterEditMode() AndAlso cell.EditorResolved.DropDown()
+                Case UltraGridAction.ToggleDropdown
+                    If cell Is Nothing Then Return False
+                    If Not cell.EditorResolved.IsDroppedDown Then Return cell.EditorResolved.DropDown()
+                    cell.EditorResolved.CloseUp()
                 Case UltraGridAction.CommitRow, UltraGridAction.UndoRow
                     Me.UpdateData()
                     Return True
@@ -188,7 +200,7 @@ Namespace Infragistics.Win.UltraWinGrid
         End Function
 
         ''' <summary>The state the key mappings are matched against: the active row (first or last?), the active cell (first or
-        ''' last of its row?) and whether it is being edited.</summary>
+        ''' last of its row?, with a drop down?) and whether it is being edited (its drop down down?).</summary>
         <Browsable(False)> _
         Public ReadOnly Property CurrentState() As UltraGridState
             Get
@@ -205,6 +217,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     If Me.DisplayLayout.GetNextCell(False, cell.Row, cell, False, False, False, False, False) Is Nothing Then state = state Or UltraGridState.CellFirst
                     If Me.DisplayLayout.GetNextCell(True, cell.Row, cell, False, False, False, False, False) Is Nothing Then state = state Or UltraGridState.CellLast
                     If cell.IsInEditMode Then state = state Or UltraGridState.InEdit
+                    If cell.EditorResolved IsNot Nothing AndAlso cell.EditorResolved.SupportsDropDown Then state = state Or UltraGridState.HasDropdown
+                    If cell.IsInEditMode AndAlso cell.EditorResolved.IsDroppedDown Then state = state Or UltraGridState.IsDroppedDown
                 End If
                 Return state
             End Get

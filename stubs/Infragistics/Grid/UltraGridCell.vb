@@ -231,6 +231,13 @@ Namespace Infragistics.Win.UltraWinGrid
             Return True
         End Function
 
+        ''' <summary>Puts the active cell's editor in edit mode on the cell's element; True when it edits the cell.</summary>
+        Friend Function EnterEditMode() As Boolean
+            Dim element As CellUIElementBase = TryCast(Me.GetUIElement(), CellUIElementBase)
+            Dim editorElement As EmbeddableUIElementBase = If(element Is Nothing OrElse Not Me.IsActiveCell, Nothing, element.FindEmbeddableUIElement(True))
+            Return editorElement IsNot Nothing AndAlso Me.EditorResolved.EnterEditMode(editorElement)
+        End Function
+
         ''' <summary>Ends editing, keeping the edited value; True when the cell left edit mode.</summary>
         Public Function ExitEditMode() As Boolean
             Return Me.ExitEditMode(False, False)
