@@ -756,8 +756,8 @@ Namespace Infragistics.Win
         Protected Overrides Function OnMouseUp(ByVal e As MouseEventArgs) As Boolean
             If Not Me._dragging Then Return False
             Me._dragging = False
-            Dim dx As Integer = If(Me._leftRight, Math.Max(-Me._range.maxDeltaLeft, Math.Min(Me._range.maxDeltaRight, e.X - Me._dragStart.X)), 0)
-            Dim dy As Integer = If(Me._upDown, Math.Max(-Me._range.maxDeltaUp, Math.Min(Me._range.maxDeltaDown, e.Y - Me._dragStart.Y)), 0)
+            Dim dx As Integer = If(Me._leftRight, Math.Max(Me._range.maxDeltaLeft, Math.Min(Me._range.maxDeltaRight, e.X - Me._dragStart.X)), 0)
+            Dim dy As Integer = If(Me._upDown, Math.Max(Me._range.maxDeltaUp, Math.Min(Me._range.maxDeltaDown, e.Y - Me._dragStart.Y)), 0)
             Me.OnMouseDragEnd(False)
             If dx <> 0 OrElse dy <> 0 Then Me.ApplyAdjustment(New Point(dx, dy))
             Return True

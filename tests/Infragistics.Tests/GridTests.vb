@@ -259,6 +259,22 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleGrid_DraggingTheAgeHeadersRightBorderWidensAge()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Age")
+                Dim width As Integer = age.Width
+                Dim r As Rectangle = age.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.Right - 1, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", r.Right + 59, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.Right + 59, r.Y + 5)
+                Application.DoEvents()
+                Assert.Equal(width + 60, age.Width)
+                Assert.Equal(r.Right + 60, age.Header.GetUIElement().Rect.Right)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleGrid_AnAgeThatIsNoNumberIsTheGridsDataErrorAndANumberIsThenTaken()
             Using form As Form = ShowExample()
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)

@@ -538,6 +538,25 @@ Namespace Infragistics.Win.UltraWinGrid
             column.Band.SetSortedColumn(column, indicator, Not addToSort)
             column.Band.Layout.DirtyGridElement(True)
         End Sub
+
+        ''' <summary>A column header's right border is dragged within its column's width range.</summary>
+        Public Overrides Sub GetAdjustmentRange(ByVal point As Point, ByRef range As UIElementAdjustmentRangeParams)
+            range = New UIElementAdjustmentRangeParams()
+            Dim column As UltraGridColumn = If(Me._header Is Nothing, Nothing, Me._header.Column)
+            If column Is Nothing Then Return
+            Dim minWidth, maxWidth As Integer
+            column.GetColumnWidthRange(True, False, minWidth, maxWidth)
+            range.maxDeltaLeft = Math.Min(0, minWidth - column.Width)
+            range.maxDeltaRight = If(maxWidth > minWidth, Math.Max(0, maxWidth - column.Width), Integer.MaxValue)
+        End Sub
+
+        ''' <summary>Dragging a column header's right border sets its column's width.</summary>
+        Public Overrides Sub ApplyAdjustment(ByVal delta As Point)
+            Dim column As UltraGridColumn = If(Me._header Is Nothing, Nothing, Me._header.Column)
+            If column Is Nothing Then Return
+            column.SetWidth(column.Width + delta.X, True, True, True, True, True)
+            column.Band.Layout.DirtyGridElement(True)
+        End Sub
     End Class
 
     Public Class RowPromptUIElement
