@@ -190,6 +190,91 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleGrid_DownOnTheLastRowLeavesTheFocusInTheGridAndCtrlHomeReachesTheFirstRow()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Click(grid, grid.Rows(0).Cells("Name").GetUIElement())
+                SendKey(grid.Controls.OfType(Of TextBox)().Single(), Keys.Tab)
+                SendKey(grid, Keys.Control Or Keys.End)
+                SendKey(grid, Keys.Down)
+                Assert.True(grid.Focused)
+                SendKey(grid, Keys.Control Or Keys.Home)
+                Assert.Same(grid.Rows(0), grid.ActiveRow)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_EscapeRestoresTheCellF2TogglesEditModeAndAltDownDropsTheCitiesDown()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim dropDown As UltraDropDown = DirectCast(form.Controls("CityDropDown"), UltraDropDown)
+                Dim name As UltraGridCell = grid.Rows(0).Cells("Name")
+                Click(grid, name.GetUIElement())
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                textBox.Text = "zz"
+                SendKey(textBox, Keys.Escape)
+                Assert.False(name.IsInEditMode)
+                Assert.Equal("Ola", name.Text)
+                SendKey(grid, Keys.F2)
+                Assert.True(name.IsInEditMode)
+                SendKey(textBox, Keys.F2)
+                Assert.False(name.IsInEditMode)
+                SendKey(grid, Keys.Right)
+                SendKey(grid, Keys.Alt Or Keys.Down)
+                Assert.True(grid.Rows(0).Cells("City").IsInEditMode AndAlso dropDown.IsDroppedDown)
+                Click(dropDown, dropDown.Rows(0).GetUIElement())
+                Assert.Equal("Oslo", grid.Controls.OfType(Of TextBox)().Single().Text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ACityCellsDropDownButtonMakesItTheActiveCellAndKeepsThePickBefore()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim dropDown As UltraDropDown = DirectCast(form.Controls("CityDropDown"), UltraDropDown)
+                Dim button As Type = GetType(EditorWithTextAndDropDownUIElementBase.ComboDropDownButtonUIElement)
+                Click(grid, grid.Rows(0).Cells("City").GetUIElement().GetDescendant(button))
+                Click(dropDown, dropDown.Rows(0).GetUIElement())
+                Click(grid, grid.Rows(2).Cells("City").GetUIElement().GetDescendant(button))
+                Assert.Same(grid.Rows(2).Cells("City"), grid.ActiveCell)
+                Assert.True(dropDown.IsDroppedDown)
+                Assert.Equal("OSL", CType(grid.DataSource, DataTable).Rows(1)("City"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_APressFocusesTheGridAndTheCellLeftInEditByTheDataErrorKeepsTheKeyboard()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                form.ActiveControl = Nothing
+                Click(grid, grid.Rows(0).Cells("Age").GetUIElement())
+                Dim textBox As TextBox = grid.Controls.OfType(Of TextBox)().Single()
+                Assert.True(textBox.Focused)
+                textBox.Text = "abc"
+                ' Mono gives a pressed control the focus, here the grid.
+                grid.Focus()
+                Click(grid, grid.Rows(2).Cells("Name").GetUIElement())
+                Assert.True(textBox.Focused)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_DraggingTheAgeHeadersRightBorderWidensAge()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Age")
+                Dim width As Integer = age.Width
+                Dim r As Rectangle = age.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.Right - 1, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", r.Right + 59, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.Right + 59, r.Y + 5)
+                Application.DoEvents()
+                Assert.Equal(width + 60, age.Width)
+                Assert.Equal(r.Right + 60, age.Header.GetUIElement().Rect.Right)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleGrid_AnAgeThatIsNoNumberIsTheGridsDataErrorAndANumberIsThenTaken()
             Using form As Form = ShowExample()
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
@@ -214,7 +299,7 @@ Namespace InfragisticsTests
                 band.Columns("Name").Header.Caption = "Person"
                 band.Columns("Age").Width = 90
                 band.SortedColumns.Clear()
-                band.SortedColumns.Add(band.Columns("Name"), False)
+                band.SortedColumns.Add(band.Columns("Name"), True)
                 band.Layout.Save(saved)
             End Using
             Using form As Form = ShowExample()
@@ -225,7 +310,8 @@ Namespace InfragisticsTests
                 Assert.Equal("Person", band.Columns("Name").Header.Caption)
                 Assert.Equal(90, band.Columns("Age").Width)
                 Assert.Equal("Name", band.SortedColumns(0).Key)
-                Assert.Equal("Guest 05", grid.Rows(0).Cells("Name").Text)
+                Assert.Equal(SortIndicator.Descending, band.Columns("Name").SortIndicator)
+                Assert.Equal("Per", grid.Rows(0).Cells("Name").Text)
             End Using
         End Sub
 

@@ -222,11 +222,20 @@ Namespace Infragistics.Win.UltraWinGrid
                 stayInEditMode = True
                 Dim grid As UltraGrid = TryCast(Me.Layout.Grid, UltraGrid)
                 If fireDataError AndAlso grid IsNot Nothing Then grid.InternalHandleDataError(New DataErrorInfo(ex, editor.Value, Me.Row, Me, DataErrorSource.CellUpdate, ex.Message))
+                ' The cell left in edit mode keeps the keyboard.
+                editor.Focus()
                 Return False
             Finally
                 Me._inCommitEditValue = False
             End Try
             Return True
+        End Function
+
+        ''' <summary>Puts the active cell's editor in edit mode on the cell's element; True when it edits the cell.</summary>
+        Friend Function EnterEditMode() As Boolean
+            Dim element As CellUIElementBase = TryCast(Me.GetUIElement(), CellUIElementBase)
+            Dim editorElement As EmbeddableUIElementBase = If(element Is Nothing OrElse Not Me.IsActiveCell, Nothing, element.FindEmbeddableUIElement(True))
+            Return editorElement IsNot Nothing AndAlso Me.EditorResolved.EnterEditMode(editorElement)
         End Function
 
         ''' <summary>Ends editing, keeping the edited value; True when the cell left edit mode.</summary>
