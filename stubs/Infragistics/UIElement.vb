@@ -272,7 +272,8 @@ Namespace Infragistics.Win
             If type.IsInstanceOfType(Me) Then Return Me
             Me.VerifyChildElements()
             If Me.childElementsCollection Is Nothing Then Return Nothing
-            For Each child As UIElement In Me.childElementsCollection
+            ' A child's layout may change this element's children: walk a copy.
+            For Each child As UIElement In Me.childElementsCollection.ToArray()
                 Dim found As UIElement = child.GetDescendant(type)
                 If found IsNot Nothing Then Return found
             Next

@@ -125,6 +125,30 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_AppointmentsForTomorrowAndEightDaysOn_ShowInTheViewsAndTheFormKeepsRunning()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim views As New Dictionary(Of Type, Control)()
+                For Each c As Control In form.Controls
+                    views(c.GetType()) = c
+                Next
+                Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
+                For Each days As Integer In New Integer() {1, 8}
+                    Dim target As DateTime = DateTime.Today.AddDays(days)
+                    ClickDay(multi, target)
+                    Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
+                    form.Refresh()
+                    Application.DoEvents()
+                    For Each view As Type In New Type() {GetType(UltraDayView), GetType(UltraWeekView), GetType(UltraMonthViewSingle)}
+                        Dim element As Infragistics.Win.UIElement = CType(views(view), Infragistics.Win.IUltraControlElement).MainUIElement
+                        Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
+                    Next
+                Next
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub CalendarInfo_Defaults_OfferEveryDayFromToday()
             Dim info As New UltraCalendarInfo()
             Assert.True(info.MinDate < DateTime.Today AndAlso DateTime.Today < info.MaxDate)

@@ -160,7 +160,8 @@ Namespace Infragistics.Win
             If type.IsInstanceOfType(Me) AndAlso Me.HasContexts(contexts) Then Return Me
             If Not Me.ContinueDescendantSearch(type, contexts) Then Return Nothing
             Me.VerifyChildElements()
-            For Each child As UIElement In Me.ChildElements
+            ' A child's layout may change this element's children: walk a copy.
+            For Each child As UIElement In Me.ChildElements.ToArray()
                 Dim found As UIElement = child.GetDescendant(type, contexts)
                 If found IsNot Nothing Then Return found
             Next
