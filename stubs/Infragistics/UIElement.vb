@@ -294,10 +294,10 @@ Namespace Infragistics.Win
             Me.DirtyChildElements(True)
         End Sub
 
-        ''' <summary>The children lay out again; with invalidate the refresh is recursive: the children kept lay themselves out too.</summary>
+        ''' <summary>The children lay out again, and the children kept lay themselves out too; invalidate repaints the element.</summary>
         Public Overridable Sub DirtyChildElements(ByVal invalidate As Boolean)
             Me._childrenDirty = True
-            If invalidate Then Me._dirtyRecursive = True
+            Me._dirtyRecursive = True
             If invalidate Then Me.Invalidate()
         End Sub
 

@@ -1,6 +1,7 @@
 ' Tests of the control suite's schedule family (003): the calendar data (appointments, recurrences, holidays,
 ' notes, owners, days and selection) that UltraCalendarInfo keeps, then one short test a control (the calendar
 ' combo, the multi-month view, the single month view, the week view and the day view).
+Imports System.Reflection
 Imports Infragistics.Win.UltraWinSchedule
 
 Namespace InfragisticsTests
@@ -145,6 +146,36 @@ Namespace InfragisticsTests
                         Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
                     Next
                 Next
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TheDayViewsDownArrowAndTheWheel_MoveTheThumbAndShowTheTeamMeeting()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dayView As UltraDayView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraDayView Then dayView = CType(c, UltraDayView)
+                Next
+                Dim bar As Infragistics.Win.UIElement = dayView.UIElement.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollBarUIElement))
+                Dim thumbTop As Integer = bar.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollThumbUIElement)).Rect.Top
+                For i As Integer = 1 To 2
+                    MiscControlsTests.SendMouse(dayView, "OnMouseDown", bar.Rect.Left + bar.Rect.Width \ 2, bar.Rect.Bottom - 3)
+                    MiscControlsTests.SendMouse(dayView, "OnMouseUp", bar.Rect.Left + bar.Rect.Width \ 2, bar.Rect.Bottom - 3)
+                Next
+                Application.DoEvents()
+                Assert.True(bar.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollThumbUIElement)).Rect.Top > thumbTop)
+                ' Eight notches of the wheel down bring 09:00 into view.
+                Dim wheel As MethodInfo = GetType(Control).GetMethod("OnMouseWheel", BindingFlags.Instance Or BindingFlags.NonPublic)
+                For i As Integer = 1 To 8
+                    wheel.Invoke(dayView, New Object() {New MouseEventArgs(MouseButtons.None, 0, 300, 150, -120)})
+                Next
+                Application.DoEvents()
+                Dim meeting As Appointment = dayView.CalendarInfo.Appointments(0)
+                Dim shown As Infragistics.Win.UIElement = dayView.UIElement.GetDescendant(GetType(DayView.AppointmentUIElement), meeting)
+                Assert.NotNull(shown)
+                Assert.True(dayView.ClientRectangle.Contains(shown.Rect), shown.Rect.ToString())
             End Using
         End Sub
 
