@@ -180,6 +180,32 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ThreeDaysSelectedByCode_ShowInTheDayView()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dayView As UltraDayView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraDayView Then dayView = CType(c, UltraDayView)
+                Next
+                Dim first As DateTime = DateTime.Today.AddDays(1)
+                dayView.CalendarInfo.SelectedDateRanges.Add(first, first.AddDays(2))
+                Application.DoEvents()
+                Dim dates As New List(Of DateTime)()
+                HeaderDates(dayView.UIElement, dates)
+                Assert.Equal(New DateTime() {first, first.AddDays(1), first.AddDays(2)}, dates)
+            End Using
+        End Sub
+
+        ''' <summary>The dates of the day headers under the element, in layout order.</summary>
+        Private Shared Sub HeaderDates(ByVal element As Infragistics.Win.UIElement, ByVal dates As List(Of DateTime))
+            If TypeOf element Is DayView.DayHeaderUIElement Then dates.Add(CType(element, DayView.DayHeaderUIElement).Date)
+            For Each child As Infragistics.Win.UIElement In element.ChildElements
+                HeaderDates(child, dates)
+            Next
+        End Sub
+
+        <Fact>
         Public Sub CalendarInfo_Defaults_OfferEveryDayFromToday()
             Dim info As New UltraCalendarInfo()
             Assert.True(info.MinDate < DateTime.Today AndAlso DateTime.Today < info.MaxDate)

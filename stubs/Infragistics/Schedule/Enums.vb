@@ -397,7 +397,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         AlternateMonthHeaderAppearance
         AlternateSelectTypeDay
         AlternateSelectedDateRanges
-        AlternateSelectedDays
+        AlternateSelectedDays = AlternateSelectedDateRanges
         Appearance
         Appearances
         Appointment
@@ -565,7 +565,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         SelectedAppointmentAppearance
         SelectedAppointments
         SelectedDateRanges
-        SelectedDays
+        SelectedDays = SelectedDateRanges
         SelectedHolidayAppearance
         SelectedHolidays
         SelectedNoteAppearance
