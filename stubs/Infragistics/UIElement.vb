@@ -272,7 +272,8 @@ Namespace Infragistics.Win
             If type.IsInstanceOfType(Me) Then Return Me
             Me.VerifyChildElements()
             If Me.childElementsCollection Is Nothing Then Return Nothing
-            For Each child As UIElement In Me.childElementsCollection
+            ' A child's layout may change this element's children: walk a copy.
+            For Each child As UIElement In Me.childElementsCollection.ToArray()
                 Dim found As UIElement = child.GetDescendant(type)
                 If found IsNot Nothing Then Return found
             Next
@@ -293,10 +294,10 @@ Namespace Infragistics.Win
             Me.DirtyChildElements(True)
         End Sub
 
-        ''' <summary>The children lay out again; with invalidate the refresh is recursive: the children kept lay themselves out too.</summary>
+        ''' <summary>The children lay out again, and the children kept lay themselves out too; invalidate repaints the element.</summary>
         Public Overridable Sub DirtyChildElements(ByVal invalidate As Boolean)
             Me._childrenDirty = True
-            If invalidate Then Me._dirtyRecursive = True
+            Me._dirtyRecursive = True
             If invalidate Then Me.Invalidate()
         End Sub
 

@@ -1,6 +1,7 @@
 ' Tests of the control suite's schedule family (003): the calendar data (appointments, recurrences, holidays,
 ' notes, owners, days and selection) that UltraCalendarInfo keeps, then one short test a control (the calendar
 ' combo, the multi-month view, the single month view, the week view and the day view).
+Imports System.Reflection
 Imports Infragistics.Win.UltraWinSchedule
 
 Namespace InfragisticsTests
@@ -122,6 +123,86 @@ Namespace InfragisticsTests
                     Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
                 Next
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_AppointmentsForTomorrowAndEightDaysOn_ShowInTheViewsAndTheFormKeepsRunning()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim views As New Dictionary(Of Type, Control)()
+                For Each c As Control In form.Controls
+                    views(c.GetType()) = c
+                Next
+                Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
+                For Each days As Integer In New Integer() {1, 8}
+                    Dim target As DateTime = DateTime.Today.AddDays(days)
+                    ClickDay(multi, target)
+                    Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
+                    form.Refresh()
+                    Application.DoEvents()
+                    For Each view As Type In New Type() {GetType(UltraDayView), GetType(UltraWeekView), GetType(UltraMonthViewSingle)}
+                        Dim element As Infragistics.Win.UIElement = CType(views(view), Infragistics.Win.IUltraControlElement).MainUIElement
+                        Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
+                    Next
+                Next
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TheDayViewsDownArrowAndTheWheel_MoveTheThumbAndShowTheTeamMeeting()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dayView As UltraDayView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraDayView Then dayView = CType(c, UltraDayView)
+                Next
+                Dim bar As Infragistics.Win.UIElement = dayView.UIElement.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollBarUIElement))
+                Dim thumbTop As Integer = bar.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollThumbUIElement)).Rect.Top
+                For i As Integer = 1 To 2
+                    MiscControlsTests.SendMouse(dayView, "OnMouseDown", bar.Rect.Left + bar.Rect.Width \ 2, bar.Rect.Bottom - 3)
+                    MiscControlsTests.SendMouse(dayView, "OnMouseUp", bar.Rect.Left + bar.Rect.Width \ 2, bar.Rect.Bottom - 3)
+                Next
+                Application.DoEvents()
+                Assert.True(bar.GetDescendant(GetType(Infragistics.Win.UltraWinScrollBar.ScrollThumbUIElement)).Rect.Top > thumbTop)
+                ' Eight notches of the wheel down bring 09:00 into view.
+                Dim wheel As MethodInfo = GetType(Control).GetMethod("OnMouseWheel", BindingFlags.Instance Or BindingFlags.NonPublic)
+                For i As Integer = 1 To 8
+                    wheel.Invoke(dayView, New Object() {New MouseEventArgs(MouseButtons.None, 0, 300, 150, -120)})
+                Next
+                Application.DoEvents()
+                Dim meeting As Appointment = dayView.CalendarInfo.Appointments(0)
+                Dim shown As Infragistics.Win.UIElement = dayView.UIElement.GetDescendant(GetType(DayView.AppointmentUIElement), meeting)
+                Assert.NotNull(shown)
+                Assert.True(dayView.ClientRectangle.Contains(shown.Rect), shown.Rect.ToString())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_ThreeDaysSelectedByCode_ShowInTheDayView()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dayView As UltraDayView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraDayView Then dayView = CType(c, UltraDayView)
+                Next
+                Dim first As DateTime = DateTime.Today.AddDays(1)
+                dayView.CalendarInfo.SelectedDateRanges.Add(first, first.AddDays(2))
+                Application.DoEvents()
+                Dim dates As New List(Of DateTime)()
+                HeaderDates(dayView.UIElement, dates)
+                Assert.Equal(New DateTime() {first, first.AddDays(1), first.AddDays(2)}, dates)
+            End Using
+        End Sub
+
+        ''' <summary>The dates of the day headers under the element, in layout order.</summary>
+        Private Shared Sub HeaderDates(ByVal element As Infragistics.Win.UIElement, ByVal dates As List(Of DateTime))
+            If TypeOf element Is DayView.DayHeaderUIElement Then dates.Add(CType(element, DayView.DayHeaderUIElement).Date)
+            For Each child As Infragistics.Win.UIElement In element.ChildElements
+                HeaderDates(child, dates)
+            Next
         End Sub
 
         <Fact>
