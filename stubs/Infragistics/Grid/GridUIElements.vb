@@ -357,21 +357,6 @@ Namespace Infragistics.Win.UltraWinGrid
             Return Me.Grid.PerformKeyAction(actionCode, shiftKeyDown, ctlKeyDown)
         End Function
 
-        ''' <summary>Every element of the grid lays out again (the rows, cells and headers show the data as it is now).</summary>
-        Public Overrides Sub DirtyChildElements(ByVal invalidate As Boolean)
-            UltraGridUIElement.DirtyDescendants(Me)
-            MyBase.DirtyChildElements(invalidate)
-        End Sub
-
-        Private Shared Sub DirtyDescendants(ByVal element As UIElement)
-            If Not element.HasChildElements Then Return
-            For Each child As UIElement In element.ChildElements
-                If child Is Nothing Then Continue For
-                child.DirtyChildElements(False)
-                UltraGridUIElement.DirtyDescendants(child)
-            Next
-        End Sub
-
         ''' <summary>The layout's border style.</summary>
         Public Overrides ReadOnly Property BorderStyle() As UIElementBorderStyle
             Get
