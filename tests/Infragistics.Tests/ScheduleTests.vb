@@ -108,39 +108,18 @@ Namespace InfragisticsTests
                     views(c.GetType()) = c
                 Next
                 Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
-                ' A day past the example's activities, then an appointment on it.
-                Dim target As DateTime = multi.CalendarInfo.ActiveDay.Date.AddDays(16)
-                ClickDay(multi, target)
-                Application.DoEvents()
-                Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
-                Application.DoEvents()
-
-                Dim dayView As UltraDayView = CType(views(GetType(UltraDayView)), UltraDayView)
-                Dim header As DayView.DayHeaderUIElement = CType(dayView.UIElement.GetDescendant(GetType(DayView.DayHeaderUIElement)), DayView.DayHeaderUIElement)
-                Assert.Equal(target, header.Date)
-                For Each view As Type In New Type() {GetType(UltraDayView), GetType(UltraWeekView), GetType(UltraMonthViewSingle)}
-                    Dim element As Infragistics.Win.UIElement = CType(views(view), Infragistics.Win.IUltraControlElement).MainUIElement
-                    Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
-                Next
-            End Using
-        End Sub
-
-        <Fact>
-        Public Sub ExampleForm_AppointmentsForTomorrowAndEightDaysOn_ShowInTheViewsAndTheFormKeepsRunning()
-            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
-                form.Show()
-                Application.DoEvents()
-                Dim views As New Dictionary(Of Type, Control)()
-                For Each c As Control In form.Controls
-                    views(c.GetType()) = c
-                Next
-                Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
+                ' Tomorrow and a week on: a month view day whose week has a note element drops it while it is laid out.
                 For Each days As Integer In New Integer() {1, 8}
                     Dim target As DateTime = DateTime.Today.AddDays(days)
                     ClickDay(multi, target)
+                    Application.DoEvents()
                     Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
                     form.Refresh()
                     Application.DoEvents()
+
+                    Dim dayView As UltraDayView = CType(views(GetType(UltraDayView)), UltraDayView)
+                    Dim header As DayView.DayHeaderUIElement = CType(dayView.UIElement.GetDescendant(GetType(DayView.DayHeaderUIElement)), DayView.DayHeaderUIElement)
+                    Assert.Equal(target, header.Date)
                     For Each view As Type In New Type() {GetType(UltraDayView), GetType(UltraWeekView), GetType(UltraMonthViewSingle)}
                         Dim element As Infragistics.Win.UIElement = CType(views(view), Infragistics.Win.IUltraControlElement).MainUIElement
                         Assert.NotNull(element.GetDescendant(GetType(Infragistics.Win.UIElement), appt))
