@@ -145,7 +145,7 @@ Namespace Infragistics.Win.UltraWinGrid
             While below IsNot Nothing AndAlso below IsNot row
                 below = below.GetNextVisibleRow()
             End While
-            Me.FirstRow = If(below Is Nothing, row, RowsAbove(row, Me.FullyVisibleRowCount() - 1))
+            Me.FirstRow = If(below Is Nothing, row, StepVisibleRows(row, Me.FullyVisibleRowCount() - 1, False))
         End Sub
 
         ''' <summary>The rows the region shows in full.</summary>
@@ -157,12 +157,13 @@ Namespace Infragistics.Win.UltraWinGrid
             Return shown
         End Function
 
-        ''' <summary>The visible row count rows above the row (the first row when there are fewer).</summary>
-        Private Shared Function RowsAbove(ByVal row As UltraGridRow, ByVal count As Integer) As UltraGridRow
+        ''' <summary>The visible row count rows below the row, or above it when Not down (the last or first row when there
+        ''' are fewer).</summary>
+        Friend Shared Function StepVisibleRows(ByVal row As UltraGridRow, ByVal count As Integer, ByVal down As Boolean) As UltraGridRow
             For i As Integer = 1 To count
-                Dim prev As UltraGridRow = row.GetPrevVisibleRow()
-                If prev Is Nothing Then Exit For
-                row = prev
+                Dim other As UltraGridRow = If(row Is Nothing, Nothing, row.GetNextVisibleRelative(down, False, False))
+                If other Is Nothing Then Exit For
+                row = other
             Next
             Return row
         End Function
@@ -186,7 +187,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim last As UltraGridRow = Me.GetLastVisibleRow()
                     If last IsNot Nothing AndAlso last IsNot first Then Me.FirstRow = last
                 Case ScrollEventType.LargeDecrement
-                    Me.FirstRow = RowsAbove(first, Math.Max(1, Me.VisibleRows.Count - 1))
+                    Me.FirstRow = StepVisibleRows(first, Math.Max(1, Me.VisibleRows.Count - 1), False)
                 Case ScrollEventType.First
                     Me.FirstRow = Me.Layout.Rows.GetFirstVisibleRow()
             End Select
@@ -226,12 +227,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If scrollBar Is Nothing Then
                 Me.KybdScroll(scrollType)
             ElseIf scrollType <> ScrollEventType.EndScroll AndAlso Me.Layout IsNot Nothing Then
-                Dim row As UltraGridRow = Me.Layout.Rows.GetFirstVisibleRow()
-                For i As Integer = 1 To scrollBar.Value
-                    If row Is Nothing OrElse row.GetNextVisibleRow() Is Nothing Then Exit For
-                    row = row.GetNextVisibleRow()
-                Next
-                Me.FirstRow = row
+                Me.FirstRow = StepVisibleRows(Me.Layout.Rows.GetFirstVisibleRow(), scrollBar.Value, True)
             End If
             Return True
         End Function

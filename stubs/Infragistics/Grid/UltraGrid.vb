@@ -117,12 +117,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' A row, or a page: the rows the active row scroll region shows but one.
                     Dim count As Integer = 1
                     If action <> UltraGridAction.AboveCell AndAlso action <> UltraGridAction.BelowCell Then count = Math.Max(1, Me.ActiveRowScrollRegion.VisibleRows.Count - 1)
-                    Dim target As UltraGridRow = row
-                    For i As Integer = 1 To count
-                        Dim otherRow As UltraGridRow = If(down, target.GetNextVisibleRow(), target.GetPrevVisibleRow())
-                        If otherRow Is Nothing Then Exit For
-                        target = otherRow
-                    Next
+                    Dim target As UltraGridRow = RowScrollRegion.StepVisibleRows(row, count, down)
                     If target Is row Then Return False
                     If cell IsNot Nothing Then Me.ActiveCell = target.Cells(cell.Column) Else Me.ActiveRow = target
                 Case UltraGridAction.FirstCellInGrid, UltraGridAction.LastCellInGrid
