@@ -210,12 +210,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>Gives the scroll bar its range: a position a row, a page the rows shown in full, at the first row shown.</summary>
         Protected Overrides Sub ResetScrollInfo()
-            Dim total As Integer = 0
-            Dim row As UltraGridRow = If(Me.Layout Is Nothing, Nothing, Me.Layout.Rows.GetFirstVisibleRow())
-            While row IsNot Nothing
-                total += 1
-                row = row.GetNextVisibleRow()
-            End While
+            Dim total As Integer = If(Me.Layout Is Nothing, 0, Me.Layout.Rows.ScrollCount)
             Dim shown As Integer = Math.Max(1, Math.Min(Me.FullyVisibleRowCount(), total))
             Me.ScrollBarInfo.Initialize(0, Math.Max(0, total - shown), 1, shown)
             Me.ScrollBarInfo.Value = Math.Min(Me._scrollOffset, Math.Max(0, total - shown))
@@ -227,7 +222,7 @@ Namespace Infragistics.Win.UltraWinGrid
             If scrollBar Is Nothing Then
                 Me.KybdScroll(scrollType)
             ElseIf scrollType <> ScrollEventType.EndScroll AndAlso Me.Layout IsNot Nothing Then
-                Me.FirstRow = StepVisibleRows(Me.Layout.Rows.GetFirstVisibleRow(), scrollBar.Value, True)
+                Me.FirstRow = Me.Layout.Rows.GetRowAtScrollIndex(scrollBar.Value)
             End If
             Return True
         End Function
