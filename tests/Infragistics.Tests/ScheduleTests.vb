@@ -185,6 +185,129 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_ClicksAndArrowsInTheMonthAndWeekViews_SelectDaysAndAppointments()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim views As New Dictionary(Of Type, Control)()
+                For Each c As Control In form.Controls
+                    views(c.GetType()) = c
+                Next
+                Dim month As UltraMonthViewSingle = CType(views(GetType(UltraMonthViewSingle)), UltraMonthViewSingle)
+                Dim week As UltraWeekView = CType(views(GetType(UltraWeekView)), UltraWeekView)
+                Dim dayView As UltraDayView = CType(views(GetType(UltraDayView)), UltraDayView)
+                Dim info As UltraCalendarInfo = month.CalendarInfo
+                ' A click on the trip selects it.
+                Dim trip As Appointment = info.Appointments(2)
+                ClickItem(month, Function(item) item Is trip)
+                Assert.True(trip.Selected)
+
+                ' A click on a day selects it and makes it active; Right moves on a day, Shift+Right extends.
+                Dim target As DateTime = month.FirstVisibleDay.Date.AddDays(8)
+                ClickItem(month, Function(item) TypeOf item Is Day AndAlso CType(item, Day).Date = target)
+                Assert.Equal(target, info.ActiveDay.Date)
+                Assert.Equal(1, info.SelectedDateRanges.SelectedDaysCount)
+                For Each key As Keys In New Keys() {Keys.Right, Keys.Right Or Keys.Shift}
+                    GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(month, New Object() {New KeyEventArgs(key)})
+                Next
+                Assert.Equal(target.AddDays(2), info.ActiveDay.Date)
+                Assert.Equal(2, info.SelectedDateRanges.SelectedDaysCount)
+                Assert.True(info.SelectedDateRanges.Exists(target.AddDays(1)))
+
+                ' A day clicked in the week view shows in the day view.
+                target = week.FirstVisibleDay.Date.AddDays(2)
+                ClickItem(week, Function(item) TypeOf item Is Day AndAlso CType(item, Day).Date = target)
+                Application.DoEvents()
+                Assert.Equal(target, info.ActiveDay.Date)
+                Dim dates As New List(Of DateTime)()
+                HeaderDates(dayView.UIElement, dates)
+                Assert.Equal(New DateTime() {target}, dates)
+            End Using
+        End Sub
+
+        ''' <summary>A click on the first point of the view whose nearest selectable element's item matches.</summary>
+        Private Shared Sub ClickItem(ByVal view As Control, ByVal matches As Func(Of Infragistics.Shared.ISelectableItem, Boolean))
+            Dim main As Infragistics.Win.UIElement = CType(view, Infragistics.Win.IUltraControlElement).MainUIElement
+            For y As Integer = 0 To view.Height - 1 Step 3
+                For x As Integer = 0 To view.Width - 1 Step 3
+                    Dim element As Infragistics.Win.UIElement = main.ElementFromPoint(New Point(x, y))
+                    While element IsNot Nothing AndAlso element.SelectableItem Is Nothing
+                        element = element.Parent
+                    End While
+                    If element IsNot Nothing AndAlso matches(element.SelectableItem) Then
+                        MiscControlsTests.SendMouse(view, "OnMouseDown", x, y)
+                        MiscControlsTests.SendMouse(view, "OnMouseUp", x, y)
+                        Return
+                    End If
+                Next
+            Next
+            Assert.Fail("No point of the view shows the item.")
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TheMultiMonthView_RepaintsTheSelectionAndShowsTheActiveDaysMonth()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim multi As UltraMonthViewMulti = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraMonthViewMulti Then multi = CType(c, UltraMonthViewMulti)
+                Next
+                Dim invalidated As Integer = 0
+                AddHandler multi.Invalidated, Sub(sender, e) invalidated += 1
+                Dim first As DateTime = DateTime.Today.AddDays(1)
+                multi.CalendarInfo.SelectedDateRanges.Add(first, first.AddDays(2))
+                Assert.True(invalidated > 0)
+
+                Dim later As DateTime = DateTime.Today.AddMonths(2)
+                multi.CalendarInfo.ActiveDay = multi.CalendarInfo.GetDay(later, True)
+                Application.DoEvents()
+                Dim shown As New List(Of Integer)()
+                For i As Integer = 0 To multi.VisibleMonths.Count - 1
+                    shown.Add(multi.VisibleMonths(i).Month.MonthNumber)
+                Next
+                Assert.Contains(later.Month, shown)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_TheWeekViewsDayHeaders_ShowTheirDates()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim week As UltraWeekView = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraWeekView Then week = CType(c, UltraWeekView)
+                Next
+                Dim header As Infragistics.Win.UIElement = week.UIElement.GetDescendant(GetType(WeekView.DayNumberUIElement))
+                Dim d As DateTime = CType(header.GetAncestor(GetType(WeekView.DayUIElement)), WeekView.DayUIElement).Date
+                Dim text As String = CType(header.GetDescendant(GetType(Infragistics.Win.TextUIElement)), Infragistics.Win.TextUIElement).Text
+                Assert.Contains(d.ToString("ddd"), text)
+                Assert.Contains(d.Day.ToString(), text)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_ShiftRightTwiceInTheMultiMonthView_SelectsThreeDays()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim multi As UltraMonthViewMulti = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraMonthViewMulti Then multi = CType(c, UltraMonthViewMulti)
+                Next
+                Dim target As DateTime = multi.CalendarInfo.ActiveDay.Date.AddDays(7)
+                ClickDay(multi, target)
+                For i As Integer = 1 To 2
+                    GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(multi, New Object() {New KeyEventArgs(Keys.Right Or Keys.Shift)})
+                Next
+                Assert.Equal(target.AddDays(2), multi.CalendarInfo.ActiveDay.Date)
+                Assert.Equal(3, multi.CalendarInfo.SelectedDateRanges.SelectedDaysCount)
+                Assert.True(multi.CalendarInfo.SelectedDateRanges.Exists(target))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub CalendarInfo_Defaults_OfferEveryDayFromToday()
             Dim info As New UltraCalendarInfo()
             Assert.True(info.MinDate < DateTime.Today AndAlso DateTime.Today < info.MaxDate)

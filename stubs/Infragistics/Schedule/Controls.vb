@@ -15,6 +15,20 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 #Region "Hooks of the derived calendars"
 
+        ''' <summary>Listens to the calendar info's changes (CalendarInfoChanged), as the single month base does.</summary>
+        Protected Overrides Sub OnCalendarInfoAttach(ByVal newInfo As UltraCalendarInfo, ByVal oldInfo As UltraCalendarInfo)
+            If oldInfo IsNot Nothing Then RemoveHandler oldInfo.CalendarInfoChanged, AddressOf Me.CalendarInfoChanged
+            If newInfo IsNot Nothing Then AddHandler newInfo.CalendarInfoChanged, AddressOf Me.CalendarInfoChanged
+            MyBase.OnCalendarInfoAttach(newInfo, oldInfo)
+        End Sub
+
+        ''' <summary>Listens to the calendar look's changes (CalendarLookChanged).</summary>
+        Protected Overrides Sub OnCalendarLookAttach(ByVal newLook As UltraCalendarLook, ByVal oldLook As UltraCalendarLook)
+            If oldLook IsNot Nothing Then RemoveHandler oldLook.CalendarLookChanged, AddressOf Me.CalendarLookChanged
+            If newLook IsNot Nothing Then AddHandler newLook.CalendarLookChanged, AddressOf Me.CalendarLookChanged
+            MyBase.OnCalendarLookAttach(newLook, oldLook)
+        End Sub
+
         ''' <summary>Called when the calendar info changes: the calendar's days are laid out again.</summary>
         Protected Overridable Sub CalendarInfoChanged(ByVal sender As Object, ByVal e As CalendarInfoChangedEventArgs)
             Me.DirtyCalendarElements()

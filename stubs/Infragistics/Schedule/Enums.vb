@@ -253,7 +253,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
     Public Enum DayDisplayStyleEnum
         Auto
-        Automatic
+        Automatic = Auto
         Custom
         Full
         Medium
@@ -943,7 +943,8 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
         ActivityIsSelected = &H40L
         AllowAppointmentDialog = &H80L
         AutoAppointmentDialogEnabled = &H100L
-        Day = &H200L
+        ' The key mappings test under these names what CurrentState sets under the others.
+        Day = ActiveDayExists
         DayFirstInWeek = &H400L
         DayIsSaturday = &H800L
         DayIsSelected = &H1000L
@@ -951,15 +952,15 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
         EditModeActivityIsAppointment = &H4000L
         EditModeActivityIsNote = &H8000L
         IsDayObject = &H10000L
-        IsInEditMode = &H20000L
+        IsInEditMode = ActivityInEditMode
         NextDayInMinMaxRange = &H40000L
-        NextDayIsInMinMaxRange = &H80000L
+        NextDayIsInMinMaxRange = NextDayInMinMaxRange
         NoSelectedActivities = &H100000L
         NoteInEditMode = &H200000L
         PivotItemIsActivity = &H400000L
         PivotItemIsDay = &H800000L
         PreviousDayInMinMaxRange = &H1000000L
-        PreviousDayIsInMinMaxRange = &H2000000L
+        PreviousDayIsInMinMaxRange = PreviousDayInMinMaxRange
         SelectedAppointments = &H4000000L
     End Enum
 
@@ -995,23 +996,24 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
         AllowPreviousDay = &H10L
         AutoAppointmentDialogEnabled = &H20L
         AutoAppointmentDialogTrue = &H40L
-        Day = &H80L
+        ' The key mappings test under these names what CurrentState sets under the others.
+        Day = ActiveDayExists
         DayFirst = &H100L
         DoesNotHaveSelectedActivities = &H200L
         EditingAppointment = &H400L
         EditingNote = &H800L
         FirstDayShown = &H1000L
         FirstRowOfDay = &H2000L
-        IsInEditMode = &H4000L
+        IsInEditMode = ActivityInEditMode
         LastDayShown = &H8000L
-        NextDayIsInMinMaxRange = &H10000L
+        NextDayIsInMinMaxRange = AllowNextDay
         NoSelectedActivities = &H20000L
         NoteInEditMode = &H40000L
         PivotIsDay = &H80000L
         PivotIsNote = &H100000L
         PivotItemIsActivity = &H200000L
         PivotItemIsDay = &H400000L
-        PreviousDayIsInMinMaxRange = &H800000L
+        PreviousDayIsInMinMaxRange = AllowPreviousDay
         SecondRowOfDay = &H1000000L
         SelectedAppointmentIsLocked = &H2000000L
         SelectedAppointments = &H4000000L

@@ -282,7 +282,12 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Select
             If target < info.MinDate OrElse target > info.MaxDate Then Return False
             Dim targetDay As Day = info.GetDay(target, True)
-            If Not keep AndAlso Me.SelectTypeDay <> SelectType.None Then
+            If Not keep AndAlso shift AndAlso (Me.SelectTypeDay = SelectType.Extended OrElse Me.SelectTypeDay = SelectType.ExtendedAutoDrag) Then
+                ' Shift extends the selection from the pivot day (the active day when there is none), which stays the pivot.
+                Dim pivot As Day = If(TryCast(Me.PivotItem, Day), info.GetDay(active, True))
+                Me.SelectItem(pivot, True, True)
+                Me.SelectedDateRanges.Add(If(pivot.Date < target, pivot.Date, target), If(pivot.Date < target, target, pivot.Date))
+            ElseIf Not keep AndAlso Me.SelectTypeDay <> SelectType.None Then
                 Me.SelectItem(targetDay, True, True)
             End If
             info.ActiveDay = targetDay

@@ -214,7 +214,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Private _timeDisplayStyle As TimeDisplayStyleEnum = TimeDisplayStyleEnum.UseSystemSetting
         Private _appointmentEndTimeVisible As Boolean = True
         Private _autoAppointmentDialog As Boolean = True
-        Private _dayDisplayStyle As DayDisplayStyle = DayDisplayStyle.Text
+        Private _dayDisplayStyle As DayDisplayStyleEnum = DayDisplayStyleEnum.Auto
         Private _ownerDisplayStyle As OwnerDisplayStyle = OwnerDisplayStyle.Separate
         Private _ownerNavigationStyle As OwnerNavigationStyle = OwnerNavigationStyle.Scrollbar
         Private _maximumOwnersInView As Integer = 3
@@ -570,11 +570,11 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Set
         End Property
 
-        Public Property DayDisplayStyle() As DayDisplayStyle
+        Public Property DayDisplayStyle() As DayDisplayStyleEnum
             Get
                 Return Me._dayDisplayStyle
             End Get
-            Set(ByVal value As DayDisplayStyle)
+            Set(ByVal value As DayDisplayStyleEnum)
                 If value = Me._dayDisplayStyle Then Return
                 Me._dayDisplayStyle = value
                 Me.DirtyControlChildElements(True)
