@@ -170,6 +170,42 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_200PickedInZoomAndTextTypedInFind_StayWhenTabEndsTheirEdit()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Focus(form)
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim standard As UIElement = manager.Toolbars("Standard").UIElement
+                Dim zoom As ComboBoxTool = DirectCast(manager.Toolbars("Standard").Tools("Zoom"), ComboBoxTool)
+                Dim find As TextBoxTool = DirectCast(manager.Toolbars("Standard").Tools("Find"), TextBoxTool)
+                ' Tab as the application's message loop hands it to the manager's filter.
+                Dim tab As Message = Message.Create(form.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero)
+
+                ClickElement(standard.GetDescendant(GetType(EditorWithTextAndDropDownUIElementBase.ComboDropDownButtonUIElement)))
+                Dim list As ListBox = DirectCast(GetFriend(zoom.ValueList, "DropDown"), ListBox)
+                Dim item As Rectangle = list.GetItemRectangle(1)
+                MiscControlsTests.SendMouse(list, "OnMouseDown", item.X + 5, item.Y + item.Height \ 2)
+                MiscControlsTests.SendMouse(list, "OnMouseUp", item.X + 5, item.Y + item.Height \ 2)
+                DirectCast(manager, IMessageFilter).PreFilterMessage(tab)
+                Application.DoEvents()
+                Assert.False(zoom.IsInEditMode)
+                Assert.Equal(200, zoom.Value)
+                Dim shown As UIElement = DirectCast(GetFriend(zoom, "UIElement"), UIElement).GetDescendant(GetType(EditorWithTextUIElement))
+                shown = shown.GetDescendant(GetType(TextUIElement))
+                Assert.Equal("200%", DirectCast(shown, TextUIElement).Text)
+
+                ClickElement(DirectCast(GetFriend(find, "UIElement"), UIElement).GetDescendant(GetType(EditorWithTextUIElement)))
+                Assert.True(find.IsInEditMode)
+                DirectCast(GetFriend(find, "Editor"), EditorWithText).TextBox.Text = "abcdef"
+                DirectCast(manager, IMessageFilter).PreFilterMessage(tab)
+                Application.DoEvents()
+                Assert.False(find.IsInEditMode)
+                Assert.Equal("abcdef", find.Text)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_StandardToolbar_ShowsAllEightTools_ButtonsWithoutImagesByTheirCaptions()
             Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
                 form.Show()

@@ -1152,7 +1152,14 @@ Namespace Infragistics.Win.UltraWinToolbars
         Protected Friend Overridable Sub OnSelectionChanged()
         End Sub
 
+        ''' <summary>The tool's editor changed its value: while it edits the tool, the tool keeps the value (a text tool its
+        ''' text too), so that it stays when the edit ends.</summary>
         Protected Friend Overridable Sub OnValueChanged()
+            Dim editor As EmbeddableEditorBase = Me.Editor
+            If editor Is Nothing OrElse Not editor.IsInEditMode Then Return
+            Me.EditValue = editor.Value
+            Dim textTool As TextBoxTool = TryCast(Me, TextBoxTool)
+            If textTool IsNot Nothing Then textTool.InternalSetText(editor.CurrentEditText)
         End Sub
 
         Protected Friend Overridable Sub OnToolbarManagerDisposing()
