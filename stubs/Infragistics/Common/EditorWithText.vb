@@ -125,6 +125,7 @@ Namespace Infragistics.Win
                     AddHandler Me._textBox.KeyDown, AddressOf Me.OnTextBoxKeyDown
                     AddHandler Me._textBox.KeyPress, AddressOf Me.OnTextBoxKeyPress
                     AddHandler Me._textBox.KeyUp, AddressOf Me.OnTextBoxKeyUp
+                    AddHandler Me._textBox.Leave, AddressOf Me.OnTextBoxLeave
                 End If
                 Return Me._textBox
             End Get
@@ -167,7 +168,7 @@ Namespace Infragistics.Win
                 Me.PositionTextBox(element)
                 If tb.Parent IsNot control Then control.Controls.Add(tb)
                 tb.Visible = True
-                If control.ContainsFocus OrElse control.Focused Then tb.Focus()
+                If control.ContainsFocus OrElse control.Focused OrElse Me.EnteringEditFromMouseClick Then tb.Focus()
             End If
             MyBase.OnEnterEditMode(element)
         End Sub
@@ -219,6 +220,14 @@ Namespace Infragistics.Win
 
         Private Sub OnTextBoxKeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
             Me.OnKeyUp(e)
+        End Sub
+
+        ''' <summary>The text box lost the focus to another control while editing: the listener closes its list and the
+        ''' owner is told that its editor was left.</summary>
+        Private Sub OnTextBoxLeave(ByVal sender As Object, ByVal e As EventArgs)
+            If Not Me.IsInEditMode OrElse Me.IsExitingEditMode Then Return
+            DirectCast(Me, IEmbeddableTextBoxListener).OnLeave()
+            If Me.IsInEditMode Then Me.Owner.OnLeaveEditor(Me)
         End Sub
 
         Public Overrides ReadOnly Property CurrentEditText() As String
