@@ -343,6 +343,18 @@ Namespace Infragistics.Win
             MyBase.OnDrawItem(e)
         End Sub
 
+        ''' <summary>The owner's text, set as the list drops down: the item that shows it is highlighted, or none (a list
+        ''' box alone keeps its old highlight when no item matches).</summary>
+        Public Overrides Property Text() As String
+            Get
+                Return MyBase.Text
+            End Get
+            Set(ByVal value As String)
+                MyBase.Text = value
+                Me.SelectedIndex = If(String.IsNullOrEmpty(value), -1, Me.FindStringExact(value))
+            End Set
+        End Property
+
         Public Sub SetListOriginAndExtent(ByVal area As Rectangle)
             Me._origin = area
         End Sub
