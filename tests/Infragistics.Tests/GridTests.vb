@@ -275,6 +275,41 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleGrid_NameWidenedPastTheViewShowsAScrollBarThatBringsAgeIntoViewAndNarrowedBackHidesIt()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
+                Dim r As Rectangle = name.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.Right - 1, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", r.Right + 319, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.Right + 319, r.Y + 5)
+                Application.DoEvents()
+                Dim dataArea As UIElement = grid.Rows(0).GetUIElement().GetAncestor(GetType(DataAreaUIElement))
+                Dim bar As UIElement = (From e As UIElement In dataArea.ChildElements Where TypeOf e.PrimaryContext Is ColScrollRegion).Single()
+                Assert.False(grid.ClientRectangle.Contains(grid.Rows(0).Cells("Age").GetUIElement().Rect))
+                ' A click on the bar's track at its right end (a page to the right).
+                Dim p As New Point(bar.Rect.Right - SystemInformation.HorizontalScrollBarArrowWidth - 2, bar.Rect.Y + bar.Rect.Height \ 2)
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", p.X, p.Y)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", p.X, p.Y)
+                Application.DoEvents()
+                Dim age As UIElement = grid.Rows(0).Cells("Age").GetUIElement()
+                Assert.True(dataArea.Rect.Contains(age.Rect))
+                Click(grid, age)
+                grid.Controls.OfType(Of TextBox)().Single().Text = "61"
+                Click(grid, grid.Rows(2).Cells("Age").GetUIElement())
+                Assert.Equal(61, CType(grid.DataSource, DataTable).Rows(1)("Age"))
+                Dim scrolled As Rectangle = name.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", scrolled.Right - 1, scrolled.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", scrolled.Right - 321, scrolled.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", scrolled.Right - 321, scrolled.Y + 5)
+                Application.DoEvents()
+                dataArea = grid.Rows(0).GetUIElement().GetAncestor(GetType(DataAreaUIElement))
+                Assert.Empty(From e As UIElement In dataArea.ChildElements Where TypeOf e.PrimaryContext Is ColScrollRegion)
+                Assert.Equal(r, name.Header.GetUIElement().Rect)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleGrid_AnAgeThatIsNoNumberIsTheGridsDataErrorAndANumberIsThenTaken()
             Using form As Form = ShowExample()
                 Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)

@@ -26,6 +26,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 value = Math.Max(0, value)
                 If value <> Me._position Then
                     Me._position = value
+                    ' The grid's element lays its headers and cells out again from the new position.
+                    If Me.Layout IsNot Nothing AndAlso Me.Layout.Grid IsNot Nothing Then Me.Layout.Grid.GridElement.DirtyChildElements(True)
                     Me.Invalidate()
                 End If
             End Set
@@ -100,10 +102,28 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
         End Property
 
+        ''' <summary>How far the columns can scroll: the width of band zero's rows (from its origin) less the region's.</summary>
+        Private ReadOnly Property ScrollRange() As Integer
+            Get
+                If Me.Layout Is Nothing OrElse Me.Layout.Bands.Count = 0 Then Return 0
+                Return Math.Max(0, Me.GetBandOrigin(Me.Layout.Bands(0)) + Me.GetBandExtent(Me.Layout.Bands(0)) - Me.Extent)
+            End Get
+        End Property
+
+        ''' <summary>Gives the scroll bar its range: a position a pixel up to the scroll range, a page the region's width, at
+        ''' the region's position.</summary>
         Protected Overrides Sub ResetScrollInfo()
+            Me.ScrollBarInfo.Initialize(0, Me.ScrollRange, HORIZONTAL_SCROLLBAR_SMALL_CHANGE, Math.Max(1, Me.Extent))
+            Me.ScrollBarInfo.Value = Math.Min(Me._position, Me.ScrollRange)
         End Sub
 
+        ''' <summary>A scroll of the bar scrolls the columns to the bar's position; other scrolls (the keys') by a step or a
+        ''' page.</summary>
         Friend Overrides Function OnScroll(ByVal scrollBar As Infragistics.Win.UltraWinScrollBar.ScrollBarInfo, ByVal scrollType As ScrollEventType, ByVal exitEditMode As Boolean, ByVal invalidateRegion As Boolean) As Boolean
+            If scrollBar IsNot Nothing Then
+                Me.Position = scrollBar.Value
+                Return True
+            End If
             Select Case scrollType
                 Case ScrollEventType.SmallIncrement
                     Me.Position += HORIZONTAL_SCROLLBAR_SMALL_CHANGE
@@ -123,11 +143,16 @@ Namespace Infragistics.Win.UltraWinGrid
         End Sub
 
         Friend Overrides Function WillScrollbarBeShown(ByVal assumeRowScrollbarsVisible As ScrollbarVisibility) As Boolean
-            If Me.Layout Is Nothing OrElse Me.Layout.Bands.Count = 0 Then Return False
-            Return Me.GetBandOrigin(Me.Layout.Bands(0)) + Me.GetBandExtent(Me.Layout.Bands(0)) > Me.Extent
+            Return Me.ScrollRange > 0
         End Function
 
+        ''' <summary>Keeps a position within the scroll range (columns that fit again are not left scrolled; the widths are
+        ''' not asked for while unscrolled, before the columns are set up), and shows the scroll bar while it has a
+        ''' rectangle (given by the data area), with its range as it is now.</summary>
         Friend Overrides Sub PositionScrollbar(ByVal resetScrollInfo As Boolean)
+            If Me._position > 0 Then Me._position = Math.Min(Me._position, Me.ScrollRange)
+            If Me.ScrollbarRect.IsEmpty OrElse Me.Layout Is Nothing Then Return
+            Me.ShowScrollbar(True, True)
         End Sub
 
         Public Overrides ReadOnly Property IsActiveScrollRegion() As Boolean

@@ -265,13 +265,38 @@ Namespace Infragistics.Win.UltraWinGrid
             If grid IsNot Nothing Then
                 Dim layout As UltraGridLayout = grid.DisplayLayout
                 Dim area As Rectangle = Me.RectInsideBorders
-                layout.RowScrollRegions.SplitLength(area.Height, area.Top)
-                ' A row scroll region with rows out of view has its scroll bar in a strip at the right.
+                ' A row scroll region with rows out of view has its scroll bar in a strip at the right, a column scroll region
+                ' whose columns don't fit has its own in a strip under the rows; a second pass shares the area out again less
+                ' the strips the first one found.
                 Dim barWidth As Integer = 0
-                For i As Integer = 0 To layout.RowScrollRegions.Count - 1
-                    If Not layout.RowScrollRegions(i).Hidden AndAlso layout.RowScrollRegions(i).WillScrollbarBeShown() Then barWidth = SystemInformation.VerticalScrollBarWidth
+                Dim barHeight As Integer = 0
+                For pass As Integer = 1 To 2
+                    layout.RowScrollRegions.SplitLength(area.Height - barHeight, area.Top)
+                    barWidth = 0
+                    For i As Integer = 0 To layout.RowScrollRegions.Count - 1
+                        If Not layout.RowScrollRegions(i).Hidden AndAlso layout.RowScrollRegions(i).WillScrollbarBeShown() Then barWidth = SystemInformation.VerticalScrollBarWidth
+                    Next
+                    layout.ColScrollRegions.SplitLength(area.Width - barWidth, area.Left)
+                    barHeight = 0
+                    For j As Integer = 0 To layout.ColScrollRegions.Count - 1
+                        If Not layout.ColScrollRegions(j).Hidden AndAlso layout.ColScrollRegions(j).WillScrollbarBeShown() Then barHeight = SystemInformation.HorizontalScrollBarHeight
+                    Next
                 Next
-                layout.ColScrollRegions.SplitLength(area.Width - barWidth, area.Left)
+                For j As Integer = 0 To layout.ColScrollRegions.Count - 1
+                    Dim csr As ColScrollRegion = layout.ColScrollRegions(j)
+                    If csr.Hidden Then Continue For
+                    If csr.WillScrollbarBeShown() Then
+                        csr.ScrollbarRect = New Rectangle(csr.Origin, area.Bottom - barHeight, csr.Extent, barHeight)
+                        Dim bar As UltraWinScrollBar.ScrollBarUIElement = TryCast(UIElement.ExtractExistingElement(oldElements, GetType(UltraWinScrollBar.ScrollBarUIElement), True, csr), UltraWinScrollBar.ScrollBarUIElement)
+                        If bar Is Nothing Then bar = New UltraWinScrollBar.ScrollBarUIElement(Me, csr.ScrollBarInfo)
+                        bar.PrimaryContext = csr
+                        bar.ScrollBarInfo = csr.ScrollBarInfo
+                        bar.Rect = csr.ScrollbarRect
+                        Me.ChildElements.Add(bar)
+                    Else
+                        csr.ScrollbarRect = Rectangle.Empty
+                    End If
+                Next
                 For i As Integer = 0 To layout.RowScrollRegions.Count - 1
                     Dim rsr As RowScrollRegion = layout.RowScrollRegions(i)
                     If rsr.Hidden Then Continue For
