@@ -1045,7 +1045,8 @@ Namespace Infragistics.Win
         End Function
     End Class
 
-    ''' <summary>Shows a control as a drop-down in a borderless top-level window and closes it when it loses focus.</summary>
+    ''' <summary>Shows a control as a drop-down in a borderless top-level window, leaving the keyboard with the control
+    ''' that had it, and closes it when the window is deactivated.</summary>
     Partial Public NotInheritable Class DropDownManager
         Private Sub New()
         End Sub
@@ -1056,6 +1057,7 @@ Namespace Infragistics.Win
             Friend Hosted As Control
             Friend CloseUp As EventHandler
             Friend Closing2 As Boolean
+            Friend GivingBackKeyboard As Boolean
 
             Public Sub New()
                 Me.FormBorderStyle = FormBorderStyle.None
@@ -1065,7 +1067,7 @@ Namespace Infragistics.Win
 
             Protected Overrides Sub OnDeactivate(ByVal e As EventArgs)
                 MyBase.OnDeactivate(e)
-                If DropDownManager.IsAutoCloseUpSuspended Then Return
+                If DropDownManager.IsAutoCloseUpSuspended OrElse Me.GivingBackKeyboard Then Return
                 DropDownManager.CloseDropDown(Me.Owner2)
             End Sub
         End Class
@@ -1084,11 +1086,25 @@ Namespace Infragistics.Win
             Dim y As Integer = location.Y
             If position = DropDownPosition.AboveExclusionRect AndAlso Not exclusionRect.IsEmpty Then y = exclusionRect.Top - size.Height
             f.Location = New Point(x, y)
+            ' At the popup's size from the start: a control docked again after a close keeps the size undocking gave it.
+            control.Size = size
             control.Dock = DockStyle.Fill
             control.Visible = True
             f.Controls.Add(control)
             _open(owner) = f
+            ' A drop-down takes the mouse only: the control that had the keyboard (the innermost active control of the
+            ' owner's form) has it again once the popup shows, so an open list's keys reach its owner.
+            Dim keyboard As Control = owner.FindForm()
+            While TypeOf keyboard Is ContainerControl AndAlso DirectCast(keyboard, ContainerControl).ActiveControl IsNot Nothing
+                keyboard = DirectCast(keyboard, ContainerControl).ActiveControl
+            End While
+            Dim hadKeyboard As Boolean = keyboard IsNot Nothing AndAlso keyboard.Focused
             f.Show(owner.FindForm())
+            If hadKeyboard Then
+                f.GivingBackKeyboard = True
+                keyboard.Focus()
+                f.GivingBackKeyboard = False
+            End If
             Return True
         End Function
 
