@@ -2410,13 +2410,22 @@ namespace Garviria.Ink
 
 		/// <summary>
 		/// A plain DataObject with the same formats and data: Mono's clipboard serves the strings
-		/// of any other data object serialized, so other programs would paste garbage.
+		/// of any other data object serialized, so other programs would paste garbage. A format
+		/// that can't be made here (Mono saves no multi-frame TIFF) is left out.
 		/// </summary>
 		protected static DataObject PlainDataObject(IDataObject data)
 		{
 			DataObject plain = new DataObject();
 			foreach (string format in data.GetFormats())
-				plain.SetData(format, data.GetData(format));
+			{
+				try
+				{
+					plain.SetData(format, data.GetData(format));
+				}
+				catch (NotImplementedException)
+				{
+				}
+			}
 			return plain;
 		}
 		// ---------------------------------------------------------------------

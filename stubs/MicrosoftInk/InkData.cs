@@ -694,11 +694,16 @@ namespace Microsoft.Ink
 
         internal static void ScaleToRectangle(IList<Stroke> strokes, Rectangle dest)
         {
-            Rectangle box = Rectangle.Empty;
+            Rectangle box = Rectangle.Empty, outer = Rectangle.Empty;
             foreach (Stroke s in strokes)
+            {
                 box = box.IsEmpty ? s.GetBoundingBox(BoundingBoxMode.PointsOnly) : Rectangle.Union(box, s.GetBoundingBox(BoundingBoxMode.PointsOnly));
+                outer = outer.IsEmpty ? s.GetBoundingBox() : Rectangle.Union(outer, s.GetBoundingBox());
+            }
             if (box.IsEmpty)
                 return;
+            // The points go inside the pen's width, so the box with the pen fills the rectangle.
+            dest = Rectangle.FromLTRB(dest.Left + box.Left - outer.Left, dest.Top + box.Top - outer.Top, dest.Right - outer.Right + box.Right, dest.Bottom - outer.Bottom + box.Bottom);
             float sx = box.Width > 1 ? (float)(dest.Width - 1) / (box.Width - 1) : 1;
             float sy = box.Height > 1 ? (float)(dest.Height - 1) / (box.Height - 1) : 1;
             using (Matrix m = new Matrix())

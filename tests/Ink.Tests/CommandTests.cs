@@ -59,6 +59,19 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ACopiedPageIsPastedAsASecondPageAlike()
+        {
+            editor.DrawLine();
+            editor.Scribble.Selection = PageSelection.CreateSelection(target.Page);
+            Execute(new CopyCommand());
+            Application.DoEvents();
+            Execute(new PasteCommand());
+            Pages pages = editor.Scribble.Document.Pages;
+            Assert.Equal(2, pages.Count);
+            Assert.Equal(pages[0].Ink.Strokes.GetBoundingBox(), pages[1].Ink.Strokes.GetBoundingBox());
+        }
+
+        [Fact]
         public void CopiedTextIsPastedAndTheEditorLives()
         {
             Execute(new InsertTextCommand("copy me"));

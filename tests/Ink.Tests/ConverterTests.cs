@@ -240,7 +240,7 @@ namespace Ink.Tests
             Document document = Journal.ImportScribble(new MemoryStream(Encoding.UTF8.GetBytes(xml)), null);
             Page page = Assert.Single(document.Pages.ToArray());
             Assert.Equal(1, page.Ink.Strokes.Count);
-            Assert.Equal(new Rectangle(1000, 2000, 3000, 1500), page.Ink.Strokes.GetBoundingBox(Microsoft.Ink.BoundingBoxMode.PointsOnly));
+            Assert.Equal(new Rectangle(1000, 2000, 3000, 1500), page.Ink.Strokes.GetBoundingBox());
         }
     }
 }

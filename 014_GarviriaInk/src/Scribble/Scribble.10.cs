@@ -103,6 +103,15 @@ namespace Garviria.Ink.Scribble
 			m.Translate( -this.fHScrollPos, -this.fVScrollPos, MatrixOrder.Prepend );
 			this.Overlay.ViewTransform = m;
 			Invalidate();
+
+			// The scroll bars show the new position.
+			SCROLLINFO info = new SCROLLINFO();
+			info.cbSize = (uint)Marshal.SizeOf(info);
+			info.fMask = (uint)ScrollInfoMask.SIF_POS;
+			info.nPos = this.fHScrollPos;
+			Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_HORZ, ref info, 1);
+			info.nPos = this.fVScrollPos;
+			Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_VERT, ref info, 1);
 		}
 		protected override CreateParams CreateParams
 		{
@@ -120,13 +129,19 @@ namespace Garviria.Ink.Scribble
 		} // end CreateParams accessor
 
 		/// <summary>
-		/// Every message goes to the base class; scroll messages are not routed to OnHScroll or
-		/// OnVScroll here.
+		/// Scroll messages go to OnHScroll and OnVScroll with their request code; every other
+		/// message goes to the base class.
 		/// </summary>
 		protected override void WndProc(ref Message m)
 		{
 			switch (m.Msg)
 			{
+				case WM_HSCROLL:
+					this.OnHScroll ((int)(m.WParam.ToInt64() & 0xFFFF));
+					break;
+				case WM_VSCROLL:
+					this.OnVScroll ((int)(m.WParam.ToInt64() & 0xFFFF));
+					break;
 				default:
 					base.WndProc (ref m);
 					break;

@@ -254,7 +254,14 @@ namespace Garviria.Ink.Scribble
 						rectSize = this.PixelToInkSpace(rectSize);
 						Rectangle pageFrameRect = new Rectangle(Point.Empty, new Size(Math.Max(this.Page.Width, rectSize.Width), Math.Max(this.Page.Height, rectSize.Height)));
 						pageFrameRect.Inflate(-100, -100);
-						ControlPaint.DrawFocusRectangle(e.Graphics, pageFrameRect);
+						// Drawn in pixels: Mono draws a scaled focus rectangle dot by dot over
+						// its unscaled size.
+						Matrix transform = e.Graphics.Transform;
+						Point[] corners = new Point[] { pageFrameRect.Location, new Point(pageFrameRect.Right, pageFrameRect.Bottom) };
+						transform.TransformPoints(corners);
+						e.Graphics.ResetTransform();
+						ControlPaint.DrawFocusRectangle(e.Graphics, Rectangle.FromLTRB(corners[0].X, corners[0].Y, corners[1].X, corners[1].Y));
+						e.Graphics.Transform = transform;
 						break;
 					}
 				}

@@ -54,6 +54,8 @@ namespace Garviria.Common
 		public const int SIF_PAGE = 0x2;
 		public const int SIF_POS = 0x4;
 		public const int SIF_TRACKPOS = 0x10;
+		public const int WM_HSCROLL = 0x0114;
+		public const int WM_VSCROLL = 0x0115;
 
 		#endregion
 
@@ -370,6 +372,7 @@ namespace Garviria.Common
 		private static Hashtable sObjects = new Hashtable();
 		private static Hashtable sDCs = new Hashtable();
 		private static Hashtable sScrollInfos = new Hashtable();
+		private static Hashtable sScrollBars = new Hashtable();
 		private static int sNextHandle = 0x10000;
 		private static Graphics sMeasure = Graphics.FromImage(new Bitmap(1, 1));
 		private static IntPtr sStockFont;
@@ -1055,7 +1058,7 @@ namespace Garviria.Common
 		}
 
 		/// <summary>
-		/// The scroll bar settings of a window, kept per window and bar.
+		/// The scroll bar settings of a window, kept per window and bar, and shown on its bar.
 		/// </summary>
 		public static int SetScrollInfo(IntPtr hwnd, int fnBar, ref SCROLLINFO lpsi, int fRedraw)
 		{
@@ -1068,7 +1071,17 @@ namespace Garviria.Common
 			int maxPos = Math.Max(info.nMin, info.nMax - Math.Max((int)info.nPage - 1, 0));
 			info.nPos = Math.Max(info.nMin, Math.Min(info.nPos, maxPos));
 			sScrollInfos[key] = info;
+			if (sScrollBars.ContainsKey(key))
+				SetScrollBar((ScrollBar)sScrollBars[key], info);
 			return info.nPos;
+		}
+
+		private static void SetScrollBar(ScrollBar bar, SCROLLINFO info)
+		{
+			bar.Minimum = info.nMin;
+			bar.Maximum = Math.Max(info.nMin, info.nMax);
+			bar.LargeChange = Math.Max(1, (int)info.nPage);
+			bar.Value = info.nPos;
 		}
 
 		public static bool GetScrollInfo(IntPtr hwnd, int fnBar, ref SCROLLINFO lpsi)
@@ -1080,12 +1093,42 @@ namespace Garviria.Common
 			if ((lpsi.fMask & (uint)SIF_RANGE) != 0) { lpsi.nMin = info.nMin; lpsi.nMax = info.nMax; }
 			if ((lpsi.fMask & (uint)SIF_PAGE) != 0) lpsi.nPage = info.nPage;
 			if ((lpsi.fMask & (uint)SIF_POS) != 0) lpsi.nPos = info.nPos;
-			if ((lpsi.fMask & (uint)SIF_TRACKPOS) != 0) lpsi.nTrackPos = info.nPos;
+			if ((lpsi.fMask & (uint)SIF_TRACKPOS) != 0) lpsi.nTrackPos = info.nTrackPos;
 			return true;
 		}
 
+		/// <summary>
+		/// A window's bar is a WinForms bar docked at the bottom (SB_HORZ) or right (SB_VERT) of
+		/// its client area, made when first shown. Its scrolls reach the window as WM_HSCROLL or
+		/// WM_VSCROLL with the request code (ScrollEventType has the SB_ values), the value as the
+		/// track position; the bar then shows the position the window set.
+		/// </summary>
 		public static bool ShowScrollBar(IntPtr hWnd, int wBar, int bShow)
 		{
+			string key = hWnd.ToString() + "/" + wBar;
+			ScrollBar bar = (ScrollBar)sScrollBars[key];
+			Control control = Control.FromHandle(hWnd);
+			if (bar == null && bShow != 0 && control != null)
+			{
+				bar = wBar == 0 ? (ScrollBar)new HScrollBar() : new VScrollBar();
+				bar.Dock = wBar == 0 ? DockStyle.Bottom : DockStyle.Right;
+				bar.Scroll += delegate(object sender, ScrollEventArgs e)
+				{
+					SCROLLINFO info = (SCROLLINFO)sScrollInfos[key];
+					info.nTrackPos = e.NewValue;
+					sScrollInfos[key] = info;
+					Message m = Message.Create(hWnd, wBar == 0 ? WM_HSCROLL : WM_VSCROLL, (IntPtr)(((e.NewValue & 0xFFFF) << 16) | (int)e.Type), IntPtr.Zero);
+					control.WindowTarget.OnMessage(ref m);
+					e.NewValue = ((SCROLLINFO)sScrollInfos[key]).nPos;
+				};
+				if (!sScrollInfos.ContainsKey(key))
+					sScrollInfos[key] = new SCROLLINFO();
+				SetScrollBar(bar, (SCROLLINFO)sScrollInfos[key]);
+				sScrollBars[key] = bar;
+				control.Controls.Add(bar);
+			}
+			if (bar != null)
+				bar.Visible = bShow != 0;
 			return true;
 		}
 
