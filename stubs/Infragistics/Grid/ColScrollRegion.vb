@@ -27,7 +27,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If value <> Me._position Then
                     Me._position = value
                     ' The grid's element lays its headers and cells out again from the new position.
-                    If Me.Layout IsNot Nothing AndAlso Me.Layout.Grid IsNot Nothing Then Me.Layout.Grid.GridElement.DirtyChildElements(True)
+                    If Me.Layout IsNot Nothing Then Me.Layout.DirtyGridElement(False)
                     Me.Invalidate()
                 End If
             End Set
