@@ -159,6 +159,24 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void AClickOnTheScrollBarsArrowScrollsOneStep()
+        {
+            Execute(new InsertTextCommand(new System.Text.StringBuilder().Insert(0, "line\r\n", 60).ToString()));
+            Input.KeyDown(target.Scribble, Keys.Down);
+            target.Scribble.ScrollPosition = Point.Empty;
+            // WM_VSCROLL SB_LINEDOWN, as the window's own bar sends it.
+            Message lineDown = Message.Create(target.Scribble.Handle, 0x115, (IntPtr)1, IntPtr.Zero);
+            target.Scribble.WindowTarget.OnMessage(ref lineDown);
+            int step = target.Scribble.ScrollPosition.Y;
+            VScrollBar bar = null;
+            foreach (Control c in target.Scribble.Controls)
+                bar = c as VScrollBar ?? bar;
+
+            Input.Drag(bar, new Point(bar.Width / 2, bar.Height - 4));
+            Assert.Equal(2 * step, target.Scribble.ScrollPosition.Y);
+        }
+
+        [Fact]
         public void ApplyFlagPutsAFlagOnTheSelection()
         {
             Execute(new InsertTextCommand("flag me"));

@@ -129,17 +129,17 @@ namespace Garviria.Ink.Scribble
 		} // end CreateParams accessor
 
 		/// <summary>
-		/// Scroll messages go to OnHScroll and OnVScroll with their request code; every other
-		/// message goes to the base class.
+		/// Scroll messages of the window's own bars (lParam zero) go to OnHScroll and OnVScroll
+		/// with their request code; every other message goes to the base class.
 		/// </summary>
 		protected override void WndProc(ref Message m)
 		{
 			switch (m.Msg)
 			{
-				case WM_HSCROLL:
+				case WM_HSCROLL when m.LParam == IntPtr.Zero:
 					this.OnHScroll ((int)(m.WParam.ToInt64() & 0xFFFF));
 					break;
-				case WM_VSCROLL:
+				case WM_VSCROLL when m.LParam == IntPtr.Zero:
 					this.OnVScroll ((int)(m.WParam.ToInt64() & 0xFFFF));
 					break;
 				default:
