@@ -60,6 +60,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private _toolbar As UltraTaskPaneToolbar
         Private ReadOnly _dockArea As UltraToolbarsDockArea
         Private _toolbarElement As ToolbarUIElement
+        Private _pagerElement As Infragistics.Win.Pager.PagerUIElement
 
         Public Sub New(ByVal parent As UIElement, ByVal toolbar As UltraTaskPaneToolbar, ByVal dockArea As UltraToolbarsDockArea)
             MyBase.New(parent)
@@ -88,6 +89,18 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim rect As Rectangle = Me.RectInsideBorders
             header.Rect = New Rectangle(rect.X, rect.Y, rect.Width, Math.Min(rect.Height, ToolBase.DEFAULT_TOOL_HEIGHT + 4))
             Me.ChildElements.Add(header)
+
+            ' The selected task pane tool's control goes into the pager, which takes the area under the header.
+            Dim selected As ToolBase = Me._toolbar.SelectedTaskPaneTool
+            Dim manager As UltraToolbarsManager = Me._toolbar.ToolbarsManager
+            If selected Is Nothing OrElse manager Is Nothing Then Return
+            Dim root As ToolBase = If(selected.SharedProps.RootTool, selected)
+            root.InternalSetToolWithContainedControl(manager.InternalSetToolWithControlHelper(selected, root, Me._dockArea))
+            If Me._pagerElement Is Nothing Then Me._pagerElement = New Infragistics.Win.Pager.PagerUIElement(Me, Me._toolbar.PagerInfo)
+            Me._pagerElement.Rect = New Rectangle(rect.X, header.Rect.Bottom, rect.Width, rect.Bottom - header.Rect.Bottom)
+            Me.ChildElements.Add(Me._pagerElement)
+            Dim pager As Control = Me._toolbar.PagerContentControl
+            If pager IsNot Nothing Then pager.Bounds = Me._pagerElement.RectInsideBorders
         End Sub
 
         Public ReadOnly Property Toolbar() As UltraTaskPaneToolbar
