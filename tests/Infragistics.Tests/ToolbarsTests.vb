@@ -236,6 +236,25 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_TaskPane_ShowsTheTasksPanelUnderItsHeader()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim taskPane As UIElement = manager.Toolbars("TaskPane").UIElement
+                Dim panel As Control = manager.Tools("Tasks").Control
+                ' The panel fills the pager, which sits in the right dock area under the header.
+                Dim pager As Control = panel.Parent
+                Assert.NotNull(pager)
+                Assert.Same(taskPane.Control, pager.Parent)
+                Assert.Equal(DockedPosition.Right, DirectCast(pager.Parent, UltraToolbarsDockArea).DockedPosition)
+                Assert.Equal(taskPane.GetDescendant(GetType(ToolbarUIElement)).Rect.Bottom, pager.Top)
+                Assert.True(pager.Visible AndAlso panel.Visible)
+                Assert.Equal(pager.ClientSize.Width, panel.Width)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ToolInstances_ShareTheRootToolsSettings()
             Using form As New Form()
                 Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
