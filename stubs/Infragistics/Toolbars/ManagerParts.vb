@@ -69,6 +69,8 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me._rightAlignedMenus = DefaultableBoolean.Default
             Me._runtimeCustomizationOptions = RuntimeCustomizationOptions.All
             Me.Initialize()
+            ' The elements dirtied between two idle points are laid out again once, at the next (unhooked in Dispose).
+            AddHandler Application.Idle, AddressOf Me.DirtyChildElementsOnIdle
         End Sub
 
     End Class

@@ -1200,7 +1200,9 @@ Namespace Infragistics.Win.UltraWinToolbars
         Protected Friend Overridable Sub OnCustomizeModeEnd()
         End Sub
 
+        ''' <summary>The tool is no longer the active one: its owner lays it out again, drawn without its active look.</summary>
         Protected Friend Overridable Sub OnDeactivate()
+            Me.DirtyOwnerElements()
         End Sub
 
 #End Region
