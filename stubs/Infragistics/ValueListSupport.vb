@@ -327,8 +327,14 @@ Namespace Infragistics.Win
             CType(Me._valueList, IValueList).CloseUp()
         End Sub
 
-        ''' <summary>Escape closes up the list with the item selected when it dropped down.</summary>
+        ''' <summary>Up and Down (without Alt) move through the value list (from no item selected, either selects the
+        ''' first); Escape closes up the list with the item selected when it dropped down.</summary>
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
+            If (e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.Down) AndAlso Not e.Alt Then
+                CType(Me._valueList, IValueList).MoveNextItemPreviousItem(e.KeyCode = Keys.Up)
+                e.Handled = True
+                Return
+            End If
             MyBase.OnKeyDown(e)
             If e.KeyCode <> Keys.Escape Then Return
             Me.SelectedIndex = Me._indexAtDropDown
