@@ -119,7 +119,7 @@ Namespace Infragistics.Win
         Public ReadOnly Property TextBox() As TextBox
             Get
                 If Me._textBox Is Nothing Then
-                    Me._textBox = New TextBox()
+                    Me._textBox = New EditorTextBox(Me)
                     Me._textBox.BorderStyle = System.Windows.Forms.BorderStyle.None
                     AddHandler Me._textBox.TextChanged, AddressOf Me.OnTextBoxTextChanged
                     AddHandler Me._textBox.KeyDown, AddressOf Me.OnTextBoxKeyDown
@@ -130,6 +130,24 @@ Namespace Infragistics.Win
                 Return Me._textBox
             End Get
         End Property
+
+        ''' <summary>The text box of the editor: a key the editor's owner maps is an input key, so it reaches the editor
+        ''' instead of the form's dialog key handling.</summary>
+        Private Class EditorTextBox
+            Inherits TextBox
+
+            Private ReadOnly _editor As EditorWithText
+
+            Friend Sub New(ByVal editor As EditorWithText)
+                Me._editor = editor
+            End Sub
+
+            Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+                Dim owner As EmbeddableEditorOwnerBase = Me._editor.Owner
+                If owner IsNot Nothing AndAlso owner.IsKeyMapped(keyData, Me._editor.ElementBeingEdited) Then Return True
+                Return MyBase.IsInputKey(keyData)
+            End Function
+        End Class
 
         Protected Overrides Sub OnEnterEditMode(ByVal element As EmbeddableUIElementBase)
             Dim owner As EmbeddableEditorOwnerBase = element.Owner

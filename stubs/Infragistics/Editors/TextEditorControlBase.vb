@@ -489,8 +489,14 @@ Namespace Infragistics.Win.UltraWinEditors
             RaiseEvent AfterExitEditMode(Me, args)
         End Sub
 
+        ''' <summary>The editor's key is the control's KeyDown; Tab and Shift+Tab (the owner maps them, so the editor's text
+        ''' box takes them) then end the edit and move the focus on.</summary>
         Protected Overridable Sub OnEditorKeyDown(ByVal sender As Object, ByVal args As KeyEventArgs)
             Me.OnKeyDown(args)
+            If args.Handled OrElse (args.KeyData <> Keys.Tab AndAlso args.KeyData <> (Keys.Shift Or Keys.Tab)) Then Return
+            args.Handled = True
+            If Me.ControlEditor.IsInEditMode AndAlso Not Me.AlwaysInEditMode Then Me.ControlEditor.ExitEditMode(True, True)
+            Me.SetFocusToNextControl(args.KeyData = Keys.Tab)
         End Sub
 
         Protected Overridable Sub OnEditorKeyPress(ByVal sender As Object, ByVal args As KeyPressEventArgs)
