@@ -56,6 +56,7 @@ Namespace InfragisticsExample
             tasks.SharedProps.Caption = "Tasks"
             Dim taskPanel As New Panel()
             taskPanel.Size = New Size(160, 120)
+            taskPanel.BackColor = SystemColors.Window
             tasks.Control = taskPanel
 
             manager.Tools.AddRange(New ToolBase() {fileMenu, newTool, openTool, bold, alignLeft, alignRight, zoom, find, recent, font, label, tasks})
