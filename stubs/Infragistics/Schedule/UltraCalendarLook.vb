@@ -452,6 +452,14 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If wl IsNot Nothing AndAlso wl.HasHeaderAppearance Then wl.HeaderAppearance.MergeData(appearance, requestedProps)
             End If
             Me.Merge(CalendarLookAppearanceIndex.DayHeaderAppearance, appearance, requestedProps)
+            If selected AndAlso (requestedProps And AppearancePropFlags.BackColor) <> 0 Then
+                appearance.BackColor = SystemColors.Highlight
+                requestedProps = requestedProps And Not AppearancePropFlags.BackColor
+            End If
+            If selected AndAlso (requestedProps And AppearancePropFlags.ForeColor) <> 0 Then
+                appearance.ForeColor = SystemColors.HighlightText
+                requestedProps = requestedProps And Not AppearancePropFlags.ForeColor
+            End If
         End Sub
 
         Friend Sub ResolveDayOfWeekHeaderAppearance(ByVal dayOfWeek As DayOfWeekEnum, ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags, Optional ByVal useDefaults As Boolean = True)
