@@ -135,6 +135,21 @@ Namespace Infragistics.Win
             Return result
         End Function
 
+        ''' <summary>The text being edited converted for direction: by the data filter when it converts it, else by the
+        ''' editor's own conversion.</summary>
+        Public Function GetDataFilteredDestinationValue(ByVal direction As ConversionDirection, ByRef isValidConversion As Boolean, ByVal owner As EmbeddableEditorOwnerBase, ByVal ownerContext As Object) As Object
+            Dim text As String = Me.CurrentEditText
+            If Me._dataFilter IsNot Nothing Then
+                Dim args As New EditorDataFilterConvertArgs(Me, direction, text, ownerContext)
+                Dim result As Object = Me._dataFilter.Convert(args)
+                If args.Handled Then
+                    isValidConversion = args.IsValid
+                    Return result
+                End If
+            End If
+            Return Me.GetAutoConvertedDestinationValue(direction, text, Nothing, isValidConversion, owner, ownerContext)
+        End Function
+
         Public Function GetDataFilteredDestinationValue(ByVal sourceVal As Object, ByVal direction As ConversionDirection, ByVal owner As EmbeddableEditorOwnerBase, ByVal ownerContext As Object) As Object
             Dim isValid As Boolean
             Return Me.GetDataFilteredDestinationValue(sourceVal, direction, isValid, owner, ownerContext)
