@@ -211,6 +211,8 @@ Namespace Infragistics.Win
 
         Private Sub OnTextBoxKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
             Me.OnKeyDown(e)
+            ' The listener an editor implements again (the calendar combo's) has the key before the drop-down keys here.
+            If Not e.Handled Then DirectCast(Me, IEmbeddableTextBoxListener).OnKeyDown(e)
             If Not e.Handled Then Me.ListenerKeyDown(e)
         End Sub
 
