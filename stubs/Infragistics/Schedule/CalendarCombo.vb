@@ -168,6 +168,8 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Me.CalendarInfo.ActiveDay = Me.CalendarInfo.GetDay(CDate(value), True)
                 End If
                 Me.Text = If(TypeOf value Is DateTime, CDate(value).ToShortDateString(), String.Empty)
+                ' While the value is edited, its text box shows the new value.
+                If Me._editor IsNot Nothing AndAlso Me._editor.IsInEditMode Then Me._editor.SetText(Me._editor.DataValueToText(value, Me.EmbeddableOwner, Nothing))
                 RaiseEvent ValueChanged(Me, EventArgs.Empty)
                 Me.Invalidate()
             End Set
@@ -288,7 +290,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End Select
         End Sub
 
-        ''' <summary>A day picked in the drop down becomes the value and closes it.</summary>
+        ''' <summary>The day made active in the drop down (pressed or moved to by a key) becomes the value.</summary>
         Private Sub OnActiveDayChanged(ByVal sender As Object, ByVal e As AfterActiveDayChangedEventArgs)
             If Me._editor Is Nothing OrElse Not Me._editor.IsDroppedDown OrElse Me.CalendarInfo.ActiveDay Is Nothing Then Return
             Me.Value = Me.CalendarInfo.ActiveDay.Date
@@ -306,10 +308,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         Public ReadOnly Property KeyActionMappings() As CalendarCombo.KeyActionMappings
             Get
-                If Me._keyActionMappings Is Nothing Then
-                    Me._keyActionMappings = New CalendarCombo.KeyActionMappings()
-                    Me._keyActionMappings.LoadDefaultMappings()
-                End If
+                If Me._keyActionMappings Is Nothing Then Me._keyActionMappings = New CalendarCombo.KeyActionMappings()
                 Return Me._keyActionMappings
             End Get
         End Property
@@ -339,8 +338,19 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Case CalendarCombo.CalendarComboAction.SpinUp, CalendarCombo.CalendarComboAction.SpinDown
                     If TypeOf Me._value Is DateTime Then Me.Value = CDate(Me._value).AddDays(If(action = CalendarCombo.CalendarComboAction.SpinUp, 1, -1))
                     Return True
+                Case CalendarCombo.CalendarComboAction.ToggleDaySelection
+                    ' With AutoCloseUp the day toggled in the drop down is picked.
+                    Me.PerformCalendarAction(MonthCalendarAction.ToggleDaySelection, shift, control)
+                    If (Me.CurrentState And CalendarCombo.CalendarComboState.AutoCloseUp) <> 0 Then Me.PerformAction(CalendarCombo.CalendarComboAction.UpdateValue, shift, control)
+                    Return True
                 Case CalendarCombo.CalendarComboAction.UpdateValue
-                    If Me.CalendarInfo IsNot Nothing AndAlso Me.CalendarInfo.ActiveDay IsNot Nothing Then Me.Value = Me.CalendarInfo.ActiveDay.Date
+                    ' The date typed while editing, else the calendar's active day (picked from the drop down, which closes).
+                    If Me.Editor.IsInEditMode AndAlso Not Me.Editor.IsDroppedDown Then
+                        Me.Value = Me.Editor.GetDateFromTextBoxText()
+                    ElseIf Me.CalendarInfo IsNot Nothing AndAlso Me.CalendarInfo.ActiveDay IsNot Nothing Then
+                        Me.Value = Me.CalendarInfo.ActiveDay.Date
+                        Me.Editor.CloseUp()
+                    End If
                     Return True
             End Select
             Dim calendarAction As MonthCalendarAction
@@ -453,6 +463,15 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
             MyBase.OnResize(e)
             Me.CalendarCombo.CalendarDropDownUIElement.Rect = Me.ClientRectangle
             Me.Invalidate()
+        End Sub
+
+        ''' <summary>A day clicked is picked: the press made it the active day, the release makes it the value.</summary>
+        Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+            MyBase.OnMouseUp(e)
+            Dim element As UIElement = Me.CalendarCombo.CalendarDropDownUIElement.ElementFromPoint(e.Location)
+            If e.Button = MouseButtons.Left AndAlso element IsNot Nothing AndAlso element.GetAncestor(GetType(MonthViewMulti.DayUIElement)) IsNot Nothing Then
+                Me.CalendarCombo.PerformAction(CalendarComboAction.UpdateValue, False, False)
+            End If
         End Sub
 
     End Class

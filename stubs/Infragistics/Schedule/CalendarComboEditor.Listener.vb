@@ -1,6 +1,6 @@
 ' Part of UltraWinSchedule's CalendarComboEditor (CalendarCombo/CalendarComboEditor.vb) that the file lacks: the
-' members of the edit text box's listener interface it does not implement there. The calendar combo takes no
-' action on the text box's mouse events.
+' members of the edit text box's listener interface it does not implement there, and whether its calendar is
+' dropped down. The calendar combo takes no action on the text box's mouse events.
 Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
     Partial Public Class CalendarComboEditor
@@ -15,6 +15,15 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
             Set(ByVal value As Boolean)
                 Me._textBoxDisableOwnerOnLeaveNotification = value
             End Set
+        End Property
+
+        ''' <summary>True while the drop-down manager shows the calendar for the control being edited in.</summary>
+        Public Overrides ReadOnly Property IsDroppedDown() As Boolean
+            Get
+                If Me.ElementBeingEdited Is Nothing Then Return False
+                Return DropDownManager.IsDroppedDown(Me.ElementBeingEdited.Owner.GetControl(Me.ElementBeingEdited.OwnerContext)) AndAlso
+                    Me.CalendarComboControl.InternalCalendarDropDownControl.Parent IsNot Nothing
+            End Get
         End Property
 
         Private Sub IEmbeddableTextBoxListener_OnClick() Implements IEmbeddableTextBoxListener.OnClick
