@@ -85,6 +85,36 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_ADayPickedInTheCombosCalendar_IsItsValueAndClosesTheCalendar()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim combo As UltraCalendarCombo = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraCalendarCombo Then combo = CType(c, UltraCalendarCombo)
+                Next
+                ' A press on the arrow drops the calendar down (the form active); a day of the month is clicked in it.
+                ToolbarsTests.Focus(form)
+                MiscControlsTests.SendMouse(combo, "OnMouseDown", 172, 11)
+                Dim calendar As Control = form.OwnedForms(0).Controls(0)
+                Dim element As Infragistics.Win.UIElement = CType(GetType(UltraCalendarCombo).GetProperty("CalendarDropDownUIElement", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(combo), Infragistics.Win.UIElement)
+                Dim target As DateTime = DateTime.Today.AddDays(If(DateTime.Today.Day > 15, -7, 7))
+                Dim at As Point = Point.Empty
+                For y As Integer = 0 To calendar.Height - 1 Step 3
+                    For x As Integer = 0 To calendar.Width - 1 Step 3
+                        Dim hit As Infragistics.Win.UIElement = element.ElementFromPoint(New Point(x, y))
+                        Dim d As MonthViewMulti.DayUIElement = If(hit Is Nothing, Nothing, CType(hit.GetAncestor(GetType(MonthViewMulti.DayUIElement)), MonthViewMulti.DayUIElement))
+                        If d IsNot Nothing AndAlso d.Date = target AndAlso at.IsEmpty Then at = New Point(x + 2, y + 2)
+                    Next
+                Next
+                MiscControlsTests.SendMouse(calendar, "OnMouseDown", at.X, at.Y)
+                MiscControlsTests.SendMouse(calendar, "OnMouseUp", at.X, at.Y)
+                Assert.Equal(target, CDate(combo.Value))
+                Assert.Equal(CalendarCombo.CalendarComboState.None, combo.CurrentState And CalendarCombo.CalendarComboState.DroppedDown)
+            End Using
+        End Sub
+
         ''' <summary>A click on the day's point in the multi-month view.</summary>
         Private Shared Sub ClickDay(ByVal view As UltraMonthViewMulti, ByVal target As DateTime)
             Dim at As Point = Point.Empty
