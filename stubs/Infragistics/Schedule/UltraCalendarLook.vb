@@ -430,14 +430,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If wl IsNot Nothing AndAlso wl.HasAppearance Then wl.Appearance.MergeData(appearance, requestedProps)
             End If
             Me.Merge(CalendarLookAppearanceIndex.DayAppearance, appearance, requestedProps)
-            If selected AndAlso (requestedProps And AppearancePropFlags.BackColor) <> 0 Then
-                appearance.BackColor = SystemColors.Highlight
-                requestedProps = requestedProps And Not AppearancePropFlags.BackColor
-            End If
-            If selected AndAlso (requestedProps And AppearancePropFlags.ForeColor) <> 0 Then
-                appearance.ForeColor = SystemColors.HighlightText
-                requestedProps = requestedProps And Not AppearancePropFlags.ForeColor
-            End If
+            If selected Then UltraCalendarLook.ResolveHighlight(appearance, requestedProps)
             If trailing AndAlso (requestedProps And AppearancePropFlags.ForeColor) <> 0 Then
                 appearance.ForeColor = SystemColors.GrayText
                 requestedProps = requestedProps And Not AppearancePropFlags.ForeColor
@@ -452,11 +445,16 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If wl IsNot Nothing AndAlso wl.HasHeaderAppearance Then wl.HeaderAppearance.MergeData(appearance, requestedProps)
             End If
             Me.Merge(CalendarLookAppearanceIndex.DayHeaderAppearance, appearance, requestedProps)
-            If selected AndAlso (requestedProps And AppearancePropFlags.BackColor) <> 0 Then
+            If selected Then UltraCalendarLook.ResolveHighlight(appearance, requestedProps)
+        End Sub
+
+        ''' <summary>A selected day or day header not coloured by the look is drawn in the system's highlight colours.</summary>
+        Private Shared Sub ResolveHighlight(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags)
+            If (requestedProps And AppearancePropFlags.BackColor) <> 0 Then
                 appearance.BackColor = SystemColors.Highlight
                 requestedProps = requestedProps And Not AppearancePropFlags.BackColor
             End If
-            If selected AndAlso (requestedProps And AppearancePropFlags.ForeColor) <> 0 Then
+            If (requestedProps And AppearancePropFlags.ForeColor) <> 0 Then
                 appearance.ForeColor = SystemColors.HighlightText
                 requestedProps = requestedProps And Not AppearancePropFlags.ForeColor
             End If
