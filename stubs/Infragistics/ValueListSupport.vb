@@ -327,11 +327,22 @@ Namespace Infragistics.Win
             CType(Me._valueList, IValueList).CloseUp()
         End Sub
 
+        ''' <summary>Alt+Down closes the list (as F4 does), so it is a key of the list rather than a dialog key of its form.</summary>
+        Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
+            Return keyData = (Keys.Alt Or Keys.Down) OrElse MyBase.IsInputKey(keyData)
+        End Function
+
         ''' <summary>Up and Down (without Alt) move through the value list (from no item selected, either selects the
-        ''' first); Escape closes up the list with the item selected when it dropped down.</summary>
+        ''' first); F4 and Alt+Down close up the list with the highlighted item taken, as a click on it does; Escape
+        ''' closes up the list with the item selected when it dropped down.</summary>
         Protected Overrides Sub OnKeyDown(ByVal e As KeyEventArgs)
             If (e.KeyCode = Keys.Up OrElse e.KeyCode = Keys.Down) AndAlso Not e.Alt Then
                 CType(Me._valueList, IValueList).MoveNextItemPreviousItem(e.KeyCode = Keys.Up)
+                e.Handled = True
+                Return
+            End If
+            If e.KeyCode = Keys.F4 OrElse (e.KeyCode = Keys.Down AndAlso e.Alt) Then
+                CType(Me._valueList, IValueList).CloseUp()
                 e.Handled = True
                 Return
             End If
