@@ -269,6 +269,44 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        ''' <summary>A key as Windows Forms gives it to the focused control (a dialog key goes up to its parents).</summary>
+        Private Shared Sub SendKey(ByVal control As Control, ByVal key As Keys)
+            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+            If CBool(GetType(Control).GetMethod("IsInputKey", flags).Invoke(control, New Object() {key})) OrElse Not CBool(GetType(Control).GetMethod("ProcessDialogKey", flags).Invoke(control, New Object() {key})) Then
+                GetType(Control).GetMethod("OnKeyDown", flags).Invoke(control, New Object() {New KeyEventArgs(key)})
+            End If
+            Application.DoEvents()
+        End Sub
+
+        <Fact>
+        Public Sub ExampleForm_F4AndAltDownInTheCombosOpenList_TakeTheHighlightedItem_EscapeReverts()
+            Using form As Form = InfragisticsExample.EditorsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim combo As UltraComboEditor = DirectCast(form.Controls("ComboEditor"), UltraComboEditor)
+                ' A click into the combo's text, as Windows Forms gives it: the control is selected on the press, then gets it.
+                combo.Select()
+                MiscControlsTests.SendMouse(combo, "OnMouseDown", 40, combo.Height \ 2)
+                MiscControlsTests.SendMouse(combo, "OnMouseUp", 40, combo.Height \ 2)
+                Application.DoEvents()
+                Dim box As TextBox = combo.Controls.OfType(Of TextBox)().Single()
+                Dim openList As Func(Of ValueListDropDown) = Function() Application.OpenForms.OfType(Of Form)().SelectMany(Function(f) f.Controls.OfType(Of ValueListDropDown)()).Single()
+                ' Opened, moved in and closed by keys: F4 and Alt+Down take the highlighted item, Escape the one before.
+                Dim steps As New List(Of Tuple(Of Keys, Keys, Keys, String)) From {
+                    Tuple.Create(Keys.F4, Keys.Down, Keys.F4, "Three"),
+                    Tuple.Create(Keys.Alt Or Keys.Down, Keys.Up, Keys.Alt Or Keys.Down, "Two"),
+                    Tuple.Create(Keys.F4, Keys.Down, Keys.Escape, "Two")}
+                For Each s As Tuple(Of Keys, Keys, Keys, String) In steps
+                    SendKey(box, s.Item1)
+                    Dim list As ValueListDropDown = openList()
+                    SendKey(list, s.Item2)
+                    SendKey(list, s.Item3)
+                    Assert.False(list.DroppedDown)
+                    Assert.Equal(s.Item4, combo.Text)
+                Next
+            End Using
+        End Sub
+
 #End Region
 
 #Region "Calculator arithmetic"
