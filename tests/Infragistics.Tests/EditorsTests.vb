@@ -269,15 +269,6 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
-        ''' <summary>A key as Windows Forms gives it to the focused control (a dialog key goes up to its parents).</summary>
-        Private Shared Sub SendKey(ByVal control As Control, ByVal key As Keys)
-            Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
-            If CBool(GetType(Control).GetMethod("IsInputKey", flags).Invoke(control, New Object() {key})) OrElse Not CBool(GetType(Control).GetMethod("ProcessDialogKey", flags).Invoke(control, New Object() {key})) Then
-                GetType(Control).GetMethod("OnKeyDown", flags).Invoke(control, New Object() {New KeyEventArgs(key)})
-            End If
-            Application.DoEvents()
-        End Sub
-
         <Fact>
         Public Sub ExampleForm_F4AndAltDownInTheCombosOpenList_TakeTheHighlightedItem_EscapeReverts()
             Using form As Form = InfragisticsExample.EditorsExample.BuildForm()
@@ -297,10 +288,10 @@ Namespace InfragisticsTests
                     Tuple.Create(Keys.Alt Or Keys.Down, Keys.Up, Keys.Alt Or Keys.Down, "Two"),
                     Tuple.Create(Keys.F4, Keys.Down, Keys.Escape, "Two")}
                 For Each s As Tuple(Of Keys, Keys, Keys, String) In steps
-                    SendKey(box, s.Item1)
+                    GridTests.SendKey(box, s.Item1)
                     Dim list As ValueListDropDown = openList()
-                    SendKey(list, s.Item2)
-                    SendKey(list, s.Item3)
+                    GridTests.SendKey(list, s.Item2)
+                    GridTests.SendKey(list, s.Item3)
                     Assert.False(list.DroppedDown)
                     Assert.Equal(s.Item4, combo.Text)
                 Next
