@@ -70,6 +70,8 @@ Namespace Infragistics.Win
                 End If
                 ' The owner hears of the press first (a grid makes the button's cell its active cell, or eats it).
                 If Not element.IsInEditMode AndAlso element.RaiseMouseDownEvent(Me, e, True) Then Return True
+                ' Entered from a mouse click, as by a click into the text: the text box takes the keyboard.
+                If Not element.IsInEditMode Then editor.EnteringEditFromMouseClick = True
                 If Not element.IsInEditMode AndAlso Not editor.EnterEditMode(element) Then Return True
                 editor.DropDown()
                 Return True
