@@ -1,6 +1,7 @@
 ' Stand-in part of the control vendor's UltraToolbarsManager (Infragistics.Win.UltraWinToolbars; the rest is the code
-' base's UltraToolbarsManager*.vb): the serialization tests of five settings whose Reset methods the files hold, and
-' the key forwarding of the manager's editor owner. Written from the callers in UltraWinToolbars.
+' base's UltraToolbarsManager*.vb): the serialization tests of five settings whose Reset methods the files hold, the
+' key forwarding of the manager's editor owner and the text a tool's edit starts from. Written from the callers in
+' UltraWinToolbars.
 
 Namespace Infragistics.Win.UltraWinToolbars
 
@@ -27,6 +28,12 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Function
 
         Partial Private Class EditorOwner
+
+            ''' <summary>The editor began to edit a tool: the tool keeps the text the edit starts from (Escape puts it back).</summary>
+            Public Overrides Sub OnEnterEditor(ByVal editor As EmbeddableEditorBase)
+                Dim tool As ToolBase = TryCast(editor.ElementBeingEdited.OwnerContext, ToolBase)
+                If tool IsNot Nothing Then tool.TextBeforeEdit = editor.CurrentEditText
+            End Sub
 
             ''' <summary>A key the editor of the active tool asked for: raised as the tool's key event.</summary>
             Friend Sub RaiseKeyDown(ByVal e As KeyEventArgs)

@@ -41,6 +41,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         Private _bumpedFromToolbar As Boolean
         Private _springWidth As Integer
         Private _clickCount As Integer
+        Private _textBeforeEdit As String
         Private _inherited As Boolean
         Private _customizedCaption As String
         Private _customizedDisplayStyle As ToolDisplayStyle = ToolDisplayStyle.Default
@@ -825,8 +826,21 @@ Namespace Infragistics.Win.UltraWinToolbars
             End Get
         End Property
 
+        ''' <summary>Puts the tool's editor into edit mode on the embeddable element inside the tool's element, with the
+        ''' keyboard, as a click into the tool does (Tab onto the tool calls this). A tool without an editor stays as it is.</summary>
         Friend Overridable Sub EnterEditMode()
+            Dim editor As EmbeddableEditorBase = Me.Editor
+            If editor Is Nothing OrElse Me._uiElement Is Nothing Then Return
+            Dim element As EmbeddableUIElementBase = TryCast(Me._uiElement.GetDescendant(GetType(EmbeddableUIElementBase)), EmbeddableUIElementBase)
+            If element IsNot Nothing AndAlso editor.EnterEditMode(element) Then editor.Focus()
         End Sub
+
+        ''' <summary>The text the tool's edit started from (the manager's editor owner sets it as the edit begins).</summary>
+        Friend WriteOnly Property TextBeforeEdit() As String
+            Set(ByVal value As String)
+                Me._textBeforeEdit = value
+            End Set
+        End Property
 
 #End Region
 
@@ -1137,7 +1151,14 @@ Namespace Infragistics.Win.UltraWinToolbars
         Protected Friend Overridable Sub OnToolDoubleClick(ByVal e As ToolClickEventArgs)
         End Sub
 
+        ''' <summary>The tool's own part in its ToolKeyDown event. Escape in the tool's text editor, when the manager ends the
+        ''' edit for it (in edit mode, list closed, not an input key of the editor), cancels the edit: the text goes back to
+        ''' the one the edit started from, and with it the tool's value and text.</summary>
         Protected Friend Overridable Sub OnToolKeyDown(ByVal e As ToolKeyEventArgs)
+            Dim editor As EditorWithText = TryCast(Me.Editor, EditorWithText)
+            If e.Handled OrElse e.KeyCode <> Keys.Escape OrElse editor Is Nothing OrElse Not editor.IsInEditMode OrElse Me._textBeforeEdit Is Nothing Then Return
+            If editor.ElementBeingEdited.OwnerContext IsNot Me OrElse editor.IsDroppedDown OrElse editor.IsInputKey(e.KeyData) Then Return
+            editor.SetText(Me._textBeforeEdit)
         End Sub
 
         Protected Friend Overridable Sub OnToolKeyPress(ByVal e As ToolKeyPressEventArgs)
