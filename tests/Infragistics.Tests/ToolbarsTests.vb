@@ -206,6 +206,36 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ExampleForm_100PickedInZoom_TabPutsFindIntoEdit_WithTheKeyboard()
+            Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Focus(form)
+                Dim manager As UltraToolbarsManager = InfragisticsExample.ToolbarsExample.FindManager(form)
+                Dim zoom As ComboBoxTool = DirectCast(manager.Toolbars("Standard").Tools("Zoom"), ComboBoxTool)
+                Dim find As TextBoxTool = DirectCast(manager.Toolbars("Standard").Tools("Find"), TextBoxTool)
+                Dim tab As Message = Message.Create(form.Handle, &H100, New IntPtr(Keys.Tab), IntPtr.Zero)
+
+                ClickElement(manager.Toolbars("Standard").UIElement.GetDescendant(GetType(EditorWithTextAndDropDownUIElementBase.ComboDropDownButtonUIElement)))
+                Dim list As ListBox = DirectCast(GetFriend(zoom.ValueList, "DropDown"), ListBox)
+                Dim item As Rectangle = list.GetItemRectangle(0)
+                MiscControlsTests.SendMouse(list, "OnMouseDown", item.X + 5, item.Y + item.Height \ 2)
+                MiscControlsTests.SendMouse(list, "OnMouseUp", item.X + 5, item.Y + item.Height \ 2)
+                Assert.True(DirectCast(manager, IMessageFilter).PreFilterMessage(tab))
+                Application.DoEvents()
+                Assert.Equal(100, zoom.Value)
+                Assert.Same(find, manager.ActiveTool)
+
+                ' Find is being edited, its text box has the keyboard: what is typed goes into Find.
+                Assert.True(find.IsInEditMode)
+                Dim textBox As TextBox = DirectCast(GetFriend(find, "Editor"), EditorWithText).TextBox
+                Assert.True(textBox.Focused)
+                textBox.SelectedText = "tab"
+                Assert.Equal("tab", find.Text)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_StandardToolbar_ShowsAllEightTools_ButtonsWithoutImagesByTheirCaptions()
             Using form As Form = InfragisticsExample.ToolbarsExample.BuildForm()
                 form.Show()
