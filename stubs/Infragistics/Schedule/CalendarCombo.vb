@@ -139,6 +139,11 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return Me._combo
             End Function
 
+            ''' <summary>The text box left while editing (Tab, a click elsewhere): the typed date is taken as Enter takes it.</summary>
+            Public Overrides Sub OnLeaveEditor(ByVal editor As EmbeddableEditorBase)
+                If editor.IsInEditMode Then Me._combo.PerformAction(CalendarCombo.CalendarComboAction.UpdateValue, False, False)
+            End Sub
+
         End Class
 
         Friend ReadOnly Property Editor() As CalendarCombo.CalendarComboEditor
@@ -198,6 +203,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         Friend Sub RaiseTextChangedEvent()
             Me.OnTextChanged(EventArgs.Empty)
+        End Sub
+
+        ''' <summary>The focus the combo gets goes on to its editor's text box while editing, which keeps the keyboard.</summary>
+        Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+            MyBase.OnGotFocus(e)
+            If Me._editor IsNot Nothing AndAlso Me._editor.IsInEditMode Then Me._editor.TextBox.Focus()
         End Sub
 
         Friend Sub ResolveAppearance(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags)
