@@ -146,7 +146,7 @@ Namespace InfragisticsTests
         End Sub
 
         ''' <summary>A key as Windows Forms gives it to the focused control (a dialog key goes up to its parents).</summary>
-        Private Shared Sub SendKey(ByVal control As Control, ByVal key As Keys)
+        Friend Shared Sub SendKey(ByVal control As Control, ByVal key As Keys)
             Dim flags As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
             If CBool(GetType(Control).GetMethod("IsInputKey", flags).Invoke(control, New Object() {key})) OrElse Not CBool(GetType(Control).GetMethod("ProcessDialogKey", flags).Invoke(control, New Object() {key})) Then
                 GetType(Control).GetMethod("OnKeyDown", flags).Invoke(control, New Object() {New KeyEventArgs(key)})

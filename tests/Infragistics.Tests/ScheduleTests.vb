@@ -115,6 +115,29 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_ADateTypedInTheComboAndTab_IsItsValueAndTheActiveDay()
+            Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim combo As UltraCalendarCombo = Nothing
+                For Each c As Control In form.Controls
+                    If TypeOf c Is UltraCalendarCombo Then combo = CType(c, UltraCalendarCombo)
+                Next
+                ' A click in the combo's text edits it; a date typed there and Tab move the focus on.
+                ToolbarsTests.Focus(form)
+                MiscControlsTests.SendMouse(combo, "OnMouseDown", 50, 11)
+                MiscControlsTests.SendMouse(combo, "OnMouseUp", 50, 11)
+                Dim box As TextBox = combo.Controls.OfType(Of TextBox)().Single()
+                Dim target As DateTime = DateTime.Today.AddDays(9)
+                box.Text = target.ToShortDateString()
+                GridTests.SendKey(box, Keys.Tab)
+                Assert.False(box.Focused)
+                Assert.Equal(target, CDate(combo.Value))
+                Assert.Equal(target, combo.CalendarInfo.ActiveDay.Date)
+            End Using
+        End Sub
+
         ''' <summary>A click on the day's point in the multi-month view.</summary>
         Private Shared Sub ClickDay(ByVal view As UltraMonthViewMulti, ByVal target As DateTime)
             Dim at As Point = Point.Empty
