@@ -269,7 +269,8 @@ Namespace Infragistics.Win
             Me._droppedDownList = Nothing
             If list Is Nothing Then Return
             list.DeActivate(Me)
-            Dim index As Integer = list.SelectedItemIndex
+            ' A list that is no longer the editor's own (its owner disposed it) gives no item.
+            Dim index As Integer = If(list Is Me.ValueList, list.SelectedItemIndex, -1)
             If index >= 0 AndAlso index <> Me._selectedIndex AndAlso Me.IsInEditMode Then
                 Me.SelectedIndex = index
                 Me.OnSelectionChangeCommitted(EventArgs.Empty)
