@@ -1092,20 +1092,31 @@ Namespace Infragistics.Win
             control.Visible = True
             f.Controls.Add(control)
             _open(owner) = f
-            ' A drop-down takes the mouse only: the control that had the keyboard (the innermost active control of the
-            ' owner's form) has it again once the popup shows, so an open list's keys reach its owner.
-            Dim keyboard As Control = owner.FindForm()
-            While TypeOf keyboard Is ContainerControl AndAlso DirectCast(keyboard, ContainerControl).ActiveControl IsNot Nothing
-                keyboard = DirectCast(keyboard, ContainerControl).ActiveControl
-            End While
-            Dim hadKeyboard As Boolean = keyboard IsNot Nothing AndAlso keyboard.Focused
+            ' A drop-down takes the mouse only: the control that had the keyboard has it again once the popup shows, so
+            ' an open list's keys reach its owner.
+            Dim keyboard As Control = KeyboardControl(owner)
             f.Show(owner.FindForm())
-            If hadKeyboard Then
+            If keyboard IsNot Nothing Then
                 f.GivingBackKeyboard = True
                 keyboard.Focus()
                 f.GivingBackKeyboard = False
             End If
             Return True
+        End Function
+
+        ''' <summary>The innermost active control of the owner's form.</summary>
+        Friend Shared Function ActiveControlIn(ByVal owner As Control) As Control
+            Dim active As Control = owner.FindForm()
+            While TypeOf active Is ContainerControl AndAlso DirectCast(active, ContainerControl).ActiveControl IsNot Nothing
+                active = DirectCast(active, ContainerControl).ActiveControl
+            End While
+            Return active
+        End Function
+
+        ''' <summary>The control that has the keyboard in the owner's form (its innermost active control), or Nothing.</summary>
+        Friend Shared Function KeyboardControl(ByVal owner As Control) As Control
+            Dim keyboard As Control = ActiveControlIn(owner)
+            Return If(keyboard IsNot Nothing AndAlso keyboard.Focused, keyboard, Nothing)
         End Function
 
         Public Shared Function IsDroppedDown(ByVal owner As Control) As Boolean

@@ -298,6 +298,35 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub ExampleForm_CalculatorOpenedFromItsArrow_ClosesOnEscape_AndOnAClickOnTheCombosArrow()
+            Using form As Form = InfragisticsExample.EditorsExample.BuildForm()
+                form.Show()
+                Application.DoEvents()
+                Dim dropDown As UltraCalculatorDropDown = DirectCast(form.Controls("CalculatorDropDown"), UltraCalculatorDropDown)
+                Dim combo As UltraComboEditor = DirectCast(form.Controls("ComboEditor"), UltraComboEditor)
+                ' A click on a control's arrow, as Windows Forms gives it: the control is selected on the press, then gets it.
+                Dim clickArrow As Action(Of Control) = Sub(c As Control)
+                                                           c.Select()
+                                                           MiscControlsTests.SendMouse(c, "OnMouseDown", c.Width - 6, c.Height \ 2)
+                                                           MiscControlsTests.SendMouse(c, "OnMouseUp", c.Width - 6, c.Height \ 2)
+                                                           Application.DoEvents()
+                                                       End Sub
+                clickArrow(dropDown)
+                Assert.True(dropDown.IsDroppedDown)
+                ' The keyboard stays with the drop-down's text box: Escape closes the calculator, the value stays.
+                Dim box As TextBox = dropDown.Controls.OfType(Of TextBox)().Single()
+                Assert.True(box.Focused)
+                GridTests.SendKey(box, Keys.Escape)
+                Assert.False(dropDown.IsDroppedDown)
+                Assert.Equal(7.5D, Convert.ToDecimal(dropDown.Value))
+                clickArrow(dropDown)
+                clickArrow(combo)
+                Assert.True(Application.OpenForms.OfType(Of Form)().SelectMany(Function(f) f.Controls.OfType(Of ValueListDropDown)()).Single().DroppedDown)
+                Assert.False(dropDown.IsDroppedDown)
+            End Using
+        End Sub
+
 #End Region
 
 #Region "Calculator arithmetic"

@@ -43,8 +43,15 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
             Me._form.ClientSize = host.Size
             host.Location = Point.Empty
             Me._form.Controls.Add(host)
-            If owner IsNot Nothing Then Me._form.Location = owner.PointToScreen(New Point(element.Rect.Left, element.Rect.Bottom))
+            Dim keyboard As Control = Nothing
+            If owner IsNot Nothing Then
+                Me._form.Location = owner.PointToScreen(New Point(element.Rect.Left, element.Rect.Bottom))
+                keyboard = DropDownManager.KeyboardControl(owner)
+            End If
             Me._form.Show()
+            ' As the drop-down manager's popups: the keyboard stays with the control that had it, so Escape and leaving
+            ' the control close the calculator.
+            If keyboard IsNot Nothing Then keyboard.Focus()
             Me.OnAfterDropDown(EventArgs.Empty)
             Return True
         End Function
