@@ -198,13 +198,15 @@ Namespace Infragistics.Win
                 Me._textBox.Visible = False
                 If parent IsNot Nothing Then
                     parent.Controls.Remove(Me._textBox)
-                    ' When the edit ends because the focus moves on (the Leave of a click elsewhere), the control it
-                    ' moves to is already the form's active control and takes the keyboard the text box had.
-                    Dim active As Control = DropDownManager.ActiveControlIn(parent)
-                    If hadFocus AndAlso Not (active Is parent OrElse parent.Contains(active)) Then
-                        active.Focus()
-                    ElseIf hadFocus AndAlso parent.CanFocus Then
-                        parent.Focus()
+                    If hadFocus Then
+                        ' When the edit ends because the focus moves on (the Leave of a click elsewhere), the control it
+                        ' moves to is already the form's active control and takes the keyboard the text box had.
+                        Dim active As Control = DropDownManager.ActiveControlIn(parent)
+                        If active IsNot parent AndAlso Not parent.Contains(active) Then
+                            active.Focus()
+                        ElseIf parent.CanFocus Then
+                            parent.Focus()
+                        End If
                     End If
                 End If
             End If
