@@ -600,12 +600,12 @@ namespace Garviria.Binder
 
 		public static unsafe int IsEmpty (CValueset* self)
 		{
-			return *((byte*)self + 24) == 0 ? 1 : 0;
+			return *(uint*)((byte*)self + 24) == 0 ? 1 : 0;
 		}
 
 		public static unsafe void SetValueType (CValueset* self, ushort vtType)
 		{
-			*(ushort*)((byte*)self + 20) = vtType;
+			*(ushort*)((byte*)self + 12) = vtType;
 			*((byte*)self + 36) = 0;
 		}
 
