@@ -34,4 +34,21 @@ public class OutlookMessageTests
 		Assert.Equal(data, File.ReadAllBytes(path));
 		File.Delete(path);
 	}
+
+	[Fact]
+	public void AttachmentIsReadFromTheStreamsPosition()
+	{
+		var message = new OutlookMessage();
+		using (var stream = new MemoryStream(new byte[] { 9, 9, 1, 2, 3 }))
+		{
+			stream.Position = 2;
+			message.AddAttachment("part.bin", stream);
+		}
+
+		var attachment = ((ArrayList)Field(message, "m_pAttachments"))[0];
+		string path = Path.GetTempFileName();
+		attachment.GetType().GetMethod("SaveData").Invoke(attachment, new object[] { path });
+		Assert.Equal(new byte[] { 1, 2, 3 }, File.ReadAllBytes(path));
+		File.Delete(path);
+	}
 }

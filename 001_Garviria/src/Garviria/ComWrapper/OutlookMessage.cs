@@ -82,8 +82,7 @@ namespace Garviria.ComWrapper
     }
 
     /// <summary>
-    /// Reads the whole stream into memory when constructed, from its current position, with one
-    /// Read call.
+    /// Reads the whole stream into memory when constructed, from its current position.
     /// </summary>
     internal class Attachment
     {
@@ -93,10 +92,19 @@ namespace Garviria.ComWrapper
         public Attachment(string name, Stream stream)
         {
             m_pName = name;
-            // The buffer is sized from the stream's full Length; streams past 2 GB do not fit.
-            m_pData = new byte[(int)stream.Length];
+            // The buffer is sized from the stream's remaining length; streams past 2 GB do not fit.
+            m_pData = new byte[(int)(stream.Length - stream.Position)];
 
-            stream.Read(m_pData, 0, (int)(stream.Length));
+            int offset = 0;
+            while (offset < m_pData.Length)
+            {
+                int read = stream.Read(m_pData, offset, m_pData.Length - offset);
+                if (read == 0)
+                {
+                    break;
+                }
+                offset += read;
+            }
         }
 
         public void SaveData(string filePath)
