@@ -657,9 +657,9 @@ internal partial class Module
             {
                 // The added one makes each multi-byte form cover only values the shorter forms
                 // cannot reach. For example, bytes 0x80 0x00 decode to ((0x00+1)&127) = 1 at shift
-                // 0, giving 1 rather than 0. The shift is masked to 31 and the term is an int
-                // before widening, so continuation bits beyond 32 do not reach num3.
-                num3 |= (ulong)(((b + 1 & 127) << (byte)(num2 & 31)));
+                // 0, giving 1 rather than 0. The term is widened to 64 bits before the shift, so
+                // continuation bits beyond 32 also reach num3.
+                num3 |= (ulong)(b + 1 & 127) << (int)num2;
                 pabyBuffer++;
                 num2 = num2 + 7u;
                 b = *pabyBuffer;
@@ -1128,12 +1128,12 @@ internal partial class Module
     [SpecialName]
     internal static unsafe CWxSharedBuffer* etu(CWxSharedBuffer* b, CWxSharedBuffer* r)
     {
-        // The source handle is read before the old buffer is released, so copying a buffer onto
-        // itself keeps the value.
+        // The source handle is read and referenced before the old buffer is released, so copying
+        // a buffer onto itself keeps the value alive.
         var num = *(int*)r;
+        eun(r);
         euo((CWxSharedBufferBase*)b);
         *(int*)b = num;
-        eun(b);
         return b;
     }
 
