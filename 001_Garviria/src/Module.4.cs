@@ -537,7 +537,7 @@ internal partial class Module {
         *(int*)indexData = pIndexData;
     }
     public static unsafe int GetIndexData(Odb.CQDISet* self, Stm.IFile** ppFile) {
-        int handle = *(int*)((nint)self + 4);
+        int handle = *(int*)((nint)self + 16);
         Stm.IFile* file = handle;
         ens(handle);
         *(int*)ppFile = file;
@@ -673,6 +673,7 @@ internal partial class Module {
     }
     [System.Runtime.CompilerServices.SpecialName]
     public static unsafe fy* ConstructFileHolder(fy* self, Stm.IFile* handle) {
+        *(int*)self = 0;
         ens(handle);
         ent((fz*)self);
         *(int*)self = handle;
