@@ -106,7 +106,7 @@ if (nCompare != 0) {
 return (nCompare);}
 // When the common prefix matches, the array with fewer elements sorts first; two equal lengths
 // compare as 0.
-return ((int)(cElements2 - cElements1));}
+return ((int)(cElements1 - cElements2));}
 public static unsafe void itl(tagVARIANT* pv)
 {
 *(short*)pv = 1 /* VT_NULL */;
@@ -152,15 +152,15 @@ if (vt == 18) {
 public static unsafe dq* eck(dq* b, _WXSTRW* str)
 {
 uint bstrOld;
-// The old value is released before the new pointer is stored, and the new one takes its own
-// reference; assigning a slot its own string would drop the count to zero before it is added back.
+// The new one takes its own reference before the old value is released and the new pointer is
+// stored, so assigning a slot its own string keeps the count above zero.
 bstrOld = (uint)(*(int*)(b));
+if (str != null) {
+itd((void*)str);}
 if (bstrOld != 0) {
 ite((void*)bstrOld);
 *((int*)(b)) = (int)(0);
 }*((int*)(b)) = (int)(str);
-if (str != null) {
-itd((void*)str);}
 return (b);}
 public static unsafe void its(tagVARIANT* pv, int zVal, ushort vt)
 {
@@ -544,14 +544,13 @@ public static unsafe void* @new(uint size, _WXMEMINFO* memInfo)
 // Allocates eight extra bytes for a header; the word at offset 4 holds a tag, and its low 12 bits
 // give the distance back to the real heap block when delete runs.
 _WXMEMINFO* pmi = (_WXMEMINFO*)(HeapAlloc(*(int*)((byte*)g_pWxLibProcessGlobals + 32), 0u, size + 8u));
+// The raw allocation result is tested before the header is written.
+if (pmi == null) {
+ThrowOutOfMemory(size, 0, 0u);
+}
 *((int*)(pmi)) = (int)(0);
 *(int*)((byte*)pmi + 4) = -1520828416;
 void* pv = (void*)((byte*)pmi + 8);
-// pmi is offset by eight before this test, so the null check looks at the shifted pointer and not
-// at the raw allocation result.
-if (pv == null) {
-ThrowOutOfMemory(size, 0, 0u);
-}
 return (pv);}
 public static unsafe void delete(void* p, _WXMEMINFO* memInfo)
 {
@@ -562,12 +561,12 @@ HeapFree(*(int*)((byte*)g_pWxLibProcessGlobals + 32), 0u, (void*)((nint)(pmi) - 
 public static unsafe void* ive(uint size, _WXMEMINFO* memInfo)
 {
 _WXMEMINFO* pmi = (_WXMEMINFO*)(HeapAlloc(*(int*)((byte*)g_pWxLibProcessGlobals + 32), 0u, size + 8u));
+if (pmi == null) {
+ThrowOutOfMemory(size, 0, 0u);
+}
 *((int*)(pmi)) = (int)(0);
 *(int*)((byte*)pmi + 4) = -1520828416;
 void* pv = (void*)((byte*)pmi + 8);
-if (pv == null) {
-ThrowOutOfMemory(size, 0, 0u);
-}
 return (pv);}
 public static unsafe void ivf(void* p, _WXMEMINFO* memInfo)
 {
