@@ -41,9 +41,8 @@ sealed internal class UndefinedFieldValueContainer
    [return: MarshalAs(UnmanagedType.U1)]
    public override bool Equals(object pObject)
    {
-      // Only exact instances of this type compare equal. A null argument throws here instead of
-      // returning false.
-      if (pObject.GetType() != typeof(UndefinedFieldValueContainer))
+      // Only exact instances of this type compare equal. A null argument returns false.
+      if (pObject == null || pObject.GetType() != typeof(UndefinedFieldValueContainer))
       {
          return false;
       }
