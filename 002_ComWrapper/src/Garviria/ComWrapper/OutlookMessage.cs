@@ -95,10 +95,15 @@ namespace Garviria.ComWrapper
 			m_pName = name;
 			// Requires a seekable stream whose Length fits in an int; reading starts at the
 			// stream's current position.
-			m_pData = new byte[(int)(stream.Length)];
+			m_pData = new byte[(int)(stream.Length - stream.Position)];
 			m_pData.Initialize();
-			// One Read call may return fewer bytes than asked; any bytes not filled stay zero.
-			stream.Read(m_pData, 0, (int)(stream.Length));
+			// One Read call may return fewer bytes than asked, so read until the buffer is full.
+			int offset = 0;
+			while(offset < m_pData.Length) {
+				int read = stream.Read(m_pData, offset, m_pData.Length - offset);
+				if(read <= 0) break;
+				offset += read;
+			}
 		}
 
 		public string Name
