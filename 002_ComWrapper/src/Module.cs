@@ -569,7 +569,7 @@ internal partial class Module {
 
         if (num2 != 0) {
             do {
-                num = num * 214013u + 2531011u ^ num << 5 ^ (uint)num2;
+                num = num * 214013u + 2531011u ^ num << 5 ^ (uint)*ptr;
                 ptr = (ushort*)((long)ptr + 2);
             }
             while (*ptr != 0);
