@@ -524,6 +524,7 @@ namespace Garviria.Mapi
         internal Message(IMessage* pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, [MarshalAs(UnmanagedType.U1)] bool bAttachedMessage)
             : base((IMAPIProp*)pIMessage, ulUnicodeFlag, ulStoreSupportMask)
         {
+            m_bAttachedMessage = bAttachedMessage;
         }
 
         private delegate int AttachmentNumberFromRecordKeyDelegate(byte[] __unnamed000);
