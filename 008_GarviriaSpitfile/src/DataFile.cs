@@ -141,8 +141,8 @@ namespace Garviria.Spitfile
 					using (FileStream recoveryFlag = new FileStream(destination + SwapOKExtension, FileMode.Create, FileAccess.Write, FileShare.None))
 					{
 						// Retries every 100 ms with no limit while the old file is in use or the
-						// move fails with IOException; other exceptions leave the loop and the
-						// .swap marker stays on disk.
+						// move fails with IOException other than a missing source; other exceptions
+						// leave the loop and the .swap marker stays on disk.
 						while(true)
 						{
 							try
@@ -158,6 +158,10 @@ namespace Garviria.Spitfile
 							try
 							{
 								File.Move(source, destination);
+							}
+							catch (FileNotFoundException)
+							{
+								throw;
 							}
 							catch (IOException)
 							{
@@ -357,8 +361,8 @@ namespace Garviria.Spitfile
 						try
 						{
 							string	deleteThis = (string)e.Value;
-							// A purge that fails without throwing still counts as removed here,
-							// since PurgeFileOrFolder's return value is ignored.
+							// A purge that fails raises IOException in _Remove, so the entry
+							// stays listed for the next pass.
 							_Remove(deleteThis);
 							removeThese.Add(deleteThis);
 						}
@@ -398,7 +402,10 @@ namespace Garviria.Spitfile
 			// Must run before any Remove call that queues an entry, since sOrphanedFileList stays
 			// null until then.
 			OrphanedFileListFolder = dataFolder;
-			sOrphanedFileList = OpenOrphanedFileList();
+			lock (sRemovalMonitor)
+			{
+				sOrphanedFileList = OpenOrphanedFileList();
+			}
 		}
 
 		private static void StartRemovalThread()
@@ -426,13 +433,19 @@ namespace Garviria.Spitfile
 		{
 			if (Directory.Exists(fileOrFolder))
 			{
-				PurgeFileOrFolder(fileOrFolder);
+				if (!PurgeFileOrFolder(fileOrFolder))
+				{
+					throw new IOException("Could not remove " + fileOrFolder);
+				}
 			}
 			else
 			{
 				if (File.Exists(fileOrFolder))
 				{
-					PurgeFileOrFolder(fileOrFolder);
+					if (!PurgeFileOrFolder(fileOrFolder))
+					{
+						throw new IOException("Could not remove " + fileOrFolder);
+					}
 				}
 			}
 		}

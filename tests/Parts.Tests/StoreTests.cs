@@ -97,6 +97,22 @@ public class StoreTests
 		Assert.False(File.Exists(Path.Combine(folder, "Plan.xml.new")));
 	}
 
+	[Fact]
+	public void AReplaceFromAMissingFileFailsInsteadOfWaiting()
+	{
+		string folder = Path.Combine(Isolation.Work, "replace-" + Guid.NewGuid().ToString("N"));
+		Directory.CreateDirectory(folder);
+		string destination = Path.Combine(folder, "Plan.xml");
+		File.WriteAllText(destination, "<Plan/>");
+		MethodInfo update = typeof(Database).Assembly.GetType("Garviria.Spitfile.DataFile", true)
+			.GetMethod("Update", new[] { typeof(string), typeof(string) });
+
+		var replace = System.Threading.Tasks.Task.Run(() => update.Invoke(null, new object[] { destination, destination + ".new" }));
+		Assert.Equal(0, System.Threading.Tasks.Task.WaitAny(new[] { replace }, 10000));
+		var error = Assert.Throws<TargetInvocationException>(() => replace.GetAwaiter().GetResult());
+		Assert.IsType<FileNotFoundException>(error.InnerException);
+	}
+
 	static ISyncItem Task(string text, string priority, DateTime due, string status = null, DateTime? completed = null)
 	{
 		ISyncItem task = new SyncItem();
