@@ -246,9 +246,9 @@ namespace Garviria.Spitfile
 				{
 					Trace.WriteLine(string.Format(CultureInfo.InvariantCulture, "Exception reading new database file {0}: {1}", args.NewFilename, ex));
 				}
-				// Add throws if the lower-cased name is already present, for example when the
-				// initial scan already loaded it.
-				fDatabaseItems.Add(args.NewFilename.ToLower(), data);
+				// The indexer assignment adds or replaces, for example when the initial scan
+				// already loaded it.
+				fDatabaseItems[args.NewFilename.ToLower()] = data;
 				if (TraceSwitch.TraceVerbose)
 					Trace.WriteLine(string.Format(CultureInfo.InvariantCulture, "Database {0}: file {1} added to items", Path.GetFileName(fDatabasePath), Path.GetFileName(args.NewFilename)));
 			}
