@@ -57,6 +57,7 @@ namespace Garviria.Spitfile
         {
             if (fListFile != null)
             {
+                Flush();
                 fListFile.Close();
                 fListFile = null;
             }
