@@ -848,9 +848,9 @@ namespace Infragistics.Win.UltraWinDock
 
 					bool visible = this.Visible;
 
-					// The new value is passed explicitly so that floating windows are shown or
-					// hidden to match it.
-					this.ResetFloatingWindowVisibility(value);
+					// The new value, combined with the manager's visibility, is passed explicitly
+					// so that floating windows are shown or hidden to match it.
+					this.ResetFloatingWindowVisibility(value && visible);
 
 					this.NotifyPropChange(PropertyIds.ShowFloatingWindows);
 				}
