@@ -109,8 +109,7 @@ namespace Garviria.Ink
 		}
 
 		/// <summary>
-		/// Takes Element, so searching for an Alternate goes through the object overload and a cast
-		/// to Element.
+		/// Takes Element, so searching for an Alternate goes through the object overload.
 		/// </summary>
 		public bool Contains(Element element)
 		{
@@ -120,7 +119,8 @@ namespace Garviria.Ink
 
 		bool IList.Contains(object item)
 		{
-			return this.Contains((Element)item);
+			lock (fRoot)
+				return fList.Contains(item);
 		}
 
 		public int IndexOf(Element element)
@@ -131,7 +131,8 @@ namespace Garviria.Ink
 
 		int IList.IndexOf(object item)
 		{
-			return this.IndexOf((Element)item);
+			lock (fRoot)
+				return fList.IndexOf(item);
 		}
 
 		public int Add(Alternate alternate)
