@@ -20,6 +20,7 @@ namespace Ink.Tests
         [InlineData(@"{\rtf1\ansi{\fonttbl{\f0 Arial;}}{\colortbl;\red255\green0\blue0;}\f0 A{\b bold}B\par}", "AboldB\r\n")]
         [InlineData(@"{\rtf1\ansi caf\'e9\par}", "caf\u00e9\r\n")]
         [InlineData(@"{\rtf1\ansi\uc1 caf\u233?\par}", "caf\u00e9\r\n")]
+        [InlineData(@"{\rtf1\ansi{\fonttbl{\f0\fcharset204 Arial;}}\f0 \'cf\'f0\'e8\'e2\'e5\'f2\par}", "\u041f\u0440\u0438\u0432\u0435\u0442\r\n")]
         [InlineData(@"{\rtf1\ansi{\*\generator Foo;}x\par}", "x\r\n")]
         [InlineData(@"{\rtf1\ansi a\{b\}c\\d\par}", "a{b}c\\d\r\n")]
         public void RtfImportReadsTheText(string rtf, string text)

@@ -248,8 +248,8 @@ namespace Garviria.Ink.Converters
 										}
 									}
 
-									string next =
-										String.Format(CultureInfo.CurrentCulture, "{0}.", num);
+									string next = attributes.ListFormat == ListFormat.Numbered ?
+										String.Format(CultureInfo.CurrentCulture, "{0}.", num) : "\u2022";
 
 									richTextBox.AppendText(next + " ");
 								}
@@ -912,14 +912,14 @@ namespace Garviria.Ink.Converters
 					case 162: codepage = 1254; break; // TURKISH_CHARSET
 					case 163: codepage = 1258; break; // VIETNAMESE_CHARSET
 					case 177: codepage = 1255; break; // HEBREW_CHARSET
-					case 178: codepage = 864; break; // ARABIC_CHARSET
+					case 178: codepage = 1256; break; // ARABIC_CHARSET
 					case 179: codepage = 864; break; // ARABIC_TRADITIONAL_CHARSET
 					case 180: codepage = 864; break; // ARABIC_USER_CHARSET
 					case 181: codepage = 1255; break; // HEBREW_USER_CHARSET
 					case 186: codepage = 1257; break; // BALTIC_CHARSET
-					case 204: codepage = 866; break; // RUSSIAN_CHARSET
+					case 204: codepage = 1251; break; // RUSSIAN_CHARSET
 					case 222: codepage = 874; break; // THAI_CHARSET
-					case 238: codepage = 852; break; // EASTERN_EUROPE_CHARSET
+					case 238: codepage = 1250; break; // EASTERN_EUROPE_CHARSET
 					case 254: codepage = 437; break; // OEM_CHARSET
 					case 255: break;
 				}
