@@ -51,6 +51,7 @@ namespace Garviria.Ink.Dialogs
 			InitializeComponent();
 			Elements exportElements = GetElementsFromStrokes(elements, strokes);
 			BuildStringFromElements(exportElements.ToArray());
+			fLastText = fText.Text;
 			Trim(fText);
 			fText.Focus();
 			fLastText = fText.Text;
@@ -66,6 +67,7 @@ namespace Garviria.Ink.Dialogs
 			InitializeComponent();
 			fScribble = scribble;
 			BuildStringFromSelection(selection);
+			fLastText = fText.Text;
 			Trim(fText);
 			fText.Focus();
 			fLastText = fText.Text;
@@ -709,7 +711,7 @@ namespace Garviria.Ink.Dialogs
 
 		private void Text_TextChanged(object sender, System.EventArgs e)
 		{
-			// fLastText is set only at the end of each constructor, so appends made while building
+			// fLastText is set only after the text is built, so appends made while building
 			// the text never shift the map; from then on, every edit shifts it.
 			if(fIgnoreTextChange || fLastText == null)
 				return;
@@ -724,9 +726,9 @@ namespace Garviria.Ink.Dialogs
 			}
 			foreach(Mapping map in fMap) 
 			{
-				// A start beyond the shortened text marks the word as gone (-1); the selection and
+				// A start inside the deleted text marks the word as gone (-1); the selection and
 				// alternate searches skip such entries.
-				if(map.StartIndex >= fText.TextLength) 
+				if(map.StartIndex >= index && map.StartIndex < index - diff) 
 				{
 					map.StartIndex = map.EndIndex = -1;
 					continue;
