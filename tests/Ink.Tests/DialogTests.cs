@@ -41,6 +41,18 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void FormatFontTakesATypedSizeThatIsNotInTheList()
+        {
+            using (FormatFont dialog = new FormatFont())
+            {
+                dialog.Show();
+                Application.DoEvents();
+                dialog.Controls.Find("fFontSize", true)[0].Text = "13";
+                Assert.Equal(13f, dialog.FontSize);
+            }
+        }
+
+        [Fact]
         public void FindDialogSelectsTheWordItFinds()
         {
             using (Editor editor = new Editor())

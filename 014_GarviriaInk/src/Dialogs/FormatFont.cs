@@ -875,9 +875,13 @@ private void InitializeComponent() {
 				fFontSizes.ClearSelected();
 				// The FontSize bit is set only if the typed text parses as a number.
 				try {
-					Single.Parse(fFontSize.Text, System.Globalization.CultureInfo.CurrentCulture);
+					float size = Single.Parse(fFontSize.Text, System.Globalization.CultureInfo.CurrentCulture);
+					fFont = new Font(fFont.FontFamily, size, Format.GetSafeFontStyle(fFont.FontFamily, fFontStyle));
 					fMask |= FormatFlags.FontSize;
+					fSample.Invalidate();
 				} catch (FormatException) {
+					fMask &= ~FormatFlags.FontSize;
+				} catch (ArgumentException) {
 					fMask &= ~FormatFlags.FontSize;
 				}
 			}
@@ -974,6 +978,7 @@ private void InitializeComponent() {
 			if (!fSuperscript.Checked || fSuperscript.CheckState == CheckState.Indeterminate) {
 				if (fSuperscript.CheckState == CheckState.Indeterminate) {
 					fSuperscript.CheckState = CheckState.Checked;
+					fMask |= FormatFlags.Baseline;
 				}
 				fBaseline = Baseline.Superscript;
 			} else {
@@ -987,6 +992,7 @@ private void InitializeComponent() {
 			if (!fSubscript.Checked || fSubscript.CheckState == CheckState.Indeterminate) {
 				if (fSubscript.CheckState == CheckState.Indeterminate) {
 					fSubscript.CheckState = CheckState.Checked;
+					fMask |= FormatFlags.Baseline;
 				}
 				fBaseline = Baseline.Subscript;
 			} else {
