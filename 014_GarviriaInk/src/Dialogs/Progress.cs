@@ -26,23 +26,35 @@ namespace Garviria.Ink.Dialogs
 
 			// The operation runs on a pool thread so the modal ShowDialog below can keep pumping
 			// messages and repaint the bar.
-			ThreadPool.QueueUserWorkItem(new WaitCallback(OperationThread));
+			Load += new EventHandler(StartOperation);
 
 			// This blocks the caller until the worker thread closes the dialog.
 			ShowDialog(owner);
+			Load -= new EventHandler(StartOperation);
+		}
+
+		private void StartOperation(object sender, EventArgs e)
+		{
+			ThreadPool.QueueUserWorkItem(new WaitCallback(OperationThread));
 		}
 
 		private void OperationThread(object o)
 		{
 			fCallback(fArgs);
-			// Close is called from the worker thread, not the UI thread that owns the form.
-			Close();
+			// Close is marshalled to the UI thread that owns the form.
+			BeginInvoke(new MethodInvoker(Close));
 		}
 
 		public int Complete
 		{
 			get{return fProgressBar.Value;}
-			set{fProgressBar.Value = value;}
+			set
+			{
+				if(fProgressBar.InvokeRequired)
+					fProgressBar.Invoke(new ProgressCallback(Callback), new object[]{value});
+				else
+					fProgressBar.Value = value;
+			}
 		}
 
 		public delegate void OperationDelegate(object[] args);
