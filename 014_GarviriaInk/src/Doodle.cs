@@ -3295,11 +3295,14 @@ namespace Garviria.Ink
 			// XOR-erased first, then the new one is drawn.
 			if (!fLastTrackingRectangle.Equals(fTrackingRectangle))
 			{
-				if (!fLastTrackingRectangle.IsEmpty)
+				using (Graphics graphics = CreateGraphics())
 				{
-					DrawTrackingRectangle(CreateGraphics(), fLastTrackingRectangle);
+					if (!fLastTrackingRectangle.IsEmpty)
+					{
+						DrawTrackingRectangle(graphics, fLastTrackingRectangle);
+					}
+					DrawTrackingRectangle(graphics, fTrackingRectangle);
 				}
-				DrawTrackingRectangle(CreateGraphics(), fTrackingRectangle);
 			}
 			fTrackingRectangleTimer.Start();
 		}
@@ -3937,6 +3940,7 @@ namespace Garviria.Ink
 							break;
 						}
 					}
+					graphics.Dispose();
 				}
 
 				UpdateCursor(x, y);
