@@ -143,18 +143,20 @@ namespace Garviria.Ink
 					rectangle.Width = FLAG_SIZE;
 					rectangle.X -= FLAG_OFFSET;
 
-					foreach (Flag flag in fFlags)
+					for (int index = fFlags.Count - 1; index >= 0; index--)
 					{
+						Flag flag = fFlags[index];
+
 						if (flag.IconIndex != 80)
 						{
-							// In list order the first icon flag sits next to the box, which is the
-							// opposite of the drawing order in DrawFlags.
+							// Walked from last to first like DrawFlags, so the last icon flag sits
+							// next to the box, matching the drawing order.
 							rectangle.X -= FLAG_SIZE;
-							list.Add(rectangle);
+							list.Insert(0, rectangle);
 						}
 						else
 						{
-							list.Add(Rectangle.Empty);
+							list.Insert(0, Rectangle.Empty);
 						}
 					}
 				}
