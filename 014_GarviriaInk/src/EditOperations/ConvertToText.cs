@@ -239,16 +239,15 @@ namespace Garviria.Ink.EditOperations
 							automaticBoundingBox = automaticBoundingBox.IsEmpty ? element.BoundingBox : Rectangle.Union(automaticBoundingBox, element.BoundingBox);
 							automaticStrokes.Add(element.GetStrokes());
 						}
-						// This block runs after every element of the group, not only after the
-						// last one.
-						if (automaticText != null)
-						{
-							automaticText.SetFlags(automatic.GetFlags());
-							EditElements addElements = new EditElements(fScribble);
-							addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, automaticText);
-							fBatch.PushBack(addElements);
-							selectionElements.Add(new ElementSelectionElement(automaticText));							
-						}
+					}
+					// This block runs once, after the last element of the group.
+					if (automaticText != null)
+					{
+						automaticText.SetFlags(automatic.GetFlags());
+						EditElements addElements = new EditElements(fScribble);
+						addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, automaticText);
+						fBatch.PushBack(addElements);
+						selectionElements.Add(new ElementSelectionElement(automaticText));							
 					}
 					// The list is changed only just before the break, so the enumerator is never
 					// advanced after the change.
@@ -330,6 +329,8 @@ namespace Garviria.Ink.EditOperations
 				elementSelections.Add(new ElementSelectionElement(text));
 			}
 			text = null;
+			firstLine = true;
+			firstWord = true;
 		}
 
 		private void AddInkLine(ArrayList elementSelections, Page page, InkLineElement line, ref TextElement text, ref bool firstLine, ref bool firstWord)
