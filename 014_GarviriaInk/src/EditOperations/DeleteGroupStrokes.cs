@@ -90,8 +90,8 @@ namespace Garviria.Ink.EditOperations
 			if(fNewStrokeData != null)
 			{
 				Strokes pasted = fPage.Ink.ClipboardPaste(fNewDataPoint,fNewStrokeData);
-			    // The pasted split strokes are remapped with fOldIds, not fNewIds.
-			    fPage.InkIds.Remap(pasted,fOldIds);
+			    // The pasted split strokes are remapped with fNewIds, so the new group's ink elements resolve.
+			    fPage.InkIds.Remap(pasted,fNewIds);
 			}
 
 			fPage.UpdateSize();
