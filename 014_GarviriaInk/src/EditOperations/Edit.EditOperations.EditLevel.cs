@@ -58,6 +58,8 @@ namespace Garviria.Ink.EditOperations
 				fLength = 0;		// Will be extended below.
 			}
 			
+			if ( fText == null )
+				return selection;
 			// Extend selection through subordinate paragraphs
 			int i = fText.GetCursorParagraph( Math.Min( fCursor+fLength, fText.Length ) ).Index;
 			// Following paragraphs with a deeper level are included. For example, levels 1,2,2,1
@@ -72,6 +74,8 @@ namespace Garviria.Ink.EditOperations
 		
 		private Selection Apply( int delta )
 		{
+			if ( fText == null )
+				return fSelection;
 		    fScribble.InternalInvalidate( fPage, fText.BoundingBoxWithAdornments );
 			fText.ShiftLevel( fCursor, fLength, delta );
 			fScribble.InternalInvalidate( fPage, fText.BoundingBoxWithAdornments );
