@@ -52,7 +52,7 @@ namespace Garviria.Ink.EditOperations
 			this.fDelta = delta;
 			// An element selection uses the span between its cursor and its first anchor; an empty
 			// selection uses the cursor alone with zero length. If neither case applies fText
-			// stays null and the next step throws.
+			// stays null and nothing is done.
 			if (fSelection is ElementSelection)
 			{
 				ElementSelection elementSelection = fSelection as ElementSelection;
@@ -71,6 +71,10 @@ namespace Garviria.Ink.EditOperations
 				fCursor = fSelection.Cursor;
 				fLength = 0;
 			}
+			if (fText == null)
+			{
+				return fSelection;
+			}
 			// The range is widened to take in every following paragraph with a deeper column, so
 			// child paragraphs shift along with their parent.
 			int index = fText.GetCursorParagraph(Math.Min(fCursor + fLength, fText.Length)).Index;
@@ -88,6 +92,10 @@ namespace Garviria.Ink.EditOperations
 
 		private Selection Apply(int delta)
 		{
+			if (fText == null)
+			{
+				return fSelection;
+			}
 			// The old bounds are invalidated before the shift and the new bounds after it, so both
 			// the old and the new area get repainted.
 			fScribble.InternalInvalidate(fPage, fText.BoundingBoxWithAdornments);
