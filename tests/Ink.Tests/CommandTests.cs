@@ -260,6 +260,23 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void RedoOfAPasteOfSnappedInkPutsItWherePasted()
+        {
+            // The paste lands at the caret, near enough to the rectangle's left edge to snap to it.
+            AddRectangle(1200);
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new CopyCommand());
+            editor.Scribble.SelectNone();
+            Execute(new PasteCommand());
+            Rectangle pasted = editor.Scribble.Ink.Strokes[1].GetBoundingBox();
+            Execute(new UndoCommand());
+            Assert.Equal(1, editor.Scribble.Ink.Strokes.Count);
+            Execute(new RedoCommand());
+            Assert.Equal(pasted, editor.Scribble.Ink.Strokes[1].GetBoundingBox());
+        }
+
+        [Fact]
         public void InsertPicturePutsTheChosenFileOnThePage()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");

@@ -1031,6 +1031,7 @@ namespace Garviria.Ink.EditOperations
 			foreach (PageInfo pInfo in fPages)
 			{
 				pInfo.Page.UpdateSize();
+				pInfo.SaveStrokes(pInfo.GetStrokes());
 			}
 
 			//-------------------------------------------------------
@@ -3052,8 +3053,11 @@ namespace Garviria.Ink.EditOperations
 													switch (szUnit)
 													{
 														case "em":
-														case "pt":
 														case "ex":
+															tvalue = tvalue.Substring(0, tvalue.Length - 2);
+															size = size * Single.Parse(tvalue, CultureInfo.InvariantCulture) * (szUnit == "ex" ? 0.5f : 1f);
+															break;
+														case "pt":
 															tvalue = tvalue.Substring(0, tvalue.Length - 2);
 															size = Single.Parse(tvalue, CultureInfo.InvariantCulture);
 															break;
