@@ -432,7 +432,7 @@ namespace Garviria.Ink.EditOperations {
 
 				Strokes strokes = page.GetStrokes();
 
-				Strokes newStrokes = strokes.Ink.CreateStrokes();
+				Strokes newStrokes = page.Page.Ink.CreateStrokes();
 
 				if(strokes != null && strokes.Count > 0)
 				{
