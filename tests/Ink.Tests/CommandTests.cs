@@ -260,6 +260,23 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ItalicSlantsTheSelectedInkSideways()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Rectangle before = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            // As the toolbar's italic button does it.
+            FormatCommand italic = new FormatCommand();
+            Assert.True(target.GetCommandStatus(italic));
+            italic.State.Italic = true;
+            italic.State.Mask = FormatFlags.Italic;
+            target.ExecuteCommand(italic);
+            Rectangle after = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            Assert.InRange(after.Height, before.Height - 2, before.Height + 2);
+            Assert.NotInRange(after.Width, before.Width - 2, before.Width + 2);
+        }
+
+        [Fact]
         public void RedoOfAPasteOfSnappedInkPutsItWherePasted()
         {
             // The paste lands at the caret, near enough to the rectangle's left edge to snap to it.

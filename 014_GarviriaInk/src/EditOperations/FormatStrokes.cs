@@ -200,7 +200,7 @@ namespace Garviria.Ink.EditOperations
 					float y = boundingBox.Bottom;
 
 					stroke.Move(-x, -y);
-					stroke.Shear(0, shearX);
+					stroke.Shear(shearX, 0);
 					stroke.Move( x, y);
 				}
 
