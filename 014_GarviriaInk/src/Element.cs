@@ -183,22 +183,22 @@ namespace Garviria.Ink
 				return 1;
 			}
 
-			if (element.BoundingBox.Top < BoundingBox.Bottom)
+			if (BoundingBox.Top < element.BoundingBox.Top)
 			{
 				return -1;
 			}
 
-			if (BoundingBox.Top < element.BoundingBox.Bottom)
+			if (element.BoundingBox.Top < BoundingBox.Top)
 			{
 				return 1;
 			}
 
-			if (element.BoundingBox.Left < BoundingBox.Right)
+			if (BoundingBox.Left < element.BoundingBox.Left)
 			{
 				return -1;
 			}
 
-			if (BoundingBox.Left < element.BoundingBox.Right)
+			if (element.BoundingBox.Left < BoundingBox.Left)
 			{
 				return 1;
 			}
