@@ -510,7 +510,11 @@ namespace Garviria.Common
 		public static object RawDeserialize(Stream stream, Type anytype)
 		{
 			byte[] buf = new byte[Marshal.SizeOf(anytype)];
-			stream.Read(buf, 0, buf.Length);
+			int read = 0, n;
+			while (read < buf.Length && (n = stream.Read(buf, read, buf.Length - read)) > 0)
+				read += n;
+			if (read < buf.Length)
+				return null;
 			return RawDeserialize(buf, anytype);
 		}
 		#endregion
@@ -705,16 +709,17 @@ namespace Garviria.Ink
 		/// <summary>
 		/// Re-keys each StrokeId after the ink is reloaded, pairing strokes[i] with strokeIds[i] by
 		/// position, so strokes must hold at least strokeIds.Count items in the same order.
-		/// Removing the old key first lets an unchanged id be added back, but a new id already
-		/// mapped to another StrokeId makes Hashtable.Add throw.
+		/// All old keys are removed before any new one is set, so renumbered ids do not clash.
 		/// </summary>
 		internal void Remap(Strokes strokes, StrokeIds strokeIds)
 		{
 			lock (this)
 			{
 				for (int i=0; i<strokeIds.Count; i++)
-				{
 					fMap.Remove(strokeIds[i].Id);
+
+				for (int i=0; i<strokeIds.Count; i++)
+				{
 					
 					//  Use the new ID to stroke id association
 					int id = strokes[i].Id;
@@ -723,7 +728,7 @@ namespace Garviria.Ink
 					// list holding it follows the reload.
 					strokeIds[i].Update(id);
 				
-					fMap.Add(id, strokeIds[i]);
+					fMap[id] = strokeIds[i];
 				}
 			}
 		}
@@ -763,7 +768,11 @@ namespace Garviria.Ink
 				foreach (Stroke stroke in strokes)
 					fIds.Add(fInkIds.GetStrokeId(stroke));
 			
-			fStrokes = strokes;
+			if (strokes != null)
+			{
+				fStrokes = strokes.Ink.CreateStrokes();
+				fStrokes.Add(strokes);
+			}
 		}
 		
 		public StrokeId this[int index]
@@ -1116,8 +1125,8 @@ namespace Garviria.Ink
 		public Strokes GetStrokes()
 		{
 			// The cache is rebuilt when it is null or holds any deleted stroke. If CreateStrokes
-			// rejects the ids, for example because one is no longer in the ink, an empty
-			// collection is used instead.
+			// rejects the ids, for example because one is no longer in the ink, only the ids
+			// still in the ink are kept.
 			lock (this)
 			{
 				bool valid = (fStrokes != null);
@@ -1145,6 +1154,15 @@ namespace Garviria.Ink
 					} catch (Exception)
 					{
 						fStrokes = fInkIds.Ink.CreateStrokes();
+						foreach (int newId in newIds)
+						{
+							try
+							{
+								fStrokes.Add(fInkIds.Ink.CreateStrokes(new int[] { newId }));
+							} catch (Exception)
+							{
+							}
+						}
 					}
 				}
 				
