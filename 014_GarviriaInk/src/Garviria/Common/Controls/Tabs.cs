@@ -425,11 +425,9 @@ namespace Garviria.Common.Controls
 			{
 				fMaxLabelLength = value;
 				// Every label is measured again, because truncation changes each tab's length.
-				// SetTabLabel with a visible index of false is reached through the public overload
-				// here. That overload treats i as a visible index, so when some tabs are inactive
-				// this loop touches different tabs than i suggests.
+				// The loop walks internal indexes, so SetTabLabel is told that i is internal.
 				for (int i = 0; i < fTabs.Count; i++)
-					SetTabLabel(i, ((TabInformation)fTabs[i]).Label);
+					SetTabLabel(i, ((TabInformation)fTabs[i]).Label, false);
 				UpdateTabPaths();
 			}
 		}
@@ -1242,44 +1240,45 @@ namespace Garviria.Common.Controls
 			Point point = new Point(x, y);
 			// This Graphics object is passed to IsVisible so the path test uses the control's
 			// device context.
-			Graphics graphics = CreateGraphics();
-
-			// check if it is the currently selected tab first
-			// this is an optimization so we don't run through the list of tabs
-			if (Selection.LastSelection != -1) 
+			using (Graphics graphics = CreateGraphics())
 			{
-				int index = GetIndexFromVisible(Selection.LastSelection);
-				// The index != -1 check comes last, but the range test already rejects -1 whenever
-				// fFirstVisible is at least 0.
-				if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+				// check if it is the currently selected tab first
+				// this is an optimization so we don't run through the list of tabs
+				if (Selection.LastSelection != -1) 
 				{
-					GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path);
-					if (tabPath.IsVisible(point, graphics))
-						return Selection.LastSelection;
+					int index = GetIndexFromVisible(Selection.LastSelection);
+					// The index != -1 check comes last, but the range test already rejects -1 whenever
+					// fFirstVisible is at least 0.
+					if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+					{
+						using (GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path))
+							if (tabPath.IsVisible(point, graphics))
+								return Selection.LastSelection;
+					}
 				}
-			}
 
-			// then check remainder from currently selected tab + 1 below and then above
-			for (int i = Selection.LastSelection + 1; i < Count; i++)
-			{
-				int index = GetIndexFromVisible(i);
-				if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+				// then check remainder from currently selected tab + 1 below and then above
+				for (int i = Selection.LastSelection + 1; i < Count; i++)
 				{
-					GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path);
-					if (tabPath.IsVisible(point, graphics))
-						return i;
+					int index = GetIndexFromVisible(i);
+					if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+					{
+						using (GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path))
+							if (tabPath.IsVisible(point, graphics))
+								return i;
+					}
 				}
-			}
 
-			// now check below the last item first going backwards
-			for (int i = (Selection.LastSelection - 1); i >= 0; i--)
-			{
-				int index = GetIndexFromVisible(i);
-				if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+				// now check below the last item first going backwards
+				for (int i = (Selection.LastSelection - 1); i >= 0; i--)
 				{
-					GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path);
-					if (tabPath.IsVisible(point, graphics))
-						return i;
+					int index = GetIndexFromVisible(i);
+					if ((fFirstVisible <= index) && (fLastVisible >= index) && (index != -1))
+					{
+						using (GraphicsPath tabPath = OffsetPath(((TabInformation)fTabs[index]).Path))
+							if (tabPath.IsVisible(point, graphics))
+								return i;
+					}
 				}
 			}
 
@@ -1708,6 +1707,7 @@ namespace Garviria.Common.Controls
 		/// </summary>
 		protected override void OnSizeChanged(EventArgs e)
 		{
+			base.OnSizeChanged(e);
 			// Resizes are debounced. Layout runs 250 ms after the last size change, so a resize
 			// drag does not recompute the layout on every step.
 			fSizeTimer.Stop();
@@ -2676,10 +2676,9 @@ namespace Garviria.Common.Controls
 		/// </summary>
 		private void ContextMenu_Popup(object sender, EventArgs e)
 		{
-			// fMouseDownTab is a visible index, but SetSelection(..., false) treats it as
-			// internal. The two differ only when inactive tabs are hidden.
+			// fMouseDownTab is a visible index, so it is passed to SetSelection as one.
 			if (fMouseDownTab != -1 && !Selection.Contains(fMouseDownTab) && fSelectOnContextMenu)
-				SetSelection(fMouseDownTab, false);
+				SetSelection(fMouseDownTab, true);
 		}
 
 		/// <summary>
@@ -2923,7 +2922,7 @@ namespace Garviria.Common.Controls
 				
 				// if we aren't showing any tabs, go ahead and try to move the index
 				if (Count > 0 && fFirstVisible == -1)
-					fFirstVisible = GetVisibleIndex(0);
+					fFirstVisible = GetIndexFromVisible(0);
 
 				// calc where we could stop
 				int calcWidth = GetVisibleLength(out fLastVisible, fFirstVisible, length, true);
