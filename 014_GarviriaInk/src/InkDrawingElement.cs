@@ -166,6 +166,10 @@ namespace Garviria.Ink
 								// element when it has no children.
 								xml.Read();
 								break;
+
+							default:
+								xml.Skip();
+								break;
 						}
 					}
 					else

@@ -1,5 +1,8 @@
 using System;
 using System.Drawing;
+using System.IO;
+using System.Text;
+using System.Threading;
 using System.Windows.Forms;
 using Garviria.Ink;
 using Garviria.Ink.Note;
@@ -31,6 +34,21 @@ namespace Ink.Tests
                 box.Note.ExecuteCommand(new UndoCommand());
                 Assert.Equal(1, box.Note.Ink.Strokes.Count);
             }
+        }
+
+        [Fact]
+        public void ANoteWhoseDrawingHoldsAnUnknownChildLoads()
+        {
+            string xml = "<document><page width=\"2000\" height=\"1000\"><elements>"
+                + "<inkDrawing x=\"100\" y=\"100\" width=\"500\" height=\"300\"><shading kind=\"none\" /></inkDrawing>"
+                + "</elements></page></document>";
+            Document document = new Document();
+            Thread load = new Thread(delegate() { document.Load(new MemoryStream(Encoding.UTF8.GetBytes(xml))); });
+            load.IsBackground = true;
+            load.Start();
+
+            Assert.True(load.Join(10000), "the load ends");
+            Assert.IsType<InkDrawingElement>(Assert.Single(document.Elements.ToArray()));
         }
     }
 }
