@@ -180,9 +180,9 @@ namespace Garviria.Ink {
 						stroker.ClipboardPaste(new System.Drawing.Point(0, box.Y - line.BeginPoint.Y), dataObject);
 						stroker.Strokes.Scale((float) 500 / box.Height, (float) 500 / box.Height);
 						inkText.Append(InkOpen);
-						// The recognized text is appended without escaping, so a recognized
-						// special character becomes part of the encoding itself.
-						inkText.Append(alternates[0].ToString());
+						// The recognized text is escaped, so a recognized special character
+						// stays literal text.
+						inkText.Append(Escape(alternates[0].ToString()));
 						inkText.Append(InkSeparator);
 						byte[] ink = stroker.Save(PersistenceFormat.Base64InkSerializedFormat);
 						inkText.Append(Encoding.UTF8.GetString(ink, 7, ink.Length - 8));
@@ -527,6 +527,8 @@ namespace Garviria.Ink {
 						buffer.Append(Escape(text.Substring(pos, start - pos)));
 						state = State.Text;
 						pos = start;
+					} else {
+						++start;
 					}
 				} else {
 					int column = 0;
