@@ -1667,6 +1667,10 @@ namespace Garviria.Ink
 
             // Blocks the UI thread until the latest recognition arrives. The recognition event
             // sets fRecoFinished.
+            if ( fRecoTimer.Enabled )
+            {
+                RecoTimer_Tick( fRecoTimer, EventArgs.Empty );
+            }
             while ( fRecoStarted > fRecoFinished )
             {
                 Thread.Sleep( 50 );
@@ -1951,7 +1955,7 @@ namespace Garviria.Ink
                             PointF cursorPos;
                             cursorPos = fFormatter.GetIndexPoint( dc, fLines, new Rectangle( 10,
                                 (int)Math.Round( fPadHeight ), int.MaxValue, int.MaxValue ), fScale, 3,
-                                fAscent, fPadHeight, fDescent, StringAlignment.Near, n );
+                                fAscent, fDescent, fPadHeight, StringAlignment.Near, n );
                             Point pixel;
                             pixel = fDoodle.PixelToInkSpace( new Point( (int)cursorPos.X, (int)cursorPos.Y ) );
                             pixel = new Point( pixel.X + word.BoundingBox.X, pixel.Y + word.BoundingBox.Y );
