@@ -101,9 +101,14 @@ namespace Garviria.Ink
         /// </summary>
         public void ReleaseCachedData()
         {
+            fMutex.WaitOne();
             fPoints.Clear();
             // (0,0) is the start-of-stroke marker that AddPacketData tests for.
             fLastPoint = new Point(0, 0);
+            fLineMutex.WaitOne();
+            fLastDrawnLineIndex = 0;
+            fLineMutex.ReleaseMutex();
+            fMutex.ReleaseMutex();
         }
 
         /// <summary>
@@ -123,7 +128,7 @@ namespace Garviria.Ink
                 fLineMutex.WaitOne();
                 // The closing line is drawn only when none is recorded, because drawing it a
                 // second time would XOR it away.
-                if (fLastDrawnLineIndex == 0 && fPoints.Count > 0)
+                if (fLastDrawnLineIndex == 0 && fPoints.Count > 0 && fDrawLine)
                 {
                     DrawLassoLine(g, (Point)fPoints[fPoints.Count - 1], (Point)fPoints[0]);
                     fLastDrawnLineIndex = fPoints.Count - 1;
