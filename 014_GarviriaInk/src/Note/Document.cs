@@ -910,7 +910,10 @@ namespace Garviria.Ink.Note {
 					#endregion
 
 					#region Apply recognition to current...
-					this.UpdateRecognition(elements);
+					lock(this) {
+						// Results for a document that has since been replaced or loaded are dropped.
+						if(analysis == this.fAnalysis) this.UpdateRecognition(elements);
+					}
 					if(this.RecognitionChanged != null) this.RecognitionChanged(this, new EventArgs());
 					#endregion
 
@@ -926,6 +929,11 @@ namespace Garviria.Ink.Note {
 					#endregion
 				}
 				catch(Exception) {
+					// The failed pass is abandoned so the thread can still go idle and exit.
+					dividing = false;
+					recognizing = false;
+					resume = false;
+					jobs.Clear();
 				}
 			}
 		}
