@@ -405,7 +405,38 @@ namespace Garviria.Ink.Note
 		public WritingInstruments WritingInstruments
 		{
 			get { return fWritingInstruments; }
-			set { fWritingInstruments = value; }
+			set
+			{
+				fWritingInstruments = value;
+
+				// Re-tags the menu items with the new instrument objects and moves the menu and
+				// stylus selections onto the matching new objects.
+				for (Action pen = Action.Pen1; pen <= Action.Pen5; pen++)
+				{
+					CommandBarButtonBase c = fCommands[(int)pen] as CommandBarButtonBase;
+					if (c != null)
+					{
+						object old = c.Tag;
+						c.Tag = fWritingInstruments.Pens[(int)pen - (int)Action.Pen1];
+						if (fCommands[(int)Action.Pen].Tag == old) fCommands[(int)Action.Pen].Tag = c.Tag;
+						if (fStylusState.StylusMode == old) fStylusState.StylusMode = c.Tag as StylusMode;
+					}
+				}
+
+				for (Action highlighter = Action.Highlighter1; highlighter <= Action.Highlighter5; highlighter++)
+				{
+					CommandBarButtonBase c = fCommands[(int)highlighter] as CommandBarButtonBase;
+					if (c != null)
+					{
+						object old = c.Tag;
+						c.Tag = fWritingInstruments.Highlighters[(int)highlighter - (int)Action.Highlighter1];
+						if (fCommands[(int)Action.Highlighter].Tag == old) fCommands[(int)Action.Highlighter].Tag = c.Tag;
+						if (fStylusState.StylusMode == old) fStylusState.StylusMode = c.Tag as StylusMode;
+					}
+				}
+
+				RefreshPenMenu();
+			}
 		}
 
 		[Browsable(false)]
