@@ -191,9 +191,9 @@ namespace Garviria.Ink
 				{
 					xml.MoveToElement();
 
-					System.Reflection.Assembly a = System.Reflection.Assembly.LoadWithPartialName(assembly);
-					Type type = a.GetType(objClass);
-					if (type == null)
+					System.Reflection.Assembly a = FindLoadedAssembly(assembly);
+					Type type = a == null ? null : a.GetType(objClass);
+					if (type == null || !typeof(DrawElement).IsAssignableFrom(type))
 					{
 						reason = "Could not find class " + objClass + " in assembly " + assembly + ".";
 					}
@@ -274,6 +274,17 @@ namespace Garviria.Ink
 			element.Bytes = bytes;
 
 			return element;
+		}
+
+		private static System.Reflection.Assembly FindLoadedAssembly(string name)
+		{
+			foreach (System.Reflection.Assembly loaded in AppDomain.CurrentDomain.GetAssemblies())
+			{
+				if (string.Compare(loaded.GetName().Name, name, true, System.Globalization.CultureInfo.InvariantCulture) == 0
+					|| string.Compare(loaded.FullName, name, true, System.Globalization.CultureInfo.InvariantCulture) == 0)
+					return loaded;
+			}
+			return null;
 		}
 
 		public override object Clone()
