@@ -52,9 +52,10 @@ namespace Garviria.Ink
 		protected PixelMap(int logPixels, System.Drawing.Graphics graphics, float scale)
 		{
             _UnitsFromGraphic(out fPixels, out fScale, graphics, logPixels);
-            // The passed scale replaces whatever _UnitsFromGraphic computed, including the page
-            // scale of the graphics.
-            fScale = scale;
+            // The passed scale replaces the page scale of the graphics, but is still divided by
+            // 1000 when _UnitsFromGraphic stored a fractional DPI as thousandths.
+            float currentDpi = (logPixels == LOGPIXELSX ? graphics.DpiX : graphics.DpiY);
+            fScale = (currentDpi - Math.Floor(currentDpi) != 0) ? scale / 1000f : scale;
 		}
 
         /// <summary>
