@@ -115,8 +115,8 @@ namespace Garviria.Ink
 
 			{
 				// Hovering with the inverted end hides live ink, and the normal end shows it
-				// again.
-				bool inverted = data.Stylus.Inverted;
+				// again unless the barrel button is held.
+				bool inverted = data.Stylus.Inverted || (fPreviousPacketStatus & TpsBarrelDown) != 0;
 				if (fInvisibleMode != inverted)
 				{
 					if (inverted)
