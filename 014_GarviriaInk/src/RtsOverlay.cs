@@ -284,9 +284,11 @@ namespace Garviria.Ink
 				return fHandle;
 			}
 			// Builds a fresh stylus and renderers for the new window and runs Initialize again.
-			// The previous ones are not disposed here.
+			// The previous ones are disposed first.
 			set
 			{
+                Dispose(true);
+                fEnableStylus = 0;
                 this.fAttachedControl = null;
                 this.fRealTimeStylus = new RealTimeStylus(value);
                 DynamicRenderer dynamicRenderer1 = new DynamicRenderer(value);
@@ -307,6 +309,8 @@ namespace Garviria.Ink
 			}
 			set
 			{
+                Dispose(true);
+                fEnableStylus = 0;
                 this.fAttachedControl = value;
                 this.fRealTimeStylus = new RealTimeStylus((Control) value);
                 DynamicRenderer dynamicRenderer1 = new DynamicRenderer((Control) value);
@@ -1067,6 +1071,7 @@ namespace Garviria.Ink
 							OnStrokeDeleted(new EventArgs());
 						}
 					}
+					break;
 				}
 			}
 			OnCustomStylusDataAdded(data);
