@@ -293,7 +293,7 @@ namespace Garviria.Ink.Scribble
 					LogVerbose("Background analysis thread stopped.");
 				}
 				
-				fAnalysisSuspended = suspended;
+				fAnalysisSuspended += suspended;
 			}
 			
 			LogVerbose("Leave WaitForBackgroundAnalysis.");
@@ -1051,6 +1051,7 @@ namespace Garviria.Ink.Scribble
 								if (recognition != null)
 								{
 									recognition.Dispose();
+									recognition = null;
 								}
 								
 								if (divider != null)
@@ -1301,6 +1302,9 @@ namespace Garviria.Ink.Scribble
 				}
 				catch (Exception)
 				{
+					// A failed divide or recognition is abandoned so the thread can return to idle.
+					dividing = false;
+					recognizing = false;
 				}
 			}
 			
