@@ -16,8 +16,15 @@ namespace Garviria.Ink.Scribble
 {
     internal class ElementData : Data
     {
-        private class PageData
+        private class PageData : IComparable
         {
+            public int Index = 0;
+
+            public int CompareTo(object obj)
+            {
+                return Index.CompareTo(((PageData)obj).Index);
+            }
+
             public Element[] Elements = null;
             public Microsoft.Ink.Ink Ink = null;
             public InkIds InkIds = null;
@@ -164,6 +171,7 @@ namespace Garviria.Ink.Scribble
             foreach (ElementSelectionPage page in pages)
             {
                 PageData pageData = new PageData();
+                pageData.Index = fPageData.Count;
 
                 Strokes strokes = page.GetStrokes();
                 IDataObject inkData = strokes.Ink.ClipboardCopy(strokes, InkClipboardFormats.InkSerializedFormat, InkClipboardModes.ExtractOnly);
@@ -220,6 +228,8 @@ namespace Garviria.Ink.Scribble
 
                             insert += txyr.Length;
                         }
+
+                        pageElements.Add(tElement);
                     }
                     else
                     {
@@ -631,7 +641,7 @@ namespace Garviria.Ink.Scribble
                         Microsoft.Ink.Renderer renderer = new Microsoft.Ink.Renderer();
                         // The renderer is moved by the same offset as the elements so strokes and
                         // drawn elements stay aligned in the bitmap.
-                        renderer.Move((padding - rect.X), (padding - rect.Y));
+                        renderer.Move((padding - rect.X), (padding - rect.Y) + height);
                         renderer.Draw(graphicsDC, strokes);
                     }
 
