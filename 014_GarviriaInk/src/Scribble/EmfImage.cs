@@ -628,8 +628,16 @@ namespace Garviria.Ink.Scribble
 					if (metaFontSwapped)
 					{
 						xto.emrtext.fOptions &= ~0x10u;
-						IntPtr ptr = Marshal.UnsafeAddrOfPinnedArrayElement(metaData, 0);
-						Marshal.StructureToPtr(xto, ptr, false);
+						GCHandle pin = GCHandle.Alloc(metaData, GCHandleType.Pinned);
+						try
+						{
+							IntPtr ptr = pin.AddrOfPinnedObject();
+							Marshal.StructureToPtr(xto, ptr, false);
+						}
+						finally
+						{
+							pin.Free();
+						}
 						MemoryStream ms = new MemoryStream(metaData, 0, dataSize);
 						ms.Seek(offset, SeekOrigin.Begin);
 						BinaryWriter sw = new BinaryWriter(ms, Encoding.Unicode);
