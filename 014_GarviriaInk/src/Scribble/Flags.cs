@@ -35,7 +35,7 @@ namespace Garviria.Ink.Scribble
 			fFlags = new ArrayList();
 			if (standard)
 				foreach (Flag f in StandardFlags)
-					fFlags.Add( f );
+					fFlags.Add( (Flag)(f.Clone()) );
 		}
 
 		/// <summary>
