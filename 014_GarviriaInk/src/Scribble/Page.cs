@@ -143,6 +143,7 @@ namespace Garviria.Ink.Scribble
          {
             if (value == null) throw new ArgumentNullException();
 
+            lock (fDocument)
             lock (this)
             {
                fStationery = value;
@@ -178,6 +179,7 @@ namespace Garviria.Ink.Scribble
 
          set
          {
+            lock (fDocument)
             lock(this)
             {
                fIBinder = value;
@@ -574,6 +576,7 @@ namespace Garviria.Ink.Scribble
                                        if (e is InkElement) fInkElements.Add(e);
                                        else fDrawElements.Add(e);
                                     }
+                                    else xml.Skip();
                                  }
                                  else
                                  {
