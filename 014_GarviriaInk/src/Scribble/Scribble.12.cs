@@ -751,10 +751,9 @@ namespace Garviria.Ink.Scribble
 					format.PenTip = stroke.DrawingAttributes.PenTip;
 					initialized |= FormatFlags.PenTip;
 				}
-				else
+				else if (format.PenTip != stroke.DrawingAttributes.PenTip)
 				{
-					// Any second stroke marks the pen tip as mixed, even when both tips are equal,
-					// because the value is never compared.
+					// A stroke whose tip differs from the first marks the pen tip as mixed.
 					format.PenTipValid = false;
 				}
 			}
