@@ -72,6 +72,26 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void PagesDroppedAfterTheLastTabFollowItInTheirOrder()
+        {
+            editor.DrawLine();
+            Execute(new InsertPageCommand());
+            Pages pages = editor.Scribble.Document.Pages;
+            string before = StrokeCounts(pages);
+
+            editor.Scribble.PastePages(editor.Scribble.CopyPages(new int[] { 0, 1 }), pages.Count);
+            Assert.Equal(before + before, StrokeCounts(pages));
+        }
+
+        private static string StrokeCounts(Pages pages)
+        {
+            string counts = "";
+            foreach (Page page in pages)
+                counts += page.Ink.Strokes.Count;
+            return counts;
+        }
+
+        [Fact]
         public void CopiedTextIsPastedAndTheEditorLives()
         {
             Execute(new InsertTextCommand("copy me"));

@@ -189,15 +189,16 @@ namespace Garviria.Ink.Scribble
                     index = Math.Max( 0, index - 1 );
                 }
 
+                int oldCount = Document.Pages.Count;
                 EditPages editOperation = new EditPages( this );
                 Selection = editOperation.Paste( CreateSelection( Document.Pages[ index ] ), data );
                 PushEdit( editOperation );
 
                 if ( move )
                 {
-                    // The page that was last before the paste is now at index, because the pasted
-                    // pages went in before it. Moving it to Count puts it back after them.
-                    MovePage( index, Document.Pages.Count );
+                    // The page that was last before the paste now follows the pasted pages, because
+                    // they went in before it. Moving it to index puts it back before them.
+                    MovePage( index + Document.Pages.Count - oldCount, index );
 
                     EndEditBatch();
                 }
@@ -882,7 +883,7 @@ namespace Garviria.Ink.Scribble
                         bounds = new Rectangle( bounds.Left, bounds.Top, newWidth, (int) ( bounds.Height + ( newWidth - bounds.Width ) * ratio ) );
                     }
 
-                    PictureElement pictureElement = new PictureElement( ( Selection as ScribbleSelection ).CursorPage, bounds, openFileDialog.FileName );
+                    PictureElement pictureElement = new PictureElement( Page, bounds, openFileDialog.FileName );
 
                     BeginEditBatch();
 
