@@ -151,6 +151,7 @@ namespace Garviria.Ink.Scribble {
                             }
                         } else {
                             flag = element.HitTestFlag(pt);
+                            if (flag != null)
                             CreateSelection(Selection,
                                 null,
                                 element
