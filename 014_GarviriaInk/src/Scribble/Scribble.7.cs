@@ -264,7 +264,7 @@ namespace Garviria.Ink.Scribble
 
 		public virtual void SelectElements(Strokes strokes, DrawElement[] elements)
 		{
-            this.Selection = CreateSelection(this.Selection, (Strokes)null, elements);
+            this.Selection = CreateSelection(this.Selection, strokes, elements);
 		}
 
 		private void InsertText(TextRange range)
