@@ -648,6 +648,7 @@ public partial class Scribble : Doodle
 
 		LastClickInfo info = new LastClickInfo();
 		info.Time = now;
+		info.Paragraph = -1;
 
 		Scale2d scale = GetScale();
 
