@@ -342,5 +342,13 @@ namespace Ink.Tests
             target.ExecuteCommand(new HighlightCommand(new object[] { new Rectangle(1000, 1000, 500, 500) }));
             Assert.True(target.Scribble.ShowNextHighlight());
         }
+
+        [Fact]
+        public void HighlightFindsASearchedWordWrittenWithCapitals()
+        {
+            Execute(new InsertTextCommand("find me"));
+            target.ExecuteCommand(new HighlightCommand(new object[] { "Find" }));
+            Assert.True(target.Scribble.ShowNextHighlight());
+        }
     }
 }

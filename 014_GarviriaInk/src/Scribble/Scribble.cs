@@ -905,8 +905,8 @@ namespace Garviria.Ink.Scribble {
 				else if (o is string) {
 					// handle page search highlighting
 					string term = TermParser.Normalize((string)o);
-					FindHighlightRects(rects, page.InkElements, (string)o);
-					FindHighlightRects(rects, page.DrawElements, (string)o);
+					FindHighlightRects(rects, page.InkElements, term);
+					FindHighlightRects(rects, page.DrawElements, term);
 					if (page.IBinder != null) {
 						IBinderTermEnumerator termEnm = page.IBinder.GetTermEnumerator();
 						while (termEnm.MoveNext()) {
