@@ -112,6 +112,37 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ASizeTypedInTheToolbarMustBeANumber()
+        {
+            container.ExecuteCommand(new InsertTextCommand("size"));
+            Scribble.SelectAll();
+            TextElement text = (TextElement)container.Page.DrawElements[0];
+            float before = text.GetCursorAttributes(1).Font.SizeInPoints;
+            ComboBox sizeBox = FontSizeBox(editor.Toolbar);
+
+            sizeBox.Text = "big";
+            Input.KeyDown(sizeBox, Keys.Enter);
+            Assert.Equal(before, text.GetCursorAttributes(1).Font.SizeInPoints);
+            sizeBox.Text = "14";
+            Input.KeyDown(sizeBox, Keys.Enter);
+            Assert.Equal(14f, text.GetCursorAttributes(1).Font.SizeInPoints);
+        }
+
+        private static ComboBox FontSizeBox(Control parent)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                ComboBox box = c as ComboBox;
+                if (box != null && box.Items.Count > 0 && box.Items[0].ToString() == "8")
+                    return box;
+                box = FontSizeBox(c);
+                if (box != null)
+                    return box;
+            }
+            return null;
+        }
+
+        [Fact]
         public void ZoomCommandStepsToTheNextLevel()
         {
             ZoomCommand zoom = new ZoomCommand();

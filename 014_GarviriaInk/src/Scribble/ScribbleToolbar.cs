@@ -1052,8 +1052,11 @@ namespace Garviria.Ink.Scribble
 						return;
 					FormatCommand cmdFS = new FormatCommand();
 					// Parsing uses the current culture, for example "10,5" under a comma-decimal
-					// culture. A value that cannot be parsed throws from this handler.
-					cmdFS.State.FontSize = float.Parse(combo.Value, CultureInfo.CurrentCulture);
+					// culture. A value that cannot be parsed sends no command.
+					double size;
+					if (!double.TryParse(combo.Value, NumberStyles.Float | NumberStyles.AllowThousands, CultureInfo.CurrentCulture, out size))
+						return;
+					cmdFS.State.FontSize = (float)size;
 					fCommandTarget.ExecuteCommand(cmdFS);
 					break;
 
