@@ -302,7 +302,8 @@ namespace Garviria.Ink.Scribble
             }
           }
 
-          String prefix = String.Format( CultureInfo.CurrentCulture, "{0}.", offset );
+          String prefix = ( cAttributes.ListFormat == ListFormat.Numbered ) ?
+            String.Format( CultureInfo.CurrentCulture, "{0}.", offset ) : "\u2022";
           rtfBox.AppendText( prefix + " " );
         }
 
@@ -462,7 +463,7 @@ namespace Garviria.Ink.Scribble
             // it, and pads the new row up to the target column.
             if( column > lastColumn )
             {
-              for( int i = lastColumn + 1; i < column - 1; i++ )
+              for( int i = lastColumn + 1; i < column; i++ )
               {
                 writer.Write( "<td/>" );
               }
