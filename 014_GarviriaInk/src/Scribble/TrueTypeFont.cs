@@ -168,9 +168,9 @@ namespace Garviria.Ink.Scribble
 			{
 				if (records[i].wPlatformId == PLATFORM_ID_MAC)
 				{
-					// Mac records are read sequentially from the current stream position, right
-					// after the record array; the string offsets in each record are not used, so
-					// this assumes the strings follow in record order with no gaps.
+					// Each Mac record's string is read from the table's string storage at the
+					// offset given in the record.
+					stream.Seek(tableOffset + nameTable.wStringOffset + records[i].wOffsetFromStringOffset, SeekOrigin.Begin);
 					string result = StringTools.ReadAsciiString(stream, records[i].wLength);
 					switch ((NameId)records[i].wNameId)
 					{
