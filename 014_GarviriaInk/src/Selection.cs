@@ -38,12 +38,12 @@ namespace Garviria.Ink
         }
 
         /// <summary>
-        /// Any Selection equals any other. Together with a constant hash code, this makes all base
+        /// Any base Selection equals any other base Selection. Together with a constant hash code, this makes all base
         /// selections interchangeable.
         /// </summary>
         public override bool Equals(object obj)
         {
-            if (obj is Selection)
+            if (obj != null && obj.GetType() == typeof(Selection))
             {
                 return true;
             }
