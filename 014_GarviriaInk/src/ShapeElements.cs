@@ -233,8 +233,8 @@ namespace Garviria.Ink
 			Point shapeSnap = FindSnapShapePosition(p);
 
 			// Snap to other shapes
-			if ((Math.Abs(shapeSnap.X - p.X) < 300) &&
-				(Math.Abs(shapeSnap.Y - p.Y) < 300))
+			if ((Math.Abs((long)shapeSnap.X - p.X) < 300) &&
+				(Math.Abs((long)shapeSnap.Y - p.Y) < 300))
 			{
 
 				// Perfom snaping
@@ -258,9 +258,9 @@ namespace Garviria.Ink
 			{
 				// Snap to grid (Top Left)
 				Point snap = FindSnapPagePosition(p);
-				if (Math.Abs(p.X - snap.X) < ShapeElement.SNAP_DISTANCE)
+				if (Math.Abs((long)p.X - snap.X) < ShapeElement.SNAP_DISTANCE)
 					p.X = snap.X;
-				if (Math.Abs(p.Y - snap.Y) < ShapeElement.SNAP_DISTANCE)
+				if (Math.Abs((long)p.Y - snap.Y) < ShapeElement.SNAP_DISTANCE)
 					p.Y = snap.Y;
 			}
 

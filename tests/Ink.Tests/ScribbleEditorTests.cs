@@ -56,6 +56,16 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ARectangleDrawnFromThePagesCornerIsInserted()
+        {
+            container.StylusMode = new InsertShapeMode(new RectangleElement());
+            Input.Drag(Scribble, new Point(0, 0), new Point(100, 50), new Point(200, 100));
+
+            RectangleElement shape = Assert.IsType<RectangleElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(Point.Empty, shape.BoundingBox.Location);
+        }
+
+        [Fact]
         public void SelectedInkMovesWithCtrlArrowAndIsDeleted()
         {
             DrawLine();
