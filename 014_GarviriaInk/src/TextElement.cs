@@ -497,6 +497,16 @@ namespace Garviria.Ink
                     i += plength;
                 }
 
+                while (this.fMargins.Count < this.fColumns.Count)
+                {
+                    this.fMargins.Add(0);
+                }
+
+                if (this.fLines.Count == 0)
+                {
+                    this.fLines.Add(new Line(0, 0, 1));
+                }
+
                 this.Format();
             }
 
@@ -2719,17 +2729,20 @@ namespace Garviria.Ink
 
                             if (this.fLineSpacingAscent > 0 || this.fLineSpacingDescent > 0)
                             {
-                                if (this.fLines.Count == 0)
+                                if (this.fLines.Count == 0 && this.fLineSpacingAscent > 0)
                                 {
                                     ascent = ((ascent + this.fLineSpacingAscent - 1) / this.fLineSpacingAscent) * this.fLineSpacingAscent;
                                 }
-                                else
+                                else if (this.fLines.Count > 0)
                                 {
                                     int spacing = this.fLineSpacingAscent + this.fLineSpacingDescent;
                                     ascent = ((lastDescent + ascent + spacing - 1) / spacing) * spacing - lastDescent;
                                 }
 
-                                descent = ((descent + this.fLineSpacingDescent - 1) / this.fLineSpacingDescent) * this.fLineSpacingDescent;
+                                if (this.fLineSpacingDescent > 0)
+                                {
+                                    descent = ((descent + this.fLineSpacingDescent - 1) / this.fLineSpacingDescent) * this.fLineSpacingDescent;
+                                }
                             }
 
                             Line line = new Line(la - lineStart, lb - la, lineEnd - lb);

@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Text;
+using System.Threading;
 using Garviria.Ink;
 using Garviria.Ink.Converters;
 using Garviria.Ink.Scribble;
@@ -63,6 +64,22 @@ namespace Ink.Tests
             Document document = FromText("Hello world\r\nSecond line\r\n");
             Assert.IsType<TextElement>(Assert.Single(document.Pages[0].DrawElements));
             Assert.StartsWith("Hello world\r\nSecond line\r\n", ToText(document));
+        }
+
+        [Fact]
+        public void ATextSavedWithoutItsLayoutLoadsAndExports()
+        {
+            string xml = "<document><page width=\"21960\" height=\"2084\"><elements>"
+                + "<text x=\"1170\" y=\"339\" width=\"20790\" height=\"1745\"><data>Hello<pb/></data></text>"
+                + "</elements></page></document>";
+            Document document = new Document();
+            Thread load = new Thread(delegate() { document.Load(new MemoryStream(Encoding.UTF8.GetBytes(xml))); });
+            load.IsBackground = true;
+            load.Start();
+
+            Assert.True(load.Join(10000), "the load ends");
+            Assert.IsType<TextElement>(Assert.Single(document.Pages[0].DrawElements));
+            Assert.StartsWith("Hello\r\n", ToText(document));
         }
 
         [Fact]
