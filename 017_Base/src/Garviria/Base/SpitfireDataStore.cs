@@ -239,6 +239,7 @@ namespace Garviria.Base
 		public override void Dispose()
 		{
 			Dispose(true);
+			GC.SuppressFinalize(this);
 		}
 
 		~SpitfireDataStore()
