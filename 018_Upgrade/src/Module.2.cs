@@ -112,7 +112,7 @@ global::System.UInt32 e = unSeed;
 global::System.UInt16 * f = pwzKey;
 while (0 != (*f))
 {
-e = (((e) * 214013 + 2531011) ^ ((e) << 5)) ^ (*(pwzKey));
+e = (((e) * 214013 + 2531011) ^ ((e) << 5)) ^ (*(f));
 f = (global::System.UInt16*)((global::System.IntPtr)f + 2);
 }
 global::System.UInt32 l = e;
