@@ -25,7 +25,7 @@ bucket = ges();
 *(int*)((nint)bucket + 24) = (int)bucketIndex;
 // The new bucket is inserted before the bucket list's first node, so the newest bucket comes first
 // when walking all buckets.
-gfm((qq*)((nint)self + 44), (ql.CBucket*)((nint)self + 16), bucket);
+gfm((qq*)((nint)self + 44), (ql.CBucket*)ggl((qq*)((nint)self + 44)), bucket);
 *gfv((qr*)((nint)self + 56), (int)bucketIndex) = bucket;
 }
 *(ql.CBucket**)((nint)pNode + 8) = bucket;
@@ -93,7 +93,7 @@ return geg(self);
 }
 
 /// <summary>
-/// The end node is the value the bucket list's head slot holds, taken plus 8, which is the place of
+/// The end node is read through the bucket list's own sentinel, taken plus 8, which is the place of
 /// a bucket's node list. The iteration code uses it as its sentinel.
 /// </summary>
 public static unsafe ql.CNode* geg(ql* self) {
@@ -271,7 +271,7 @@ return (ql.CBucket*)node;
 }
 
 public static unsafe ql.CBucket* gfn(qq* self) {
-ql.CBucket* bucket = *(ql.CBucket**)ggm(self);
+ql.CBucket* bucket = (ql.CBucket*)ggm(self);
 return bucket;
 }
 
