@@ -50,17 +50,20 @@ internal partial class Module
 	}
 
 	/// <summary>
-	/// Assignment order matters: the old pointer is released before the new one is stored and
-	/// referenced. The overload that copies from another handle therefore releases first too. If
+	/// Assignment order matters: the new pointer is referenced before the old one is released and
+	/// the new one stored. The overload that copies from another handle still releases first. If
 	/// both handles hold the same object with a count of one, the object is freed before the copy.
 	/// </summary>
 	[SpecialName]
 	public static unsafe uf* hbo(uf* c, INKNOTEDATA* handle)
 	{
+		if (handle != null)
+		{
+			Module.hkp(handle);
+		}
 		Module.hel(c);
 		*(int*)c = (int)handle;
 		uf* result = c;
-		Module.hem(result);
 		return result;
 	}
 
