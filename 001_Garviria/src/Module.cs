@@ -1033,13 +1033,11 @@ internal unsafe partial class Module
     public static uint HashKey( WideStringMap* b, ushort* pwzKey, uint unSeed )
     {
         uint hash = unSeed;
-        ushort first = *pwzKey;
 
         for ( ushort* p = pwzKey; *p != 0; p++ )
         {
-            // Only the first character is mixed into each step, so keys with the same first
-            // character and length always hash the same; an empty key returns the seed.
-            hash = hash * 214013u + 2531011u ^ hash << 5 ^ first;
+            // Each character is mixed into its step; an empty key returns the seed.
+            hash = hash * 214013u + 2531011u ^ hash << 5 ^ *p;
         }
 
         return hash;
