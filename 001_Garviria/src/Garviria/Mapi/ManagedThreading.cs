@@ -310,6 +310,7 @@ namespace Garviria.Mapi {
 		}
 
 		internal unsafe Message(IMessage pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, bool bAttachedMessage): base((IMAPIProp) pIMessage, ulUnicodeFlag, ulStoreSupportMask) {
+			m_bAttachedMessage = bAttachedMessage;
 		}
 
 		private delegate int AttachmentNumberFromRecordKeyDelegate(byte [ ] entryId);
