@@ -568,7 +568,7 @@ internal partial class Module
             *(int*)((byte*)(bucket) + 24) = (int)index;
             // The bucket is linked into the table's bucket list so iteration can move from one
             // non-empty bucket to the next.
-            iov((lo*)((byte*)(c) + 44), (lj.CBucket*)((byte*)(c) + 16), bucket);
+            iov((lo*)((byte*)(c) + 44), (lj.CBucket*)(*(int*)((byte*)(c) + 48)), bucket);
             *(int*)(evw((lp*)((byte*)(c) + 56), (int)index)) = (int)(bucket);
         }
         *(int*)((byte*)(pNode) + 8) = (int)(bucket);
@@ -1268,7 +1268,7 @@ internal partial class Module
 
     public static unsafe fa.CBucket* iqs(fk* c)
     {
-        fa.CBucket* bucket = (fa.CBucket*)(*(int*)(irj(c)));
+        fa.CBucket* bucket = (fa.CBucket*)(irj(c));
         return bucket;
     }
 
@@ -1357,7 +1357,7 @@ internal partial class Module
 
     public static unsafe fb.CBucket* ird(fm* c)
     {
-        fb.CBucket* bucket = (fb.CBucket*)(*(int*)(irm(c)));
+        fb.CBucket* bucket = (fb.CBucket*)(irm(c));
         return bucket;
     }
 }
