@@ -624,7 +624,7 @@ internal partial class Module
             bucket = jsf();
             *(fa**)((nint)bucket + 20) = c;
             *(int*)((nint)bucket + 24) = (int)index;
-            jsk((fk*)((nint)c + 44), (fa.CBucket*)((nint)c + 16), bucket);
+            jsk((fk*)((nint)c + 44), (fa.CBucket*)ipn((fk*)((nint)c + 44)), bucket);
             *(fa.CBucket**)iqw((fl*)((nint)c + 56), (int)index) = bucket;
         }
 
@@ -694,7 +694,7 @@ internal partial class Module
             bucket = jsl();
             *(fb**)((nint)bucket + 20) = c;
             *(int*)((nint)bucket + 24) = (int)index;
-            jsq((fm*)((nint)c + 44), (fb.CBucket*)((nint)c + 16), bucket);
+            jsq((fm*)((nint)c + 44), (fb.CBucket*)iqd((fm*)((nint)c + 44)), bucket);
             *(fb.CBucket**)irh((fn*)((nint)c + 56), (int)index) = bucket;
         }
 
