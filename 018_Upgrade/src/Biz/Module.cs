@@ -791,7 +791,7 @@ namespace Biz
 				bucket = fuo();
 				*(int*)((byte*)bucket + 20) = (int)self;
 				*(int*)((byte*)bucket + 24) = (int)bucketIndex;
-				fvf((oy*)((byte*)self + 44), (nq.CBucket*)((byte*)self + 16), bucket);
+				fvf((oy*)((byte*)self + 44), (nq.CBucket*)fxq((oy*)((byte*)self + 44)), bucket);
 				*(int*)fvo((oz*)((byte*)self + 56), (int)bucketIndex) = (int)bucket;
 			}
 			*(int*)((byte*)pNode + 8) = (int)bucket;
@@ -898,7 +898,7 @@ namespace Biz
 				bucket = fvp();
 				*(int*)((byte*)bucket + 20) = (int)self;
 				*(int*)((byte*)bucket + 24) = (int)bucketIndex;
-				fwg((pa*)((byte*)self + 44), (nt.CBucket*)((byte*)self + 16), bucket);
+				fwg((pa*)((byte*)self + 44), (nt.CBucket*)(*(int*)((byte*)self + 48)), bucket);
 				*(int*)fwp((pd*)((byte*)self + 56), (int)bucketIndex) = (int)bucket;
 			}
 			*(int*)((byte*)pNode + 8) = (int)bucket;
@@ -1237,7 +1237,7 @@ namespace Biz
 
 		public static nq.CBucket* fvg (oy* self)
 		{
-			int end = *(int*)fxr(self);
+			int end = (int)fxr(self);
 			return (nq.CBucket*)end;
 		}
 
