@@ -295,14 +295,14 @@ internal partial class Module
 		// Each block carries an 8-byte header in front of the returned pointer: word 0 is a count
 		// starting at 0, and word 1 is a tag value.
 		_WXMEMINFO* info = (_WXMEMINFO*)Module.HeapAlloc(*(int*)((uint)Module.g_pWxLibProcessGlobals + 32u), 0u, size + 8u);
-		*(int*)info = 0;
-		*(int*)((uint)info + 4u) = -1520828416;
-		void* result = (void*)((uint)info + 8u);
-		// The check is on header + 8, which is not null even when HeapAlloc fails.
-		if (result == null)
+		// The raw allocation result is tested before the header is written.
+		if (info == null)
 		{
 			Module.ThrowOutOfMemory(size, (UInt16*)null, 0u);
 		}
+		*(int*)info = 0;
+		*(int*)((uint)info + 4u) = -1520828416;
+		void* result = (void*)((uint)info + 8u);
 		return result;
 	}
 
