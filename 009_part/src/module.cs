@@ -201,10 +201,9 @@ internal partial class Module
             do
             {
                 // This is a linear congruential step mixed with a 5-bit shift and the character.
-                // The character mixed in is always the first character of the key, read once
-                // before the loop; the loop only advances the pointer, so the key's length decides
-                // how many rounds run. An empty key returns unSeed unchanged.
-                hash = (hash * 214013u + 2531011u) ^ (hash << 5) ^ first;
+                // Each character of the key is mixed into its own step. An empty key returns
+                // unSeed unchanged.
+                hash = (hash * 214013u + 2531011u) ^ (hash << 5) ^ *current;
                 current = ((ushort*)(((nint)current) + 2));
             }
             while ((*current != 0));
