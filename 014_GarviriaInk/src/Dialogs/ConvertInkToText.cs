@@ -246,7 +246,8 @@ namespace Garviria.Ink.Dialogs
 								continue;
 							n++;
 						}
-						string tok = string.Format(System.Globalization.CultureInfo.CurrentCulture, "{0}.",n);
+						string tok = attr.ListFormat == ListFormat.Numbered ?
+							string.Format(System.Globalization.CultureInfo.CurrentCulture, "{0}.",n) : "\u2022";
 						fText.AppendText(tok + " ");
 					}
 					fText.AppendText(textElement.GetPlainText(cursor, length));
