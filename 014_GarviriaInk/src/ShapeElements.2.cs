@@ -622,7 +622,7 @@ namespace Garviria.Ink {
 				// Snapping to a shape point moves both coordinates at once, and only when the
 				// point lies within rangeW on both axes.
 				Point snap = FindSnapShapePosition( start );
-				if( Math.Abs( snap.X - start.X ) < rangeW && Math.Abs( snap.Y - start.Y ) < rangeW ) {
+				if( Math.Abs( (long)snap.X - start.X ) < rangeW && Math.Abs( (long)snap.Y - start.Y ) < rangeW ) {
 					start.X = snap.X;
 					start.Y = snap.Y;
 					hasStart = true;
@@ -631,7 +631,7 @@ namespace Garviria.Ink {
 
 			if( !hasEnd ) {
 				Point snap = FindSnapShapePosition( end );
-				if( Math.Abs( snap.X - end.X ) < rangeW && Math.Abs( snap.Y - end.Y ) < rangeW ) {
+				if( Math.Abs( (long)snap.X - end.X ) < rangeW && Math.Abs( (long)snap.Y - end.Y ) < rangeW ) {
 					end.X = snap.X;
 					end.Y = snap.Y;
 					hasEnd = true;
@@ -643,11 +643,11 @@ namespace Garviria.Ink {
 				// Page snapping works on each axis separately, so one coordinate may snap while
 				// the other stays free, and either one counts as snapped.
 				Point snap = FindSnapPagePosition( start );
-				if( Math.Abs( snap.X - start.X ) < rangeW ) {
+				if( Math.Abs( (long)snap.X - start.X ) < rangeW ) {
 					start.X = snap.X;
 					hasStart = true;
 				}
-				if( Math.Abs( snap.Y - start.Y ) < rangeW ) {
+				if( Math.Abs( (long)snap.Y - start.Y ) < rangeW ) {
 					start.Y = snap.Y;
 					hasStart = true;
 				}
@@ -655,11 +655,11 @@ namespace Garviria.Ink {
 
 			if( !hasEnd ) {
 				Point snap = FindSnapPagePosition( end );
-				if( Math.Abs( snap.X - end.X ) < rangeW ) {
+				if( Math.Abs( (long)snap.X - end.X ) < rangeW ) {
 					end.X = snap.X;
 					hasEnd = true;
 				}
-				if( Math.Abs( snap.Y - end.Y ) < rangeW ) {
+				if( Math.Abs( (long)snap.Y - end.Y ) < rangeW ) {
 					end.Y = snap.Y;
 					hasEnd = true;
 				}
