@@ -586,14 +586,47 @@ namespace Garviria.Ink.Scribble
 		#region Public Properties
 
 		[Browsable(false), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
-		public WritingInstruments WritingInstruments { get {return fWritingInstruments;} set {fWritingInstruments = value;} }
+		public WritingInstruments WritingInstruments
+		{
+			get {return fWritingInstruments;}
+			set
+			{
+				fWritingInstruments = value;
+
+				// Re-tags the pen and highlighter buttons with the new instrument objects and moves
+				// the menu and stylus selections onto the matching new objects.
+				for(Action i = Action.Pen1; i <= Action.Pen5; ++i)
+				{
+					CommandBarButtonBase button = fCommands[(int)i] as CommandBarButtonBase;
+					if (button != null)
+					{
+						object old = button.Tag;
+						button.Tag = fWritingInstruments.Pens[(int)i - (int)Action.Pen1];
+						if (fCommands[(int)Action.Pen].Tag == old) fCommands[(int)Action.Pen].Tag = button.Tag;
+						if (fStylusState.StylusMode == old) fStylusState.StylusMode = button.Tag as StylusMode;
+					}
+				}
+
+				for(Action i = Action.Highlighter1; i <= Action.Highlighter5; ++i)
+				{
+					CommandBarButtonBase button = fCommands[(int)i] as CommandBarButtonBase;
+					if (button != null)
+					{
+						object old = button.Tag;
+						button.Tag = fWritingInstruments.Highlighters[(int)i - (int)Action.Highlighter1];
+						if (fCommands[(int)Action.Highlighter].Tag == old) fCommands[(int)Action.Highlighter].Tag = button.Tag;
+						if (fStylusState.StylusMode == old) fStylusState.StylusMode = button.Tag as StylusMode;
+					}
+				}
+
+				RefreshPenMenu();
+			}
+		}
 
 		[Bindable(true), Browsable(false), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
 		public string WritingInstrumentsData
 		{
 			// The value is read from or loaded into whatever WritingInstruments object is current.
-			// Replacing the object through the property above does not update the Tag references
-			// given to the pen buttons in the constructor.
 			get { return fWritingInstruments.Save(); }
 			set { fWritingInstruments.Load(value); }
 		}
