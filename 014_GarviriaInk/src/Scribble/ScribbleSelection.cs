@@ -74,7 +74,7 @@ namespace Garviria.Ink.Scribble
 		}
 
 		/// <summary>
-		/// This is true only when the argument also reports IsEmpty, so a selection holding items
+		/// This is true only when both selections report IsEmpty, so a selection holding items
 		/// never equals a bare caret selection.
 		/// </summary>
 		public override bool Equals(object obj)
@@ -90,7 +90,7 @@ namespace Garviria.Ink.Scribble
 					//
 					//Must be empty
 					//
-					&& selection.IsEmpty
+					&& IsEmpty && selection.IsEmpty
 					;
 			}
 			return false;
