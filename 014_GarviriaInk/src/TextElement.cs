@@ -3999,16 +3999,19 @@ namespace Garviria.Ink
 
                     rectangle.Y = absolute.Bottom - TextElement.FLAG_SIZE - line.Descent;
 
-                    foreach (Flag flag in paragraph.Flags)
+                    // walked from last to first like the drawing, so the last flag sits closest to the text
+                    for (int i = paragraph.Flags.Count - 1; i >= 0; i--)
                     {
+                        Flag flag = paragraph.Flags[i];
+
                         if (flag.IconIndex != 80)
                         {
                             rectangle.X -= TextElement.FLAG_SIZE;
-                            results.Add(rectangle);
+                            results.Insert(0, rectangle);
                         }
                         else
                         {
-                            results.Add(Rectangle.Empty);
+                            results.Insert(0, Rectangle.Empty);
                         }
                     }
                 }
