@@ -259,5 +259,23 @@ namespace Ink.Tests
             Assert.Equal(1, page.Ink.Strokes.Count);
             Assert.Equal(new Rectangle(1000, 2000, 3000, 1500), page.Ink.Strokes.GetBoundingBox());
         }
+
+        [Fact]
+        public void JournalXmlImportSlantsItalicInkWordsSideways()
+        {
+            Microsoft.Ink.Ink ink = new Microsoft.Ink.Ink();
+            Microsoft.Ink.Stroke stroke = ink.CreateStroke(new Point[] { new Point(0, 0), new Point(1000, 500) });
+            stroke.DrawingAttributes.ExtendedProperties.Add(new Guid("{05253B51-49C6-4a04-8993-64DD9ABD842A}"), new byte[] { 1 });
+            string isf = Encoding.ASCII.GetString(ink.Save(Microsoft.Ink.PersistenceFormat.Base64InkSerializedFormat)).TrimEnd('\0');
+            string xml = "<JournalDocument DefaultPageWidth=\"21590\" DefaultPageHeight=\"27940\">"
+                + "<JournalPage Width=\"21590\" Height=\"27940\"><Content>"
+                + "<InkWord Left=\"1000\" Top=\"2000\" Width=\"3000\" Height=\"1500\"><InkObject>" + isf + "</InkObject></InkWord>"
+                + "</Content></JournalPage></JournalDocument>";
+
+            Document document = Journal.ImportScribble(new MemoryStream(Encoding.UTF8.GetBytes(xml)), null);
+            Rectangle box = Assert.Single(document.Pages.ToArray()).Ink.Strokes.GetBoundingBox();
+            Assert.InRange(box.Height, 1500 - 2, 1500 + 2);
+            Assert.NotInRange(box.Width, 3000 - 2, 3000 + 2);
+        }
     }
 }

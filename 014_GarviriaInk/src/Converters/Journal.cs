@@ -861,7 +861,7 @@ namespace Garviria.Ink.Converters
                         // A -0.35 shear offsets x by -0.35 times y. Points above the bottom edge
                         // have negative y in this origin-shifted frame, so they move right. A
                         // point 1000 units up moves 350 units.
-                        stroke.Shear(0.0f, shearAmount);
+                        stroke.Shear(shearAmount, 0.0f);
                         stroke.Move(distance, height);
                     }
                 }
@@ -1450,7 +1450,7 @@ namespace Garviria.Ink.Converters
                         // Shearing about the word's bottom-left corner keeps the baseline fixed. A
                         // point 200 units above it moves 70 units right.
                         stroke.Move(-distance, -height);
-                        stroke.Shear(0.0f, shearAmount);
+                        stroke.Shear(shearAmount, 0.0f);
                         stroke.Move(distance, height);
                     }
                 }
