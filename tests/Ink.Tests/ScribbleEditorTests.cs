@@ -92,6 +92,25 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ThePointEraserSplitsAGroupedStrokeAndTheSplitIsUndoneAndRedone()
+        {
+            DrawLine();
+            editor.SelectInk();
+            container.ExecuteCommand(new GroupCommand());
+            container.StylusMode = new EraserMode(Microsoft.Ink.InkOverlayEraserMode.PointErase, 212);
+            Input.Drag(Scribble, new Point(150, 105), new Point(150, 125), new Point(150, 145));
+
+            GroupElement group = Assert.IsType<GroupElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(2, group.GetStrokes(true).Count);
+            container.ExecuteCommand(new UndoCommand());
+            Assert.Equal(1, Scribble.Ink.Strokes.Count);
+            container.ExecuteCommand(new RedoCommand());
+            Assert.Equal(2, Scribble.Ink.Strokes.Count);
+            group = Assert.IsType<GroupElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(2, group.GetStrokes(true).Count);
+        }
+
+        [Fact]
         public void UndoAndRedoADeletion()
         {
             DrawLine();

@@ -172,7 +172,7 @@ namespace Garviria.Ink.EditOperations
 							{
 								// The replacement pieces take the deleted stroke's place in the id
 								// order.
-								foreach(int split in fNewIds)
+								foreach(StrokeId split in fNewIds)
 									originalStrokeIds.Add(split);
 							}
 							else
