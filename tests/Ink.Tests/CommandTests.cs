@@ -72,6 +72,26 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void PagesDroppedAfterTheLastTabFollowItInTheirOrder()
+        {
+            editor.DrawLine();
+            Execute(new InsertPageCommand());
+            Pages pages = editor.Scribble.Document.Pages;
+            string before = StrokeCounts(pages);
+
+            editor.Scribble.PastePages(editor.Scribble.CopyPages(new int[] { 0, 1 }), pages.Count);
+            Assert.Equal(before + before, StrokeCounts(pages));
+        }
+
+        private static string StrokeCounts(Pages pages)
+        {
+            string counts = "";
+            foreach (Page page in pages)
+                counts += page.Ink.Strokes.Count;
+            return counts;
+        }
+
+        [Fact]
         public void CopiedTextIsPastedAndTheEditorLives()
         {
             Execute(new InsertTextCommand("copy me"));
@@ -260,6 +280,40 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ItalicSlantsTheSelectedInkSideways()
+        {
+            editor.DrawLine();
+            editor.SelectInk();
+            Rectangle before = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            // As the toolbar's italic button does it.
+            FormatCommand italic = new FormatCommand();
+            Assert.True(target.GetCommandStatus(italic));
+            italic.State.Italic = true;
+            italic.State.Mask = FormatFlags.Italic;
+            target.ExecuteCommand(italic);
+            Rectangle after = editor.Scribble.Ink.Strokes.GetBoundingBox();
+            Assert.InRange(after.Height, before.Height - 2, before.Height + 2);
+            Assert.NotInRange(after.Width, before.Width - 2, before.Width + 2);
+        }
+
+        [Fact]
+        public void RedoOfAPasteOfSnappedInkPutsItWherePasted()
+        {
+            // The paste lands at the caret, near enough to the rectangle's left edge to snap to it.
+            AddRectangle(1200);
+            editor.DrawLine();
+            editor.SelectInk();
+            Execute(new CopyCommand());
+            editor.Scribble.SelectNone();
+            Execute(new PasteCommand());
+            Rectangle pasted = editor.Scribble.Ink.Strokes[1].GetBoundingBox();
+            Execute(new UndoCommand());
+            Assert.Equal(1, editor.Scribble.Ink.Strokes.Count);
+            Execute(new RedoCommand());
+            Assert.Equal(pasted, editor.Scribble.Ink.Strokes[1].GetBoundingBox());
+        }
+
+        [Fact]
         public void InsertPicturePutsTheChosenFileOnThePage()
         {
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
@@ -286,6 +340,14 @@ namespace Ink.Tests
         public void HighlightMarksTheGivenArea()
         {
             target.ExecuteCommand(new HighlightCommand(new object[] { new Rectangle(1000, 1000, 500, 500) }));
+            Assert.True(target.Scribble.ShowNextHighlight());
+        }
+
+        [Fact]
+        public void HighlightFindsASearchedWordWrittenWithCapitals()
+        {
+            Execute(new InsertTextCommand("find me"));
+            target.ExecuteCommand(new HighlightCommand(new object[] { "Find" }));
             Assert.True(target.Scribble.ShowNextHighlight());
         }
     }

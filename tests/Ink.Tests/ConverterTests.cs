@@ -3,6 +3,7 @@ using System.Drawing;
 using System.Drawing.Imaging;
 using System.IO;
 using System.Text;
+using System.Threading;
 using Garviria.Ink;
 using Garviria.Ink.Converters;
 using Garviria.Ink.Scribble;
@@ -63,6 +64,22 @@ namespace Ink.Tests
             Document document = FromText("Hello world\r\nSecond line\r\n");
             Assert.IsType<TextElement>(Assert.Single(document.Pages[0].DrawElements));
             Assert.StartsWith("Hello world\r\nSecond line\r\n", ToText(document));
+        }
+
+        [Fact]
+        public void ATextSavedWithoutItsLayoutLoadsAndExports()
+        {
+            string xml = "<document><page width=\"21960\" height=\"2084\"><elements>"
+                + "<text x=\"1170\" y=\"339\" width=\"20790\" height=\"1745\"><data>Hello<pb/></data></text>"
+                + "</elements></page></document>";
+            Document document = new Document();
+            Thread load = new Thread(delegate() { document.Load(new MemoryStream(Encoding.UTF8.GetBytes(xml))); });
+            load.IsBackground = true;
+            load.Start();
+
+            Assert.True(load.Join(10000), "the load ends");
+            Assert.IsType<TextElement>(Assert.Single(document.Pages[0].DrawElements));
+            Assert.StartsWith("Hello\r\n", ToText(document));
         }
 
         [Fact]
@@ -241,6 +258,24 @@ namespace Ink.Tests
             Page page = Assert.Single(document.Pages.ToArray());
             Assert.Equal(1, page.Ink.Strokes.Count);
             Assert.Equal(new Rectangle(1000, 2000, 3000, 1500), page.Ink.Strokes.GetBoundingBox());
+        }
+
+        [Fact]
+        public void JournalXmlImportSlantsItalicInkWordsSideways()
+        {
+            Microsoft.Ink.Ink ink = new Microsoft.Ink.Ink();
+            Microsoft.Ink.Stroke stroke = ink.CreateStroke(new Point[] { new Point(0, 0), new Point(1000, 500) });
+            stroke.DrawingAttributes.ExtendedProperties.Add(new Guid("{05253B51-49C6-4a04-8993-64DD9ABD842A}"), new byte[] { 1 });
+            string isf = Encoding.ASCII.GetString(ink.Save(Microsoft.Ink.PersistenceFormat.Base64InkSerializedFormat)).TrimEnd('\0');
+            string xml = "<JournalDocument DefaultPageWidth=\"21590\" DefaultPageHeight=\"27940\">"
+                + "<JournalPage Width=\"21590\" Height=\"27940\"><Content>"
+                + "<InkWord Left=\"1000\" Top=\"2000\" Width=\"3000\" Height=\"1500\"><InkObject>" + isf + "</InkObject></InkWord>"
+                + "</Content></JournalPage></JournalDocument>";
+
+            Document document = Journal.ImportScribble(new MemoryStream(Encoding.UTF8.GetBytes(xml)), null);
+            Rectangle box = Assert.Single(document.Pages.ToArray()).Ink.Strokes.GetBoundingBox();
+            Assert.InRange(box.Height, 1500 - 2, 1500 + 2);
+            Assert.NotInRange(box.Width, 3000 - 2, 3000 + 2);
         }
     }
 }

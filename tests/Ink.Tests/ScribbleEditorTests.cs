@@ -56,6 +56,16 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void ARectangleDrawnFromThePagesCornerIsInserted()
+        {
+            container.StylusMode = new InsertShapeMode(new RectangleElement());
+            Input.Drag(Scribble, new Point(0, 0), new Point(100, 50), new Point(200, 100));
+
+            RectangleElement shape = Assert.IsType<RectangleElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(Point.Empty, shape.BoundingBox.Location);
+        }
+
+        [Fact]
         public void SelectedInkMovesWithCtrlArrowAndIsDeleted()
         {
             DrawLine();
@@ -79,6 +89,25 @@ namespace Ink.Tests
             // Down across the line's first segment, halfway between its points (100,100) and (200,150).
             Input.Drag(Scribble, new Point(150, 105), new Point(150, 125), new Point(150, 145));
             Assert.Equal(0, Scribble.Ink.Strokes.Count);
+        }
+
+        [Fact]
+        public void ThePointEraserSplitsAGroupedStrokeAndTheSplitIsUndoneAndRedone()
+        {
+            DrawLine();
+            editor.SelectInk();
+            container.ExecuteCommand(new GroupCommand());
+            container.StylusMode = new EraserMode(Microsoft.Ink.InkOverlayEraserMode.PointErase, 212);
+            Input.Drag(Scribble, new Point(150, 105), new Point(150, 125), new Point(150, 145));
+
+            GroupElement group = Assert.IsType<GroupElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(2, group.GetStrokes(true).Count);
+            container.ExecuteCommand(new UndoCommand());
+            Assert.Equal(1, Scribble.Ink.Strokes.Count);
+            container.ExecuteCommand(new RedoCommand());
+            Assert.Equal(2, Scribble.Ink.Strokes.Count);
+            group = Assert.IsType<GroupElement>(Assert.Single(container.Page.DrawElements));
+            Assert.Equal(2, group.GetStrokes(true).Count);
         }
 
         [Fact]
@@ -109,6 +138,37 @@ namespace Ink.Tests
             container.PageIndex = index;
             Assert.Same(inked, container.Page);
             Assert.Equal(1, Scribble.Ink.Strokes.Count);
+        }
+
+        [Fact]
+        public void ASizeTypedInTheToolbarMustBeANumber()
+        {
+            container.ExecuteCommand(new InsertTextCommand("size"));
+            Scribble.SelectAll();
+            TextElement text = (TextElement)container.Page.DrawElements[0];
+            float before = text.GetCursorAttributes(1).Font.SizeInPoints;
+            ComboBox sizeBox = FontSizeBox(editor.Toolbar);
+
+            sizeBox.Text = "big";
+            Input.KeyDown(sizeBox, Keys.Enter);
+            Assert.Equal(before, text.GetCursorAttributes(1).Font.SizeInPoints);
+            sizeBox.Text = "14";
+            Input.KeyDown(sizeBox, Keys.Enter);
+            Assert.Equal(14f, text.GetCursorAttributes(1).Font.SizeInPoints);
+        }
+
+        private static ComboBox FontSizeBox(Control parent)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                ComboBox box = c as ComboBox;
+                if (box != null && box.Items.Count > 0 && box.Items[0].ToString() == "8")
+                    return box;
+                box = FontSizeBox(c);
+                if (box != null)
+                    return box;
+            }
+            return null;
         }
 
         [Fact]

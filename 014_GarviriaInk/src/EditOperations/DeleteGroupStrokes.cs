@@ -90,8 +90,8 @@ namespace Garviria.Ink.EditOperations
 			if(fNewStrokeData != null)
 			{
 				Strokes pasted = fPage.Ink.ClipboardPaste(fNewDataPoint,fNewStrokeData);
-			    // The pasted split strokes are remapped with fOldIds, not fNewIds.
-			    fPage.InkIds.Remap(pasted,fOldIds);
+			    // The pasted split strokes are remapped with fNewIds, so the new group's ink elements resolve.
+			    fPage.InkIds.Remap(pasted,fNewIds);
 			}
 
 			fPage.UpdateSize();
@@ -172,7 +172,7 @@ namespace Garviria.Ink.EditOperations
 							{
 								// The replacement pieces take the deleted stroke's place in the id
 								// order.
-								foreach(int split in fNewIds)
+								foreach(StrokeId split in fNewIds)
 									originalStrokeIds.Add(split);
 							}
 							else
