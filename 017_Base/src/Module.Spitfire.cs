@@ -11,8 +11,9 @@ using Garviria.Data;
 using Garviria.PlugIn;
 
 // Functions of the native half (001_Garviria/src/Module.*.cs) that the managed Spitfire classes call,
-// moved here as they stand from Module.7.cs, Module.5.cs and Module.2.cs, with their pointers to native
-// classes turned into managed references; then the functions they call that no file holds.
+// moved here as they stand from Module.ManagedInterop.cs, Module.Links.cs and Module.2.cs, with their
+// pointers to native classes turned into managed references; then the functions they call that no file
+// holds.
 internal static partial class Module
 {
 	public static Link[] ipa(Link[] links, Database pDatabase)
