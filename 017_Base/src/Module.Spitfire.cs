@@ -16,7 +16,7 @@ using Garviria.PlugIn;
 // holds.
 internal static partial class Module
 {
-	public static Link[] ipa(Link[] links, Database pDatabase)
+	public static Link[] RemoveAutomaticRootLink(Link[] links, Database pDatabase)
 	{
 		// Only when a non-automatic active strong link to the item exists is the automatic root
 		// link dropped; otherwise the array is returned unchanged, the same instance.
@@ -38,7 +38,7 @@ internal static partial class Module
 		return links;
 	}
 
-	public static Link[] ipb(Link[] links, Database pDatabase)
+	public static Link[] AddAutomaticRootLink(Link[] links, Database pDatabase)
 	{
 		// Adds the automatic root link only when no active strong reverse link exists, so an item
 		// with no parent stays attached to the root. The result has one more element than the
@@ -52,14 +52,14 @@ internal static partial class Module
 				array2[num] = links[num];
 			}
 			// Type -1, the automatic root link tag and a null sort key mirror the three conditions
-			// ipa tests, so ipa can later remove exactly this link.
+			// RemoveAutomaticRootLink tests, so that it can later remove exactly this link.
 			array2[num] = new Link((LinkType)(-1), Internal.AutomaticRootLinkTag, (SortKey)null, pDatabase.RootItem);
 			return array2;
 		}
 		return links;
 	}
 
-	public static string ipc(string @in)
+	public static string StripQuotes(string @in)
 	{
 		string text = @in;
 		// Strips one leading quote and, only if that was present, one trailing quote: "'abc'"
@@ -77,7 +77,7 @@ internal static partial class Module
 		return text;
 	}
 
-	public unsafe static ItemId[] ipg(Link[] links, LinkType type)
+	public unsafe static ItemId[] GetActiveLinkedItems(Link[] links, LinkType type)
 	{
 		ArrayList arrayList = new ArrayList();
 		for (int i = 0; i < links.Length; i++)
@@ -87,9 +87,9 @@ internal static partial class Module
 				arrayList.Add(links[i].ItemId);
 			}
 		}
-		// Walks a copy that grows while iterating; items appended by ipf are visited later in the
-		// same loop, giving the transitive closure over links of the given type. Contains keeps
-		// each item once, which also stops cycles from looping forever.
+		// Walks a copy that grows while iterating; items appended by AddActiveLinkedItems are visited
+		// later in the same loop, giving the transitive closure over links of the given type.
+		// Contains keeps each item once, which also stops cycles from looping forever.
 		ArrayList arrayList2 = new ArrayList(arrayList);
 		for (int j = 0; j < arrayList2.Count; j++)
 		{
@@ -99,7 +99,7 @@ internal static partial class Module
 			if (itemId.ExistsInDatabase)
 			{
 				ArrayList arrayList3 = new ArrayList();
-				ipf(arrayList3, itemId, type);
+				AddActiveLinkedItems(arrayList3, itemId, type);
 				foreach (ItemId item in arrayList3)
 				{
 					if (!arrayList2.Contains(item))
@@ -112,7 +112,7 @@ internal static partial class Module
 		return (ItemId[])arrayList2.ToArray(typeof(ItemId));
 	}
 
-	public static void iph(Row pRow, Link[] links)
+	public static void SetDeferredLinkFields(Row pRow, Link[] links)
 	{
 		DeferredSpitfireProperties deferredSpitfireProperties = new DeferredSpitfireProperties((ItemId)pRow[Item.FieldItemId], links);
 		// Both fields get their own delegate from the same deferred object, so ancestors and
@@ -121,7 +121,7 @@ internal static partial class Module
 		pRow[Item.FieldActiveDescendants, (ValueInstance)0] = deferredSpitfireProperties.CreateDelegate();
 	}
 
-	public static void ipj(ArrayList pChangeData, ItemId pItemId, Row pRowData)
+	public static void ReplaceChangeRow(ArrayList pChangeData, ItemId pItemId, Row pRowData)
 	{
 		if (pItemId.ExistsInDatabase)
 		{
@@ -149,20 +149,20 @@ internal static partial class Module
 		Row row2 = (Row)pChangeData[i];
 		// Instances 1 and 2 of the links field are read from the old row before it is replaced,
 		// then copied into the new row so those link values survive the replacement.
-		object obj = iou(row2, Item.FieldLinks, (ValueInstance)1);
-		object obj2 = iou(row2, Item.FieldLinks, (ValueInstance)2);
+		object obj = GetRowValue(row2, Item.FieldLinks, (ValueInstance)1);
+		object obj2 = GetRowValue(row2, Item.FieldLinks, (ValueInstance)2);
 		pChangeData[i] = pRowData;
 		LocalItemId.TransferLocalItemId(row2, pRowData);
 		pRowData[Item.FieldLinks, (ValueInstance)1] = obj;
 		pRowData[Item.FieldLinks, (ValueInstance)2] = obj2;
 	}
 
-	public static void ipk(Row pRow, Link[] links, ItemId pItemId, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested, ValueInstance instance)
+	public static void FillRequestedFields(Row pRow, Link[] links, ItemId pItemId, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested, ValueInstance instance)
 	{
 		if (bLinksRequested)
 		{
 			pRow[Item.FieldLinks, instance] = links;
-			iph(pRow, links);
+			SetDeferredLinkFields(pRow, links);
 		}
 		if (!bIdRequested)
 		{
@@ -173,30 +173,30 @@ internal static partial class Module
 		}
 	}
 
-	public unsafe static void ipk(Row pRow, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested)
+	public unsafe static void FillRequestedFields(Row pRow, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested)
 	{
-		ItemId itemId = (ItemId)iou(pRow, Item.FieldItemId, (ValueInstance)0);
+		ItemId itemId = (ItemId)GetRowValue(pRow, Item.FieldItemId, (ValueInstance)0);
 		Link[] links = null;
 		if (bLinksRequested)
 		{
 			ArrayList arrayList = new ArrayList();
 			CSpitfireConnector connector = ((SpitfireDataStore)itemId.Database).UnmanagedConnector();
-			// Offset 12 of the native connector is passed to gyy together with the item id to fill
-			// the link list.
-			gyy(connector.m_pFolder, arrayList, itemId);
+			// Offset 12 of the native connector is passed to GetItemLinks together with the item id to
+			// fill the link list.
+			GetItemLinks(connector.m_pFolder, arrayList, itemId);
 			links = (Link[])arrayList.ToArray(typeof(Link));
 		}
-		ipk(pRow, links, itemId, bIdRequested, bLinksRequested, (ValueInstance)0);
+		FillRequestedFields(pRow, links, itemId, bIdRequested, bLinksRequested, (ValueInstance)0);
 	}
 
-	public static Item ipm(ArrayList pChangeData, ItemId pItemId)
+	public static Item FindChangedItem(ArrayList pChangeData, ItemId pItemId)
 	{
 		for (int i = 0; i < pChangeData.Count; i++)
 		{
 			Row row = (Row)pChangeData[i];
 			// Compares by reference, so only the identical ItemId instance matches. Returns null
 			// when no queued row matches.
-			if ((object)(ItemId)iou(row, Item.FieldItemId, (ValueInstance)0) == (object)pItemId)
+			if ((object)(ItemId)GetRowValue(row, Item.FieldItemId, (ValueInstance)0) == (object)pItemId)
 			{
 				return Item.Load(row);
 			}
@@ -464,7 +464,7 @@ internal static partial class Module
 	/// <summary>
 	/// The value of a field at an instance as the row holds it.
 	/// </summary>
-	public static object iou(Row pRow, FieldId pId, ValueInstance instance)
+	public static object GetRowValue(Row pRow, FieldId pId, ValueInstance instance)
 	{
 		return pRow[pId, instance];
 	}
@@ -486,10 +486,10 @@ internal static partial class Module
 	/// <summary>
 	/// Adds the items that the stored item links to by active links of the type (one step).
 	/// </summary>
-	public static void ipf(ArrayList pList, ItemId pItemId, LinkType type)
+	public static void AddActiveLinkedItems(ArrayList pList, ItemId pItemId, LinkType type)
 	{
 		ArrayList pLinks = new ArrayList();
-		gyy(((SpitfireDataStore)pItemId.Database).RootFolder(), pLinks, pItemId);
+		GetItemLinks(((SpitfireDataStore)pItemId.Database).RootFolder(), pLinks, pItemId);
 		foreach (Link pLink in pLinks)
 		{
 			if (pLink.IsActive && pLink.LinkType == type)
@@ -500,7 +500,7 @@ internal static partial class Module
 	/// <summary>
 	/// Fills the list with the links that the folder holds for the item.
 	/// </summary>
-	public static void gyy(CPFFolder pFolder, ArrayList pLinks, ItemId pItemId)
+	public static void GetItemLinks(CPFFolder pFolder, ArrayList pLinks, ItemId pItemId)
 	{
 		SpitfireDataStore pDataStore = (SpitfireDataStore)pItemId.Database;
 		lock (pDataStore.PageFile().m_pLock)

@@ -21,12 +21,12 @@ namespace Garviria.Base
       {
          if (id == Item.FieldActiveAncestors)
          {
-            return Module.ipg(m_links, LinkType.Ancestors);
+            return Module.GetActiveLinkedItems(m_links, LinkType.Ancestors);
          }
          
          if (id == Item.FieldActiveDescendants)
          {
-            return Module.ipg(m_links, LinkType.Descendants);
+            return Module.GetActiveLinkedItems(m_links, LinkType.Descendants);
          }
          
          if (id == Item.FieldLinks)

@@ -18,9 +18,9 @@ namespace Garviria.Base
 		public object GetDeferredValue(FieldId id)
 		{
 			if(id == Item.FieldActiveAncestors)
-				return Module.has(m_links,LinkType.Any);
+				return Module.GetActiveLinkedItems(m_links,LinkType.Any);
 			if(id == Item.FieldActiveDescendants)
-				return Module.has(m_links,LinkType.Structural);
+				return Module.GetActiveLinkedItems(m_links,LinkType.Structural);
 			if(id == Item.FieldLinks)
 				return m_links.Clone();
 

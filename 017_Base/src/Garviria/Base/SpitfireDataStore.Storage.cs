@@ -238,7 +238,7 @@ namespace Garviria.Base
 				Link[] newLinks = pRow[Item.FieldLinks] as Link[];
 				if (newLinks == null)
 					newLinks = oldLinks == null ? new Link[0] : oldLinks;
-				newLinks = Module.ipb(newLinks, this);
+				newLinks = Module.AddAutomaticRootLink(newLinks, this);
 				_SetLinks(pEntry, _UnmanageLinks(newLinks), pChangeData);
 				pPageFile.m_bDirty = true;
 
@@ -332,7 +332,7 @@ namespace Garviria.Base
 			{
 				ArrayList pLinks = new ArrayList(pOther.m_pLinks);
 				pLinks.RemoveAt(nIndex);
-				pOther.m_pLinks = new ArrayList(_UnmanageLinks(Module.ipb(_ManageLinks(pLinks), this)));
+				pOther.m_pLinks = new ArrayList(_UnmanageLinks(Module.AddAutomaticRootLink(_ManageLinks(pLinks), this)));
 			}
 		}
 
@@ -372,8 +372,8 @@ namespace Garviria.Base
 				_FillChangeRow(pRow, pEntry, ValueInstance.Self);
 			}
 			pRow[Item.FieldItemId] = pItemId;
-			Module.ipk(pRow, true, true);
-			pRow[Item.FieldLinks] = Module.ipa((Link[])pRow[Item.FieldLinks], this);
+			Module.FillRequestedFields(pRow, true, true);
+			pRow[Item.FieldLinks] = Module.RemoveAutomaticRootLink((Link[])pRow[Item.FieldLinks], this);
 			pRow.HasAllFields = true;
 			return pRow;
 		}
@@ -432,7 +432,7 @@ namespace Garviria.Base
 			ArrayList pItems = new ArrayList();
 			pItems.Add(pRow[Item.FieldItemId]);
 			if (transferOption != ItemTransferOption.ItemOnly)
-				pItems.AddRange(Module.ipg((Link[])pRow[Item.FieldLinks], LinkType.Descendants));
+				pItems.AddRange(Module.GetActiveLinkedItems((Link[])pRow[Item.FieldLinks], LinkType.Descendants));
 			return (ItemId[])pItems.ToArray(typeof(ItemId));
 		}
 

@@ -34,7 +34,7 @@ namespace Garviria.Base
 				if(operands[0].ToString().Equals(Item.FieldDottedType.Name) == true) {
 					string	pStagingType;
 
-					pStagingType = Module.ipc(operands[1].ToString());
+					pStagingType = Module.StripQuotes(operands[1].ToString());
 					// Duplicates are kept, so the same type can appear more than once.
 					m_pDottedTypes.Add(new DottedType(pStagingType));
 				}
