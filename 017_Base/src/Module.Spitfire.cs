@@ -25,10 +25,10 @@ internal static partial class Module
 			ArrayList arrayList = new ArrayList();
 			for (int num = 0; num < links.Length; num++)
 			{
-				// A link is dropped only if all three match: link type -1, target is its
+				// A link is dropped only if all three match: link type Parent, target is its
 				// database's root item, and the tag is the automatic root link tag. Root links
 				// with any other tag are kept.
-				if ((int)links[num].LinkType != -1 || (object)links[num].ItemId != (object)links[num].ItemId.Database.RootItem || (object)links[num].Tag != (object)Internal.AutomaticRootLinkTag)
+				if (links[num].LinkType != LinkType.Parent || (object)links[num].ItemId != (object)links[num].ItemId.Database.RootItem || (object)links[num].Tag != (object)Internal.AutomaticRootLinkTag)
 				{
 					arrayList.Add(links[num]);
 				}
@@ -51,9 +51,9 @@ internal static partial class Module
 			{
 				array2[num] = links[num];
 			}
-			// Type -1, the automatic root link tag and a null sort key mirror the three conditions
+			// Type Parent, the automatic root link tag and a null sort key mirror the three conditions
 			// RemoveAutomaticRootLink tests, so that it can later remove exactly this link.
-			array2[num] = new Link((LinkType)(-1), Internal.AutomaticRootLinkTag, (SortKey)null, pDatabase.RootItem);
+			array2[num] = new Link(LinkType.Parent, Internal.AutomaticRootLinkTag, (SortKey)null, pDatabase.RootItem);
 			return array2;
 		}
 		return links;
@@ -117,8 +117,8 @@ internal static partial class Module
 		DeferredSpitfireProperties deferredSpitfireProperties = new DeferredSpitfireProperties((ItemId)pRow[Item.FieldItemId], links);
 		// Both fields get their own delegate from the same deferred object, so ancestors and
 		// descendants are computed on demand from the same link set.
-		pRow[Item.FieldActiveAncestors, (ValueInstance)0] = deferredSpitfireProperties.CreateDelegate();
-		pRow[Item.FieldActiveDescendants, (ValueInstance)0] = deferredSpitfireProperties.CreateDelegate();
+		pRow[Item.FieldActiveAncestors, ValueInstance.Self] = deferredSpitfireProperties.CreateDelegate();
+		pRow[Item.FieldActiveDescendants, ValueInstance.Self] = deferredSpitfireProperties.CreateDelegate();
 	}
 
 	public static void ReplaceChangeRow(ArrayList pChangeData, ItemId pItemId, Row pRowData)
@@ -129,7 +129,7 @@ internal static partial class Module
 		}
 		else
 		{
-			LocalItemId.GetLocalItemId(pRowData, (ValueInstance)1);
+			LocalItemId.GetLocalItemId(pRowData, ValueInstance.V1);
 		}
 		SpitfireDataStore spitfireDataStore = (SpitfireDataStore)(object)pItemId.Database;
 		int i;
@@ -149,12 +149,12 @@ internal static partial class Module
 		Row row2 = (Row)pChangeData[i];
 		// Instances 1 and 2 of the links field are read from the old row before it is replaced,
 		// then copied into the new row so those link values survive the replacement.
-		object obj = GetRowValue(row2, Item.FieldLinks, (ValueInstance)1);
-		object obj2 = GetRowValue(row2, Item.FieldLinks, (ValueInstance)2);
+		object obj = GetRowValue(row2, Item.FieldLinks, ValueInstance.V1);
+		object obj2 = GetRowValue(row2, Item.FieldLinks, ValueInstance.V2);
 		pChangeData[i] = pRowData;
 		LocalItemId.TransferLocalItemId(row2, pRowData);
-		pRowData[Item.FieldLinks, (ValueInstance)1] = obj;
-		pRowData[Item.FieldLinks, (ValueInstance)2] = obj2;
+		pRowData[Item.FieldLinks, ValueInstance.V1] = obj;
+		pRowData[Item.FieldLinks, ValueInstance.V2] = obj2;
 	}
 
 	public static void FillRequestedFields(Row pRow, Link[] links, ItemId pItemId, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested, ValueInstance instance)
@@ -168,14 +168,14 @@ internal static partial class Module
 		{
 			// Clears instances 2 and 1 of the item id when the caller did not ask for it. Instance
 			// 0 is left in place.
-			pRow[Item.FieldItemId, (ValueInstance)2] = null;
-			pRow[Item.FieldItemId, (ValueInstance)1] = null;
+			pRow[Item.FieldItemId, ValueInstance.V2] = null;
+			pRow[Item.FieldItemId, ValueInstance.V1] = null;
 		}
 	}
 
 	public unsafe static void FillRequestedFields(Row pRow, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested)
 	{
-		ItemId itemId = (ItemId)GetRowValue(pRow, Item.FieldItemId, (ValueInstance)0);
+		ItemId itemId = (ItemId)GetRowValue(pRow, Item.FieldItemId, ValueInstance.Self);
 		Link[] links = null;
 		if (bLinksRequested)
 		{
@@ -186,7 +186,7 @@ internal static partial class Module
 			GetItemLinks(connector.m_pFolder, arrayList, itemId);
 			links = (Link[])arrayList.ToArray(typeof(Link));
 		}
-		FillRequestedFields(pRow, links, itemId, bIdRequested, bLinksRequested, (ValueInstance)0);
+		FillRequestedFields(pRow, links, itemId, bIdRequested, bLinksRequested, ValueInstance.Self);
 	}
 
 	public static Item FindChangedItem(ArrayList pChangeData, ItemId pItemId)
@@ -196,7 +196,7 @@ internal static partial class Module
 			Row row = (Row)pChangeData[i];
 			// Compares by reference, so only the identical ItemId instance matches. Returns null
 			// when no queued row matches.
-			if ((object)(ItemId)GetRowValue(row, Item.FieldItemId, (ValueInstance)0) == (object)pItemId)
+			if ((object)(ItemId)GetRowValue(row, Item.FieldItemId, ValueInstance.Self) == (object)pItemId)
 			{
 				return Item.Load(row);
 			}
