@@ -53,7 +53,7 @@ internal static partial class Module
 			}
 			// Type Parent, the automatic root link tag and a null sort key mirror the three conditions
 			// RemoveAutomaticRootLink tests, so that it can later remove exactly this link.
-			array2[num] = new Link(LinkType.Parent, Internal.AutomaticRootLinkTag, (SortKey)null, pDatabase.RootItem);
+			array2[num] = new Link(LinkType.Parent, Internal.AutomaticRootLinkTag, null, pDatabase.RootItem);
 			return array2;
 		}
 		return links;
@@ -71,7 +71,7 @@ internal static partial class Module
 			{
 				// text.Length is at least 1 here because EndsWith("'") succeeded, so the
 				// subtraction cannot go negative.
-				text = text.Substring(0, (int)(checked(text.Length - 1)));
+				text = text.Substring(0, text.Length - 1);
 			}
 		}
 		return text;
@@ -125,13 +125,13 @@ internal static partial class Module
 	{
 		if (pItemId.ExistsInDatabase)
 		{
-			SpitfireItemId spitfireItemId = (SpitfireItemId)(object)pItemId.DatabaseItemId;
+			SpitfireItemId spitfireItemId = (SpitfireItemId)pItemId.DatabaseItemId;
 		}
 		else
 		{
 			LocalItemId.GetLocalItemId(pRowData, ValueInstance.V1);
 		}
-		SpitfireDataStore spitfireDataStore = (SpitfireDataStore)(object)pItemId.Database;
+		SpitfireDataStore spitfireDataStore = (SpitfireDataStore)pItemId.Database;
 		int i;
 		for (i = 0; i < pChangeData.Count; i++)
 		{
