@@ -1,7 +1,7 @@
 // The managed helpers that the upgrade's converters call, moved as they stand out of the native
-// Module files (Module.cs, Module.6.cs, Upgrade.cpp.cs), which stay out of the build. The Win32 and
-// C runtime imports among them (Sleep, iswalpha, iswupper) are written here in managed form, and
-// gpi takes the managed string that the older database now hands over.
+// Module files (Module.cs, Module.HashMapAndGoal.cs, Upgrade.cpp.cs), which stay out of the
+// build. The Win32 and C runtime imports among them (Sleep, iswalpha, iswupper) are written here
+// in managed form, and gpi takes the managed string that the older database now hands over.
 using System.Security;
 using System.Runtime.CompilerServices;
 using System.Threading;
