@@ -1,7 +1,8 @@
 // The managed helpers that the upgrade's converters call, moved as they stand out of the native
 // Module files (Module.cs, Module.HashMapAndGoal.cs, Upgrade.cpp.cs), which stay out of the
 // build. The Win32 and C runtime imports among them (Sleep, iswalpha, iswupper) are written here
-// in managed form, and gpi takes the managed string that the older database now hands over.
+// in managed form, and AddContactLocator takes the managed string that the older database hands
+// over.
 using System.Security;
 using System.Runtime.CompilerServices;
 using System.Threading;
@@ -35,7 +36,7 @@ return str;
 /// <summary>
 /// Contact details with zero length are skipped, so no empty locator is added to the collection.
 /// </summary>
-public static unsafe void gpi(Garviria.Data.Items.ContactLocatorCollection locators, string strData, Garviria.Data.Items.ContactLocatorType locatorType) {
+public static unsafe void AddContactLocator(Garviria.Data.Items.ContactLocatorCollection locators, string strData, Garviria.Data.Items.ContactLocatorType locatorType) {
 if (strData.Length > 0) {
 locators.Add(new  Garviria.Data.Items.ContactLocator(locatorType, Garviria.Ink.InkString.FromPlainText(ManageString(strData))));
 }

@@ -243,9 +243,9 @@ namespace Upgrade
             }
             item.Row[FieldRelatives]=relatives;
             locators=new ContactLocatorCollection();
-            global::Module.gpi(locators,obj.GetString("phone"),ContactLocatorType.Phone);
-            global::Module.gpi(locators,obj.GetString("email"),ContactLocatorType.Email);
-            global::Module.gpi(locators,obj.GetString("mobile"),ContactLocatorType.Mobile);
+            global::Module.AddContactLocator(locators,obj.GetString("phone"),ContactLocatorType.Phone);
+            global::Module.AddContactLocator(locators,obj.GetString("email"),ContactLocatorType.Email);
+            global::Module.AddContactLocator(locators,obj.GetString("mobile"),ContactLocatorType.Mobile);
             item.Row[FieldLocators]=locators;
             ConvertNotes(item,obj,"created");
         }
