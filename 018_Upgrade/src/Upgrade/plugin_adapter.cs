@@ -418,7 +418,7 @@ namespace Upgrade
             fUpgrade.StartSession();
         }
 
-        public virtual void ReportChanges(object __unnamed000)
+        public virtual void ReportChanges(object state)
         {
             fUpgrade.ReportChanges();
         }
