@@ -10,13 +10,13 @@ using System.Threading;
 internal static partial class Module
 {
 	[SuppressUnmanagedCodeSecurity]
-	public static void Sleep(uint arg1) { Thread.Sleep((int)arg1); }
+	public static void Sleep(uint milliseconds) { Thread.Sleep((int)milliseconds); }
 
 	[SuppressUnmanagedCodeSecurity]
-	public static int iswalpha(ushort arg1) { return char.IsLetter((char)arg1) ? 1 : 0; }
+	public static int iswalpha(ushort c) { return char.IsLetter((char)c) ? 1 : 0; }
 
 	[SuppressUnmanagedCodeSecurity]
-	public static int iswupper(ushort arg1) { return char.IsUpper((char)arg1) ? 1 : 0; }
+	public static int iswupper(ushort c) { return char.IsUpper((char)c) ? 1 : 0; }
 
 /// <summary>
 /// pwz must be non-null and zero-terminated. The string is copied up to the first zero character.
