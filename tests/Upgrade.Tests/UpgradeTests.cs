@@ -21,7 +21,7 @@ namespace Upgrade.Tests
 			return null;
 		}
 
-		// Job 1: at start-up an older database found through the registry is offered once; Yes
+		// At start-up an older database found through the registry is offered once; Yes
 		// opens the import through ShowImportCommand.
 		[Fact]
 		public void StartUpOffersTheOlderDatabaseOnce()
@@ -46,7 +46,7 @@ namespace Upgrade.Tests
 			Assert.False(Garviria.PlugIn.UserSettings.ReadBool("Upgrade", "RunWizard", true));
 		}
 
-		// Job 2: the configuration page shows the registered path; on OK (Commit) each checked kind
+		// The configuration page shows the registered path; on OK (Commit) each checked kind
 		// becomes one import job of the path.
 		[Fact]
 		public void ConfigurationPageCommitsOneJobPerCheckedKind()
@@ -99,7 +99,7 @@ namespace Upgrade.Tests
 			}
 		}
 
-		// Job 3: the password prompt, shown while the changes are reported, asks again after a wrong
+		// The password prompt, shown while the changes are reported, asks again after a wrong
 		// password and opens the protected folder with the right one.
 		[Fact]
 		public void PasswordPromptAsksAgainAfterAWrongPassword()
@@ -131,7 +131,7 @@ namespace Upgrade.Tests
 			Assert.NotNull(Find(items, "Item.Note", "Diary"));
 		}
 
-		// Job 4: the import session reads every object of the chosen kinds from the older database
+		// The import session reads every object of the chosen kinds from the older database
 		// and the converters make them items, notes as ink documents.
 		[Fact]
 		public void ImportConvertsEveryKind()
