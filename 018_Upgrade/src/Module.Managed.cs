@@ -22,8 +22,7 @@ internal static partial class Module
 /// pwz must be non-null and zero-terminated. The string is copied up to the first zero character.
 /// </summary>
 public static unsafe string ManageString(ushort* pwz) {
-string text = new string((char*)pwz);
-return text;
+return new string((char*)pwz);
 }
 
 /// <summary>
