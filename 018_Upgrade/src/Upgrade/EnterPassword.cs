@@ -62,7 +62,7 @@ namespace Upgrade
 			return dwHash;
 		}
 
-		public void set_PasswordHash(uint ulPasswordHash)
+		public void SetPasswordHash(uint ulPasswordHash)
 		{
 			m_ulPasswordHash = ulPasswordHash;
 		}
@@ -71,7 +71,7 @@ namespace Upgrade
 		/// Replaces the designer's generic database wording with the folder name, so call it before
 		/// showing the form.
 		/// </summary>
-		public void set_FolderName(string folderName)
+		public void SetFolderName(string folderName)
 		{
 			this.fInstructions.Text = string.Format("The folder '{0}' is password protected. Enter your password to continue:", folderName);
 		}

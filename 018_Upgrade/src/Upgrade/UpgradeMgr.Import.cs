@@ -114,8 +114,8 @@ namespace Upgrade
                 if ((folder==null)||(folder.PasswordHash==0)) continue;
                 if (!fUnlocked.Contains(folderPath)) {
                     prompt=new EnterPassword();
-                    prompt.set_FolderName(folder.Name);
-                    prompt.set_PasswordHash(folder.PasswordHash);
+                    prompt.SetFolderName(folder.Name);
+                    prompt.SetPasswordHash(folder.PasswordHash);
                     fUnlocked[folderPath]=(prompt.ShowDialog()==DialogResult.OK);
                     prompt.Dispose();
                 }
