@@ -1,6 +1,6 @@
 ' Stand-in for UltraWinSchedule's AppointmentDialog, whose form is not in the code base: the window
 ' UltraCalendarInfo.DisplayAppointmentDialog opens to edit an appointment (subject, location, start, end, all day,
-' description). Written from the callers in UltraCalendarInfo.2.vb: New(calendarInfo, appointment, isExisting), the
+' description). Written from the callers in UltraCalendarInfo.Members.vb: New(calendarInfo, appointment, isExisting), the
 ' time format of its time lists, and Show.
 Namespace Infragistics.Win.UltraWinSchedule
 

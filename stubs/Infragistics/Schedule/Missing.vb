@@ -41,7 +41,7 @@ Namespace Infragistics.Win.UltraWinSchedule
     Partial Public Class UltraCalendarInfo
 
         ''' <summary>
-        ''' The defaults UltraCalendarInfo.2.vb declares Shared but does not set. The range of dates the calendar offers
+        ''' The defaults UltraCalendarInfo.Members.vb declares Shared but does not set. The range of dates the calendar offers
         ''' (MinDate, MaxDate) runs from 1 January 1753 to 31 December 9998, leaving room on both sides for the date
         ''' arithmetic of the views (logical days, whole weeks and months around a date).
         ''' </summary>

@@ -2,7 +2,7 @@
 ' single month view and the week view show. The views reach it through UltraScheduleControlBase.EditorInfoProvider
 ' (which is this control when it implements IEmbeddableEditorOwner), and their edit elements through the
 ' UltraScheduleControlBaseEmbeddableEditorOwner. Written from those callers, after the day view's implementation
-' (UltraDayView.11.vb): an appointment edits its subject, a note its description.
+' (UltraDayView.SelectionAndEditorOwner.vb): an appointment edits its subject, a note its description.
 Namespace Infragistics.Win.UltraWinSchedule
 
     Partial Public MustInherit Class UltraMonthViewSingleBase

@@ -1,7 +1,7 @@
 ' Part of the stand-in UltraMonthViewSingleBase (MonthViewSingleBase.vb): the selection manager of the single month
 ' view and the week view. The views reach it through GetSelectionManager (UltraControlBase), which is this control
 ' when it implements ISelectionManager, and their elements through TryCast(control, ISelectionManager). Written from
-' those callers, after the day view's implementation (UltraDayView.10.vb, UltraDayView.11.vb): a day is selected in
+' those callers, after the day view's (UltraDayView.InternalPropertiesAndSelection.vb, .SelectionAndEditorOwner.vb): a day is selected in
 ' the calendar's selected date ranges and becomes the active day, an appointment, note or holiday in its selected
 ' collection; the members no caller uses do nothing. The stand-in core leaves a press to the elements, so the control
 ' hands a press on a selectable element to its selection strategy itself (OnMouseDown).
