@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's grid-bag layout drag and resize support (Infragistics.Win.Layout) and the tree's
-' column set layout manager, written from UltraWinTree's callers (UltraTree.3.vb, UltraTreeNodeLayoutInfo.vb, the
+' column set layout manager, written from UltraWinTree's callers (UltraTree's drag manager and element, UltraTreeNodeLayoutInfo.vb, the
 ' cell and header elements); only the members they use. Compiled with the Tree family.
 Imports Infragistics.Shared
 

@@ -1,5 +1,5 @@
 ' Stand-in for the members of the control vendor's UltraTree (Infragistics.Win.UltraWinTree) that UltraTree's own
-' files (UltraTree.vb, UltraTree.2.vb, UltraTree.3.vb) do not hold: its selection manager, initialization and image
+' files (UltraTree.vb and UltraTree.*.vb) do not hold: its selection manager, initialization and image
 ' list. Written from the tree's callers; compiled with the Tree family.
 Imports Infragistics.Shared
 
