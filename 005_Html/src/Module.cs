@@ -948,7 +948,7 @@ internal partial class Module
 		*(int*)root = 0;
 	}
 
-	public unsafe static IxdedorInf50 GetHost(g* root)
+	public unsafe static IBrowserHost GetHost(g* root)
 	{
 		nint handleValue;
 		handleValue = default(nint);
@@ -956,7 +956,7 @@ internal partial class Module
 		// Assumes the handle is still allocated and that its target is the host type. A different
 		// target makes the cast throw, and callers turn that into an HRESULT.
 		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)handleValue;
-		return (IxdedorInf50)handle.Target;
+		return (IBrowserHost)handle.Target;
 	}
 
 	public unsafe static int GetTypeInfoCount(CEventSink* sink, uint* count)
@@ -978,7 +978,7 @@ internal partial class Module
 	/// Replaces the target of the existing handle at offset 12 without allocating a new one, so the
 	/// handle must have been allocated before this call.
 	/// </summary>
-	public unsafe static void SetHandler(CEventSink* sink, IxdedorInf22 handler)
+	public unsafe static void SetHandler(CEventSink* sink, IBrowserEvents handler)
 	{
 		nint handleValue;
 		handleValue = default(nint);
@@ -987,13 +987,13 @@ internal partial class Module
 		handle.Target = handler;
 	}
 
-	public unsafe static IxdedorInf22 GetHandler(p* root)
+	public unsafe static IBrowserEvents GetHandler(p* root)
 	{
 		nint handleValue;
 		handleValue = default(nint);
 		handleValue = new System.IntPtr(*(int*)root);
 		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)handleValue;
-		return (IxdedorInf22)handle.Target;
+		return (IBrowserEvents)handle.Target;
 	}
 
 	public unsafe static int Continue(CProtocol* protocol, _tagPROTOCOLDATA* data)

@@ -67,7 +67,7 @@ public unsafe struct _DOCHOSTUIINFO
 /// <summary>
 /// What the browser's site asks of its host: Module's site functions call these on the control.
 /// </summary>
-internal unsafe interface IxdedorInf50
+internal unsafe interface IBrowserHost
 {
 	[return: MarshalAs(UnmanagedType.I1)]
 	bool _ShowContextMenu(uint dwID, tagPOINT* ppt, IUnknown* pcmdtReserved, IDispatch* pdispReserved);
@@ -108,7 +108,7 @@ internal unsafe interface IxdedorInf50
 /// The browser's events as the control receives them. pIDispatch names the browser (the page's or
 /// a frame's) the event is about.
 /// </summary>
-internal unsafe interface IxdedorInf22
+internal unsafe interface IBrowserEvents
 {
 	[return: MarshalAs(UnmanagedType.I1)]
 	bool _BeforeNavigate2(IDispatch* pIDispatch, ushort* pwzUrl, ushort* pwzTargetFrameName,

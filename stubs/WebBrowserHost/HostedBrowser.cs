@@ -37,7 +37,7 @@ namespace WebBrowserHost
 		}
 
 		private GCHandle self;
-		private IxdedorInf22 events;
+		private IBrowserEvents events;
 		private HostedBrowser parent;
 		private HostedDocument document;
 		private List<HostedBrowser> frames = new List<HostedBrowser>();
@@ -53,7 +53,7 @@ namespace WebBrowserHost
 		/// A browser for a page (parent null) or for a frame of the parent's document. Events go to
 		/// the events sink, with this browser's pointer saying which browser they are about.
 		/// </summary>
-		public HostedBrowser(IxdedorInf22 events, HostedBrowser parent)
+		public HostedBrowser(IBrowserEvents events, HostedBrowser parent)
 		{
 			this.events = events;
 			this.parent = parent;

@@ -10,7 +10,7 @@ namespace Garviria.Html
 	/// <summary>
 	/// Windows Forms control hosting the web browser.
 	/// </summary>
-	public partial class WebBrowser : Control, IWebBrowser, IxdedorInf22, IxdedorInf50
+	public partial class WebBrowser : Control, IWebBrowser, IBrowserEvents, IBrowserHost
 	{
 		/// <summary>
 		/// These command ids are passed to CommandExec and CommandQueryStatus as they stand.
