@@ -26,15 +26,15 @@ internal static partial class Module
 	/// Start of the module's shared state: the browser object is created per site, so there is
 	/// nothing shared to start.
 	/// </summary>
-	public static void gd()
+	public static void InitializeModule()
 	{
 	}
 
-	public static void ge()
+	public static void TerminateModule()
 	{
 	}
 
-	public static unsafe IWebBrowser2* gf(CControlSite* site)
+	public static unsafe IWebBrowser2* GetBrowser(CControlSite* site)
 	{
 		return site->browser;
 	}
@@ -43,7 +43,7 @@ internal static partial class Module
 	/// The control lost the focus: the browser's UI is no longer active. A control whose site is
 	/// gone (while it is disposed) has nothing to tell.
 	/// </summary>
-	public static unsafe void gg(CControlSite* site)
+	public static unsafe void DeactivateUI(CControlSite* site)
 	{
 		if (site != null)
 		{
@@ -54,7 +54,7 @@ internal static partial class Module
 	/// <summary>
 	/// The control got the focus: the browser's UI becomes active and its window takes the focus.
 	/// </summary>
-	public static unsafe void gh(CControlSite* site)
+	public static unsafe void ActivateUI(CControlSite* site)
 	{
 		if (site != null)
 		{

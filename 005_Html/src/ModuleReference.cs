@@ -17,7 +17,7 @@ internal partial class ModuleReference
         // Only the first reference (0 to 1) starts the shared module resources.
         if (previousCount == 0)
         {
-            Module.gd();
+            Module.InitializeModule();
         }
         Monitor.Exit(typeof(ModuleReference));
     }
@@ -30,7 +30,7 @@ internal partial class ModuleReference
         // negative and skips this.
         if (referenceCount == 0)
         {
-            Module.ge();
+            Module.TerminateModule();
         }
         Monitor.Exit(typeof(ModuleReference));
     }

@@ -4,19 +4,19 @@ internal partial class ModuleUsageTracker {
         System.Threading.Monitor.Enter((object)typeof(ModuleUsageTracker));
         int previousCount = usageCount;
         usageCount = usageCount + 1;
-        // Only the first Acquire, from a count of zero, calls Module.gd.
+        // Only the first Acquire, from a count of zero, calls Module.InitializeModule.
         if (previousCount == 0) {
-            Module.gd();
+            Module.InitializeModule();
         }
         System.Threading.Monitor.Exit((object)typeof(ModuleUsageTracker));
     }
     public static void Release() {
         System.Threading.Monitor.Enter((object)typeof(ModuleUsageTracker));
         usageCount = usageCount - 1;
-        // Module.ge runs only when the count drops back to zero, so each Acquire needs exactly one
-        // matching Release.
+        // Module.TerminateModule runs only when the count drops back to zero, so each Acquire needs
+        // exactly one matching Release.
         if (usageCount == 0) {
-            Module.ge();
+            Module.TerminateModule();
         }
         System.Threading.Monitor.Exit((object)typeof(ModuleUsageTracker));
     }

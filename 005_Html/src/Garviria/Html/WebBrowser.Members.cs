@@ -34,7 +34,7 @@ namespace Garviria.Html
 
 		private unsafe HostedBrowser Browser
 		{
-			get { return HostedBrowser.FromPointer(Module.gf(m_pCtrlSite)); }
+			get { return HostedBrowser.FromPointer(Module.GetBrowser(m_pCtrlSite)); }
 		}
 
 		/// <summary>

@@ -199,9 +199,9 @@ namespace Garviria.Html
 			get
 			{
 				IntPtr web_browser = new IntPtr();
-				// Module.gf is given the site pointer without a null check, so this getter must
+				// Module.GetBrowser is given the site pointer without a null check, so this getter must
 				// only be read while m_pCtrlSite is valid.
-				unsafe { web_browser = new IntPtr(Module.gf(m_pCtrlSite)); }
+				unsafe { web_browser = new IntPtr(Module.GetBrowser(m_pCtrlSite)); }
 				return web_browser;
 			}
 		}
@@ -410,12 +410,12 @@ namespace Garviria.Html
 			m_Focus = true;
 			// The site is told about the focus change only after base.OnEnter has raised Enter.
 			// OnLeave reverses the order, so the site is told before Leave is raised.
-			Module.gh(m_pCtrlSite);
+			Module.ActivateUI(m_pCtrlSite);
 		}
 
 		protected override unsafe void OnLeave(EventArgs e)
 		{
-			Module.gg(m_pCtrlSite);
+			Module.DeactivateUI(m_pCtrlSite);
 			m_Focus = false;
 			base.OnLeave(e);
 		}
