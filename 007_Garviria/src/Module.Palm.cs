@@ -124,7 +124,7 @@ static partial class Module
 	/// Frees a record's bytes (from @new).
 	/// </summary>
 	[DllImport("libc", EntryPoint = "free"), SuppressUnmanagedCodeSecurity]
-	public static unsafe extern void gt(byte* p0);
+	public static unsafe extern void DeleteArray(byte* p0);
 
 	/// <summary>
 	/// Replaces the narrow string's text with the wide text, converted to the ANSI code page.

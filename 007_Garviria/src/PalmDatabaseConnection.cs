@@ -49,7 +49,7 @@ internal unsafe partial class PalmDatabaseConnection
 			{
 				if (null != pInfo->m_pBytes)
 				{
-					Module.gt(pInfo->m_pBytes);
+					Module.DeleteArray(pInfo->m_pBytes);
 					pInfo->m_pBytes = null;
 					pInfo->m_TotalBytes = 0;
 				}
