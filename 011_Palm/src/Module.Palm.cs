@@ -22,7 +22,7 @@ internal struct StringW
 	public int Buffer;
 }
 
-internal struct i
+internal struct WideBuffer
 {
 	public int Buffer;
 }
@@ -60,7 +60,7 @@ internal unsafe struct CmConduitType2
 
 namespace Garviria.Palm
 {
-	internal struct h
+	internal struct GlobalHandle
 	{
 		public int Handle;
 		public int Pointer;

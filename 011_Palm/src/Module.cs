@@ -268,7 +268,7 @@ internal static partial class Module
     /// <summary>
     /// Replaces any existing buffer, so pointers taken earlier go stale after this call.
     /// </summary>
-    public static unsafe void WideBufferAllocate(i* self,System.UInt32 nChars)
+    public static unsafe void WideBufferAllocate(WideBuffer* self,System.UInt32 nChars)
     {
         System.UInt32 address = (System.UInt32)(*(int *)self);
         System.IntPtr pointer;
@@ -284,20 +284,20 @@ internal static partial class Module
         pointer = System.Runtime.InteropServices.Marshal.AllocHGlobal((int)nChars * 2 + 2);
         *(int *)self = (int)pointer.ToPointer();
     }
-    public static unsafe ushort * WideBufferPointer(i* self)
+    public static unsafe ushort * WideBufferPointer(WideBuffer* self)
     {
         return(ushort *)*(int *)self;
     }
-    public static unsafe i * ConstructWideBuffer(i* self)
+    public static unsafe WideBuffer * ConstructWideBuffer(WideBuffer* self)
     {
         *(int *)self = 0;
         return self;
     }
-    public static unsafe ushort * WideBufferConstPointer(i* self)
+    public static unsafe ushort * WideBufferConstPointer(WideBuffer* self)
     {
         return(ushort *)*(int *)self;
     }
-    public static unsafe void WideBufferFree(i* self)
+    public static unsafe void WideBufferFree(WideBuffer* self)
     {
         System.UInt32 address = (System.UInt32)(*(int *)self);
         if (address != 0)
@@ -313,7 +313,7 @@ internal static partial class Module
     /// The handle holder has two 32-bit slots: the global handle at offset 0 and its locked pointer
     /// at offset 4.
     /// </summary>
-    public static unsafe Garviria.Palm.h * ConstructGlobalHandle(Garviria.Palm.h* self)
+    public static unsafe Garviria.Palm.GlobalHandle * ConstructGlobalHandle(Garviria.Palm.GlobalHandle* self)
     {
         *(int *)self = 0;
         return self;
@@ -322,7 +322,7 @@ internal static partial class Module
     /// The locked pointer overwrites slot 4 without checking it, so locking twice stores one
     /// pointer but needs two unlocks.
     /// </summary>
-    public static unsafe void GlobalHandleLock(Garviria.Palm.h* self)
+    public static unsafe void GlobalHandleLock(Garviria.Palm.GlobalHandle* self)
     {
         *(int *)((byte *)self + 4) = (int)GlobalLock((void *)*(int *)self);
     }
@@ -330,7 +330,7 @@ internal static partial class Module
     /// The handle is unlocked before it is freed, and both slots are zeroed, so calling release
     /// again is a no-op.
     /// </summary>
-    public static unsafe void GlobalHandleRelease(Garviria.Palm.h* self)
+    public static unsafe void GlobalHandleRelease(Garviria.Palm.GlobalHandle* self)
     {
         if (*(int *)((byte *)self + 4) != 0)
         {
@@ -347,11 +347,11 @@ internal static partial class Module
     /// <summary>
     /// Returns the pointer from GlobalHandleLock, which is zero until the handle has been locked.
     /// </summary>
-    public static unsafe CmConduitType *  GlobalHandleConduit(Garviria.Palm.h* self)
+    public static unsafe CmConduitType *  GlobalHandleConduit(Garviria.Palm.GlobalHandle* self)
     {
         return(CmConduitType *)*(int *)((byte *)self + 4);
     }
-    public static unsafe CmConduitType *  GlobalHandleConstConduit(Garviria.Palm.h* self)
+    public static unsafe CmConduitType *  GlobalHandleConstConduit(Garviria.Palm.GlobalHandle* self)
     {
         return(CmConduitType *)*(int *)((byte *)self + 4);
     }
@@ -359,11 +359,11 @@ internal static partial class Module
     /// Gives the address of the handle slot so a native call can fill it in, as
     /// CmGetConduitByCreator does through its second argument.
     /// </summary>
-    public static unsafe void * * GlobalHandleAddress(Garviria.Palm.h* self)
+    public static unsafe void * * GlobalHandleAddress(Garviria.Palm.GlobalHandle* self)
     {
         return(void *  *)self;
     }
-    public static unsafe void DestructWideBuffer(i* self)
+    public static unsafe void DestructWideBuffer(WideBuffer* self)
     {
         System.UInt32 address = (System.UInt32)(*(int *)self);
         if (address != 0)
