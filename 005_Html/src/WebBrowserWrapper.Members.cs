@@ -3,7 +3,7 @@ using Garviria.Html;
 using WebBrowserHost;
 
 /// <summary>
-/// The members of IWebBrowser that the frame wrapper lacked: they go to the frame's browser.
+/// The rest of the frame wrapper's IWebBrowser members: they go to the frame's browser.
 /// </summary>
 partial class WebBrowserWrapper
 {
