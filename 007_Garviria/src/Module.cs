@@ -348,9 +348,7 @@ static partial class Module
 		WideCharBuffer_Free(t);
 		IntPtr hGlobal;
 		hGlobal = System.Runtime.InteropServices.Marshal.AllocHGlobal((((int)(nChars) + 1) * 2));
-		IntPtr __gen_ptr;
-		__gen_ptr = hGlobal;
-		*(int*)t = (int)__gen_ptr.ToPointer();
+		*(int*)t = (int)hGlobal.ToPointer();
 	}
 
 	public static unsafe ushort* WideCharBuffer_GetBuffer(WideCharBuffer* t)
@@ -391,7 +389,6 @@ static partial class Module
 		if ((*(int*)t != 0))
 		{
 			IntPtr hGlobal;
-			hGlobal = default(IntPtr);
 			hGlobal = new IntPtr(*(int*)t);
 			System.Runtime.InteropServices.Marshal.FreeHGlobal(hGlobal);
 			*(int*)t = 0;
@@ -519,9 +516,7 @@ static partial class Module
 		{
 			__ret = 0;
 		}
-		byte __gen_bool;
-		__gen_bool = ((byte)(__ret));
-		return (0 != __gen_bool);
+		return (0 != __ret);
 	}
 
 	/// <summary>
@@ -579,13 +574,9 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		GCHandle normal1;
 		normal = GCHandle.Alloc(((string)(null)));
-		normal1 = normal;
-		hGlobal = GCHandle.ToIntPtr(normal1);
-		IntPtr __gen_ptr;
-		__gen_ptr = hGlobal;
-		*(int*)t = __gen_ptr.ToInt32();
+		hGlobal = GCHandle.ToIntPtr(normal);
+		*(int*)t = hGlobal.ToInt32();
 		return t;
 	}
 
@@ -597,12 +588,9 @@ static partial class Module
 	{
 		GCHandle normal;
 		IntPtr hGlobal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Free();
+		normal.Free();
 		*(int*)t = 0;
 	}
 
@@ -614,31 +602,19 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)self);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Target = t;
-		StringRoot* __ret;
-		__ret = self;
-		return __ret;
+		normal.Target = t;
+		return self;
 	}
 
 	public static unsafe string StringRoot_GetValue(StringRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		string __ret;
-		__ret = ((string)(normal2));
-		return __ret;
+		return (string)normal.Target;
 	}
 
 	/// <summary>
@@ -650,13 +626,9 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		GCHandle normal1;
 		normal = GCHandle.Alloc(((ClientSideServiceConnection)(null)));
-		normal1 = normal;
-		hGlobal = GCHandle.ToIntPtr(normal1);
-		IntPtr __gen_ptr;
-		__gen_ptr = hGlobal;
-		*(int*)t = __gen_ptr.ToInt32();
+		hGlobal = GCHandle.ToIntPtr(normal);
+		*(int*)t = hGlobal.ToInt32();
 		return t;
 	}
 
@@ -664,12 +636,9 @@ static partial class Module
 	{
 		GCHandle normal;
 		IntPtr hGlobal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Free();
+		normal.Free();
 		*(int*)t = 0;
 	}
 
@@ -677,47 +646,28 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)self);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Target = t;
-		ServiceConnectionRoot* __ret;
-		__ret = self;
-		return __ret;
+		normal.Target = t;
+		return self;
 	}
 
 	public static unsafe ClientSideServiceConnection ServiceConnectionRoot_GetValue(ServiceConnectionRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		ClientSideServiceConnection __ret;
-		__ret = ((ClientSideServiceConnection)(normal2));
-		return __ret;
+		return (ClientSideServiceConnection)normal.Target;
 	}
 
 	public static unsafe ClientSideServiceConnection ServiceConnectionRoot_Access(ServiceConnectionRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		ClientSideServiceConnection __ret;
-		__ret = ((ClientSideServiceConnection)(normal2));
-		return __ret;
+		return (ClientSideServiceConnection)normal.Target;
 	}
 
 	/// <summary>
@@ -728,13 +678,9 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		GCHandle normal1;
 		normal = GCHandle.Alloc(((IGoBinder)(null)));
-		normal1 = normal;
-		hGlobal = GCHandle.ToIntPtr(normal1);
-		IntPtr __gen_ptr;
-		__gen_ptr = hGlobal;
-		*(int*)t = __gen_ptr.ToInt32();
+		hGlobal = GCHandle.ToIntPtr(normal);
+		*(int*)t = hGlobal.ToInt32();
 		return t;
 	}
 
@@ -742,12 +688,9 @@ static partial class Module
 	{
 		GCHandle normal;
 		IntPtr hGlobal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Free();
+		normal.Free();
 		*(int*)t = 0;
 	}
 
@@ -755,47 +698,28 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)self);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Target = t;
-		GoBinderRoot* __ret;
-		__ret = self;
-		return __ret;
+		normal.Target = t;
+		return self;
 	}
 
 	public static unsafe IGoBinder GoBinderRoot_GetValue(GoBinderRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		IGoBinder __ret;
-		__ret = ((IGoBinder)(normal2));
-		return __ret;
+		return (IGoBinder)normal.Target;
 	}
 
 	public static unsafe IGoBinder GoBinderRoot_Access(GoBinderRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		IGoBinder __ret;
-		__ret = ((IGoBinder)(normal2));
-		return __ret;
+		return (IGoBinder)normal.Target;
 	}
 	#endregion
 
@@ -834,9 +758,7 @@ static partial class Module
 		byte* __gen_ptr;
 		__gen_ptr = (byte*)*(int*)t;
 		*(int*)t = 0;
-		byte* __gen_ptr__;
-		__gen_ptr__ = __gen_ptr;
-		return __gen_ptr__;
+		return __gen_ptr;
 	}
 
 	public static unsafe byte* NativeBytePointer_Get(NativeBytePointer* t)
@@ -863,13 +785,9 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		GCHandle normal1;
 		normal = GCHandle.Alloc(t);
-		normal1 = normal;
-		hGlobal = GCHandle.ToIntPtr(normal1);
-		IntPtr __gen_ptr;
-		__gen_ptr = hGlobal;
-		*(int*)self = __gen_ptr.ToInt32();
+		hGlobal = GCHandle.ToIntPtr(normal);
+		*(int*)self = hGlobal.ToInt32();
 		return self;
 	}
 
@@ -877,12 +795,9 @@ static partial class Module
 	{
 		GCHandle normal;
 		IntPtr hGlobal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Free();
+		normal.Free();
 		*(int*)t = 0;
 	}
 
@@ -890,47 +805,28 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)self);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		normal1.Target = t;
-		DisposableRoot* __ret;
-		__ret = self;
-		return __ret;
+		normal.Target = t;
+		return self;
 	}
 
 	public static unsafe IDisposable DisposableRoot_GetValue(DisposableRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		IDisposable __ret;
-		__ret = ((IDisposable)(normal2));
-		return __ret;
+		return (IDisposable)normal.Target;
 	}
 
 	public static unsafe IDisposable DisposableRoot_Access(DisposableRoot* t)
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		hGlobal = default(IntPtr);
 		hGlobal = new IntPtr(*(int*)t);
 		normal = GCHandle.FromIntPtr(hGlobal);
-		GCHandle normal1;
-		normal1 = normal;
-		object normal2;
-		normal2 = normal1.Target;
-		IDisposable __ret;
-		__ret = ((IDisposable)(normal2));
-		return __ret;
+		return (IDisposable)normal.Target;
 	}
 	#endregion
 
@@ -958,14 +854,8 @@ static partial class Module
 	public static unsafe bool WaitForHandle(WaitHandle waitHandle, int millisecondsTimeout)
 	{
 		IntPtr handle;
-		IntPtr handle1;
-		handle1 = waitHandle.Handle;
-		IntPtr __gen_ptr;
-		__gen_ptr = handle1;
-		handle = __gen_ptr;
-		byte __gen_bool;
-		__gen_bool = ((byte)((0u == WaitForSingleObject(((void*)(handle)), ((uint)(millisecondsTimeout))))? 1 : 0));
-		return (0 != __gen_bool);
+		handle = waitHandle.Handle;
+		return (0u == WaitForSingleObject(((void*)(handle)), ((uint)(millisecondsTimeout))));
 	}
 	/// <summary>
 	/// Copies characters up to the first NUL into a new managed string. The native buffer can be
