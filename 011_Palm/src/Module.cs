@@ -205,7 +205,6 @@ internal static partial class Module
         if (address != 0)
         {
             System.IntPtr pointer;
-            pointer = default(System.IntPtr);
             pointer = new System.IntPtr(address);
             System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer);
             *(int *)self = 0;
@@ -274,7 +273,6 @@ internal static partial class Module
         System.IntPtr pointer;
         if (address != 0)
         {
-            pointer = default(System.IntPtr);
             pointer = new System.IntPtr(address);
             System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer);
             *(int *)self = 0;
@@ -303,7 +301,6 @@ internal static partial class Module
         if (address != 0)
         {
             System.IntPtr pointer;
-            pointer = default(System.IntPtr);
             pointer = new System.IntPtr(address);
             System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer);
             *(int *)self = 0;
@@ -369,7 +366,6 @@ internal static partial class Module
         if (address != 0)
         {
             System.IntPtr pointer;
-            pointer = default(System.IntPtr);
             pointer = new System.IntPtr(address);
             System.Runtime.InteropServices.Marshal.FreeHGlobal(pointer);
             *(int *)self = 0;
