@@ -88,9 +88,7 @@ partial class WebBrowserWrapper : IWebBrowser
     {
         get
         {
-            IntPtr pointer = new IntPtr();
-            pointer = new IntPtr(browser);
-            return pointer;
+            return new IntPtr(browser);
         }
     }
 
