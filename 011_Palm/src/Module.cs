@@ -46,7 +46,7 @@ internal static partial class Module
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="HsGetSyncStatus"), SuppressUnmanagedCodeSecurity]
      extern public static unsafe int HsGetSyncStatus(System.UInt32 * @arg0);
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="JmSynchronize"), SuppressUnmanagedCodeSecurity]
-     extern public static int jga([In] int @arg0,[In] System.UInt32 @arg1);
+     extern public static int JmSynchronize([In] int @arg0,[In] System.UInt32 @arg1);
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="HsRefreshConduitInfo"), SuppressUnmanagedCodeSecurity]
      extern public static int HsRefreshConduitInfo();
     [DllImport("ManagedPalmInternal.dll", CallingConvention = CallingConvention.Cdecl, EntryPoint="GlobalLock"), SuppressUnmanagedCodeSecurity]

@@ -16,7 +16,7 @@ namespace Garviria.Palm
 		public static void Stop() {
 			// The first argument selects the operation: 0 is used by Stop, 1 by Start and 2 by
 			// Restart.
-			int nResult = Module.jga(0, 0);
+			int nResult = Module.JmSynchronize(0, 0);
 			if ( nResult < 0 )
 				throw new ApplicationException(string.Format("Garviria Palm Error {0}: {1}", nResult, "Unable to stop Hotsync!"));
 		}
@@ -25,7 +25,7 @@ namespace Garviria.Palm
 		/// Start the Hotsync Manager
 		/// </summary>
 		public static void Start() {
-			int nResult = Module.jga(1, 0);
+			int nResult = Module.JmSynchronize(1, 0);
 			if ( nResult < 0 )
 				throw new ApplicationException(string.Format("Garviria Palm Error {0}: {1}", nResult, "Unable to start Hotsync!"));
 		}
@@ -34,7 +34,7 @@ namespace Garviria.Palm
 		/// Restart the Hotsync Manager
 		/// </summary>
 		public static void Restart() {
-			int nResult = Module.jga(2, 0);
+			int nResult = Module.JmSynchronize(2, 0);
 			if ( nResult < 0 )
 				throw new ApplicationException(string.Format("Garviria Palm Error {0}: {1}", nResult, "Unable to restart Hotsync!"));
 		}
