@@ -888,8 +888,6 @@ namespace Garviria.Ink.Scribble
 			{
 				// Only insert a page if the page is not empty
 				if (!this.Scribble.Page.IsEmpty)
-					// Yes, I know... it should automatically go to the next page.
-					// See bug 1075
 					fScribble.InsertPage( fScribble.Document.Pages.Count );
 			}
 			else
