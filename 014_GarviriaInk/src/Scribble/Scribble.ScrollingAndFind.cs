@@ -18,14 +18,14 @@ namespace Garviria.Ink.Scribble
 		#region DocumentChanging event
 		public event EventHandler DocumentChanging
 		{
-			add { this.ak += value; }
-			remove { this.ak -= value; }
+			add { this.fDocumentChanging += value; }
+			remove { this.fDocumentChanging -= value; }
 		} // end DocumentChanging event
 		protected virtual void OnDocumentChanging(EventArgs e)
 		{
-			if (this.ak != null)
+			if (this.fDocumentChanging != null)
 			{
-				this.ak (this, e);
+				this.fDocumentChanging (this, e);
 			} // end if
 		} // end DocumentChanging method
 		#endregion
@@ -33,14 +33,14 @@ namespace Garviria.Ink.Scribble
 		#region DocumentChanged event
 		public event EventHandler DocumentChanged
 		{
-			add { this.al += value; }
-			remove { this.al -= value; }
+			add { this.fDocumentChanged += value; }
+			remove { this.fDocumentChanged -= value; }
 		} // end DocumentChanged event
 		protected virtual void OnDocumentChanged(EventArgs e)
 		{
-			if (this.al != null)
+			if (this.fDocumentChanged != null)
 			{
-				this.al (this, e);
+				this.fDocumentChanged (this, e);
 			} // end if
 		} // end DocumentChanged method
 		#endregion
@@ -48,14 +48,14 @@ namespace Garviria.Ink.Scribble
 		#region PageChanging event
 		public event EventHandler PageChanging
 		{
-			add { this.am += value; }
-			remove { this.am -= value; }
+			add { this.fPageChanging += value; }
+			remove { this.fPageChanging -= value; }
 		} // end PageChanging event
 		protected virtual void OnPageChanging(EventArgs e)
 		{
-			if (this.am != null)
+			if (this.fPageChanging != null)
 			{
-				this.am (this, e);
+				this.fPageChanging (this, e);
 			} // end if
 		} // end PageChanging method
 		#endregion
@@ -63,14 +63,14 @@ namespace Garviria.Ink.Scribble
 		#region PageChanged event
 		public event EventHandler PageChanged
 		{
-			add { this.an += value; }
-			remove { this.an -= value; }
+			add { this.fPageChanged += value; }
+			remove { this.fPageChanged -= value; }
 		} // end PageChanged event
 		protected virtual void OnPageChanged(EventArgs e)
 		{
-			if (this.an != null)
+			if (this.fPageChanged != null)
 			{
-				this.an (this, e);
+				this.fPageChanged (this, e);
 			} // end if
 		} // end PageChanged method
 		#endregion
@@ -78,14 +78,14 @@ namespace Garviria.Ink.Scribble
 		#region LaunchingHyperlink event
 		public event HyperlinkCancelEventHandler LaunchingHyperlink
 		{
-			add { this.ao += value; }
-			remove { this.ao -= value; }
+			add { this.fLaunchingHyperlink += value; }
+			remove { this.fLaunchingHyperlink -= value; }
 		} // end LaunchingHyperlink event
 		protected virtual void OnLaunchingHyperlink(HyperlinkCancelEventArgs e)
 		{
-			if (this.ao != null)
+			if (this.fLaunchingHyperlink != null)
 			{
-				this.ao (this, e);
+				this.fLaunchingHyperlink (this, e);
 			} // end if
 		} // end LaunchingHyperlink method
 		#endregion

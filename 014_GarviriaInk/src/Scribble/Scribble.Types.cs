@@ -39,11 +39,11 @@ namespace Garviria.Ink.Scribble
 
 		// Backing fields of the DocumentChanging, DocumentChanged, PageChanging, PageChanged and
 		// LaunchingHyperlink events.
-		private EventHandler ak;
-		private EventHandler al;
-		private EventHandler am;
-		private EventHandler an;
-		private HyperlinkCancelEventHandler ao;
+		private EventHandler fDocumentChanging;
+		private EventHandler fDocumentChanged;
+		private EventHandler fPageChanging;
+		private EventHandler fPageChanged;
+		private HyperlinkCancelEventHandler fLaunchingHyperlink;
 
 		private delegate void HyperlinkDelegate(string url);
 		private delegate void SetDocumentDelegate(Document document);
