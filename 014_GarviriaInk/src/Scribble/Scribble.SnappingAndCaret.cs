@@ -85,11 +85,11 @@ namespace Garviria.Ink.Scribble
 				Rectangle snap = element.GetSnapRectangle();
 
 				// see if we are close
-				if ((bounding.Y < sourceRectangle.Y) ? (sourceRectangle.Y < bounding.Bottom + 635) : (bounding.Y - 635 < sourceRectangle.Bottom))
+				if ((bounding.Y < sourceRectangle.Y) ? (sourceRectangle.Y < bounding.Bottom + MAX_SNAP_DISTANCE) : (bounding.Y - MAX_SNAP_DISTANCE < sourceRectangle.Bottom))
 				{
 					// check to see if left is aligned with left
 
-					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && (Math.Abs(bounding.X - sourceRectangle.X) < 635))
+					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && (Math.Abs(bounding.X - sourceRectangle.X) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetHorizontalElement = element;
 						info.HorizontalType = SnapType.Element;
@@ -104,7 +104,7 @@ namespace Garviria.Ink.Scribble
 					
 					// check to see if right is aligned with right
 					
-					if ((allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && (Math.Abs(bounding.Right - sourceRectangle.Right) < 635))
+					if ((allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && (Math.Abs(bounding.Right - sourceRectangle.Right) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetHorizontalElement = element;
 						info.HorizontalType = SnapType.Element;
@@ -117,7 +117,7 @@ namespace Garviria.Ink.Scribble
 
 					// check to see if left is aligned with right
 					
-					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && (Math.Abs(sourceRectangle.X - bounding.Right) < 635))
+					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && (Math.Abs(sourceRectangle.X - bounding.Right) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetHorizontalElement = element;
 						info.HorizontalType = SnapType.Element;
@@ -130,7 +130,7 @@ namespace Garviria.Ink.Scribble
 
 					// check to see if right is aligned with left
 					
-					if ((allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && (Math.Abs(bounding.X - sourceRectangle.Right) < 635))
+					if ((allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && (Math.Abs(bounding.X - sourceRectangle.Right) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetHorizontalElement = element;
 						info.HorizontalType = SnapType.Element;
@@ -158,11 +158,11 @@ namespace Garviria.Ink.Scribble
 				Rectangle snap = element.GetSnapRectangle();
 
 				// see if we are close
-				if ((bounding.X < sourceRectangle.X) ? (sourceRectangle.X < bounding.Right + 635) : (bounding.X - 635 < sourceRectangle.Right))
+				if ((bounding.X < sourceRectangle.X) ? (sourceRectangle.X < bounding.Right + MAX_SNAP_DISTANCE) : (bounding.X - MAX_SNAP_DISTANCE < sourceRectangle.Right))
 				{
 					// check to see if top is aligned with top
 
-					if ((allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && (Math.Abs(bounding.Y - sourceRectangle.Y) < 635))
+					if ((allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && (Math.Abs(bounding.Y - sourceRectangle.Y) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetVerticalElement = element;
 						info.VerticalType = SnapType.Element;
@@ -175,7 +175,7 @@ namespace Garviria.Ink.Scribble
 
 					// check to see if bottom is aligned with bottom
 					
-					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && (Math.Abs(bounding.Bottom - sourceRectangle.Bottom) < 635))
+					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && (Math.Abs(bounding.Bottom - sourceRectangle.Bottom) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetVerticalElement = element;
 						info.VerticalType = SnapType.Element;
@@ -188,7 +188,7 @@ namespace Garviria.Ink.Scribble
 
 					// check to see if top is aligned with bottom
 
-					if ((allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && (Math.Abs(sourceRectangle.Y - bounding.Bottom) < 635))
+					if ((allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && (Math.Abs(sourceRectangle.Y - bounding.Bottom) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetVerticalElement = element;
 						info.VerticalType = SnapType.Element;
@@ -201,7 +201,7 @@ namespace Garviria.Ink.Scribble
 
 					// check to see if bottom is aligned with top
 					
-					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && (Math.Abs(bounding.Y - sourceRectangle.Bottom) < 635))
+					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && (Math.Abs(bounding.Y - sourceRectangle.Bottom) < MAX_SNAP_DISTANCE))
 					{
 						info.TargetVerticalElement = element;
 						info.VerticalType = SnapType.Element;
@@ -319,7 +319,7 @@ namespace Garviria.Ink.Scribble
 					
 
 					// left
-					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && Math.Abs(diff1) <= 635)
+					if ((allowedSourceLocations & SnapLocations.Left) == SnapLocations.Left && Math.Abs(diff1) <= MAX_SNAP_DISTANCE)
 					{
 						info.HorizontalType = SnapType.Line;
 						info.SourceLocations |= SnapLocations.Left;
@@ -328,7 +328,7 @@ namespace Garviria.Ink.Scribble
 						info.SourceRectangle.Offset(diff1, 0);
 					}
 
-					if ((allowedSourceLocations & SnapLocations.Horizontal) == 0 && (allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && Math.Abs(diff2) <= 635)
+					if ((allowedSourceLocations & SnapLocations.Horizontal) == 0 && (allowedSourceLocations & SnapLocations.Right) == SnapLocations.Right && Math.Abs(diff2) <= MAX_SNAP_DISTANCE)
 					{
 						info.HorizontalType = SnapType.Line;
 						info.SourceLocations |= SnapLocations.Right;
@@ -378,7 +378,7 @@ namespace Garviria.Ink.Scribble
 					int diff2 = snapRowDown - sourceRectangle.Bottom;
 					
 					// bottom
-					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && Math.Abs(diff2) <= 635)
+					if ((allowedSourceLocations & SnapLocations.Bottom) == SnapLocations.Bottom && Math.Abs(diff2) <= MAX_SNAP_DISTANCE)
 					{
 						info.VerticalType = SnapType.Line;
 						info.SourceLocations |= SnapLocations.Bottom;
@@ -389,7 +389,7 @@ namespace Garviria.Ink.Scribble
 						info.SourceRectangle.Offset(0, diff2);
 					}
 
-					if ((allowedSourceLocations & SnapLocations.Vertical) == 0 && (allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && Math.Abs(diff1) <= 635)
+					if ((allowedSourceLocations & SnapLocations.Vertical) == 0 && (allowedSourceLocations & SnapLocations.Top) == SnapLocations.Top && Math.Abs(diff1) <= MAX_SNAP_DISTANCE)
 					{
 						info.VerticalType = SnapType.Line;
 						info.SourceLocations |= SnapLocations.Top;
