@@ -301,8 +301,8 @@ namespace Garviria.Ink {
 
 			IntPtr hdc = graphics.GetHdc();
 			Win32.SaveDC(hdc);
-			// Mode 2 is GM_ADVANCED, which SetWorldTransform requires.
-			Win32.SetGraphicsMode(hdc, 2);
+			// GM_ADVANCED is the mode SetWorldTransform requires.
+			Win32.SetGraphicsMode(hdc, Win32.GM_ADVANCED);
 
             Win32.XFORM xform = new Win32.XFORM();
 			xform.eM11 = transform.Elements[0];

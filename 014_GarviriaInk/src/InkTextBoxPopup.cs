@@ -1199,13 +1199,13 @@ namespace Garviria.Ink
         protected override void WndProc( ref Message m )
         {
             base.WndProc (ref m);
-            if ( m.Msg == 0x0021 ) // WM_MOUSEACTIVATE
+            if ( m.Msg == MouseMessages.WM_MOUSEACTIVATE )
             {
                 if ( ! fFocusControl.ContainsFocus )
                 {
                     fFocusControl.Focus();
                 }
-                m.Result = (IntPtr)3; // MA_NOACTIVATE
+                m.Result = (IntPtr)MouseActivate.MA_NOACTIVATE;
             }
         }
 

@@ -211,12 +211,12 @@ namespace Garviria.Ink
 
 		public static int DpiX(IntPtr hdc)
 		{
-			return Win32.GetDeviceCaps(hdc, 88);	// LOGPIXELSX
+			return Win32.GetDeviceCaps(hdc, Win32.LOGPIXELSX);
 		}
 
 		public static int DpiY(IntPtr hdc)
 		{
-			return Win32.GetDeviceCaps(hdc, 90);	// LOGPIXELSY
+			return Win32.GetDeviceCaps(hdc, Win32.LOGPIXELSY);
 		}
 
 		public static int GetCharWidth(IntPtr hdc, char c)
@@ -375,7 +375,7 @@ namespace Garviria.Ink
 		{
 			// set default drawing modes
 
-			int editBkMode = Win32.SetBkMode(hdc, 1);	// TRANSPARENT
+			int editBkMode = Win32.SetBkMode(hdc, Win32.TRANSPARENT);
 			uint editTextAlign = Win32.SetTextAlign(hdc, (uint) 24);	// TA_BASELINE
 			uint editTextColor = Win32.SetTextColor(hdc, (uint) ColorTranslator.ToWin32(fColor));
 
@@ -458,9 +458,9 @@ namespace Garviria.Ink
 									Rectangle selectionRectangle = new Rectangle(tx, (int) Math.Round(y - lineSpacing / 2), tw, (int) Math.Round(fa + fd + lineSpacing));
 
 									IntPtr brush = Win32.SelectObject(hdc, Win32.CreateSolidBrush((uint) ColorTranslator.ToWin32(SystemColors.Highlight)));
-									// 0xF00021 is the PATCOPY raster op, which fills with the
+									// The PATCOPY raster op fills with the
 									// selected brush.
-									Win32.PatBlt(hdc, selectionRectangle.X, selectionRectangle.Y, selectionRectangle.Width, selectionRectangle.Height, 0xF00021);
+									Win32.PatBlt(hdc, selectionRectangle.X, selectionRectangle.Y, selectionRectangle.Width, selectionRectangle.Height, Win32.PATCOPY);
 									Win32.DeleteObject(Win32.SelectObject(hdc, brush));
 
 									// SaveDC/RestoreDC undo the extra clip so it does not leak
@@ -500,7 +500,7 @@ namespace Garviria.Ink
 								// draw underline below char
 
 								int k3 = 30 * DpiY(hdc) / 2540;
-								Win32.PatBlt(hdc, tx, ty + k3, lpDx[0], k3, 0xF00021);
+								Win32.PatBlt(hdc, tx, ty + k3, lpDx[0], k3, Win32.PATCOPY);
 
 								Win32.DeleteObject(Win32.SelectObject(hdc, brush));
 							}
@@ -543,7 +543,7 @@ namespace Garviria.Ink
 									Rectangle selectionRectangle = new Rectangle(tx, (int) Math.Round(y - lineSpacing / 2), h, (int) Math.Round(fa + fd + lineSpacing));
 
 									IntPtr brush = Win32.SelectObject(hdc, Win32.CreateSolidBrush((uint) ColorTranslator.ToWin32(SystemColors.Highlight)));
-									Win32.PatBlt(hdc, selectionRectangle.X, selectionRectangle.Y, selectionRectangle.Width, selectionRectangle.Height, 0xF00021);
+									Win32.PatBlt(hdc, selectionRectangle.X, selectionRectangle.Y, selectionRectangle.Width, selectionRectangle.Height, Win32.PATCOPY);
 									Win32.DeleteObject(Win32.SelectObject(hdc, brush));
 
 									foreground = (uint) ColorTranslator.ToWin32(SystemColors.HighlightText);
