@@ -3387,7 +3387,7 @@ namespace Garviria.Ink
 
 			// Trap mouse activation to focus the doodle window
 
-			if (m.Msg == (int)MouseMessages.WM_MOUSEACTIVATE)
+			if (m.Msg == MouseMessages.WM_MOUSEACTIVATE)
 			{
 				if (!Focused)
 				{

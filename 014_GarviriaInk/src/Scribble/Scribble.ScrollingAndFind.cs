@@ -107,11 +107,11 @@ namespace Garviria.Ink.Scribble
 			// The scroll bars show the new position.
 			SCROLLINFO info = new SCROLLINFO();
 			info.cbSize = (uint)Marshal.SizeOf(info);
-			info.fMask = (uint)ScrollInfoMask.SIF_POS;
+			info.fMask = ScrollInfoMask.SIF_POS;
 			info.nPos = this.fHScrollPos;
-			Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_HORZ, ref info, 1);
+			Win32.SetScrollInfo (this.Handle, ScrollBarStyles.SB_HORZ, ref info, 1);
 			info.nPos = this.fVScrollPos;
-			Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_VERT, ref info, 1);
+			Win32.SetScrollInfo (this.Handle, ScrollBarStyles.SB_VERT, ref info, 1);
 		}
 		protected override CreateParams CreateParams
 		{
@@ -122,8 +122,8 @@ namespace Garviria.Ink.Scribble
 				CreateParams cp = base.CreateParams;
 				// Both scroll bar styles are always requested; UpdateScrollSize hides or shows
 				// them afterwards.
-				cp.Style |= (int)(WindowStyles.WS_HSCROLL);
-				cp.Style |= (int)(WindowStyles.WS_VSCROLL);
+				cp.Style |= WindowStyles.WS_HSCROLL;
+				cp.Style |= WindowStyles.WS_VSCROLL;
 				return cp;
 			}
 		} // end CreateParams accessor
@@ -152,8 +152,8 @@ namespace Garviria.Ink.Scribble
 		{
 			SCROLLINFO info = new SCROLLINFO();
 			info.cbSize = (uint)Marshal.SizeOf(info);
-			info.fMask = (uint)(ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_TRACKPOS);
-			Win32.GetScrollInfo ((IntPtr)this.Handle, (int)ScrollBarStyles.SB_HORZ, ref info);
+			info.fMask = ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_TRACKPOS;
+			Win32.GetScrollInfo (this.Handle, ScrollBarStyles.SB_HORZ, ref info);
 
 			int pos = this.fHScrollPos;
 			switch (code)
@@ -197,8 +197,8 @@ namespace Garviria.Ink.Scribble
 		{
 			SCROLLINFO info = new SCROLLINFO();
 			info.cbSize = (uint)Marshal.SizeOf(info);
-			info.fMask = (uint)(ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_TRACKPOS);
-			Win32.GetScrollInfo ((IntPtr)this.Handle, (int)ScrollBarStyles.SB_VERT, ref info);
+			info.fMask = ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_TRACKPOS;
+			Win32.GetScrollInfo (this.Handle, ScrollBarStyles.SB_VERT, ref info);
 
 			int pos = this.fVScrollPos;
 			switch (code)
@@ -351,19 +351,19 @@ namespace Garviria.Ink.Scribble
 			this.fHScrollVisible = hscroll;
 			this.fVScrollVisible = vscroll;
 
-			Win32.ShowScrollBar(this.Handle, (int)ScrollBarStyles.SB_HORZ, hscroll?1:0);
-			Win32.ShowScrollBar(this.Handle, (int)ScrollBarStyles.SB_VERT, vscroll?1:0);
+			Win32.ShowScrollBar(this.Handle, ScrollBarStyles.SB_HORZ, hscroll?1:0);
+			Win32.ShowScrollBar(this.Handle, ScrollBarStyles.SB_VERT, vscroll?1:0);
 
 			SCROLLINFO info = new SCROLLINFO();
 			info.cbSize = (uint)Marshal.SizeOf(info);
-			info.fMask = (uint)(ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_DISABLENOSCROLL | ScrollInfoMask.SIF_TRACKPOS);
+			info.fMask = ScrollInfoMask.SIF_RANGE | ScrollInfoMask.SIF_PAGE | ScrollInfoMask.SIF_POS | ScrollInfoMask.SIF_DISABLENOSCROLL | ScrollInfoMask.SIF_TRACKPOS;
 
 			info.nMin = 0;
 			// The Win32 range is inclusive, so the maximum is the size minus one.
 			info.nMax = this.fScrollMax.Width - 1;
 			info.nPage = (uint)this.fLargeChange.Width;
 			info.nPos = this.fHScrollPos;
-			Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_HORZ, ref info, 1);
+			Win32.SetScrollInfo (this.Handle, ScrollBarStyles.SB_HORZ, ref info, 1);
 
 			// The vertical range is set only while the client anchor height is at most 24000;
 			// above that the scroll info is left as it was.
@@ -373,7 +373,7 @@ namespace Garviria.Ink.Scribble
 				info.nMax = this.fScrollMax.Height - 1;
 				info.nPage = (uint)this.fLargeChange.Height;
 				info.nPos = this.fVScrollPos;
-				Win32.SetScrollInfo (this.Handle, (int)ScrollBarStyles.SB_VERT, ref info, 1);
+				Win32.SetScrollInfo (this.Handle, ScrollBarStyles.SB_VERT, ref info, 1);
 			}
 
 			// When the client rectangle changes, reajust the target of the wrap
