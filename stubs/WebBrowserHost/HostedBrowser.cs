@@ -3,7 +3,7 @@
 // (about:, file:, http: and https:), keeps each document's source, text and title, raises the
 // navigation events to the control, carries out the commands the control sends, and shows the
 // document as plain text in a read-only text box. Frames of a document get browsers of their own.
-// It is compiled into Garviria.Html (linked by 005_Html/Garviria.Html.csproj).
+// It is compiled into Garviria.Html (linked by Garviria.Html/Garviria.Html.csproj).
 using System;
 using System.Collections.Generic;
 using System.Drawing;

@@ -10,7 +10,7 @@ using Garviria.Base;
 using Garviria.Data;
 using Garviria.PlugIn;
 
-// Functions of the native half (001_Garviria/src/Module.*.cs) that the managed Spitfire classes call,
+// Functions of the native half (Garviria/src/Module.*.cs) that the managed Spitfire classes call,
 // moved here as they stand from Module.ManagedInterop.cs, Module.Links.cs and Module.2.cs, with their
 // pointers to native classes turned into managed references; then the functions they call that no file
 // holds.
