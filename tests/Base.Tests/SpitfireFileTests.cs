@@ -63,7 +63,7 @@ public class SpitfireFileTests : IDisposable
 			return reader.ReadToEnd();
 	}
 
-	// Job 1: create a file, open it again, open its database.
+	// Create a file, open it again, open its database.
 	[Fact]
 	public void CreatedFileOpensAgainWithItsDatabase()
 	{
@@ -105,7 +105,7 @@ public class SpitfireFileTests : IDisposable
 		Assert.Equal(SpitfireFile.Version2005Beta, OpenFile(path, false).Version);
 	}
 
-	// Job 2: items with fields, links and blobs; queries; the change events.
+	// Items with fields, links and blobs; queries; the change events.
 	[Fact]
 	public void ItemsAreStoredLoadedQueriedAndDeletedWithTheirEvents()
 	{
@@ -244,7 +244,7 @@ public class SpitfireFileTests : IDisposable
 		Assert.Throws<ObjectDisposedException>(() => plain.Length);
 	}
 
-	// Job 3: the full-text index.
+	// The full-text index.
 	[Fact]
 	public void SavedTextIsParsedInTheBackgroundAndFoundByItsTerms()
 	{

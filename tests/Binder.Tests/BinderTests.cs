@@ -58,7 +58,7 @@ public class BinderTests
 		return process;
 	}
 
-	// Job 1: the window shows the editor on the database's note; ink drawn is saved when it closes
+	// The window shows the editor on the database's note; ink drawn is saved when it closes
 	// and shown at the next start.
 	[Fact]
 	public void InkDrawnInTheWindowIsKeptInTheDatabaseAndShownAtTheNextStart()
@@ -87,7 +87,7 @@ public class BinderTests
 		}
 	}
 
-	// Job 2: with a faceless binder running, a second start naming another database hands its
+	// With a faceless binder running, a second start naming another database hands its
 	// command line over and exits, and the first opens that database.
 	[Fact]
 	public void ASecondStartHandsItsCommandLineToTheRunningBinderAndExits()
@@ -144,7 +144,7 @@ public class BinderTests
 		}
 	}
 
-	// Job 3: the upgrade plug-in in the folder is initialised and, with an older database
+	// The upgrade plug-in in the folder is initialised and, with an older database
 	// registered, asks once the database is open and the window idle; Yes sends ShowImportCommand,
 	// which shows its provider's configuration control, and OK imports into the open database.
 	[Fact]
