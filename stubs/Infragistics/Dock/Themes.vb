@@ -1,5 +1,5 @@
 ' Stand-in parts of the control vendor's visual style classes (Infragistics.Win.XPThemes, ThemedWindow;
-' the rest is stubs/Infragistics/Drawing.vb and LostMembers.vb): the window frame, caption and button parts the dock
+' the rest is stubs/Infragistics/Drawing.vb and ColorTablesAndParts.vb): the window frame, caption and button parts the dock
 ' manager draws with. Written from the callers in UltraWinDock. There are no visual
 ' styles here: every themed draw returns False and the caller draws plainly.
 

@@ -1,5 +1,5 @@
 ' Stand-in part of the control vendor's VisualStudio2005ColorTable.VisualStudio2005Colors (Infragistics.Win; the rest
-' is stubs/Infragistics/LostMembers.vb): the dock manager's colours of that look. Written from the callers in
+' is stubs/Infragistics/ColorTablesAndParts.vb): the dock manager's colours of that look. Written from the callers in
 ' UltraWinDock.
 
 Namespace Infragistics.Win
