@@ -1,4 +1,4 @@
-' Stand-in for members of present 003 classes that the decompiled files lost (the constructors of
+' Stand-in for members of the code base's classes that none of their files holds (the constructors of
 ' ImageAndTextUIElementEx and ImageAndTextButtonUIElement, which callers create with a parent element), and for
 ' the vendor classes those files name and no file holds (EditorWithMask's accessible text manager, the theme
 ' colour tables, the Misc resource anchor, the expandable group box's control collection). Written from the
