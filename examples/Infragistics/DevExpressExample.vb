@@ -1,4 +1,4 @@
-' Example of the other vendor's editors in the control suite (003): the simple button driving the progress bar,
+' Example of the other vendor's editors in the control suite (Infragistics): the simple button driving the progress bar,
 ' check and radio editors, a picture editor, list and checked list boxes, a data navigator, the combo, MRU, time,
 ' calculator, color, date and popup container editors, the tab page on its tab control, the tree list print
 ' designer frame, and the GenuineChannels sync socket stream sending a line over a loopback connection.

@@ -1,4 +1,4 @@
-' Example of the control suite's dock family (003): an UltraDockManager that docks panes around a client area (a
+' Example of the control suite's dock family (Infragistics): an UltraDockManager that docks panes around a client area (a
 ' tab group on the left, an unpinned pane on the bottom edge, a floating window) and an UltraContextMenuManager
 ' whose menu is the form's context menu.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Dock [--close]

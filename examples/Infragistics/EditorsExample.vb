@@ -1,4 +1,4 @@
-' Example of the control suite's editors family (003): the text, combo, numeric, currency, check, option set, font
+' Example of the control suite's editors family (Infragistics): the text, combo, numeric, currency, check, option set, font
 ' name, time zone and picture box editors, the calculator and its drop-down, and the masked edit, each created on a
 ' form and driven through its own code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Editors [--close]

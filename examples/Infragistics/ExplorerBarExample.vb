@@ -1,4 +1,4 @@
-' Example of the control suite's explorer bar family (003): an explorer bar with groups and items, and one in the
+' Example of the control suite's explorer bar family (Infragistics): an explorer bar with groups and items, and one in the
 ' navigation pane style, created on a form and driven through their own code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe ExplorerBar [--close]
 Imports Infragistics.Win.UltraWinExplorerBar

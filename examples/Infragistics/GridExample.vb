@@ -1,4 +1,4 @@
-' Example of the control suite's grid family (003): a grid bound to a small DataTable, whose City column picks its
+' Example of the control suite's grid family (Infragistics): a grid bound to a small DataTable, whose City column picks its
 ' value from an UltraDropDown, and an UltraCombo, each created on a form and driven through the family's code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Grid [--close]
 Imports System.Data

@@ -1,4 +1,4 @@
-' Example of the control suite's Misc controls (003): puts each on a form and drives it.
+' Example of the control suite's Misc controls (Infragistics): puts each on a form and drives it.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe [family] [--close]
 Imports Infragistics.Win.Misc
 Imports Infragistics.Win.Misc.CommonControls

@@ -1,4 +1,4 @@
-' Example of the control suite's schedule family (003): an UltraCalendarInfo with owners, appointments (one of them
+' Example of the control suite's schedule family (Infragistics): an UltraCalendarInfo with owners, appointments (one of them
 ' recurring), a holiday and a note, shown by the month, multi-month, week and day views and the calendar combo.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Schedule [--close]
 Imports Infragistics.Win.UltraWinSchedule

@@ -1,4 +1,4 @@
-' Example of the control suite's tabs family (003): a tab control with pages, a tab strip, and an MDI parent whose
+' Example of the control suite's tabs family (Infragistics): a tab control with pages, a tab strip, and an MDI parent whose
 ' child forms the tabbed MDI manager shows as tabs in two tab groups, created on forms and driven through their own
 ' code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Tabs [--close]

@@ -1,4 +1,4 @@
-' Example of the control suite's toolbars family (003): an UltraToolbarsManager on a form with a main menu (a popup
+' Example of the control suite's toolbars family (Infragistics): an UltraToolbarsManager on a form with a main menu (a popup
 ' menu tool), a toolbar of buttons, state buttons in an option set, a combo box, a text box, a list, a font list and
 ' a label, and a task pane toolbar with task pane tools; then a tool is clicked through its element, and the image
 ' editor form is opened with its text tool and Bold pressed in its text toolbar.

@@ -1,4 +1,4 @@
-' Example of the control suite's tree family (003): the tree (nodes and columns), scroll bar, progress bar, pager,
+' Example of the control suite's tree family (Infragistics): the tree (nodes and columns), scroll bar, progress bar, pager,
 ' print document and print preview controls, each created on a form and driven through its own code.
 ' Run: xvfb-run -a mono bin/Debug/net48/Infragistics.Example.exe Tree [--close]
 Imports System.Drawing.Printing

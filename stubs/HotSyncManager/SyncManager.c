@@ -1,6 +1,6 @@
 /*
  * Stand-in for the Palm Sync Manager API (Sync*), with the handheld behind it, and the HotSync log
- * (LogAddEntry), which the Palm conduit (007) calls during a HotSync. Built with gcc as
+ * (LogAddEntry), which the Palm conduit (Garviria.PalmConduit) calls during a HotSync. Built with gcc as
  * libSync20.so, the name Mono's P/Invoke binds for Sync20.dll; HSLog20.dll is mapped onto it in the
  * conduit's .dll.config. Only the entry points that the conduit calls are here.
  *

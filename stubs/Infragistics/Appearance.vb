@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's appearance classes (Infragistics.Win: AppearanceData, AppearancePropFlags,
 ' Appearance, LinkedAppearance, AppearanceHolder and the appearance enums), which are not in the code base.
-' Written from the callers in 003 (AppearanceBase.vb declares the members an appearance has).
+' Written from the callers in Infragistics (AppearanceBase.vb declares the members an appearance has).
 Imports System.ComponentModel
 Imports System.Runtime.Serialization
 

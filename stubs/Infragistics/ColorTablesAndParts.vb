@@ -2,7 +2,7 @@
 ' ImageAndTextUIElementEx and ImageAndTextButtonUIElement, which callers create with a parent element), and for
 ' the vendor classes those files name and no file holds (EditorWithMask's accessible text manager, the theme
 ' colour tables, the Misc resource anchor, the expandable group box's control collection). Written from the
-' callers in 003.
+' callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's common types in Infragistics.Win (enums, interfaces, delegates, event args,
-' licence helper, resource module parts), which are not in the code base. Written from the callers in 003;
+' licence helper, resource module parts), which are not in the code base. Written from the callers in Infragistics;
 ' only the members they use.
 Imports System.ComponentModel
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's drawing and platform helpers (Infragistics.Win: DrawUtility, DrawCache,
 ' XPThemes, Office2003ColorTable, NativeWindowMethods, DropDownManager, ImageRegion, Margins, the designer
-' editors), which are not in the code base. Written from the callers in 003. Plain GDI+ drawing; the theme
+' editors), which are not in the code base. Written from the callers in Infragistics. Plain GDI+ drawing; the theme
 ' renderer is not to be had (XPThemes reports no themes and draws nothing, so callers fall back to plain
 ' drawing); Win32-only calls (window styles, common controls, sounds) do nothing where Mono has no counterpart.
 Imports System.ComponentModel

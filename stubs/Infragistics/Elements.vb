@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's element base classes (Infragistics.Win: ButtonUIElementBase,
 ' ButtonWithTextUIElementBase, TextUIElementBase, TextUIElement, ImageAndTextUIElement, AdjustableUIElement,
 ' CheckIndicatorUIElement and the editor element shells), which are not in the code base. Written from the
-' callers in 003: buttons track the mouse and click, text elements draw their text, images draw plainly.
+' callers in Infragistics: buttons track the mouse and click, text elements draw their text, images draw plainly.
 Imports System.ComponentModel
 Imports System.Drawing.Text
 

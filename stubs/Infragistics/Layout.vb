@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's layout engine (Infragistics.Win.Layout: LayoutManagerBase, FlowLayoutManager,
 ' GridBagLayoutManager, GridBagConstraint and the layout item types), which is not in the code base. Written
-' from the callers in 003 (UltraFlowLayoutManager, UltraGridBagLayoutManager): a flow layout and a grid-bag
+' from the callers in Infragistics (UltraFlowLayoutManager, UltraGridBagLayoutManager): a flow layout and a grid-bag
 ' layout that place items in a container rectangle.
 Imports System.ComponentModel
 

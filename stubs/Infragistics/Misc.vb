@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's missing pieces of its Misc library and the component bases it builds on
 ' (Infragistics.Win.UltraComponentBase, Infragistics.Win.Misc: UltraComponentBase, ControlLayoutManagerBase,
 ' ControlLayoutItem, GroupBoxContentAreaUIElement, DropDownButtonControlUIElement, the Misc enums and designer
-' shells), which are not in the code base. Written from the callers in 003.
+' shells), which are not in the code base. Written from the callers in Infragistics.
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports Infragistics.Win.Layout

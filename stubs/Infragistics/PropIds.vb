@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's property id enums (the ids change notifications carry), which are not in the
-' code base. Written from the callers in 003: one member for each id they use.
+' code base. Written from the callers in Infragistics: one member for each id they use.
 
 Namespace Infragistics.Win
     Public Enum UltraControlPropIds

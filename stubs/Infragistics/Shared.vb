@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's shared library (namespace Infragistics.Shared), which is not in the code base:
 ' the object model bases, change notification, keyed collections, licence types and designer helpers that
-' Infragistics calls. Written from the callers in 003; only the members they use.
+' Infragistics calls. Written from the callers in Infragistics; only the members they use.
 Imports System.ComponentModel
 Imports System.Runtime.Serialization
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's UI element engine (Infragistics.Win: UIElement and the element bases the
 ' files derive from, UIElementDrawParams, ControlUIElementBase), which is not in the code base. Written from
-' the callers in 003. The vendor's drawing engine is a renderer and is not rebuilt: elements paint plainly
+' the callers in Infragistics. The vendor's drawing engine is a renderer and is not rebuilt: elements paint plainly
 ' (back colour, image, border, text) and route mouse and key input to the element under the pointer.
 Imports System.ComponentModel
 Imports System.Drawing.Drawing2D

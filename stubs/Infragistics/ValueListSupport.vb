@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's value list helpers (Infragistics.Win: ValueListItemsCollection,
 ' ValueListsCollection, ValueListDropDown, Utils), which are not in the code base. Written from the callers in
-' 003 (ValueList.vb, ValueListItem.vb, FontData.vb).
+' Infragistics (ValueList.vb, ValueListItem.vb, FontData.vb).
 Imports System.ComponentModel
 Imports System.Runtime.Serialization
 Imports System.Linq

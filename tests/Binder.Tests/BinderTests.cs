@@ -92,7 +92,7 @@ public class BinderTests
 	[Fact]
 	public void ASecondStartHandsItsCommandLineToTheRunningBinderAndExits()
 	{
-		// 010 starts the binder from its own folder.
+		// Garviria.Binder starts the binder from its own folder.
 		Assert.Equal(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Binder.exe"), CommandLineIpc.Value.HostProcessStartInfo.FileName);
 		string first = Path.Combine(fFolder, "First.gbd"), second = Path.Combine(fFolder, "Second.gbd");
 		// (a socket's path holds at most 107 characters)

@@ -1,4 +1,4 @@
-' Tests of the rules the core files of the control suite (003) hold: FontData, ValueList, key action mappings.
+' Tests of the rules the core files of the control suite (Infragistics) hold: FontData, ValueList, key action mappings.
 Imports Infragistics.Win
 
 Namespace InfragisticsTests

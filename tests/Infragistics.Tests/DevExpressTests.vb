@@ -1,4 +1,4 @@
-' Tests of the other vendor's editors in the control suite (003): one short test a control, the rules the
+' Tests of the other vendor's editors in the control suite (Infragistics): one short test a control, the rules the
 ' editors rest on (calculator arithmetic, MRU list order, date and time parsing, mask box input), and
 ' GenuineChannels' sync socket stream over a loopback socket.
 Imports System.ComponentModel

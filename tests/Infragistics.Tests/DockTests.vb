@@ -1,4 +1,4 @@
-' Tests of the control suite's dock family (003): the dock manager (docking and grouping, pin and unpin, floating,
+' Tests of the control suite's dock family (Infragistics): the dock manager (docking and grouping, pin and unpin, floating,
 ' saving and loading the layout) and the context menu manager, through the family's own code.
 Imports System.IO
 Imports Infragistics.Win.UltraWinDock

@@ -1,4 +1,4 @@
-' Tests of the control suite's editors family (003): one short test a control (created, driven, its result read
+' Tests of the control suite's editors family (Infragistics): one short test a control (created, driven, its result read
 ' back), then the rules the family rests on: the calculator's arithmetic, numeric and currency values and limits,
 ' mask input and display.
 Imports System.Globalization

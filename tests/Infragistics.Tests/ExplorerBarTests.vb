@@ -1,4 +1,4 @@
-' Tests of the control suite's explorer bar family (003): the example form, a click on an item, then the rules the
+' Tests of the control suite's explorer bar family (Infragistics): the example form, a click on an item, then the rules the
 ' family rests on: group expansion, item selection, key action mappings and the resolution of settings.
 Imports System.Reflection
 Imports Infragistics.Win

@@ -1,4 +1,4 @@
-' Tests of the control suite's grid family (003): the grid, the drop down and the combo, one short test a control,
+' Tests of the control suite's grid family (Infragistics): the grid, the drop down and the combo, one short test a control,
 ' then the rules they rest on: binding rows and columns from a data source, sorting, filtering, value lists; then
 ' the example's grid as a user meets it: its elements, clicks, typing, sorting, drop downs and a saved layout.
 Imports System.Data

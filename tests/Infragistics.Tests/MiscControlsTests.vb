@@ -1,4 +1,4 @@
-' Tests of the control suite's core and Misc controls (003): one short test a job, then the rules they rest on.
+' Tests of the control suite's core and Misc controls (Infragistics): one short test a job, then the rules they rest on.
 Imports System.Reflection
 Imports Infragistics.Win
 Imports Infragistics.Win.Layout

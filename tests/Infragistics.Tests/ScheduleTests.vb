@@ -1,4 +1,4 @@
-' Tests of the control suite's schedule family (003): the calendar data (appointments, recurrences, holidays,
+' Tests of the control suite's schedule family (Infragistics): the calendar data (appointments, recurrences, holidays,
 ' notes, owners, days and selection) that UltraCalendarInfo keeps, then one short test a control (the calendar
 ' combo, the multi-month view, the single month view, the week view and the day view).
 Imports System.Reflection

@@ -1,4 +1,4 @@
-' Tests of the control suite's tabs family (003): the example form, a tab control driven through its actions, then the
+' Tests of the control suite's tabs family (Infragistics): the example form, a tab control driven through its actions, then the
 ' rules the family rests on: tab selection and order, tab group moves, and the resolution of tab settings.
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinTabControl

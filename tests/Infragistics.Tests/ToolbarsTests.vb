@@ -1,4 +1,4 @@
-' Tests of the control suite's toolbars family (003): the example's form with a tool clicked, then the rules the
+' Tests of the control suite's toolbars family (Infragistics): the example's form with a tool clicked, then the rules the
 ' family rests on: tool instances sharing their root tool's settings, option sets, MDI merging and saving and
 ' loading the layout; and a designer dialog that loads its .resx resources.
 Imports System.IO

@@ -1,4 +1,4 @@
-' Tests of the control suite's tree family (003): the tree, scroll bar, progress bar, pager and print document, one
+' Tests of the control suite's tree family (Infragistics): the tree, scroll bar, progress bar, pager and print document, one
 ' short test a control, then the rules they rest on.
 Imports System.Drawing.Printing
 Imports Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's AccessibleObjectWrapper (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: an accessible object that code handles through its AccessibleObject.
+' Written from the callers in Infragistics: an accessible object that code handles through its AccessibleObject.
 Namespace Infragistics.Win
 
     Public Class AccessibleObjectWrapper

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's AdjustableUIElement (Infragistics.Win; the rest is stubs/Infragistics/Elements.vb): the adjustment
 ' hooks its splitters override.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public MustInherit Class AdjustableUIElement

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's BeforeCheckStateChangedEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: a state editor button about to change its check state, which a handler may cancel.
+' Written from the callers in Infragistics: a state editor button about to change its check state, which a handler may cancel.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's BeforeEditorButtonDropDownEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: an editor button about to drop down, which a handler may cancel.
+' Written from the callers in Infragistics: an editor button about to drop down, which a handler may cancel.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

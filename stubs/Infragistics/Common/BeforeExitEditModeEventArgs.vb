@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's BeforeExitEditModeEventArgs and handler (Infragistics.Win), which are not in
-' the code base. Written from the callers in 003: a cancellable exit from edit mode.
+' the code base. Written from the callers in Infragistics: a cancellable exit from edit mode.
 Namespace Infragistics.Win
 
     Public Class BeforeExitEditModeEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ButtonDisplayStyle enum (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: when an editor shows its buttons.
+' Written from the callers in Infragistics: when an editor shows its buttons.
 Namespace Infragistics.Win
 
     Public Enum ButtonDisplayStyle

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ButtonUIElement (Infragistics.Win), which is not in the code base: a plain
-' push button element, with an optional caption drawn in its alignment. Written from the callers in 003.
+' push button element, with an optional caption drawn in its alignment. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class ButtonUIElement

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's ButtonUIElementBase (Infragistics.Win; the rest is stubs/Infragistics/Elements.vb):
 ' the hook for a button's default appearance, which InitAppearance resolves after the button's own appearance.
-' Written from the callers in 003 (the dock manager's caption buttons).
+' Written from the callers in Infragistics (the dock manager's caption buttons).
 Namespace Infragistics.Win
 
     Partial Public MustInherit Class ButtonUIElementBase

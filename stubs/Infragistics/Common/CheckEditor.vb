@@ -2,7 +2,7 @@
 ' The check box editor: its element draws a check box (at CheckAlign) with the editor's text; a click on it in
 ' edit mode moves the check state on (Unchecked, Checked, and Indeterminate when ThreeState), asking
 ' BeforeCheckStateChanged first and raising AfterCheckStateChanged after. Values: True/False, DBNull for
-' indeterminate. Written from the callers in 003.
+' indeterminate. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's check editor element (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     ''' <summary>The element of a CheckEditor: the check box and the text.</summary>

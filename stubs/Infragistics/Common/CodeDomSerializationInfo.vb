@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's CodeDomSerializationInfo (Infragistics.Shared.Serialization), which is not in the
-' code base. Written from the callers in 003: what a serializing component is handed (the designer's manager).
+' code base. Written from the callers in Infragistics: what a serializing component is handed (the designer's manager).
 Namespace Infragistics.Shared.Serialization
 
     Public Class CodeDomSerializationInfo

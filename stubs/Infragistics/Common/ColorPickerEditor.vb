@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ColorPickerEditor (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the embeddable editor of Color values, a text editor with a drop-down.
+' Written from the callers in Infragistics: the embeddable editor of Color values, a text editor with a drop-down.
 Namespace Infragistics.Win
 
     Public Class ColorPickerEditor

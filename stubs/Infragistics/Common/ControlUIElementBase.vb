@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's ControlUIElementBase (Infragistics.Win; the rest is
 ' stubs/Infragistics/UIElement.vb): the hook a control element gets before the mouse down reaches its elements.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public MustInherit Class ControlUIElementBase

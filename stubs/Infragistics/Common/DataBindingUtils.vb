@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DataBindingUtils (Infragistics.Win), which is not in the code base. Written from
-' its callers in 003 (the schedule's data bindings, the tab strip's): the properties of a bound list's items, a
+' its callers in Infragistics (the schedule's data bindings, the tab strip's): the properties of a bound list's items, a
 ' bound value converted to a property's type, and the object that stands for a list item when items are compared.
 Imports System.ComponentModel
 Imports System.Globalization

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's DateTimeEditor (Infragistics.Win), which is not in the code base.
 ' A masked editor for dates: the owner's mask (a date mask by default) edits the value, and its drop-down button
-' shows a month calendar under the element; picking a day makes it the value. Written from the callers in 003.
+' shows a month calendar under the element; picking a day makes it the value. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's DateTimeEditorUIElement (Infragistics.Win), which is not in the code base.
 ' The element of a DateTimeEditor: the masked text with a drop-down button at the right. Written from the callers
-' in 003.
+' in Infragistics.
 Namespace Infragistics.Win
 
     Public Class DateTimeEditorUIElement

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DefaultEditorOwner (Infragistics.Win.UltraWinEditors), which is not in the code
-' base: an editor owner that answers from a DefaultEditorOwnerSettings. Written from the caller in 003's UltraWinGrid
+' base: an editor owner that answers from a DefaultEditorOwnerSettings. Written from the caller in Infragistics' UltraWinGrid
 ' folder (CustomRowFiltersDialog); only the members used.
 
 Namespace Infragistics.Win.UltraWinEditors

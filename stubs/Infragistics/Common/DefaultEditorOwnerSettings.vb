@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DefaultEditorOwnerSettings (Infragistics.Win.UltraWinEditors), which is not in the
-' code base: the settings a DefaultEditorOwner gives its editor. Written from the caller in 003's UltraWinGrid folder
+' code base: the settings a DefaultEditorOwner gives its editor. Written from the caller in Infragistics' UltraWinGrid folder
 ' (CustomRowFiltersDialog); only the members used.
 
 Namespace Infragistics.Win.UltraWinEditors

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DefaultableInteger (Infragistics.Win), which is not in the code base: an
-' integer setting that may be left at its default. Written from the callers in 003 (tab providers and settings).
+' integer setting that may be left at its default. Written from the callers in Infragistics (tab providers and settings).
 
 Namespace Infragistics.Win
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DisplayCharsCollection (Infragistics.Win.UltraWinMaskedEdit), not in the code
-' base. Written from the callers in 003: the characters a masked editor displays, one per mask position.
+' base. Written from the callers in Infragistics: the characters a masked editor displays, one per mask position.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class DisplayCharsCollection

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's DockingAreaManager (Infragistics.Win.UltraWinDock), which is not in the code base:
-' the order in which docked controls of the dock manager and others are laid out. Written from the callers in 003.
+' the order in which docked controls of the dock manager and others are laid out. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinDock
 
     Public NotInheritable Class DockingAreaManager

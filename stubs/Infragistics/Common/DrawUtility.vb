@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's DrawUtility (Infragistics.Win; the rest is stubs/Infragistics/Drawing.vb):
 ' border and button styles in flat mode, vertical text alignment, an image drawn through attributes and an
-' appearance's background image. Written from the callers in 003.
+' appearance's background image. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public NotInheritable Class DrawUtility

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's DropDownEditorButtonBase (Infragistics.Win.UltraWinEditors), not in the code
 ' base. An editor button that drops a control down under the editor: BeforeDropDown may cancel, AfterCloseUp
-' follows the close. Written from the callers in 003.
+' follows the close. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

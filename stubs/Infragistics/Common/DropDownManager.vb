@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's DropDownManager (Infragistics.Win; the rest is stubs/Infragistics/Drawing.vb): the event
 ' arguments of an application activation change.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public NotInheritable Class DropDownManager

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorButton (Infragistics.Win.UltraWinEditors), not in the code base.
 ' A push button beside an editor's text, with text and appearance; a click raises Click. Written from the callers
-' in 003.
+' in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class EditorButton

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorButtonBase (Infragistics.Win.UltraWinEditors), not in the code base.
 ' A button shown at a side of an editor's element (ButtonsLeft/ButtonsRight): keyed, visible/enabled, sized from
-' its preferred size, drawing itself through the element it creates. Written from the callers in 003.
+' its preferred size, drawing itself through the element it creates. Written from the callers in Infragistics.
 Imports Infragistics.Shared
 Imports System.ComponentModel
 Imports System.ComponentModel.Design.Serialization

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorButtonEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: the editor button an event is about, and the owner context it was clicked in.
+' Written from the callers in Infragistics: the editor button an event is about, and the owner context it was clicked in.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class EditorButtonEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorButtonEventHandler (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: the handler of editor button events.
+' Written from the callers in Infragistics: the handler of editor button events.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Delegate Sub EditorButtonEventHandler(ByVal sender As Object, ByVal e As EditorButtonEventArgs)

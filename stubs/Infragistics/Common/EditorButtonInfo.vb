@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorButtonInfo (Infragistics.Win.UltraWinEditors), not in the code base.
-' What an editor button needs to size itself for one owner context. Written from the callers in 003.
+' What an editor button needs to size itself for one owner context. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class EditorButtonInfo

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorButtonPropertyId (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: the property ids editor buttons report changes under.
+' Written from the callers in Infragistics: the property ids editor buttons report changes under.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Enum EditorButtonPropertyId

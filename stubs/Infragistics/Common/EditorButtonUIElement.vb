@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorButtonUIElement (Infragistics.Win.UltraWinEditors), not in the code base.
-' The element of an editor button. Written from the callers in 003.
+' The element of an editor button. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors
 
     ''' <summary>The element of an EditorButton (and of the drop-down and state buttons): a raised button with

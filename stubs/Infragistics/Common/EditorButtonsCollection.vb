@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorButtonsCollection (Infragistics.Win.UltraWinEditors), not in the code
 ' base. The buttons of one side of an editor, keyed; tells its editor of additions, removals and clearing.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Imports Infragistics.Shared
 Imports System.ComponentModel
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorDataFilterConvertArgs (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the value a data filter converts, and which way.
+' Written from the callers in Infragistics: the value a data filter converts, and which way.
 Namespace Infragistics.Win
 
     Public Class EditorDataFilterConvertArgs

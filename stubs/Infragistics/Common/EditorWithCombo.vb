@@ -2,7 +2,7 @@
 ' A text editor with a drop-down list: the owner's value list (GetValueList) gives the items; the element shows the
 ' text of the item whose data value is the owner's value, with a drop-down button; picking an item (or typing its
 ' text) makes its data value the editor's value. Remembers the most recently used items. Written from the callers
-' in 003.
+' in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EditorWithComboUIElement (Infragistics.Win), not in the code base.
-' The element of an EditorWithCombo: the text with the drop-down button. Written from the callers in 003.
+' The element of an EditorWithCombo: the text with the drop-down button. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class EditorWithComboUIElement

@@ -2,7 +2,7 @@
 ' stubs/Infragistics/ColorTablesAndParts.vb), which is not in the code base. The masked editor: the owner's mask (through
 ' GetMaskInfo) decides what can be typed and how the value shows; the value is read from the typed input as the
 ' owner's data type. In edit mode a text box over the element shows the input with prompt characters and takes
-' keys through the mask. Written from the callers in 003.
+' keys through the mask. Written from the callers in Infragistics.
 ' With the Editors family built, it carries editor buttons (EmbeddableEditorButtonBase of that family).
 Imports System.ComponentModel
 Imports System.Globalization

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorWithMaskEmbeddableUIElement (Infragistics.Win), not in the code base.
 ' The element of an EditorWithMask: buttons (with the Editors family) at the sides, the masked text in the rest;
-' in edit mode the editor's text box covers the text area. Written from the callers in 003.
+' in edit mode the editor's text box covers the text area. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class EditorWithMaskEmbeddableUIElement

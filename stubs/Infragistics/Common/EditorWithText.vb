@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's EditorWithText (Infragistics.Win), which is not in the code base.
 ' The text editor: outside edit mode its element draws the owner's value as text; in edit mode a TextBox over the
 ' element edits it, and the edited text is the editor's value. Drop-down editors build on it (the drop-down
-' events and methods live here). Written from the callers in 003.
+' events and methods live here). Written from the callers in Infragistics.
 ' With the Editors family built, it carries editor buttons (EmbeddableEditorButtonBase of that family);
 ' without it, it derives from EmbeddableEditorBase directly.
 Imports System.ComponentModel

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorWithTextAndDropDownBase (Infragistics.Win), which is not in the code base.
 ' A text editor with a drop-down button (at ButtonAlignment, unless IncludeDropDownButton is off); derived editors
-' say what drops down. Written from the callers in 003.
+' say what drops down. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public MustInherit Class EditorWithTextAndDropDownBase

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorWithTextAndDropDownUIElementBase (Infragistics.Win), not in the code base.
 ' The element of a text editor with a drop-down: an EditorWithTextUIElement with the drop-down button at the
-' editor's button alignment; a click on the button enters edit mode and drops the list down. Written from the callers in 003.
+' editor's button alignment; a click on the button enters edit mode and drops the list down. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class EditorWithTextAndDropDownUIElementBase

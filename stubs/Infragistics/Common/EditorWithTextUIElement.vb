@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorWithTextUIElement (Infragistics.Win), which is not in the code base.
 ' The element of an EditorWithText: the editor's buttons (with the Editors family) at the sides and the text in
-' the rest; in edit mode the editor's text box covers the text area. Written from the callers in 003.
+' the rest; in edit mode the editor's text box covers the text area. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class EditorWithTextUIElement

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's Infragistics.Win.UltraWinEditors.Utilities, which is not in the code base.
-' Written from the callers in 003's DropDownButtonUIElement.vb and editors: how an editor element's buttons are
+' Written from the callers in Infragistics' DropDownButtonUIElement.vb and editors: how an editor element's buttons are
 ' drawn, as its owner says, and whether a control is on the active form.
 Namespace Infragistics.Win.UltraWinEditors
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableClickEventArgs (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a click on an embeddable element.
+' Written from the callers in Infragistics: a click on an embeddable element.
 Namespace Infragistics.Win
 
     Public Class EmbeddableClickEventArgs

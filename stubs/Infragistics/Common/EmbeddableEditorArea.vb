@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableEditorArea enum (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the part of an embeddable editor an appearance is resolved for.
+' Written from the callers in Infragistics: the part of an embeddable editor an appearance is resolved for.
 Namespace Infragistics.Win
 
     Public Enum EmbeddableEditorArea

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's EmbeddableEditorBase (Infragistics.Win), which is not in the code base.
 ' An embeddable editor draws and edits a value for any owner (a control, a grid cell, a tool): it hands out an
 ' element per owner context and, while in edit mode, holds the value being edited. Written from the callers in
-' 003; members the callers use only.
+' Infragistics; members the callers use only.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

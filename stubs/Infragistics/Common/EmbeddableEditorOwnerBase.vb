@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EmbeddableEditorOwnerBase (Infragistics.Win), which is not in the code base.
 ' An owner tells an embeddable editor, for one owner context, its value, data type, appearance and settings.
-' Written from the callers in 003: the members owners override and editors call, with the plain defaults an
+' Written from the callers in Infragistics: the members owners override and editors call, with the plain defaults an
 ' owner that overrides nothing gets.
 Namespace Infragistics.Win
 

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's EmbeddableImageRenderer (Infragistics.Win), which is not in the code base.
 ' An editor that shows an image value (an Image, image bytes, or an index/key into the owner's image list; the
 ' default image when there is none), scaled to its element when asked, with an optional shadow. It does not edit.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Imports System.IO
 
 Namespace Infragistics.Win

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EmbeddableImageRendererUIElement (Infragistics.Win), not in the code base.
 ' The element of an EmbeddableImageRenderer: draws the image of the owner's value, scaled as the renderer says.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class EmbeddableImageRendererUIElement

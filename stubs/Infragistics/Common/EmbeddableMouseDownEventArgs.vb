@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableMouseDownEventArgs (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a mouse down on an embeddable element, which the owner may eat.
+' Written from the callers in Infragistics: a mouse down on an embeddable element, which the owner may eat.
 Namespace Infragistics.Win
 
     Public Class EmbeddableMouseDownEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableMouseEventArgs (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a mouse event an embeddable element passes to its owner.
+' Written from the callers in Infragistics: a mouse event an embeddable element passes to its owner.
 Namespace Infragistics.Win
 
     Public Class EmbeddableMouseEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableMouseEventHandler (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the handler of an embeddable element's mouse events.
+' Written from the callers in Infragistics: the handler of an embeddable element's mouse events.
 Namespace Infragistics.Win
 
     Public Delegate Sub EmbeddableMouseEventHandler(ByVal sender As Object, ByVal e As EmbeddableMouseEventArgs)

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EmbeddableTextBox (Infragistics.Win), which is not in the code base: the text box
-' an embeddable editor edits in. Written from the callers in 003 (the tabbed MDI manager's focus helper, which only
+' an embeddable editor edits in. Written from the callers in Infragistics (the tabbed MDI manager's focus helper, which only
 ' asks whether a control is one).
 
 Namespace Infragistics.Win

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's EmbeddableUIElementBase (Infragistics.Win), which is not in the code base.
 ' The element an embeddable editor shows for one owner context: it knows its owner, context and editor, passes
 ' mouse downs to the owner and starts edit mode on a click when the owner wants that. Written from the callers
-' in 003.
+' in Infragistics.
 Namespace Infragistics.Win
 
     Public MustInherit Class EmbeddableUIElementBase

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's EventManagerBase (Infragistics.Shared), which is not in the code base.
-' Written from the callers in 003: per event id, whether it is enabled and how deep it is in progress.
+' Written from the callers in Infragistics: per event id, whether it is enabled and how deep it is in progress.
 Namespace Infragistics.Shared
 
     Public MustInherit Class EventManagerBase

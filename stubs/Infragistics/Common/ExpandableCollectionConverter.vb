@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ExpandableCollectionConverter (Infragistics.Shared), which is not in the code base:
-' shows a collection in the property grid as an expandable list of its items. Written from the callers in 003
+' shows a collection in the property grid as an expandable list of its items. Written from the callers in Infragistics
 ' (UltraWinTabbedMdi's tab and tab group collections).
 
 Imports System.ComponentModel

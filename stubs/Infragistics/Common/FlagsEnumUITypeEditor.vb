@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's FlagsEnumUITypeEditor (Infragistics.Win.Design), which is not in the code base.
-' Written from the callers in 003: the property-grid editor of a flags enum, a drop-down list of checkboxes, one for
+' Written from the callers in Infragistics: the property-grid editor of a flags enum, a drop-down list of checkboxes, one for
 ' each value of the enum, whose checked values make up the edited value.
 Imports System.ComponentModel
 Imports System.Drawing.Design

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's FontNameEditor (Infragistics.Win), which is not in the code base.
 ' A combo editor whose list is the installed font families (data value and text: the family name). Written from
-' the callers in 003.
+' the callers in Infragistics.
 Imports System.Drawing.Text
 
 Namespace Infragistics.Win

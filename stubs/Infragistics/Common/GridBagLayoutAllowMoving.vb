@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's GridBagLayoutAllowMoving (Infragistics.Win.Layout), which is not in the code base.
-' Written from the callers in 003: whether items of a grid-bag layout may be moved.
+' Written from the callers in Infragistics: whether items of a grid-bag layout may be moved.
 Namespace Infragistics.Win.Layout
 
     Public Enum GridBagLayoutAllowMoving

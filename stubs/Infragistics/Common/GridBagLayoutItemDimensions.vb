@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's GridBagLayoutItemDimensions (Infragistics.Win.Layout), which is not in the code base.
-' Written from the callers in 003: where a grid-bag layout put an item: its cell origin and span, and its bounds.
+' Written from the callers in Infragistics: where a grid-bag layout put an item: its cell origin and span, and its bounds.
 Namespace Infragistics.Win.Layout
 
     Public Class GridBagLayoutItemDimensions

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's GridBagLayoutItemDimensionsCollection (Infragistics.Win.Layout), which is not in the code base.
-' Written from the callers in 003: the dimensions a grid-bag layout gave each of its items, and the offsets of its rows and columns.
+' Written from the callers in Infragistics: the dimensions a grid-bag layout gave each of its items, and the offsets of its rows and columns.
 Namespace Infragistics.Win.Layout
 
     Public Class GridBagLayoutItemDimensionsCollection

@@ -1,7 +1,7 @@
 ' Stand-in part of the control vendor's GridBagLayoutManager (Infragistics.Win.Layout; the rest is
 ' stubs/Infragistics/Layout.vb): laying out into an ILayoutContainer (which positions the items), the preferred and
 ' minimum sizes of the layout, the cell each item got, and the widths and heights of the last layout's columns and
-' rows. Constraints are GridBagConstraint or IGridBagConstraint. Written from the callers in 003.
+' rows. Constraints are GridBagConstraint or IGridBagConstraint. Written from the callers in Infragistics.
 Namespace Infragistics.Win.Layout
 
     Partial Public Class GridBagLayoutManager

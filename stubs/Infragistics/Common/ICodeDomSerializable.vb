@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ICodeDomSerializable (Infragistics.Shared.Serialization), which is not in the
-' code base. Written from the callers in 003: the calls a component gets around its designer code serialization.
+' code base. Written from the callers in Infragistics: the calls a component gets around its designer code serialization.
 Namespace Infragistics.Shared.Serialization
 
     Public Interface ICodeDomSerializable

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ICodeDomSerializableEX (Infragistics.Shared.Serialization), which is not in the
-' code base. Written from the callers in 003: the calls a component gets once a whole form is (de)serialized.
+' code base. Written from the callers in Infragistics: the calls a component gets once a whole form is (de)serialized.
 Namespace Infragistics.Shared.Serialization
 
     Public Interface ICodeDomSerializableEX

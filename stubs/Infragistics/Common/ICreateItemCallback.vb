@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ICreateItemCallback (Infragistics.Shared), which is not in the code base.
-' Written from the callers in 003: the callback a sparse array calls to create the item at a position.
+' Written from the callers in Infragistics: the callback a sparse array calls to create the item at a position.
 Namespace Infragistics.Shared
 
     Public Interface ICreateItemCallback

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ICustomMdiTab (Infragistics.Win.UltraWinTabs), which is not in the code base:
-' what a tabbed MDI manager asks a form's tab for. Written from the implementer in 003 (the dock manager's MDI
+' what a tabbed MDI manager asks a form's tab for. Written from the implementer in Infragistics (the dock manager's MDI
 ' child form).
 
 Namespace Infragistics.Win.UltraWinTabs

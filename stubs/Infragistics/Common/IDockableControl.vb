@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IDockableControl (Infragistics.Win.UltraWinDock), which is not in the code base.
-' Written from the callers in 003: whether the dock manager may dock a control.
+' Written from the callers in Infragistics: whether the dock manager may dock a control.
 Namespace Infragistics.Win.UltraWinDock
 
     Public Interface IDockableControl

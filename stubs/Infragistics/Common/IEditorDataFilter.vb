@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IEditorDataFilter (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a filter that converts a value on its way between owner, editor and display.
+' Written from the callers in Infragistics: a filter that converts a value on its way between owner, editor and display.
 Namespace Infragistics.Win
 
     Public Interface IEditorDataFilter

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IGContextMenu (Infragistics.Win.IGControls), which is not in the code base.
-' Written from the callers in 003: the suite's context menu, a framework ContextMenu with a paint style.
+' Written from the callers in Infragistics: the suite's context menu, a framework ContextMenu with a paint style.
 Namespace Infragistics.Win.IGControls
 
     Public Class IGContextMenu

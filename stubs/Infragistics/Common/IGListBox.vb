@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's IGListBox (Infragistics.Win.IGControls), which is not in the code base: the
 ' suite's own ListBox used on its design dialogs, which can drag its items and mark where a dragged item would go.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win.IGControls
 
     <System.ComponentModel.ToolboxItem(False)> _

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IGMenuItem (Infragistics.Win.IGControls), which is not in the code base.
-' Written from the callers in 003: the items of an IGContextMenu, framework MenuItems.
+' Written from the callers in Infragistics: the items of an IGContextMenu, framework MenuItems.
 Namespace Infragistics.Win.IGControls
 
     Public Class IGMenuItem

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IGridBagConstraint (Infragistics.Win.Layout), which is not in the code base.
-' Written from the callers in 003: the constraint a grid-bag layout item gives (origin, span, weight, anchor, fill, insets).
+' Written from the callers in Infragistics: the constraint a grid-bag layout item gives (origin, span, weight, anchor, fill, insets).
 Namespace Infragistics.Win.Layout
 
     Public Interface IGridBagConstraint

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IKeyedSubObject (Infragistics.Shared), which is not in the code base.
-' Written from the callers in 003: an object a keyed collection holds under its key.
+' Written from the callers in Infragistics: an object a keyed collection holds under its key.
 Namespace Infragistics.Shared
 
     Public Interface IKeyedSubObject

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IKeyedSubObjectEx (Infragistics.Shared), which is not in the code base: a keyed
-' object's key in lower case and interned, so keys compare by reference. Written from the callers in 003.
+' object's key in lower case and interned, so keys compare by reference. Written from the callers in Infragistics.
 Namespace Infragistics.Shared
 
     Public Interface IKeyedSubObjectEx

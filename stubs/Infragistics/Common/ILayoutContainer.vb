@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ILayoutContainer (Infragistics.Win.Layout), which is not in the code base. Written
-' from the callers in 003: the area a layout manager lays its items out in, which puts each item where it is laid out.
+' from the callers in Infragistics: the area a layout manager lays its items out in, which puts each item where it is laid out.
 Namespace Infragistics.Win.Layout
 
     Public Interface ILayoutContainer

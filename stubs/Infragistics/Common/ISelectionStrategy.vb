@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ISelectionStrategy (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the rules by which a control's items are selected with the mouse and keyboard.
+' Written from the callers in Infragistics: the rules by which a control's items are selected with the mouse and keyboard.
 Namespace Infragistics.Win
 
     Public Interface ISelectionStrategy

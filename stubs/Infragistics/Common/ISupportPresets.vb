@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ISupportPresets interface (Infragistics.Win), not in the code base.
-' Written from the callers in 003 (scroll bar look, grid layout, group-by box).
+' Written from the callers in Infragistics (scroll bar look, grid layout, group-by box).
 Namespace Infragistics.Win
 
     Public Interface ISupportPresets

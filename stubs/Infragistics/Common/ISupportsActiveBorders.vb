@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ISupportsActiveBorders interface (Infragistics.Win), which is not in the code
-' base. Written from the callers in 003's DropDownButtonUIElement.vb: an editor element that tells its drop-down
+' base. Written from the callers in Infragistics' DropDownButtonUIElement.vb: an editor element that tells its drop-down
 ' button the display style, whether the mouse is over it, and the button's appearance.
 Namespace Infragistics.Win
 

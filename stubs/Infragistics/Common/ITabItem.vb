@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ITabItem (Infragistics.Win.UltraWinTabs), which is not in the code base: one
-' tab as a tab manager sees it. Written from the implementers in 003 (the dock manager's panes).
+' tab as a tab manager sees it. Written from the implementers in Infragistics (the dock manager's panes).
 
 Namespace Infragistics.Win.UltraWinTabs
 

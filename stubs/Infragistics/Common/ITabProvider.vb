@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ITabProvider (Infragistics.Win.UltraWinTabs), which is not in the code base:
-' what a tab manager asks its owner for. Written from the implementers in 003 (UltraWinTabs' TabInfo, the dock
+' what a tab manager asks its owner for. Written from the implementers in Infragistics (UltraWinTabs' TabInfo, the dock
 ' manager's tab managers): the members they implement.
 
 Namespace Infragistics.Win.UltraWinTabs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's IToolTipItem (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: an item that says what its tool tip shows.
+' Written from the callers in Infragistics: an item that says what its tool tip shows.
 Namespace Infragistics.Win
 
     Public Interface IToolTipItem

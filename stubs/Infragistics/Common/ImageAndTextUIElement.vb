@@ -1,5 +1,5 @@
 ' Stand-in part of the control vendor's ImageAndTextUIElement (Infragistics.Win; the rest is
-' stubs/Infragistics/Elements.vb): whether the alignments turn with vertical text. Written from the callers in 003.
+' stubs/Infragistics/Elements.vb): whether the alignments turn with vertical text. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public Class ImageAndTextUIElement

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's ImageAndTextUIElementEx (Infragistics.Win; the rest is the code base's
 ' ImageAndTextUIElementEx.vb and stubs/Infragistics/ColorTablesAndParts.vb): a border its owner sets on it (a pressed or
-' checked menu image). Written from the callers in 003.
+' checked menu image). Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public Class ImageAndTextUIElementEx

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's InitializeCheckStateEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: a state editor button whose check state is set up for an owner context.
+' Written from the callers in Infragistics: a state editor button whose check state is set up for an owner context.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class InitializeCheckStateEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's Insets (Infragistics.Win.Layout), which is not in the code base.
-' Written from the callers in 003: the margins around a layout item, a sub-object that notifies its owner when a side changes.
+' Written from the callers in Infragistics: the margins around a layout item, a sub-object that notifies its owner when a side changes.
 Namespace Infragistics.Win.Layout
 
     <Serializable()> _

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's InvalidCharEventArgs and handler (Infragistics.Win.UltraWinMaskedEdit), not
-' in the code base. Written from the callers in 003: a typed character the mask refuses.
+' in the code base. Written from the callers in Infragistics: a typed character the mask refuses.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class InvalidCharEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's InvalidOperationEventArgs and handler (Infragistics.Win.UltraWinMaskedEdit),
-' not in the code base. Written from the callers in 003: an action the masked editor cannot perform.
+' not in the code base. Written from the callers in Infragistics: an action the masked editor cannot perform.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class InvalidOperationEventArgs

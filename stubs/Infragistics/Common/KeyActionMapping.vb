@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's KeyActionMapping (Infragistics.Win.UltraWinMaskedEdit), which is not in the code base.
-' Written from the callers in 003: one key a masked editor maps to an action, on the suite's KeyActionMappingsBase.
+' Written from the callers in Infragistics: one key a masked editor maps to an action, on the suite's KeyActionMappingsBase.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class KeyActionMapping

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's KeyActionMappings (Infragistics.Win.UltraWinMaskedEdit), which is not in the code base.
-' Written from the callers in 003: the keys a masked editor maps to its actions, on the suite's KeyActionMappingsBase.
+' Written from the callers in Infragistics: the keys a masked editor maps to its actions, on the suite's KeyActionMappingsBase.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class KeyActionMappings

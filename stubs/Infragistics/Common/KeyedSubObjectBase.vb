@@ -1,5 +1,5 @@
 ' Stand-in part of the control vendor's KeyedSubObjectBase (Infragistics.Shared; the rest is stubs/Infragistics/Shared.vb):
-' the key as the IKeyedSubObject a keyed collection hands out, and its reset. Written from the callers in 003.
+' the key as the IKeyedSubObject a keyed collection hands out, and its reset. Written from the callers in Infragistics.
 Namespace Infragistics.Shared
 
     Partial Public MustInherit Class KeyedSubObjectBase

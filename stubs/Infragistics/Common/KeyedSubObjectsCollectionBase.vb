@@ -1,5 +1,5 @@
 ' Stand-in part of the control vendor's KeyedSubObjectsCollectionBase (Infragistics.Shared; the rest is
-' stubs/Infragistics/Shared.vb): whether keys may repeat, and the index of a key. Written from the callers in 003.
+' stubs/Infragistics/Shared.vb): whether keys may repeat, and the index of a key. Written from the callers in Infragistics.
 Namespace Infragistics.Shared
 
     Partial Public MustInherit Class KeyedSubObjectsCollectionBase

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's mask engine (Infragistics.Win.UltraWinMaskedEdit), which is not in the code
-' base: parses an input mask and holds what has been typed into it. Written from what the callers in 003 ask of
+' base: parses an input mask and holds what has been typed into it. Written from what the callers in Infragistics ask of
 ' a masked editor: the mask characters they use (# 9 A a & C L ? > < \, n for numbers with , and ., the date and
 ' time letters mm dd yy yyyy hh ss tt, and the {date} {time} {double:i.f} {currency:i.f} {LOC} tokens), text in
 ' each MaskMode, and typed input that the mask accepts or refuses.

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's MaskedEditAction enum (Infragistics.Win.UltraWinMaskedEdit), not in the code
-' base. Written from the callers in 003: the actions a masked editor performs.
+' base. Written from the callers in Infragistics: the actions a masked editor performs.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Enum MaskedEditAction

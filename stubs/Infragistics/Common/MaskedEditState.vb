@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's MaskedEditState flags (Infragistics.Win.UltraWinMaskedEdit), not in the code
-' base. Written from the callers in 003: the state a masked editor is in, for its key action mappings.
+' base. Written from the callers in Infragistics: the state a masked editor is in, for its key action mappings.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     <Flags()> _

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's MdiParentManager (Infragistics.Win.UltraWinTabs), which is not in the code base:
 ' where components find the tabbed MDI manager of an MDI parent form: the managers register their forms here.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinTabs
 
     Public NotInheritable Class MdiParentManager

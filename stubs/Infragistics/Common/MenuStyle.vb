@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's MenuStyle (Infragistics.Win.IGControls), which is not in the code base.
-' Written from the callers in 003: the looks an IGContextMenu paints its items with.
+' Written from the callers in Infragistics: the looks an IGContextMenu paints its items with.
 Namespace Infragistics.Win.IGControls
 
     Public Enum MenuStyle

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's MouseMessageInfo (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the mouse message a control element sees before it handles a mouse down.
+' Written from the callers in Infragistics: the mouse message a control element sees before it handles a mouse down.
 Namespace Infragistics.Win
 
     Public Structure MouseMessageInfo

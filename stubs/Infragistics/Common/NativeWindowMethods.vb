@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's NativeWindowMethods (Infragistics.Win; the rest is stubs/Infragistics/Drawing.vb): the Windows hook
 ' callback and menu item structure.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Friend NotInheritable Class NativeWindowMethods

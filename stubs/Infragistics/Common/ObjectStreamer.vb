@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ObjectStreamer (Infragistics.Shared.Serialization), not in the code base.
-' Written from the callers in 003 (print documents, tabbed MDI manager): a serializable bag of named values.
+' Written from the callers in Infragistics (print documents, tabbed MDI manager): a serializable bag of named values.
 ' Saved, it writes each dictionary entry; loaded, its dictionary holds a SerializationEntry per saved name.
 Imports System.Runtime.Serialization
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ParsedMask (Infragistics.Win.UltraWinMaskedEdit), which is not in the code base.
-' Written from the callers in 003: an input mask parsed once, which applies itself to a text (on the mask engine of MaskInfo.vb).
+' Written from the callers in Infragistics: an input mask parsed once, which applies itself to a text (on the mask engine of MaskInfo.vb).
 Namespace Infragistics.Win.UltraWinMaskedEdit
 
     Public Class ParsedMask

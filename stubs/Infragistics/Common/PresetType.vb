@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's PresetType enum (Infragistics.Win), not in the code base.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     <Flags()> _

@@ -1,5 +1,5 @@
 ' Stand-in part of the control vendor's PropChangeInfo (Infragistics.Shared): the change of a chain that a
-' source raised. Written from the callers in 003's families.
+' source raised. Written from the callers in Infragistics' families.
 Namespace Infragistics.Shared
 
     Partial Public Class PropChangeInfo

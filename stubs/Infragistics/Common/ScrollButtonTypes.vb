@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ScrollButtonTypes (Infragistics.Win.UltraWinTabs), which is not in the code base.
-' Written from the callers in 003 (UltraWinDock): only the members they use.
+' Written from the callers in Infragistics (UltraWinDock): only the members they use.
 
 Namespace Infragistics.Win.UltraWinTabs
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SectionsCollection (Infragistics.Win.UltraWinMaskedEdit), not in the code base.
-' Written from the callers in 003: the input sections of a masked editor's mask (runs of input characters between
+' Written from the callers in Infragistics: the input sections of a masked editor's mask (runs of input characters between
 ' literals), each with its current text.
 Namespace Infragistics.Win.UltraWinMaskedEdit
 

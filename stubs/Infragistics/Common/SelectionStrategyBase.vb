@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategyBase (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the base of the selection strategies (single, extended, none) a control uses for its items.
+' Written from the callers in Infragistics: the base of the selection strategies (single, extended, none) a control uses for its items.
 Namespace Infragistics.Win
 
     Public MustInherit Class SelectionStrategyBase

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategyContiguous (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003 (schedule, grid, tree): the extended selection strategy whose selection is one contiguous range (a run of days).
+' Written from the callers in Infragistics (schedule, grid, tree): the extended selection strategy whose selection is one contiguous range (a run of days).
 Namespace Infragistics.Win
 
     Public Class SelectionStrategyContiguous

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategyExtended (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003 (schedule, grid, tree): the selection strategy of a control whose items are selected several at a time (shift for a range, control to add).
+' Written from the callers in Infragistics (schedule, grid, tree): the selection strategy of a control whose items are selected several at a time (shift for a range, control to add).
 Namespace Infragistics.Win
 
     Public Class SelectionStrategyExtended

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategyNone (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003 (schedule, grid, tree): the selection strategy of a control whose items cannot be selected.
+' Written from the callers in Infragistics (schedule, grid, tree): the selection strategy of a control whose items cannot be selected.
 Namespace Infragistics.Win
 
     Public Class SelectionStrategyNone

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategySingle (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: the selection strategy of a control that selects one item at a time.
+' Written from the callers in Infragistics: the selection strategy of a control that selects one item at a time.
 Namespace Infragistics.Win
 
     Public Class SelectionStrategySingle

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SelectionStrategySingleAutoDrag (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003 (schedule, grid, tree): the single selection strategy in which the selected item can be dragged at once.
+' Written from the callers in Infragistics (schedule, grid, tree): the single selection strategy in which the selected item can be dragged at once.
 Namespace Infragistics.Win
 
     Public Class SelectionStrategySingleAutoDrag

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ShowInkButton enum (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: when the pen-input button is shown (no ink provider here: never drawn).
+' Written from the callers in Infragistics: when the pen-input button is shown (no ink provider here: never drawn).
 Namespace Infragistics.Win
 
     Public Enum ShowInkButton

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SparseArray (Infragistics.Shared), which is not in the code base.
-' Written from the callers in 003: a list whose items are made on first use through a callback, and which counts the scroll positions (ISparseArrayMultiItem.ScrollCount) of its items; an item not made yet counts as one.
+' Written from the callers in Infragistics: a list whose items are made on first use through a callback, and which counts the scroll positions (ISparseArrayMultiItem.ScrollCount) of its items; an item not made yet counts as one.
 Namespace Infragistics.Shared
 
     Public Class SparseArray

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SpinButtonClickEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: a click on a spin button of an editor, in an owner context.
+' Written from the callers in Infragistics: a click on a spin button of an editor, in an owner context.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class SpinButtonClickEventArgs

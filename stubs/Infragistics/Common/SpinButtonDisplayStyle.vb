@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's SpinButtonDisplayStyle enum (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: when a masked editor shows its spin buttons.
+' Written from the callers in Infragistics: when a masked editor shows its spin buttons.
 Namespace Infragistics.Win
 
     Public Enum SpinButtonDisplayStyle

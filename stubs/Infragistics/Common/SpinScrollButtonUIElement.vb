@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's SpinScrollButtonUIElement (Infragistics.Win), which is not in the code base.
 ' One arrow of a spin button element: a scroll button that repeats while held, with the kind of step it makes.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class SpinScrollButtonUIElement

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's StateEditorButton (Infragistics.Win.UltraWinEditors), not in the code base.
 ' A button beside an editor that stays pressed or not (a check state per owner context), asking
-' BeforeCheckStateChanged first. Written from the callers in 003.
+' BeforeCheckStateChanged first. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's SubObjectDisposed notification (Infragistics.Shared), not in the code base:
 ' the delegate and the SubObjectBase event that tells owners a sub-object was disposed. Written from the
-' callers in 003 (scroll bar info, dock panes).
+' callers in Infragistics (scroll bar info, dock panes).
 Namespace Infragistics.Shared
 
     Public Delegate Sub SubObjectDisposedEventHandler(ByVal subObject As SubObjectBase)

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's TabGroupUIElement (Infragistics.Win.UltraWinTabs), which is not in the code base:
-' the element that shows a tab manager's strip. Written from the callers in 003 (the dock manager's tab areas); it
+' the element that shows a tab manager's strip. Written from the callers in Infragistics (the dock manager's tab areas); it
 ' holds one TabRowUIElement with the tabs.
 
 Namespace Infragistics.Win.UltraWinTabs

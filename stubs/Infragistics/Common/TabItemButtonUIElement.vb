@@ -1,6 +1,6 @@
 ' Stand-in for UltraWinTabs' TabItemButtonUIElement (in Infragistics/Win/UltraWinTabs/TabInfo.vb, built with the Tabs
 ' family; App.vbproj leaves this file out then): a tab drawn as a button (state button tab styles), for builds
-' without that family. Written from the callers in 003: a tab element like TabItemUIElement.
+' without that family. Written from the callers in Infragistics: a tab element like TabItemUIElement.
 
 Namespace Infragistics.Win.UltraWinTabs
 

@@ -1,6 +1,6 @@
 ' Stand-in for UltraWinTabs' TabItemUIElement (Infragistics/Win/UltraWinTabs/TabItemUIElement.vb, built with the Tabs
 ' family; App.vbproj leaves this file out then): one tab, for builds without that family. Written from the callers in
-' 003 (the dock manager's tab areas): it draws the tab's text in its state's appearance and reports the mouse to its
+' Infragistics (the dock manager's tab areas): it draws the tab's text in its state's appearance and reports the mouse to its
 ' tab manager.
 
 Namespace Infragistics.Win.UltraWinTabs

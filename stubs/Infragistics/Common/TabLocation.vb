@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's TabLocation (Infragistics.Win.UltraWinTabs), which is not in the code base: the
-' side of a tab group its tabs stand on. Written from the callers in 003 (UltraWinDock).
+' side of a tab group its tabs stand on. Written from the callers in Infragistics (UltraWinDock).
 
 Namespace Infragistics.Win.UltraWinTabs
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's TabManager (Infragistics.Win.UltraWinTabs), which is not in the code base: keeps
 ' the selected, first displayed and hot tab of a tab provider and measures its tab strip. Written from the callers
-' in 003 (UltraWinTabs' TabInfo and the dock manager's tab managers); TabGroupUIElement shows the strip.
+' in Infragistics (UltraWinTabs' TabInfo and the dock manager's tab managers); TabGroupUIElement shows the strip.
 
 Namespace Infragistics.Win.UltraWinTabs
 

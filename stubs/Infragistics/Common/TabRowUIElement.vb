@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's TabRowUIElement (Infragistics.Win.UltraWinTabs), which is not in the code base:
 ' one row of tabs, laid out one after the other from the first displayed tab along the strip (down it when the tabs
-' stand on the left or right). Written from the callers in 003 (the dock manager's tab areas).
+' stand on the left or right). Written from the callers in Infragistics (the dock manager's tab areas).
 
 Namespace Infragistics.Win.UltraWinTabs
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's TabsCollection (Infragistics.Win.UltraWinTabs), which is not in the code base:
-' the ordered tab items of one tab manager. Written from the callers in 003 (the dock manager's tab managers).
+' the ordered tab items of one tab manager. Written from the callers in Infragistics (the dock manager's tab managers).
 
 Namespace Infragistics.Win.UltraWinTabs
 

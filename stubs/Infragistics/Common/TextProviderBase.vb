@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's TextProviderBase (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a provider of the text a dependent text element shows, made for an owner.
+' Written from the callers in Infragistics: a provider of the text a dependent text element shows, made for an owner.
 Namespace Infragistics.Win
 
     Public MustInherit Class TextProviderBase

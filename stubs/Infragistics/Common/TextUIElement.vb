@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's TextUIElement (Infragistics.Win; the rest is stubs/Infragistics/Elements.vb):
 ' the alignment and border an owner may set on the element itself, over the one its appearance resolves. Written from the
-' callers in 003.
+' callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public Class TextUIElement

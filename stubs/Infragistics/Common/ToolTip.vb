@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's Infragistics.Win.ToolTip, which is not in the code base. Written from its
-' callers in 003 (schedule views, grid row scroll tips): a tip window owned by a control, shown at a point or in a
+' callers in Infragistics (schedule views, grid row scroll tips): a tip window owned by a control, shown at a point or in a
 ' rectangle in screen coordinates. It shows its text in a System.Windows.Forms.ToolTip.
 Namespace Infragistics.Win
 

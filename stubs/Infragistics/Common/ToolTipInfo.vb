@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ToolTipInfo (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: what a tool tip shows for an item (its text and title).
+' Written from the callers in Infragistics: what a tool tip shows for an item (its text and title).
 Namespace Infragistics.Win
 
     Public Class ToolTipInfo

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's UIElement (Infragistics.Win; the rest is stubs/Infragistics/UIElement.vb):
 ' the helper with which an element's PositionChildElements reuses an element of its last layout. Written from the
-' callers in 003.
+' callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public MustInherit Class UIElement

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's UIElementDrawParams (Infragistics.Win; the rest is
 ' stubs/Infragistics/UIElement.vb): drawing part of an image through attributes, and a back colour without an alpha
-' mode. Written from the callers in 003.
+' mode. Written from the callers in Infragistics.
 Imports System.Drawing.Imaging
 
 Namespace Infragistics.Win

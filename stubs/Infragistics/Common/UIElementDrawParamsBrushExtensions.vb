@@ -1,5 +1,5 @@
 ' Stand-in helper for the control vendor's UIElementDrawParams.CreateSolidBrush (Infragistics.Win), written from
-' the schedule callers in 003.
+' the schedule callers in Infragistics.
 Imports System.Drawing
 
 Namespace Infragistics.Win

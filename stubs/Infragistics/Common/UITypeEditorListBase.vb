@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's UITypeEditorListBase (Infragistics.Win), which is not in the code base: a
-' property grid editor that drops down a list of the items GetListItems gives. Written from the callers in 003.
+' property grid editor that drops down a list of the items GetListItems gives. Written from the callers in Infragistics.
 Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's UltraCodeDomSerializer (Infragistics.Shared.Serialization), which is not in the
-' code base. Written from the callers in 003: the designer serializer their DesignerSerializer attributes name; it
+' code base. Written from the callers in Infragistics: the designer serializer their DesignerSerializer attributes name; it
 ' serializes as the framework's serializer does and calls the component's ICodeDomSerializable hooks around it.
 Imports System.ComponentModel.Design.Serialization
 

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's UltraComponentControlManagerBase (Infragistics.Win; the rest is the
 ' code base's own UltraComponentControlManagerBase.vb): every property change the manager notifies also reaches
-' OnPropertyChanged, which the managers override. Written from the callers in 003.
+' OnPropertyChanged, which the managers override. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public MustInherit Class UltraComponentControlManagerBase

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's UltraComponentManagerDesigner (Infragistics.Win.Design; the rest is the
 ' code base's own UltraComponentManagerDesigner.vb): the one place the designer's dialogs are shown from.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win.Design
 
     Partial Public Class UltraComponentManagerDesigner

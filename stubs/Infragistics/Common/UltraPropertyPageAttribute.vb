@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's UltraPropertyPageAttribute (Infragistics.Shared), which is not in the code base:
 ' names the property page control a component's designer shows, with its tab caption. Written from the callers in
-' 003 (the localized property page attributes of the tabbed MDI and dock managers).
+' Infragistics (the localized property page attributes of the tabbed MDI and dock managers).
 
 Namespace Infragistics.Shared
 

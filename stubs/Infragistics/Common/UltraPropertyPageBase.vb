@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's UltraPropertyPageBase (Infragistics.Shared), which is not in the code base: the
-' base of a designer's property page control. Written from the callers in 003: the page is given the object it edits,
+' base of a designer's property page control. Written from the callers in Infragistics: the page is given the object it edits,
 ' then applies or cancels its changes.
 
 Namespace Infragistics.Shared

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's Utilities (Infragistics.Win; the rest is stubs/Infragistics/Core.vb): a
 ' stable sort, caption text without its mnemonic ampersands, whether a control is on the active form, and the
-' designer's inheritance attribute of a component. Written from the callers in 003.
+' designer's inheritance attribute of a component. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ValidateCheckStateEventArgs (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: a check state change that a handler may refuse or redirect.
+' Written from the callers in Infragistics: a check state change that a handler may refuse or redirect.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ValidationErrorEventArgs (Infragistics.Win.UltraWinEditors), which is not in the code base.
-' Written from the callers in 003: the last valid value and the text that failed validation.
+' Written from the callers in Infragistics: the last valid value and the text that failed validation.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class ValidationErrorEventArgs

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ValueConstraint (Infragistics.Win), which is not in the code base.
-' Written from the callers in 003: limits a value must keep: length, exclusive and inclusive bounds, a regular expression pattern, a fixed value and a list of allowed values; an unset limit is Nothing.
+' Written from the callers in Infragistics: limits a value must keep: length, exclusive and inclusive bounds, a regular expression pattern, a fixed value and a list of allowed values; an unset limit is Nothing.
 Namespace Infragistics.Win
 
     Public Class ValueConstraint

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's XPItemColor (Infragistics.Win; the rest is stubs/Infragistics/ColorTablesAndParts.vb)
 ' and the same colours under Infragistics.Shared, where some callers look for them: the Windows XP menu highlight
-' colours. Written from the callers in 003.
+' colours. Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Partial Public NotInheritable Class XPItemColor

@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's button editor that 003's ButtonEditPainter, the spin, popup and BLOB editors
+' Stand-in for the other vendor's button editor that Infragistics' ButtonEditPainter, the spin, popup and BLOB editors
 ' build on (DevExpress.XtraEditors.ButtonEdit: a text editor with editor buttons at its sides;
 ' Repository.RepositoryItemButtonEdit with its Buttons and TextEditStyle; ViewInfo.ButtonEditViewInfo, the
 ' buttons' layout and hot/pressed states; ViewInfo.BlobBaseEditViewInfo and Repository.RepositoryItemBlobBaseEdit
-' for the BLOB editors' glyph; Controls.TextEditStyles). Written from the callers in 003's DevExpress folder.
+' for the BLOB editors' glyph; Controls.TextEditStyles). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

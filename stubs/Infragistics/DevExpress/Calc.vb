@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's calculator popup that 003's CalcEdit.vb, RepositoryItemCalcEdit.vb,
+' Stand-in for the other vendor's calculator popup that Infragistics' CalcEdit.vb, RepositoryItemCalcEdit.vb,
 ' PopupCalcEditFormViewInfo.vb and the Popup calculator buttons belong to (DevExpress.XtraEditors.Popup:
 ' PopupCalcEditForm, a calculator of digit, operator and memory buttons working on the editor's decimal value,
 ' and CustomBlobPopupFormViewInfo; CalcStatus and CalcButtonType; Controls.ConvertEditValueEventArgs with the
-' repository item's ParseEditValue event). Written from the callers in 003's DevExpress folder.
+' repository item's ParseEditValue event). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports System.Globalization
 Imports DevExpress.Utils

@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's check editor support that 003's CheckEdit.vb, the checked list box and the
+' Stand-in for the other vendor's check editor support that Infragistics' CheckEdit.vb, the checked list box and the
 ' radio group build on (DevExpress.XtraEditors.Repository.RepositoryItemCheckEdit, the check editor's settings
 ' and its value/state rules; its view info and painter; CheckObjectInfoArgs and CheckObjectPainter, a check
 ' mark with its caption; the query events; EditHitInfo; DXMouseEventArgs; InplaceType). Elements paint
-' plainly. Written from the callers in 003's DevExpress folder.
+' plainly. Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

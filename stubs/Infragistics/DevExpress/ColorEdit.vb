@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's color editor parts that 003's ColorEdit.vb (RepositoryItemColorEdit, ColorEdit)
+' Stand-in for the other vendor's color editor parts that Infragistics' ColorEdit.vb (RepositoryItemColorEdit, ColorEdit)
 ' and PopupColorEditForm.vb build on (DevExpress.XtraEditors.Popup: ColorCellsControl, the grid of standard and
 ' custom colors, with its view info; ColorListBox, the list of web or system colors, with its view info;
 ' EnterColorEventArgs; Controls.ColorText; the popup form's focus and click members; the look and feel's
-' parent). Written from the callers in 003's DevExpress folder.
+' parent). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

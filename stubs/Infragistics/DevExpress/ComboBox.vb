@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's combo and MRU editor settings that 003's ComboBoxEdit.vb, MRUEdit.vb and
+' Stand-in for the other vendor's combo and MRU editor settings that Infragistics' ComboBoxEdit.vb, MRUEdit.vb and
 ' MRUEditItemCollection.vb use (DevExpress.XtraEditors.Repository.RepositoryItemComboBox: the item list and the
 ' search, scroll and drop-down options; RepositoryItemMRUEdit: the most-recently-used list's limit and its
 ' AddingMRUItem event), with the members of the list box and mask box the combo's popup list calls. Written
-' from the callers in 003's DevExpress folder.
+' from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.XtraEditors.Controls

@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's date editor parts that 003's DateEdit.vb (RepositoryItemDateEdit, DateEdit)
+' Stand-in for the other vendor's date editor parts that Infragistics' DateEdit.vb (RepositoryItemDateEdit, DateEdit)
 ' uses (DevExpress.XtraEditors.Popup.PopupDateEditForm, the popup month calendar, here a system month calendar
 ' with Today and Clear buttons; Controls.DateOnError; Calendar.CustomDrawDayNumberCellEventArgs; the popup's
 ' CancelPopupInputOnButtonClose; the text editor's ResetSelectionOnTextChange). Written from the callers in
-' 003's DevExpress folder.
+' Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.XtraEditors.Controls

@@ -1,6 +1,6 @@
-' Stand-in for the other vendor's drawing core that 003's DevExpress files paint with (DevExpress.Utils.Drawing:
+' Stand-in for the other vendor's drawing core that Infragistics' DevExpress files paint with (DevExpress.Utils.Drawing:
 ' GraphicsCache, the graphics a painter draws on, and GraphicsInfoArgs, a painter's arguments). Written from
-' the callers in 003's DevExpress folder.
+' the callers in Infragistics' DevExpress folder.
 Namespace DevExpress.Utils.Drawing
 
     ''' <summary>The graphics a painter draws on, with the brushes it made (disposed with the cache).</summary>

@@ -1,7 +1,7 @@
-' Stand-in for the other vendor's object painting core that 003's DevExpress files draw with
+' Stand-in for the other vendor's object painting core that Infragistics' DevExpress files draw with
 ' (DevExpress.Utils.Drawing: ObjectState, the object info arguments a painter takes, ObjectPainter and its
 ' border and button painters, GraphicsInfo, the graphics a view info measures with). Elements paint plainly.
-' Written from the callers in 003's DevExpress folder.
+' Written from the callers in Infragistics' DevExpress folder.
 Imports DevExpress.Utils
 
 Namespace DevExpress.Utils.Drawing

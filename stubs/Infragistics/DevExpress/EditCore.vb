@@ -1,9 +1,9 @@
-' Stand-in for the other vendor's editor core that 003's DevExpress editors build on
+' Stand-in for the other vendor's editor core that Infragistics' DevExpress editors build on
 ' (DevExpress.XtraEditors: BaseEdit, an editor whose settings are in a repository item;
 ' DevExpress.XtraEditors.Repository: RepositoryItem; the editor registrator that pairs each editor with its
 ' repository item, view info and painter; DevExpress.XtraEditors.ViewInfo: BaseEditViewInfo;
 ' DevExpress.XtraEditors.Drawing: BaseEditPainter; DevExpress.Utils.Paint: XPaint; the progress bar's object
-' painter). Elements paint plainly. Written from the callers in 003's DevExpress folder.
+' painter). Elements paint plainly. Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

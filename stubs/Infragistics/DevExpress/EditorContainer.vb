@@ -1,6 +1,6 @@
 ' Stand-in for the other vendor's editor container core (DevExpress.XtraEditors.Container: IEditorContainer and
 ' ContainerHelper; DevExpress.XtraEditors.Repository: IRepositoryItemsSupport and PersistentRepository;
-' DevExpress.Utils.ToolTipController). Written from 003's Container files: a container of in-place editors
+' DevExpress.Utils.ToolTipController). Written from Infragistics' Container files: a container of in-place editors
 ' keeps its own repository items, may share an external repository, and hears its editors' keys.
 Imports System.ComponentModel
 Imports System.Windows.Forms

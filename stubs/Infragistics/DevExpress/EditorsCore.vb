@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's editor control core that 003's DevExpress controls build on
+' Stand-in for the other vendor's editor control core that Infragistics' DevExpress controls build on
 ' (DevExpress.XtraEditors: BaseControl, the control with a view info that lays it out and a painter that draws
 ' it; IStyleController; the Controls enums ButtonPredefines and BorderStyles; the ViewInfo bases; the Drawing
 ' bases: BaseControlPainter, ControlGraphicsInfoArgs, EditorButtonPainter; DevExpress.LookAndFeel). Elements
-' paint plainly. Written from the callers in 003's DevExpress folder.
+' paint plainly. Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

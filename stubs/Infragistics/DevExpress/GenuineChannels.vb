@@ -1,4 +1,4 @@
-' Stand-in for the remoting channel library's classes that 003's GenuineTcpSyncObjects.vb (Valvovik's
+' Stand-in for the remoting channel library's classes that Infragistics' GenuineTcpSyncObjects.vb (Valvovik's
 ' GenuineChannels) builds on: the message a channel sends, the connection manager that counts the bytes a
 ' connection moves, the TCP socket's connection record and the channel's exceptions. Written from that file.
 Imports System.IO

@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's list box core that 003's ListBoxControl, CheckedListBoxControl, their view
+' Stand-in for the other vendor's list box core that Infragistics' ListBoxControl, CheckedListBoxControl, their view
 ' infos, painters, column models and selection helpers build on (DevExpress.XtraEditors.ListControls:
 ' BaseListBoxControl, ListBoxModel, SingleColumnModel; DevExpress.XtraEditors: BaseCheckedListBoxControl,
 ' BaseImageListBoxControl, ListBoxDrawItemEventArgs; DevExpress.XtraEditors.Controls: ListBoxItem,
-' ListBoxItemCollection, ChangingEventArgs). Written from the callers in 003's DevExpress folder.
+' ListBoxItemCollection, ChangingEventArgs). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

@@ -1,6 +1,6 @@
 ' Stand-in for the other vendor's lookup editor core (DevExpress.XtraEditors: LookUpEdit and its repository item;
 ' the search mode, the not-in-list value event handler and the data filter interface the lookup list reads rows
-' through). Written from 003's LookUpDataFilter, LookUpListDataAdapter and LookUpEditViewinfo: the editor shows
+' through). Written from Infragistics' LookUpDataFilter, LookUpListDataAdapter and LookUpEditViewinfo: the editor shows
 ' the display text of records read from its data source, and its list is filtered by the typed prefix.
 Imports System.ComponentModel
 Imports DevExpress.Utils

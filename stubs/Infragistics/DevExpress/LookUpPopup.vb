@@ -1,6 +1,6 @@
 ' Stand-in for the other vendor's lookup popup core (DevExpress.XtraEditors.Popup: the lookup popup form, its
 ' view info and hit types; DevExpress.Utils.Drawing: column header args and their painter). Written from
-' 003's EformMemoExEdit.vb (PopupLookUpFormPainter, LookUpColumnHeaderObjectInfoArgs, LookUpRowInfo,
+' Infragistics' EformMemoExEdit.vb (PopupLookUpFormPainter, LookUpColumnHeaderObjectInfoArgs, LookUpRowInfo,
 ' LookUpPopupHitTest): the popup shows a header over the display column and a row a record below it.
 Imports System.Collections
 Imports System.Drawing

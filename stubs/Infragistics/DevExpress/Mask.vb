@@ -1,4 +1,4 @@
-' Stand-in for the other vendor's mask engine that 003's MaskBox (DevExpress.XtraEditors.Mask) edits through:
+' Stand-in for the other vendor's mask engine that Infragistics' MaskBox (DevExpress.XtraEditors.Mask) edits through:
 ' DevExpress.XtraEditors.Controls.MaskData (the edit mask and its options) with ChangeEventArgs, and
 ' DevExpress.XtraEditors.Mask.MaskCharsManager, which parses the mask into MaskBox.vb's own LiteralChar,
 ' MatchedChar and ManagedChar positions and fits text into them. Written from MaskBox.vb's calls.

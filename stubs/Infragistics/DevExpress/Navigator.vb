@@ -1,9 +1,9 @@
-' Stand-in for the other vendor's navigator core that 003's DataNavigator, ControlNavigator, their button sets
+' Stand-in for the other vendor's navigator core that Infragistics' DataNavigator, ControlNavigator, their button sets
 ' and NavigatorObjects.vb build on (DevExpress.XtraEditors: NavigatorBase, a strip of record buttons with a
 ' "Record n of m" text; NavigatorButtonsBase and its view info; NavigatorButton; NavigatorButtonCollectionBase;
 ' DataNavigatorButtons, which move a CurrencyManager; the owner and navigatable-control interfaces;
 ' DevExpress.XtraEditors.NavigatorButtons: the button helpers; Controls.ExceptionEventArgs). Elements paint
-' plainly. Written from the callers in 003's DevExpress folder.
+' plainly. Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

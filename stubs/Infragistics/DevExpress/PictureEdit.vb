@@ -1,7 +1,7 @@
-' Stand-in for the other vendor's classes that 003's picture editor builds on (DevExpress.Utils.Menu: the popup
+' Stand-in for the other vendor's classes that Infragistics' picture editor builds on (DevExpress.Utils.Menu: the popup
 ' menu DXPopupMenu, its DXMenuItem and the menu manager that shows it; DevExpress.Utils.Controls.ImageHelper;
 ' the Controls enums PictureStoreMode, PictureSizeMode and StringId, the editors' string ids; IPictureMenu;
-' IHeightAdaptable). Written from the callers in 003's DevExpress folder.
+' IHeightAdaptable). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils.Drawing
 

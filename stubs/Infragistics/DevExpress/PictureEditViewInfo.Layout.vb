@@ -1,4 +1,4 @@
-' The picture editor's missing layout step (003's PictureEditViewInfo.vb calls CalcImageRect and holds the dX/dY
+' The picture editor's missing layout step (Infragistics' PictureEditViewInfo.vb calls CalcImageRect and holds the dX/dY
 ' helpers it uses): where the picture stands in the content area for the editor's size mode and alignment.
 Imports DevExpress.XtraEditors.Controls
 

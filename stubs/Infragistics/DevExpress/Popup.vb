@@ -1,10 +1,10 @@
-' Stand-in for the other vendor's popup editor core that 003's ComboBoxEdit, MRUEdit, CalcEdit, DateEdit,
+' Stand-in for the other vendor's popup editor core that Infragistics' ComboBoxEdit, MRUEdit, CalcEdit, DateEdit,
 ' ColorEdit, the BLOB editors and the popup forms (PopupBaseSizeableForm.vb, PopupBaseFormPainter.vb) build on
 ' (DevExpress.XtraEditors.PopupBaseEdit: a button editor whose button opens a popup window below it;
 ' Popup.PopupBaseForm, the popup window, and CustomBlobPopupForm, a sizeable popup with OK/Cancel buttons;
 ' Popup.PopupListBoxForm, the combo box's list; the popup settings of RepositoryItemPopupBase; the popup border,
 ' size grip and close-mode enums and painters). Windows and elements paint plainly. Written from the callers in
-' 003's DevExpress folder.
+' Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

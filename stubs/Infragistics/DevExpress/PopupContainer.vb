@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's popup container editor that 003's PopupContainerControl.vb and
+' Stand-in for the other vendor's popup container editor that Infragistics' PopupContainerControl.vb and
 ' PopupContainerEditViewInfo.vb belong to (DevExpress.XtraEditors.PopupContainerEdit: an editor whose popup
 ' shows a PopupContainerControl; Repository.RepositoryItemPopupContainerEdit with its PopupControl;
 ' Popup.PopupContainerForm, the popup that hosts the control while it is open; the view info's
-' RefreshDisplayText). Written from the callers in 003's DevExpress folder.
+' RefreshDisplayText). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.XtraEditors.Controls
 Imports DevExpress.XtraEditors.Popup

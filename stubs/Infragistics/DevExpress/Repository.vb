@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's repository support that 003's EditorsRepository.vb, AppearanceOptions.vb and
+' Stand-in for the other vendor's repository support that Infragistics' EditorsRepository.vb, AppearanceOptions.vb and
 ' BaseTabHitInfo.vb use (DevExpress.XtraEditors.Repository: RepositoryItemCollection, a list of repository
 ' items that reports their changes, IEditorsRepository and the item-changed delegate;
 ' DevExpress.Utils.Controls.BaseOptions, a set of options with change notice; the serialization attribute
-' XtraSerializableProperty; DevExpress.XtraTab.ViewInfo.XtraTabHitTest). Written from the callers in 003's
+' XtraSerializableProperty; DevExpress.XtraTab.ViewInfo.XtraTabHitTest). Written from the callers in Infragistics'
 ' DevExpress folder.
 Imports System.ComponentModel
 

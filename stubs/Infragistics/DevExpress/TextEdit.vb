@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's text editor that 003's RepositoryItemTextEdit, TextEditViewInfo and
+' Stand-in for the other vendor's text editor that Infragistics' RepositoryItemTextEdit, TextEditViewInfo and
 ' TextEditPainter belong to (DevExpress.XtraEditors.TextEdit: an editor whose text is typed into a MaskBox
 ' child laid over its content area), with the view info and repository item members they build on
 ' (incremental search, tool tips, key filters), ToolTipControlInfo, EditHitTest and XPaint's multi-colour
-' text. Written from the callers in 003's DevExpress folder.
+' text. Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Drawing

@@ -1,8 +1,8 @@
-' Stand-in for the other vendor's spin and time editor classes that 003's TimeEdit.vb (TimeEdit, its view info,
+' Stand-in for the other vendor's spin and time editor classes that Infragistics' TimeEdit.vb (TimeEdit, its view info,
 ' TimeMask and painter) and RepositoryItemBaseSpinEdit.vb build on (DevExpress.XtraEditors.BaseSpinEdit: a
 ' button editor whose spin button, up/down keys and mouse wheel step its value;
 ' Repository.RepositoryItemTimeEdit: the time editor's formats and its text/time conversions; the
-' TimeSelectionType, HourFormat and TimeFormat enums). Written from the callers in 003's DevExpress folder.
+' TimeSelectionType, HourFormat and TimeFormat enums). Written from the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 Imports System.Globalization
 Imports DevExpress.Utils

@@ -1,7 +1,7 @@
 ' Stand-in for the other vendor's tree list and its designer frames (DevExpress.XtraTreeList: TreeList, its columns,
 ' nodes, option flags, events and localizer; DevExpress.XtraTreeList.Design: the print designer interface, the
 ' frame's init info and XViews, which fills a preview tree list with sample rows; DevExpress.Utils.Frames: XtraFrame
-' and IXFrame; XtraColors; the look-and-feel and style members the frame sets). Written from 003's
+' and IXFrame; XtraColors; the look-and-feel and style members the frame sets). Written from Infragistics'
 ' TreeListPrinting frame, the one caller. The tree list keeps its columns, nodes, styles and options and paints
 ' its rows plainly.
 Imports System.Collections

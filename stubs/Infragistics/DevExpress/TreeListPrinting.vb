@@ -1,7 +1,7 @@
 ' Stand-in for the other vendor's tree list printing (DevExpress.XtraPrinting: the brick interface, the unit
 ' converter; DevExpress.XtraTreeList.Printing: the printer and the text brick a cell brick draws on;
 ' DevExpress.XtraTreeList.ViewInfo: the tree list's view info and a cell's; DevExpress.Utils.Paint: the print
-' painter). The printing engine that lays bricks on pages is a renderer and is not rebuilt: these hold what 003's
+' painter). The printing engine that lays bricks on pages is a renderer and is not rebuilt: these hold what Infragistics'
 ' TextBrick.vb reads and draw plainly. Written from that file, the one caller.
 Imports DevExpress.Utils
 Imports DevExpress.Utils.Paint

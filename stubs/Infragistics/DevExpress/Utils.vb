@@ -1,7 +1,7 @@
-' Stand-in for the other vendor's utility classes that 003's DevExpress files use (DevExpress.Utils: the
+' Stand-in for the other vendor's utility classes that Infragistics' DevExpress files use (DevExpress.Utils: the
 ' alignment and style option enums, ViewStyle, the fonts, colours and alignment an element is drawn with,
 ' StyleDefaults, a style's initial values, KeyShortcut, ICaptionSupport, the ImageList attribute). Written from
-' the callers in 003's DevExpress folder.
+' the callers in Infragistics' DevExpress folder.
 Imports System.ComponentModel
 
 Namespace DevExpress.Utils

@@ -1,6 +1,6 @@
 ' Stand-in for the other vendor's date calendar control base and image combo box core (DevExpress.XtraEditors:
 ' Controls.DateEditCalendarBase, the date hit types, the scroll arrow painter and args, the image combo box's
-' repository item, items and view info, the text/glyph draw modes, and BorderHelper). Written from 003's
+' repository item, items and view info, the text/glyph draw modes, and BorderHelper). Written from Infragistics'
 ' WinControls.vb, the one caller: the calendar holds the edited date and its Today and Clear buttons; the image
 ' combo box shows an item's image from the editor's image list beside its text.
 Imports System.ComponentModel

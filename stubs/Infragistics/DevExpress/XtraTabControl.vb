@@ -1,5 +1,5 @@
 ' Stand-in for the other vendor's tab control (DevExpress.XtraTab: XtraTabControl, its page collection and the
-' IXtraTab/IXtraTabPage interfaces; its view info and painter), which 003's XtraTabPage.vb and
+' IXtraTab/IXtraTabPage interfaces; its view info and painter), which Infragistics' XtraTabPage.vb and
 ' TabDrawArgs.vb belong to. Written from those callers: the control holds the pages, shows the selected one
 ' below a strip of plainly painted headers and selects a page by its header.
 Imports DevExpress.Utils

@@ -1,6 +1,6 @@
 ' Stand-in for the other vendor's tab control paint styles (DevExpress.XtraTab: the header location, the header
 ' view info and its page args, the paint style registrator, the XP tab control view info and its painters, and
-' the XP theme test of DevExpress.Utils.WXPaint). Written from 003's XtraTab files that build on them
+' the XP theme test of DevExpress.Utils.WXPaint). Written from Infragistics' XtraTab files that build on them
 ' (PaintStyleCollection, WindowsXPViewInfoRegistrator, TabHeaderViewInfo, WindowsXPTabPainter).
 Imports System.Drawing
 Imports DevExpress.Utils

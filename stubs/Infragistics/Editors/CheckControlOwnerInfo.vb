@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's CheckControlOwnerInfo, UltraCheckControlUIElement and UltraCheckEditorDesigner
 ' (Infragistics.Win.UltraWinEditors), which are not in the code base. The owner through which an UltraCheckEditor's
 ' CheckEditor reads the control (its check state as the value, its appearance, enabled state), the control's main
-' element (the check editor's element filling it) and its designer. Written from the callers in 003.
+' element (the check editor's element filling it) and its designer. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

@@ -1,7 +1,7 @@
 ' Stand-in parts of the control vendor's core classes that the editors call and the core stand-ins lack
 ' (Infragistics.Win.Utilities: the text of a shortcut key; Infragistics.Shared.PropChangeInfo: the change
 ' that started a chain; Infragistics.Shared.Serialization.Utils: a value as text; the masked edit's resource
-' customizer). Written from the callers in 003's editors and masked edit.
+' customizer). Written from the callers in Infragistics' editors and masked edit.
 Namespace Infragistics.Win
 
     Partial Public NotInheritable Class Utilities

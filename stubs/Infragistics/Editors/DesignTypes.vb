@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's design-time editors and converters of the editors family that are not in the
 ' code base (UltraWinEditors: KeyCodeUIEditor, KeyCodeTypeConverter, MRUListUIEditor, MRUListTypeConverter;
 ' UltraWinMaskedEdit: MaskUITypeEditor, MaskTypeConverter, CharTypeConverter). Only the property grid uses them:
-' plain editors and converters. Written from the callers in 003.
+' plain editors and converters. Written from the callers in Infragistics.
 Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports System.Globalization

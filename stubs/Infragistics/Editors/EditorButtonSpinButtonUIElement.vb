@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's EditorButtonSpinButtonUIElement (Infragistics.Win.UltraWinEditors), not in the
 ' code base. The element of a SpinEditorButton, on the suite's SpinButtonUIElement: a click on an arrow raises the
-' button's SpinButtonClick with the owner of the editor element it sits in. Written from the callers in 003.
+' button's SpinButtonClick with the owner of the editor element it sits in. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Class EditorButtonSpinButtonUIElement

@@ -1,6 +1,6 @@
 ' Stand-in for small types of the control vendor's editors and masked edit that are not in the code base
 ' (Infragistics.Win.IEditType; UltraWinEditors.NumericType; UltraWinMaskedEdit.EditAsType and EventIds). Written
-' from the callers in 003.
+' from the callers in Infragistics.
 Namespace Infragistics.Win
 
     ''' <summary>A control that edits values of one type.</summary>

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's OptionSetEditor (Infragistics.Win), which is not in the code base.
 ' The option set editor: its element shows the owner's value list as radio buttons, one an item, in rows from
 ' ItemOrigin; clicking one (or setting Value) checks that item, whose data value is the editor's value. Written
-' from the callers in 003.
+' from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's property ids of the editors, the calculator and the masked edit
 ' (Infragistics.Win.UltraWinEditors.PropertyID and the check, colour picker and picture box ids, ...UltraWinCalc.PropertyID, UltraWinMaskedEdit.PropertyIds), which
 ' are not in the code base: the ids under which the controls report property changes. Written from the callers in
-' 003.
+' Infragistics.
 Namespace Infragistics.Win.UltraWinEditors
 
     Public Enum PropertyID

@@ -3,7 +3,7 @@
 ' holds the control's text, its EditorWithText (the control editor, which the control's element shows and edits;
 ' a copy, the provided editor, serves other controls), the owner that tells the editor about the control, and
 ' the edit mode cycle: focus enters edit mode, typing changes the text and raises ValueChanged, leaving exits.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

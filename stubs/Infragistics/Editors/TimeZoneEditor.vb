@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's TimeZoneEditor (Infragistics.Win), which is not in the code base.
 ' A combo editor whose list is the machine's time zones (data value: the TimeZoneInfo; text: its display name).
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Namespace Infragistics.Win
 
     Public Class TimeZoneEditor

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's UltraColorPicker (Infragistics.Win.UltraWinEditors), which is not in the code
-' base (its owner is in 003's ColorPickerControlOwnerInfo.vb). A drop-down text editor whose value is a colour:
-' the text is the colour's name, and text that names a colour sets it. Written from the callers in 003.
+' base (its owner is in Infragistics' ColorPickerControlOwnerInfo.vb). A drop-down text editor whose value is a colour:
+' the text is the colour's name, and text that names a colour sets it. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors

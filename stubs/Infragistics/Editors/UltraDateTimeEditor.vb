@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraDateTimeEditor (Infragistics.Win.UltraWinEditors), which is not in the code
-' base (its owner, element and designer are in 003's UltraDateTimeEditor.vb). A date editor control: a
+' base (its owner, element and designer are in Infragistics' UltraDateTimeEditor.vb). A date editor control: a
 ' DateTimeEditor edits its value under a date mask, between MinDate and MaxDate, with a drop-down calendar.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Imports System.ComponentModel
 Imports System.Globalization
 Imports Infragistics.Win.UltraWinMaskedEdit

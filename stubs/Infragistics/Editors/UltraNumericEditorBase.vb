@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraNumericEditorBase (Infragistics.Win.UltraWinEditors), which is not in the
 ' code base. The base of UltraNumericEditor and UltraCurrencyEditor: a masked editor control that keeps a numeric
 ' value (editorValue), shows and edits it through its EditorWithMask under its number mask, and takes the typed
-' value back when the editor's value changes. Written from the callers in 003.
+' value back when the editor's value changes. Written from the callers in Infragistics.
 Imports System.ComponentModel
 Imports System.Globalization
 Imports Infragistics.Win.UltraWinMaskedEdit

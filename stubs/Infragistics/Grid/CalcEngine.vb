@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's formula engine interfaces (Infragistics.Win.CalcEngine), which are not in the
-' code base. Written from the callers in 003's UltraWinGrid folder; no calculation manager is in the code base, so
+' code base. Written from the callers in Infragistics' UltraWinGrid folder; no calculation manager is in the code base, so
 ' a grid's formulas stay unevaluated unless one is set.
 
 Namespace Infragistics.Win.CalcEngine

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's grid classes RefParser, RefTuple, RefUtils, UltraGridRefBase, FormulaRefBase,
 ' GridReference, BandReference, ColumnReference, NestedColumnReference, SummarySettingsReference,
 ' NestedSummarySettingsReference, SummaryValueReference, ReferenceNode, FormulaHolder (Infragistics.Win.UltraWinGrid),
-' which are not in the code base. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' which are not in the code base. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 ' No calculation manager is in the code base, so no formula is ever active: FormulaHolder keeps the formula text
 ' and reports HasActiveFormula = False, and the references are never built.
 Imports System.ComponentModel

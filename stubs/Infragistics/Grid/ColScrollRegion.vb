@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's ColScrollRegion (Infragistics.Win.UltraWinGrid), which is not in the code base: a
 ' vertical band of the grid's data area showing the columns from its scroll position across, with the origin and
-' extent of each band in it. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' extent of each band in it. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports Infragistics.Shared
 Imports Infragistics.Win
 

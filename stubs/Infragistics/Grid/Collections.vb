@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's grid collections BandsCollection, ColumnsCollection and SortedColumnsCollection
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base: the bands of a layout, the columns of a band (by
 ' index or key), and the columns a band sorts and groups by, in order (the group-by columns first). Written from the
-' callers in 003's UltraWinGrid folder; only the members they use.
+' callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

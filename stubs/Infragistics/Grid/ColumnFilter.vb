@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's ColumnFilter and ColumnFiltersCollection (Infragistics.Win.UltraWinGrid), which
 ' are not in the code base: the filter conditions of a column, joined by And or Or, and the filters of a band's
 ' (or a rows collection's) columns. A row passes a column filter with no conditions; otherwise it passes when all
-' (And) or any (Or) of the conditions' MeetsCriteria hold. Written from the callers in 003's UltraWinGrid folder.
+' (And) or any (Or) of the conditions' MeetsCriteria hold. Written from the callers in Infragistics' UltraWinGrid folder.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's grid classes MaskTypeConverter, MaskUITypeEditor, ColumnDataTypeUITypeEditor, IValueListTypeConverter (Infragistics.Win.UltraWinGrid), which are not in the code base.
-' Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

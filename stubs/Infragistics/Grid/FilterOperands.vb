@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's special filter operands and FilterConditionRow (Infragistics.Win.UltraWinGrid),
 ' which are not in the code base: the operands (Blanks), (NonBlanks), (DBNull), (Empty) and a regular expression or
 ' wildcard pattern that the custom row filter dialog offers, and the row of that dialog's grid (an operator and an
-' operand). Written from the callers in 003's UltraWinGrid folder.
+' operand). Written from the callers in Infragistics' UltraWinGrid folder.
 
 Namespace Infragistics.Win.UltraWinGrid
 

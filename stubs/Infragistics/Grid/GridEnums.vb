@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's grid enums (Infragistics.Win.UltraWinGrid), which are not in the code base.
-' Written from the callers in 003's UltraWinGrid folder: the values they name.
+' Written from the callers in Infragistics' UltraWinGrid folder: the values they name.
 
 Namespace Infragistics.Win.UltraWinGrid
 

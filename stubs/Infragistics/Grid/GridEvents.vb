@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's grid event arguments and delegates (Infragistics.Win.UltraWinGrid), which are
-' not in the code base. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' not in the code base. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinGrid

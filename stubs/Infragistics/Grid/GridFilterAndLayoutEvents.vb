@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's further grid event arguments and delegates (Infragistics.Win.UltraWinGrid),
-' which are not in the code base. Written from the callers in 003's UltraWinGrid folder: what each constructor is
+' which are not in the code base. Written from the callers in Infragistics' UltraWinGrid folder: what each constructor is
 ' given, read back by the handlers, and what a handler may change.
 Imports System.ComponentModel
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's grid interfaces (Infragistics.Win.UltraWinGrid), which are not in the code base.
-' Written from the callers in 003's UltraWinGrid folder (the members its classes implement and call).
+' Written from the callers in Infragistics' UltraWinGrid folder (the members its classes implement and call).
 
 Namespace Infragistics.Win.UltraWinGrid
 

@@ -1,5 +1,5 @@
 ' Further members of the stand-in grid classes (see the files of those classes for what they stand in for), written
-' from the callers in 003's UltraWinGrid folder; only the members they use. Where the vendor computes a layout
+' from the callers in Infragistics' UltraWinGrid folder; only the members they use. Where the vendor computes a layout
 ' detail this code base does not model (exclusive column scroll regions, merged-cell height matrices, card scroll
 ' ranges) the member keeps the plain behaviour noted on it.
 Imports System.Drawing

@@ -1,10 +1,10 @@
 ' Stand-in for the control vendor's grid element classes CellUIElementBase, RowCellAreaUIElementBase,
 ' RowCellAreaUIElement, DataAreaUIElement, GroupByBoxUIElement, UltraGridUIElement, HeaderUIElementBase,
 ' HeaderUIElement and RowPromptUIElement (Infragistics.Win.UltraWinGrid), which are not in the code base.
-' Written from the callers in 003's UltraWinGrid folder; only the members they use. The grid's element tree: the grid
+' Written from the callers in Infragistics' UltraWinGrid folder; only the members they use. The grid's element tree: the grid
 ' element holds the data area, the data area one intersection of a row and a column scroll region each (RegionIntersectionAndSmallElements.vb),
 ' which holds the band headers and a row element for each visible row (RowUIElement.vb); a row's cell area holds a cell
-' element for each visible column, which lays itself out through the cell element of 003.
+' element for each visible column, which lays itself out through the cell element of Infragistics.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

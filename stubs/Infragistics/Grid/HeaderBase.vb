@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's HeaderBase, ColumnHeader, GroupHeader and HeadersCollection
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base: the header of a column, a group or a band (BandHeader
 ' is in the code base), with its caption, its visible position among the band's headers, its origin and extent in
-' the band's row, whether it is fixed, and the band's headers in order. Written from the callers in 003's
+' the band's row, whether it is fixed, and the band's headers in order. Written from the callers in Infragistics'
 ' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared

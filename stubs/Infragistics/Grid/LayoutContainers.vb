@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's grid classes LayoutContainerCalcSize, LayoutContainerCardCellArea,
 ' LayoutContainerCardLabelArea, LayoutContainerCellArea, LayoutContainerHeaderArea (Infragistics.Win.UltraWinGrid),
-' which are not in the code base. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' which are not in the code base. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 ' Each is the ILayoutContainer a band's grid-bag (row-layout) managers lay their items out in: it gives the
 ' rectangle of the area. The vendor's header-area container also creates the header elements as items are
 ' positioned; here PositionItem records nothing, so row-layout headers are placed from the cached item dimensions.

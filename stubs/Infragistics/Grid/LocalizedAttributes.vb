@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's grid LocalizedDescriptionAttribute and LocalizedCategoryAttribute
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base: the property-grid description and category of
-' a grid property, read from the strings by key. Written from the callers in 003's UltraWinGrid folder.
+' a grid property, read from the strings by key. Written from the callers in Infragistics' UltraWinGrid folder.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinGrid

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's grid printing classes PrintManager, LogicalPageInfo, LogicalPageLayoutInfo
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base, and UltraGrid's print helpers. Written from the
-' callers in 003's UltraWinGrid folder (UltraGridPrintDocument, the page header and footer elements); only the
+' callers in Infragistics' UltraWinGrid folder (UltraGridPrintDocument, the page header and footer elements); only the
 ' members they use. The grid is not paginated for printing here: UltraGrid.PrintDocumentHelper reports False, so an
 ' UltraGridPrintDocument cancels its print job, and UltraGrid.PrintManager is Nothing.
 Imports System.Drawing

@@ -1,7 +1,7 @@
 ' Stand-in for further grid elements of the control vendor (Infragistics.Win.UltraWinGrid): the intersection of a
 ' row and a column scroll region, card captions and label areas, the card area's scroll region, the data error
 ' icon, the swap and sort indicator and row summaries buttons, summary values and footers, special row
-' separators, the row selector header and the row preview. Not in the code base; written from the callers in 003's
+' separators, the row selector header and the row preview. Not in the code base; written from the callers in Infragistics'
 ' UltraWinGrid folder (each element is made by its parent with the parent's context). The intersection lays out the
 ' headers and rows of its row scroll region in its column scroll region.
 Imports Infragistics.Shared

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's ResolveAppearanceContext (Infragistics.Win.UltraWinGrid), which is not in the code
-' base. Written from the callers in 003's UltraWinGrid folder: what an appearance is being resolved for (the kind of
+' base. Written from the callers in Infragistics' UltraWinGrid folder: what an appearance is being resolved for (the kind of
 ' object and its state) and which properties are still to be resolved. A value: the callers copy it to resolve some
 ' properties on the side.
 

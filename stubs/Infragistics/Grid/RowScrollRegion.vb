@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's RowScrollRegion (Infragistics.Win.UltraWinGrid), which is not in the code base: a
 ' horizontal band of the grid's data area showing rows from its first row down, each as a visible row (with its
-' band's header above it where the band changes), and scrolling them. Written from the callers in 003's UltraWinGrid
+' band's header above it where the band changes), and scrolling them. Written from the callers in Infragistics' UltraWinGrid
 ' folder; only the members they use.
 Imports Infragistics.Shared
 Imports Infragistics.Win

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's RowUIElement (Infragistics.Win.UltraWinGrid), which is not in the code base: the
-' element of an ordinary row. 003's RowUIElementBase lays the row out (its pre-row area, row selector and cell area);
+' element of an ordinary row. Infragistics' RowUIElementBase lays the row out (its pre-row area, row selector and cell area);
 ' this class only makes those parts, reusing the ones of the row's last layout, and makes the row active when it is
 ' pressed. Written from RowUIElementBase and its
 ' other concrete class, FilterRowUIElement.

@@ -3,7 +3,7 @@
 ' band's binding manager's list at the top level, the parent row's field of the band's parent column below it),
 ' one for each list object, then sorted by the band's sorted columns (stably) and marked filtered out by the column
 ' filters that apply. Visible rows are those not hidden, not in a hidden band and not hidden by a filter. Written from
-' the callers in 003's UltraWinGrid folder; only the members they use.
+' the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

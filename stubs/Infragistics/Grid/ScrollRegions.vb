@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's ScrollRegionsCollectionBase, RowScrollRegionsCollection and
 ' ColScrollRegionsCollection (Infragistics.Win.UltraWinGrid), which are not in the code base: the row (column) scroll
 ' regions of a layout, one at least, splitting the height (width) of the grid's data area between the visible ones.
-' Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports Infragistics.Shared
 Imports Infragistics.Win
 

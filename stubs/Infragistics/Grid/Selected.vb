@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's Selected, SelectedRowsCollection and SelectedCellsCollection
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base: the rows, cells and columns a grid has selected.
-' Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports Infragistics.Shared
 Imports Infragistics.Win
 

@@ -1,4 +1,4 @@
-' The constructor of UltraCombo (003's UltraWinGrid/UltraCombo.vb) that its parameterless constructor calls but that
+' The constructor of UltraCombo (Infragistics' UltraWinGrid/UltraCombo.vb) that its parameterless constructor calls but that
 ' no file of the code base holds: it validates the licence as the suite's other controls do, and keeps the value list
 ' owner the combo activates itself for when created.
 Imports System.ComponentModel

@@ -4,7 +4,7 @@
 ' as an IValueList it turns values into texts and back, keeps a selected row, and drops down for its owner (its rows
 ' shown under the owner's cell by the drop-down manager, where a click on a row picks it); as the selection manager of
 ' the combo's keys, the row a key moves to becomes the selected row. Written
-' from the callers in 003's UltraWinGrid folder; only the members they use.
+' from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

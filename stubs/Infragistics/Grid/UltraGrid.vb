@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraGrid (Infragistics.Win.UltraWinGrid), which is not in the code base: the grid
 ' control on UltraGridBase, with its selection (rows and cells), the row actions (delete the selected rows, update the
 ' active row), the key actions (moving the active row and cell) and the wheel, the grid events (fired by id through
-' FireEvent), and its print helper. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' FireEvent), and its print helper. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

@@ -1,4 +1,4 @@
-' Members of UltraGridBand (003's UltraWinGrid/UltraGridBand*.vb) that its files use but that no file of the code
+' Members of UltraGridBand (Infragistics' UltraWinGrid/UltraGridBand*.vb) that its files use but that no file of the code
 ' base holds: its columns, sorted columns and summaries collections (made on first read, like its Groups), the
 ' tests on them, the level of the band in the band hierarchy, and UseRowLayout. Written from the callers.
 Imports System.ComponentModel

@@ -2,7 +2,7 @@
 ' base control of the grid, the combo and the drop down. It owns the display layout, binds it to its data source
 ' (through the form's BindingContext: the layout builds its bands, columns and rows from the binding manager), keeps
 ' the active row and cell and the active scroll regions, and fires the events common to the grid controls. Written
-' from the callers in 003's UltraWinGrid folder; only the members they use.
+' from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

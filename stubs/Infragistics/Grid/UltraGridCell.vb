@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraGridCell (Infragistics.Win.UltraWinGrid), which is not in the code base: the
 ' cell of a row in a column. Its value is the row's value of the column's field (UltraGridRow.GetCellValue /
 ' SetCellValue); its text is what the column shows for that value (a value list's display text, or the formatted
-' value); its style, editor and value list are its own when set, else the column's. Written from the callers in 003's
+' value); its style, editor and value list are its own when set, else the column's. Written from the callers in Infragistics'
 ' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared

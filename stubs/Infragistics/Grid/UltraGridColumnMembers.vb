@@ -1,4 +1,4 @@
-' Members of UltraGridColumn (003's UltraWinGrid/UltraGridColumn*.vb) that its files and their callers use but that no
+' Members of UltraGridColumn (Infragistics' UltraWinGrid/UltraGridColumn*.vb) that its files and their callers use but that no
 ' file of the code base holds: whether the column groups the rows, and the band it is put in. Written from the callers.
 Namespace Infragistics.Win.UltraWinGrid
 

@@ -1,4 +1,4 @@
-' Further members of UltraGridColumn (003's UltraWinGrid/UltraGridColumn*.vb) that its files and callers use but that
+' Further members of UltraGridColumn (Infragistics' UltraWinGrid/UltraGridColumn*.vb) that its files and callers use but that
 ' no file of the code base holds: the column's own AllowGroupBy, AllowRowFiltering and AllowRowSummaries settings (the
 ' band's when the column's are Default), and the serialization tests and resets of its settings. Written from the
 ' callers.

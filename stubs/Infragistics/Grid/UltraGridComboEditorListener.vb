@@ -1,4 +1,4 @@
-' Members of UltraGridComboEditor (003's UltraWinGrid/UltraGridComboEditor.vb) that the IEmbeddableTextBoxListener it
+' Members of UltraGridComboEditor (Infragistics' UltraWinGrid/UltraGridComboEditor.vb) that the IEmbeddableTextBoxListener it
 ' implements asks for and that no file of the code base holds. The combo listens only to its text box's mouse
 ' events (UltraCombo.TextBoxEvent); its keys and text reach it through the editor itself, so these do nothing.
 Namespace Infragistics.Win.UltraWinGrid

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's UltraGridGroup, GroupColumnsCollection and GroupsCollection
 ' (Infragistics.Win.UltraWinGrid), which are not in the code base: a group of a band's columns under one header, its
-' columns in order, and the groups of a band. Written from the callers in 003's UltraWinGrid folder; only the members
+' columns in order, and the groups of a band. Written from the callers in Infragistics' UltraWinGrid folder; only the members
 ' they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared

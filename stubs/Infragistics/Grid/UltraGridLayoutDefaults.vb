@@ -1,4 +1,4 @@
-' Members of UltraGridLayout (003's UltraWinGrid/UltraGridLayout*.vb) that its bands and columns use but that no file of
+' Members of UltraGridLayout (Infragistics' UltraWinGrid/UltraGridLayout*.vb) that its bands and columns use but that no file of
 ' the code base holds: the layout-wide defaults of the override settings, in the pattern of the ones it has
 ' (CardSpacingDefault and the like): the layout's override when it sets the value, else a built-in value.
 

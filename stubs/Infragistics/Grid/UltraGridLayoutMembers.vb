@@ -1,4 +1,4 @@
-' Further members of UltraGridLayout (003's UltraWinGrid/UltraGridLayout*.vb) that its files and the grid's elements
+' Further members of UltraGridLayout (Infragistics' UltraWinGrid/UltraGridLayout*.vb) that its files and the grid's elements
 ' use but that no file of the code base holds: the grid's element and active scroll regions, the thickness of a
 ' border style and whether adjacent borders merge, font measuring, the auto fit style, the scroll bounds, the
 ' caption's border style, and the version of the scrollable row count. Written from the callers.

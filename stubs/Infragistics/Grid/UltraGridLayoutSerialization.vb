@@ -1,4 +1,4 @@
-' Members of UltraGridLayout (003's UltraWinGrid/UltraGridLayout*.vb) that its files declare it implements
+' Members of UltraGridLayout (Infragistics' UltraWinGrid/UltraGridLayout*.vb) that its files declare it implements
 ' (ICloneable, ISerializable) but that no file of the code base holds. Written from the interfaces they implement:
 ' a clone is a copy of the layout object, and serialization stores the layout's key and bands; Save and Load write a
 ' layout to a stream and take the bands of a saved one back (applied by ApplyLoadedBands, as bands loaded at design

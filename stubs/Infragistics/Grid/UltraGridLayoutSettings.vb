@@ -1,4 +1,4 @@
-' Further members of UltraGridLayout (003's UltraWinGrid/UltraGridLayout*.vb): its view style, tab navigation, scroll
+' Further members of UltraGridLayout (Infragistics' UltraWinGrid/UltraGridLayout*.vb): its view style, tab navigation, scroll
 ' bars, row connectors, scroll region limits and scroll style, with their serialization tests and resets, whose
 ' fields the layout's files declare but whose properties no file holds; and its editors, made on first use.
 

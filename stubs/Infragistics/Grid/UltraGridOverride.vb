@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraGridOverride (Infragistics.Win.UltraWinGrid), which is not in the code base:
 ' the behaviour and appearance settings a layout or a band overrides. Each setting keeps a "not set" default until
 ' it is assigned (ShouldSerializeX tells whether it is set, ResetX unsets it); the band and layout resolve unset
-' ones from their defaults. Written from the callers in 003's UltraWinGrid folder; only the members they use.
+' ones from their defaults. Written from the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared
 Imports Infragistics.Win

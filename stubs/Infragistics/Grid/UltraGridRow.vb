@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's UltraGridRow (Infragistics.Win.UltraWinGrid), which is not in the code base: a row
 ' of a band in a rows collection, showing one object of the data source's list. Its cells' values are the list
 ' object's fields (through the columns' property descriptors); it knows its place among its siblings and its
-' child rows in the child bands, whether it is hidden, filtered out or expanded. Written from the callers in 003's
+' child rows in the child bands, whether it is hidden, filtered out or expanded. Written from the callers in Infragistics'
 ' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports Infragistics.Shared

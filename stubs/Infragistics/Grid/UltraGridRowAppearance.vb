@@ -1,7 +1,7 @@
 ' More of the stand-in UltraGridRow (see UltraGridRow.vb): how its cells, cell buttons, row selector and merged cells
 ' resolve their appearance (the cell's column first, then the overrides of the band and of the layout, the selected or
 ' active state over the plain one), its card height, and the sibling tests across bands. Written from the callers in
-' 003's UltraWinGrid folder; only the members they use.
+' Infragistics' UltraWinGrid folder; only the members they use.
 Imports System.ComponentModel
 Imports oaidx = Infragistics.Win.UltraWinGrid.UltraGridOverride.OverrideAppearanceIndex
 

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's VisibleRow (Infragistics.Win.UltraWinGrid), which is not in the code base: a row as
 ' a row scroll region shows it, with the band header shown above it (HasHeader), its top in the region, its tier
 ' (its line in a multi-row view style), the spacing after it, and the visible row of its parent row. Written from
-' the callers in 003's UltraWinGrid folder; only the members they use.
+' the callers in Infragistics' UltraWinGrid folder; only the members they use.
 Imports Infragistics.Shared
 
 Namespace Infragistics.Win.UltraWinGrid

@@ -1,6 +1,6 @@
-' Members of UltraWinSchedule's classes that their files in 003 call but do not declare: the day's constructor for a
+' Members of UltraWinSchedule's classes that their files in Infragistics call but do not declare: the day's constructor for a
 ' day of a month, and the ShouldSerialize functions of properties whose value is serialized only when it is not the
-' default. Written from the callers in 003.
+' default. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinSchedule
 
     Partial Public Class Day

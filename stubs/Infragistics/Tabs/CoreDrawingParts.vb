@@ -1,7 +1,7 @@
 ' Stand-in parts of core classes of the control vendor (Infragistics.Win, Infragistics.Win.IGControls; the rest is in
 ' stubs/Infragistics/*.vb and Common/) that the Tabs family calls: colours, the rounded tab path, margins'
 ' serialization, the appearance data's set properties, the context menu's image list, and the drawing params' border
-' drawing with a 3D base colour. Written from the callers in 003 (UltraWinTabs, UltraWinTabbedMdi).
+' drawing with a 3D base colour. Written from the callers in Infragistics (UltraWinTabs, UltraWinTabbedMdi).
 
 Imports System.Drawing.Drawing2D
 

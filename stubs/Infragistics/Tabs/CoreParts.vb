@@ -1,6 +1,6 @@
 ' Stand-in parts of core classes of the control vendor (Infragistics.Win; the rest is in stubs/Infragistics/*.vb) that
 ' the Tabs family calls: the element's adjust cursor and child area, and the designer's drop-down list box with its
-' selected item. Written from the callers in 003 (UltraWinTabs, UltraWinTabbedMdi, UltraWinTabControl's designer).
+' selected item. Written from the callers in Infragistics (UltraWinTabs, UltraWinTabbedMdi, UltraWinTabControl's designer).
 
 Namespace Infragistics.Win
 

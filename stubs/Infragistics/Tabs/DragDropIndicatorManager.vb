@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's DragDropIndicatorManager (Infragistics.Win), which is not in the code base: during a
 ' tab drag it keeps where the dragged item's image and the drop arrows stand and whether they show. Written from the
-' callers in 003 (UltraWinTabs' TabDragManager). The indicators are a renderer's job: their places are kept, not drawn.
+' callers in Infragistics (UltraWinTabs' TabDragManager). The indicators are a renderer's job: their places are kept, not drawn.
 
 Namespace Infragistics.Win
 

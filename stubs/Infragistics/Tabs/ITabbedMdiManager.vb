@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's ITabbedMdiManager (Infragistics.Win.UltraWinTabs; the rest is in
 ' stubs/Infragistics/Common/ITabbedMdiManager.vb): what the tabbed MDI manager's own parts ask of it. Written from
-' the implementer in 003 (UltraTabbedMdiManager).
+' the implementer in Infragistics (UltraTabbedMdiManager).
 
 Namespace Infragistics.Win.UltraWinTabs
 

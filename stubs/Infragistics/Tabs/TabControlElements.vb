@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's tab control elements (Infragistics.Win.UltraWinTabControl), which are not in the
 ' code base: the page area under the tabs, the note page's ear marks, the wizard's navigation area and its page number.
-' Written from the callers in 003 (UltraTabControlUIElement); they paint plainly.
+' Written from the callers in Infragistics (UltraTabControlUIElement); they paint plainly.
 
 Namespace Infragistics.Win.UltraWinTabControl
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's TabControlTabProvider (Infragistics.Win.UltraWinTabControl), which is not in the
 ' code base: what the tab control's tab manager asks the control for, answered from the control's properties. Written
-' from the callers in 003 (UltraTabControlBase) and the ITabProvider members the tab manager reads.
+' from the callers in Infragistics (UltraTabControlBase) and the ITabProvider members the tab manager reads.
 
 Imports Infragistics.Win.UltraWinTabs
 

@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's TabManager (Infragistics.Win.UltraWinTabs; the rest is in
 ' stubs/Infragistics/Common/TabManager.vb): the events the tab controls and tab groups of the Tabs family listen to,
-' with their arguments. Written from the callers in 003 (UltraTabControlBase, MdiTabGroup).
+' with their arguments. Written from the callers in Infragistics (UltraTabControlBase, MdiTabGroup).
 
 Namespace Infragistics.Win.UltraWinTabs
 

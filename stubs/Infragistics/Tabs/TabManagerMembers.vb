@@ -1,7 +1,7 @@
 ' Stand-in part of the control vendor's TabManager (Infragistics.Win.UltraWinTabs; the rest is in
 ' stubs/Infragistics/Common/TabManager.vb and this folder): tab order and navigation, moving and scrolling tabs,
 ' hit testing, the resolved settings the tab elements read, and the entry points through which the family's tab
-' elements (UltraWinTabs' TabInfo) reach the manager's overridable hooks. Written from the callers in 003
+' elements (UltraWinTabs' TabInfo) reach the manager's overridable hooks. Written from the callers in Infragistics
 ' (UltraWinTabs, UltraWinTabControl, UltraWinTabbedMdi). Tabs stand in one row.
 
 Imports System.Drawing.Imaging

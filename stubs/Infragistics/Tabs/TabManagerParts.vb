@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's TabManager (Infragistics.Win.UltraWinTabs; the rest is in
 ' stubs/Infragistics/Common/TabManager.vb): the settings and hooks a tab manager of the Tabs family overrides (the
-' tabbed MDI's tab group manager). Written from the callers in 003 (MdiTabGroup.MdiTabGroupManager).
+' tabbed MDI's tab group manager). Written from the callers in Infragistics (MdiTabGroup.MdiTabGroupManager).
 
 Namespace Infragistics.Win.UltraWinTabs
 

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's tab page controls (Infragistics.Win.UltraWinTabControl), which are not in the code
 ' base: the panel that holds one tab's controls, and the page of the controls every tab shares. Written from the
-' callers in 003 (UltraWinTabControl).
+' callers in Infragistics (UltraWinTabControl).
 
 Imports System.ComponentModel
 

@@ -2,7 +2,7 @@
 ' no file holds: the drag helper's tab activation and delays, the splitter element's drag start, the manager's tab
 ' group extent allocation and ShouldSerialize methods, the event manager's CanFireEvent, the windows that watch the
 ' MDI client and parent, and the core helpers the family's own Utilities class is asked for. Written from the callers
-' in 003 (UltraWinTabbedMdi); partial parts of the classes beside the stand-ins of the Tabs family.
+' in Infragistics (UltraWinTabbedMdi); partial parts of the classes beside the stand-ins of the Tabs family.
 
 Imports System.ComponentModel
 Imports Infragistics.Win.UltraWinTabs

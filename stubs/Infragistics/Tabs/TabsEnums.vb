@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's tab enumerations (Infragistics.Win.UltraWinTabs), which are not in the code base.
-' Written from the callers in 003 (UltraWinTabs, UltraWinTabControl, UltraWinTabbedMdi): only the members they use.
+' Written from the callers in Infragistics (UltraWinTabs, UltraWinTabControl, UltraWinTabbedMdi): only the members they use.
 
 Namespace Infragistics.Win
 

@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's tab event delegates and the event arguments that no file of the Tabs family
-' holds (Infragistics.Win.UltraWinTabs, .UltraWinTabControl, .UltraWinTabbedMdi). Written from the callers in 003:
+' holds (Infragistics.Win.UltraWinTabs, .UltraWinTabControl, .UltraWinTabbedMdi). Written from the callers in Infragistics:
 ' each delegate takes the arguments its event raises with; the arguments carry what the callers read.
 
 Namespace Infragistics.Win.UltraWinTabs

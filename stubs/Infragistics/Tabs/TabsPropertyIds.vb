@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's property ids of the tab family (Infragistics.Win.UltraWinTabs,
 ' .UltraWinTabControl, .UltraWinTabbedMdi), which are not in the code base: what a property change notification names.
-' Written from the callers in 003: only the members they use.
+' Written from the callers in Infragistics: only the members they use.
 
 Namespace Infragistics.Win
 

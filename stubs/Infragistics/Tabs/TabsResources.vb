@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's resource anchors of the tab family (Infragistics.Win.UltraWinTabbedMdi,
 ' .UltraWinTabControl), which are not in the code base: the type whose namespace names the embedded images, and the
-' string customizer each SR consults first. Written from the callers in 003 (SR.vb, Resources.vb, the tab group and
+' string customizer each SR consults first. Written from the callers in Infragistics (SR.vb, Resources.vb, the tab group and
 ' splitter images).
 
 Namespace Infragistics.Win.UltraWinTabbedMdi

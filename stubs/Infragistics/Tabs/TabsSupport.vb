@@ -1,5 +1,5 @@
 ' Stand-in for supporting classes of the control vendor's tab family (Infragistics.Win.UltraWinTabs,
-' .UltraWinTabControl, .UltraWinTabbedMdi) that no file of the code base holds. Written from the callers in 003.
+' .UltraWinTabControl, .UltraWinTabbedMdi) that no file of the code base holds. Written from the callers in Infragistics.
 
 Imports System.ComponentModel
 

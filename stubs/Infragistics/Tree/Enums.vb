@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's enums of the tree, scroll bar, progress bar, printing and pager families
-' (not in the code base). Written from the callers in 003; only the members they use.
+' (not in the code base). Written from the callers in Infragistics; only the members they use.
 
 Namespace Infragistics.Win
 

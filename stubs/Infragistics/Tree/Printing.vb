@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's print preview pieces that are not in the code base (Infragistics.Win.Printing):
 ' the key mappings of the preview control and thumbnail, the generated preview pages, and the print controllers
-' that produce them. Written from the callers in 003 (UltraPrintPreviewControl, UltraPrintPreviewThumbnail and
+' that produce them. Written from the callers in Infragistics (UltraPrintPreviewControl, UltraPrintPreviewThumbnail and
 ' their key mapping collections); only the members they use.
 Imports System.Drawing.Printing
 

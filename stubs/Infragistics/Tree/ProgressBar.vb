@@ -2,7 +2,7 @@
 ' (Infragistics.Win.UltraWinProgressBar): the IProgressBarInfo interfaces, the percent settings, the progress bar
 ' editor with its owner and embeddable element, the control element that paints the bar, and the design-time
 ' track bar editor.
-' Written from the callers in 003 (UltraProgressBar, ProgressBarValueTypeEditor); only the members they use.
+' Written from the callers in Infragistics (UltraProgressBar, ProgressBarValueTypeEditor); only the members they use.
 ' The label text and the appearances are UltraProgressBar's own (FormatText, ResolveAppearance).
 Imports System.ComponentModel
 Imports System.Drawing.Design

@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's scroll bar pieces that are not in the code base (Infragistics.Win.UltraWinScrollBar):
 ' the scroll bar's elements (arrows, min/max buttons, track, page areas, thumb), the control element, the
 ' property and event ids, the event manager, the key mappings, the context menu, the focus caret, the look's
-' type converter and the designer. Written from the callers in 003 (UltraScrollBar, ScrollBarInfo, ScrollBarLook);
+' type converter and the designer. Written from the callers in Infragistics (UltraScrollBar, ScrollBarInfo, ScrollBarLook);
 ' only the members they use. The elements paint plainly; the scrolling itself is ScrollBarInfo's.
 Imports System.ComponentModel
 Imports Infragistics.Shared

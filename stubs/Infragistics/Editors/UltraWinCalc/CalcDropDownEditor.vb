@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's CalcDropDownEditor (Infragistics.Win.UltraWinEditors.UltraWinCalc), not in the
 ' code base. The text editor of an UltraCalculatorDropDown: its drop-down button shows the control's calculator
-' host under the element; closing it ends the drop-down. Written from the callers in 003.
+' host under the element; closing it ends the drop-down. Written from the callers in Infragistics.
 Imports System.ComponentModel
 
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc

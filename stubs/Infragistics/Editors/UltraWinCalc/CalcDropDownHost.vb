@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's CalcDropDownHost (Infragistics.Win.UltraWinEditors.UltraWinCalc), not in the
 ' code base. The control an UltraCalculatorDropDown drops down: an UltraCalculator, with OK and Cancel buttons
 ' under it when asked; OK puts the calculator's value into the drop-down, Cancel closes it unchanged. Written
-' from the callers in 003.
+' from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
     Public Class CalcDropDownHost

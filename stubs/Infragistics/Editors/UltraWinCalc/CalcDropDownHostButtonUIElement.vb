@@ -1,5 +1,5 @@
 ' Stand-in for the control vendor's CalcDropDownHostButtonUIElement (Infragistics.Win.UltraWinEditors.UltraWinCalc),
-' not in the code base. The OK or Cancel button under a dropped-down calculator. Written from the callers in 003.
+' not in the code base. The OK or Cancel button under a dropped-down calculator. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
     Public Class CalcDropDownHostButtonUIElement

@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's CalculatorButtonCollection (Infragistics.Win.UltraWinEditors.UltraWinCalc),
 ' not in the code base. The buttons of a calculator, in layout order, keyed by the key the calculator pushes.
-' Written from the callers in 003.
+' Written from the callers in Infragistics.
 Imports Infragistics.Shared
 
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc

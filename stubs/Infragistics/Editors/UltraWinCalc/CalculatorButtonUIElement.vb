@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's CalculatorButtonUIElement (Infragistics.Win.UltraWinEditors.UltraWinCalc), not
 ' in the code base. The element of one calculator button: a raised button with the button's text; a click pushes
-' the button on its calculator. Written from the callers in 003.
+' the button on its calculator. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
     Public Class CalculatorButtonUIElement

@@ -4,7 +4,7 @@
 ' to right); = works out the pending one; sqrt, %, 1/x and +/- act on the entry at once; MC MR MS M+ use the
 ' memory; C clears all, CE the entry, Backspace the last digit. Division by zero and the like fail: the display shows
 ' the error until the next clear. Each step raises the Before/After events the calculator forwards; a handler that
-' cancels a Before event supplies the result itself. Written from the callers in 003.
+' cancels a Before event supplies the result itself. Written from the callers in Infragistics.
 Imports System.ComponentModel
 Imports System.Globalization
 

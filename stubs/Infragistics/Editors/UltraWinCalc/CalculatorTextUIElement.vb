@@ -1,6 +1,6 @@
 ' Stand-in for the control vendor's CalculatorTextUIElement (Infragistics.Win.UltraWinEditors.UltraWinCalc), not
 ' in the code base. The calculator's display: its text right-aligned in an inset box. Written from the callers in
-' 003.
+' Infragistics.
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
     Public Class CalculatorTextUIElement

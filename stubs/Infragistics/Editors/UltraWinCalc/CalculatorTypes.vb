@@ -1,7 +1,7 @@
 ' Stand-in for the control vendor's calculator enums and event delegates (Infragistics.Win.UltraWinEditors.
 ' UltraWinCalc: CalculatorButtonType, CalculatorStyle, CalculatorDropDownStyle and its obsolete spelling
 ' CaclulatorDropDownStyle, CalcDropDownHostButtonType, and the event handler delegates), which are not in the code
-' base. Written from the callers in 003.
+' base. Written from the callers in Infragistics.
 Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 
     Public Enum CalculatorButtonType

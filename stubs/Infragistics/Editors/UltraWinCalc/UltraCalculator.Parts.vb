@@ -1,4 +1,4 @@
-' Stand-in part of 003's UltraCalculator (Infragistics.Win.UltraWinEditors.UltraWinCalc): the serialization test of
+' Stand-in part of Infragistics' UltraCalculator (Infragistics.Win.UltraWinEditors.UltraWinCalc): the serialization test of
 ' ShowCustomButtons that the drop-down calls and the class lacks (its Reset is present). Written from the callers.
 Imports System.ComponentModel
 

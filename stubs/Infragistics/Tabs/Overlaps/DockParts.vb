@@ -1,6 +1,6 @@
 ' Stand-in parts of core classes of the control vendor (Infragistics.Win) that the Tabs family calls and the dock
 ' manager's stand-ins (stubs/Infragistics/Dock/CoreParts.vb) hold as well, in the same form: App.vbproj leaves this
-' file out when the Dock family is built. Written from the callers in 003 (UltraWinTabs, UltraWinTabbedMdi).
+' file out when the Dock family is built. Written from the callers in Infragistics (UltraWinTabs, UltraWinTabbedMdi).
 
 Namespace Infragistics.Win
 

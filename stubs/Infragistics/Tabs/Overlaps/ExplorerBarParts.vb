@@ -1,6 +1,6 @@
 ' Stand-in part of the control vendor's Margins (Infragistics.Win) that the Tabs family calls and the explorer bar's
 ' stand-ins (stubs/Infragistics/ExplorerBar/CoreParts.vb) hold as well, in the same form: App.vbproj leaves this file
-' out when the ExplorerBar family is built. Written from the callers in 003 (UltraTabControlBase).
+' out when the ExplorerBar family is built. Written from the callers in Infragistics (UltraTabControlBase).
 
 Namespace Infragistics.Win
 
