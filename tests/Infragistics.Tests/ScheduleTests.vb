@@ -240,8 +240,6 @@ Namespace InfragisticsTests
         <Fact>
         Public Sub ExampleForm_ClicksAndArrowsInTheMonthAndWeekViews_SelectDaysAndAppointments()
             Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
-                form.Show()
-                Application.DoEvents()
                 Dim views As New Dictionary(Of Type, Control)()
                 For Each c As Control In form.Controls
                     views(c.GetType()) = c
@@ -250,8 +248,16 @@ Namespace InfragisticsTests
                 Dim week As UltraWeekView = CType(views(GetType(UltraWeekView)), UltraWeekView)
                 Dim dayView As UltraDayView = CType(views(GetType(UltraDayView)), UltraDayView)
                 Dim info As UltraCalendarInfo = month.CalendarInfo
-                ' A click on the trip selects it.
+                ' A click on the trip selects it. Before the form shows, it is moved to weekdays of a week shown that holds
+                ' none of the other appointments (the first, or the fourth when today is in the first), so its cells have
+                ' room for it.
                 Dim trip As Appointment = info.Appointments(2)
+                Dim tripStart As DateTime = month.FirstVisibleDay.Date.AddDays(1)
+                If tripStart.AddDays(6) > DateTime.Today Then tripStart = tripStart.AddDays(21)
+                trip.StartDateTime = tripStart
+                trip.EndDateTime = tripStart.AddDays(2)
+                form.Show()
+                Application.DoEvents()
                 ClickItem(month, Function(item) item Is trip)
                 Assert.True(trip.Selected)
 
