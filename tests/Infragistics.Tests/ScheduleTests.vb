@@ -162,8 +162,11 @@ Namespace InfragisticsTests
                 Next
                 Dim multi As UltraMonthViewMulti = CType(views(GetType(UltraMonthViewMulti)), UltraMonthViewMulti)
                 ' Tomorrow and a week on: a month view day whose week has a note element drops it while it is laid out.
+                ' A weekend day moves back to the Friday: the month view's compressed weekend cells have no room for it.
                 For Each days As Integer In New Integer() {1, 8}
                     Dim target As DateTime = DateTime.Today.AddDays(days)
+                    If target.DayOfWeek = System.DayOfWeek.Saturday Then target = target.AddDays(-1)
+                    If target.DayOfWeek = System.DayOfWeek.Sunday Then target = target.AddDays(-2)
                     ClickDay(multi, target)
                     Application.DoEvents()
                     Dim appt As Appointment = multi.CalendarInfo.Appointments.Add(target.AddHours(1), target.AddHours(2), "Added")
@@ -318,7 +321,8 @@ Namespace InfragisticsTests
                 multi.CalendarInfo.SelectedDateRanges.Add(first, first.AddDays(2))
                 Assert.True(invalidated > 0)
 
-                Dim later As DateTime = DateTime.Today.AddMonths(2)
+                ' The middle of the month two months on, which the months shown don't hold as a trailing day.
+                Dim later As DateTime = New DateTime(DateTime.Today.Year, DateTime.Today.Month, 15).AddMonths(2)
                 multi.CalendarInfo.ActiveDay = multi.CalendarInfo.GetDay(later, True)
                 Application.DoEvents()
                 Dim shown As New List(Of Integer)()
