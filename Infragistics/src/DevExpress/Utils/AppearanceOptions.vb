@@ -148,6 +148,7 @@ Namespace DevExpress.Utils
 				Me._useTextOptions = opt.UseTextOptions
 				Me._useFont = opt.UseFont
 				Me._useImage = opt.UseImage
+				Me._useBorderColor = opt.UseBorderColor
 			Finally
 				EndUpdate()
 			End Try
