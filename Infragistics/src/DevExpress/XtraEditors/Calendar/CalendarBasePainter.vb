@@ -242,7 +242,7 @@ Namespace DevExpress.XtraEditors.Calendar
                         End Try
                         Dim isCurrentMonth As Boolean = currentDate.Month = info.EditDate.Month
                         Dim r As New Rectangle(x, y, info.NumberWidth + info.TextIndent, info.TextHeight + info.TextIndent)
-                        Dim cellArgs As CustomDrawDayNumberCellEventArgs = New CustomDrawDayNumberCellEventArgs(info.Graphics, r, info.Style, currentDate, isCurrentMonth, info.EditDate = currentDate)
+                        Dim cellArgs As CustomDrawDayNumberCellEventArgs = New CustomDrawDayNumberCellEventArgs(info.Graphics, r, info.Style, currentDate, isCurrentMonth, DrawingDatesAreEqual(info.EditDate, currentDate))
                         RaiseCustomDrawDayNumberCell(cellArgs)
                         ' A handled event skips all default painting for the cell, including the
                         ' today frame.
