@@ -362,8 +362,8 @@ Namespace DevExpress.XtraEditors
 					UpdateMaskBoxDisplayText()
 					' Selects the auto-completed tail, so the next keystroke overwrites it instead
 					' of appending to it.
-					SelectionStart = selStart
-					SelectionLength = Text.Length - selStart
+					SelectionStart = Math.Max(0, selStart)
+					SelectionLength = Text.Length - Math.Max(0, selStart)
 				End If
 			Else
 				If IsMaskBoxAvailable Then
@@ -844,6 +844,8 @@ Namespace DevExpress.XtraEditors.Controls
 			' indexes, so the cache is cleared.
 			If index <> Me.Count Then
 				Me.Indexes.Clear()
+			ElseIf item IsNot Nothing Then
+				Me.Indexes.Remove(item)
 			End If
 			RaiseCollectionChanged(New CollectionChangeEventArgs(CollectionChangeAction.Remove, item))
 		End Sub
