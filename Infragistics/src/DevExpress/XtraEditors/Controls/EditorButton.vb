@@ -103,7 +103,7 @@ Namespace DevExpress.XtraEditors.Controls
 			Get
 				' An empty caption falls back to the enum name of Kind. For example, the default
 				' Ellipsis kind yields "Ellipsis".
-				If Caption.Length > 0 Then
+				If Not String.IsNullOrEmpty(Caption) Then
 					Return Caption
 				End If
 				Return Kind.ToString()
