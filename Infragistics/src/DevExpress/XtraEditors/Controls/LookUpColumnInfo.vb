@@ -72,7 +72,7 @@ Namespace DevExpress.XtraEditors.Controls
 
                 ' Numeric types are right-aligned. The empty format string leaves the numbers
                 ' unpatterned.
-                Case TypeCode.SByte, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.Single, TypeCode.Double, TypeCode.Decimal, TypeCode.UInt32, TypeCode.UInt64, TypeCode.UInt16
+                Case TypeCode.Byte, TypeCode.SByte, TypeCode.Int16, TypeCode.Int32, TypeCode.Int64, TypeCode.Single, TypeCode.Double, TypeCode.Decimal, TypeCode.UInt32, TypeCode.UInt64, TypeCode.UInt16
                     Me.FormatType = DevExpress.Utils.FormatType.Numeric
                     Me.Alignment = HorzAlignment.Far
                     Me.FormatString = String.Empty
@@ -382,8 +382,13 @@ Namespace DevExpress.XtraEditors.Controls
                 ' Backspace removes the character before the caret together with the selection.
                 ' For "abcd" with the caret at 2 and no selection, the result is "acd" with the
                 ' caret at 1.
-                fSelectionStart = Math.Max(0, fSelectionStart - 1)
-                fText = fText.Remove(fSelectionStart, Math.Min(fText.Length, fSelectionLength + 1))
+                Dim removeCount As Integer = fSelectionLength
+                If fSelectionStart > 0 Then
+                    fSelectionStart = fSelectionStart - 1
+                    removeCount = removeCount + 1
+                End If
+                fText = fText.Remove(fSelectionStart, Math.Min(fText.Length, removeCount))
+                fSelectionLength = 0
                 Return
             End If
             ' The limit is checked against the current length before the selection is replaced.
@@ -392,6 +397,7 @@ Namespace DevExpress.XtraEditors.Controls
                 ' gives "axd" with the caret at 2.
                 fText = fText.Substring(0, fSelectionStart) & charCode.ToString() & fText.Substring(fSelectionStart + fSelectionLength, fText.Length - (fSelectionStart + fSelectionLength))
                 fSelectionStart = fSelectionStart + 1
+                fSelectionLength = 0
             End If
         End Sub
         Public Sub ProcessText()
