@@ -129,7 +129,12 @@ Namespace DevExpress.XtraEditors.Controls
                     Try
                         ' Any failure to read or decode the file shows a localized error box, and
                         ' the edit value stays unchanged.
-                        Me.PasteImage(Image.FromFile(openFile.FileName))
+                        Dim loaded As Image = Image.FromFile(openFile.FileName)
+                        Me.PasteImage(loaded)
+                        ' When the value is stored as bytes the loaded image is no longer needed.
+                        If MenuControl Is Nothing OrElse MenuControl.EditValue IsNot loaded Then
+                            loaded.Dispose()
+                        End If
                     Catch
                         MessageBox.Show(Localizer.Active.GetLocalizedString(StringId.PictureEditOpenFileError), Localizer.Active.GetLocalizedString(StringId.PictureEditOpenFileErrorCaption), _
                             MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -170,7 +175,9 @@ Namespace DevExpress.XtraEditors.Controls
                     End Select
                     SourceControlImage.Save(fs, format)
                 Finally
-                    fs.Close()
+                    If fs IsNot Nothing Then
+                        fs.Close()
+                    End If
                 End Try
             End If
         End Sub
