@@ -31,7 +31,9 @@ Public Class BasePainterListBox
         Dim VI As ViewInfo.BaseListBoxViewInfo = TryCast(info.ViewInfo, ViewInfo.BaseListBoxViewInfo)
         ' Items that reach past the content area are cut off here, so they never paint over the
         ' border or the scroll bars.
-        info.Graphics.Clip = New Region(info.ViewInfo.ContentRect)
+        Dim ContentRegion As Region = New Region(info.ViewInfo.ContentRect)
+        Try
+        info.Graphics.Clip = ContentRegion
         ' An empty list at design time shows the control's site name so the control can still be
         ' seen on the designer surface.
         If VI.IsDesignMode AndAlso VI.VisibleItems.Count = 0 Then
@@ -42,7 +44,11 @@ Public Class BasePainterListBox
                 DrawItem(info, CType(VI.VisibleItems(i), ViewInfo.BaseListBoxViewInfo.ItemInfo))
             Next i
         End If
-        info.Graphics.Clip = ClipRegion
+        Finally
+            info.Graphics.Clip = ClipRegion
+            ContentRegion.Dispose()
+            ClipRegion.Dispose()
+        End Try
     End Sub
 
     ''' <summary>
