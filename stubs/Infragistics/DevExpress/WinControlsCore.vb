@@ -34,6 +34,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
         DecYear = 4
         IncYear = 5
         MonthNumber = 6
+        EditYear = 7
     End Enum
 
     ''' <summary>A scroll arrow to draw: where, in which state, pointing which way.</summary>

@@ -182,6 +182,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
             If IncMonth.Contains(pt) Then Return DateEditHitInfoType.IncMonth
             If DecYear.Contains(pt) Then Return DateEditHitInfoType.DecYear
             If IncYear.Contains(pt) Then Return DateEditHitInfoType.IncYear
+            If EditYear.Contains(pt) Then Return DateEditHitInfoType.EditYear
             ' GetDateByPoint reports a miss through err; the returned date is ignored here and
             ' fetched again by GetHitInfo.
             Dim err As Boolean = False
@@ -544,7 +545,7 @@ Namespace DevExpress.XtraEditors.Popup
             If list IsNot Nothing Then
                 If Not list.ImageSize.IsEmpty Then
                     rImage.Size = list.ImageSize
-                    rImage.Y = r.Y + (r.Height - rImage.Size.Height)
+                    rImage.Y = r.Y + (r.Height - rImage.Size.Height) \ 2
                     rImage.X = r.X
                     If Me.GlyphAlignment = DevExpress.Utils.HorzAlignment.Near Then
                         r.X += rImage.Size.Width + TextGlyphIndent
@@ -557,8 +558,10 @@ Namespace DevExpress.XtraEditors.Popup
                     ' The image is drawn only for an item whose ImageIndex is within the list;
                     ' other rows get text only, still indented.
                     If [item] IsNot Nothing AndAlso [item].ImageIndex >= 0 AndAlso [item].ImageIndex < list.Images.Count Then
-                        Dim ee As New DevExpress.Utils.Drawing.GraphicsInfoArgs(New DevExpress.Utils.Drawing.GraphicsCache(e.Graphics), Rectangle.Empty)
-                        DevExpress.Utils.Paint.XPaint.Graphics.DrawImage(ee, list, [item].ImageIndex, rImage, True)
+                        Using cache As New DevExpress.Utils.Drawing.GraphicsCache(e.Graphics)
+                            Dim ee As New DevExpress.Utils.Drawing.GraphicsInfoArgs(cache, Rectangle.Empty)
+                            DevExpress.Utils.Paint.XPaint.Graphics.DrawImage(ee, list, [item].ImageIndex, rImage, True)
+                        End Using
                     End If
                 End If
             End If
