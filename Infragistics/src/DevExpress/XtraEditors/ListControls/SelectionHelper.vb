@@ -79,12 +79,16 @@ Namespace DevExpress.XtraEditors.ListControls
                 Return ListBox.SelectedIndex
             End Get
             Set(ByVal value As Integer)
-                ' -1 (no item) is accepted and out-of-range values are ignored. The same value
-                ' only scrolls into view. Any other value moves through NavigateCurrent, so an
-                ' override of that method applies here too.
+                ' -1 (no item) is accepted and clears the selection; out-of-range values are
+                ' ignored. The same value only scrolls into view. Any other value moves through
+                ' NavigateCurrent, so an override of that method applies here too.
                 If value < -1 OrElse value > ListBox.ItemCount - 1 Then Return
                 If value = Current Then
                     ListBox.MakeItemVisible(Current)
+                    Return
+                End If
+                If value = -1 Then
+                    ListBox.SelectedIndex = -1
                     Return
                 End If
                 NavigateCurrent(value - Current)
@@ -195,8 +199,8 @@ Namespace DevExpress.XtraEditors.ListControls
 
         Public Overrides Sub NavigateCurrent(ByVal delta As Integer)
             ' Only focus moves; the selection stays until Space or a click. The index is clamped
-            ' at the last item.
-            fCurrent = Math.Min((Current + delta), ListBox.ItemCount - 1)
+            ' at the first and last items.
+            fCurrent = Math.Min(Math.Max(0, Current + delta), ListBox.ItemCount - 1)
             ListBox.MakeItemVisible(Current)
         End Sub
 
