@@ -28,7 +28,7 @@ Namespace DevExpress.XtraEditors.ListControls
             Try
                 listBox.SelectedIndices.SetSelection(newSelected)
             Finally
-                listBox.SelectedIndices.CancelUpdate()
+                listBox.SelectedIndices.EndUpdate()
             End Try
         End Sub
 
