@@ -20,7 +20,9 @@ Namespace DevExpress.XtraEditors.Popup
             Dim vi As ColorCellsControlViewInfo = TryCast(info.ViewInfo, ColorCellsControlViewInfo)
             For i As Integer = 0 To 64 - 1
                 Dim bounds As Rectangle = vi.GetCellRect(i)
-                info.Graphics.FillRectangle(New SolidBrush(vi.GetCellColor(i)), bounds)
+                Using cellBrush As New SolidBrush(vi.GetCellColor(i))
+                    info.Graphics.FillRectangle(cellBrush, bounds)
+                End Using
                 vi.CellBorderPainter.DrawObject(New BorderObjectInfoArgs(info.Cache, bounds, Nothing, Nothing, ObjectState.Pressed))
                 If i = vi.SelectedCellIndex Then
                     ' Inflated by 2 pixels so the focus rectangle is drawn outside the cell's own
