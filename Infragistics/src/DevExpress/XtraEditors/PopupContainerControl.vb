@@ -104,9 +104,8 @@ Namespace DevExpress.XtraEditors
          Localizable(False)> _
         Public Overrides Property Dock() As DockStyle
             Get
-                ' Reads always return None, although the setter still applies the value to the
-                ' base panel.
-                Return DockStyle.None
+                ' Reads return the value applied to the base panel.
+                Return MyBase.Dock
             End Get
             Set(ByVal value As DockStyle)
                 MyBase.Dock = value
