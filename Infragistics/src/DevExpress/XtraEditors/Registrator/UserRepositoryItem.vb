@@ -91,7 +91,12 @@ Namespace DevExpress.XtraEditors.Registrator
         End Sub
         Protected Overridable Sub OnRealRemove(ByVal index As Integer, ByVal classInfo As EditorClassInfo)
             NameHash.Remove(classInfo.Name)
-            ItemTypeHash.Remove(classInfo.EditorType)
+            If ItemTypeHash(classInfo.EditorType) Is classInfo Then
+                ItemTypeHash.Remove(classInfo.EditorType)
+            End If
+            If classInfo.Collection Is Me Then
+                classInfo.Collection = Nothing
+            End If
         End Sub
         Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal val As [Object])
             Dim classInfo As EditorClassInfo = TryCast(val, EditorClassInfo)
@@ -101,6 +106,11 @@ Namespace DevExpress.XtraEditors.Registrator
             MyBase.OnRemoveComplete(index, val)
         End Sub
         Protected Overrides Sub OnClearComplete()
+            For Each info As EditorClassInfo In NameHash.Values
+                If info.Collection Is Me Then
+                    info.Collection = Nothing
+                End If
+            Next
             NameHash.Clear()
             ItemTypeHash.Clear()
         End Sub
