@@ -260,7 +260,7 @@ Namespace DevExpress.XtraEditors.Repository
                 End If
             End If
 
-            Dim c As System.Drawing.Color = CType(editValue, System.Drawing.Color)
+            Dim c As System.Drawing.Color = CType(e.Value, System.Drawing.Color)
             ' Native shows the signed ARGB integer. Any other setting uses Color.ToString, e.g.
             ' "Color [Red]".
             If Me.ColorText = DevExpress.XtraEditors.Controls.ColorText.Native Then Return c.ToArgb().ToString()
