@@ -48,6 +48,7 @@ Namespace DevExpress.XtraEditors.Repository
 				If source Is Nothing Then
 					Return
 				End If
+				Me.fValidateOnEnterKey = source.ValidateOnEnterKey
 				Me.fCharacterCasing = source.CharacterCasing
 				Me._hideSelection = source.HideSelection
 				Me.fMaxLength = source.MaxLength
