@@ -108,7 +108,7 @@ Namespace DevExpress.XtraEditors.Repository
 			End Set
 		End Property
 
-		Private Function ShouldSerializeUseCtrlScroll() As Boolean
+		Private Function ShouldSerializeUseCtrlIncrement() As Boolean
 			' Serialized only when different from the default. The default is the owner editor's
 			' DefaultUseCtrlIncrement, or True when there is no owner.
 			Return If(Me.OwnerEdit Is Nothing, (Not Me.UseCtrlIncrement), (Not (Me.UseCtrlIncrement = DirectCast(Me.OwnerEdit, BaseSpinEdit).DefaultUseCtrlIncrement)))
