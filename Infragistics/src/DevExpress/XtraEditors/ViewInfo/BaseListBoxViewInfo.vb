@@ -128,11 +128,12 @@ Public Class BaseListBoxViewInfo
     Protected Overrides Sub UpdateFromOwner()
         MyBase.UpdateFromOwner()
         Me.Enabled = OwnerControl.Enabled
+        If fStrFormat IsNot Nothing Then fStrFormat.Dispose()
         fStrFormat = New StringFormat(Style.StrFormat)
         If OwnerControl.RightToLeft = RightToLeft.Yes Then fStrFormat.FormatFlags = fStrFormat.FormatFlags Or StringFormatFlags.DirectionRightToLeft
         If Me.OwnerControl.IsDesignMode Then fStrFormat.LineAlignment = StringAlignment.Near
         ' A disabled control draws item text with the system GrayText color.
-        fForeBrush = If(Enabled, Style.ForeBrush, New SolidBrush(SystemColors.GrayText))
+        fForeBrush = If(Enabled, Style.ForeBrush, SystemBrushes.GrayText)
     End Sub
     Protected Overrides Function UpdateObjectState() As Boolean
         Dim prevState As ObjectState = State
