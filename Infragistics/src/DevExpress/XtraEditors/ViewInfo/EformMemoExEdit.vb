@@ -226,7 +226,7 @@ Namespace DevExpress.XtraEditors.Popup
 		Private Sub DrawSelectedCell(ByVal g As Graphics, ByVal s As String, ByVal rect As Rectangle, ByVal vi As PopupLookUpEditFormViewInfo)
 			Dim p As New DevExpress.Utils.Paint.MultiColorDrawStringParams() With {.Text = s, .Bounds = rect, .BackBrush = SystemBrushes.Highlight}
 
-			p.Format = vi.CellFormat
+			p.Format = CType(vi.CellFormat.Clone(), StringFormat)
 			p.Format.Trimming = StringTrimming.None
 			p.Format.FormatFlags = StringFormatFlags.NoClip Or StringFormatFlags.NoWrap
 
@@ -236,6 +236,7 @@ Namespace DevExpress.XtraEditors.Popup
 			' ranges are (0,3) and (3,3). SearchText must be no longer than the cell text.
 			p.Ranges = New DevExpress.Utils.Paint.CharacterRangeWithFormat() {New DevExpress.Utils.Paint.CharacterRangeWithFormat(0, vi.SearchText.Length, SystemBrushes.WindowText, SystemBrushes.Info), New DevExpress.Utils.Paint.CharacterRangeWithFormat(vi.SearchText.Length, s.Length - vi.SearchText.Length, SystemBrushes.HighlightText, SystemBrushes.Highlight)}
 			DevExpress.Utils.Paint.XPaint.Graphics.MultiColorDrawString(g, p)
+			p.Format.Dispose()
 		End Sub
 		Private Sub DrawGridLines(ByVal g As Graphics, ByVal vi As PopupLookUpEditFormViewInfo)
 			If Not vi.Form.Properties.ShowLines Then
