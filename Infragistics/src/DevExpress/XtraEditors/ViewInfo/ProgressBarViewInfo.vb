@@ -185,7 +185,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
             ' and value 50 give 0.25, displayed as "25%".
             _percents = 1.0F
             If Item.Maximum <> Item.Minimum Then
-                _percents = Math.Abs(CSng((Position)) / CSng((Item.Maximum - Item.Minimum)))
+                _percents = Math.Abs(CSng((Position - Item.Minimum)) / CSng((Item.Maximum - Item.Minimum)))
             End If
             UpdateDisplayText()
         End Sub
