@@ -50,10 +50,15 @@ Namespace DevExpress.XtraTab.Drawing
 		End Sub
 
 		Protected Overrides Sub UpdateClipRegion(ByVal g As Graphics)
+			Dim clip As Region = g.Clip
+			Dim hrgn As IntPtr = If(clip Is Nothing, IntPtr.Zero, clip.GetHrgn(g))
 			Dim hdc As IntPtr = g.GetHdc()
-			g.ReleaseHdc(hdc)
-			Dim hrgn As IntPtr = If(g.Clip Is Nothing, IntPtr.Zero, g.Clip.GetHrgn(g))
 			SelectClipRgn(hdc, hrgn)
+			g.ReleaseHdc(hdc)
+			If clip IsNot Nothing Then
+				If hrgn <> IntPtr.Zero Then clip.ReleaseHrgn(hrgn)
+				clip.Dispose()
+			End If
 		End Sub
 	End Class
 End Namespace
