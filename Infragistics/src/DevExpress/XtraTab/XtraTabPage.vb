@@ -268,7 +268,9 @@ Namespace DevExpress.XtraTab
         dargs.Cache.Dispose()
       Else
         MyBase.OnPaintBackground(e)
-        e.Graphics.FillRectangle(New SolidBrush(Me.BackColor), ClientRectangle)
+        Using brush As New SolidBrush(Me.BackColor)
+          e.Graphics.FillRectangle(brush, ClientRectangle)
+        End Using
       End If
     End Sub
     ''' <summary>
