@@ -667,7 +667,7 @@ Namespace Infragistics.Win
             ' Equality is identity of the resolved Appearance; property values are never compared.
             ' A linked appearance equals its root, and two linked appearances sharing one root are
             ' equal.
-            Return Object.ReferenceEquals(a, b)
+            Return a IsNot Nothing AndAlso Object.ReferenceEquals(a, b)
         End Function
 
         ''' <summary>
