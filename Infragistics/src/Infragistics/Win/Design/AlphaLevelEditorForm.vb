@@ -136,10 +136,10 @@ Namespace Infragistics.Win.Design
                         hBmpResult = NativeWindowMethods.SelectObject(hDCCompatible, hBmpCompatible)
                         graphicsCompatible = System.Drawing.Graphics.FromHdcInternal(hDCCompatible)
                         If Not graphicsCompatible Is Nothing Then
-                            graphicsCompatible.FillRectangle(SystemBrushes.Control, rectGetsAdjustedFrmClient)
+                            graphicsCompatible.FillRectangle(SystemBrushes.Control, 0, 0, rectGetsAdjustedFrmClient.Width, rectGetsAdjustedFrmClient.Height)
 
                             ' Fill in the text portion.  
-                            graphicsCompatible.FillRectangle(SystemBrushes.Highlight, rectAdjusted)
+                            graphicsCompatible.FillRectangle(SystemBrushes.Highlight, rectAdjusted.Left - rectGetsAdjustedFrmClient.Left, rectAdjusted.Top - rectGetsAdjustedFrmClient.Top, rectAdjusted.Width, rectAdjusted.Height)
                             Dim font As New Font("Tahoma", 10, FontStyle.Bold)
 
                             Dim size As Size = DrawUtility.MeasureString( _
@@ -173,8 +173,8 @@ Namespace Infragistics.Win.Design
                     rectGetsAdjustedFrmClient.Width, _
                     rectGetsAdjustedFrmClient.Height, _
                     hDCCompatible, _
-                    rectGetsAdjustedFrmClient.Left, _
-                    rectGetsAdjustedFrmClient.Top, _
+                    0, _
+                    0, _
                     rectGetsAdjustedFrmClient.Width, _
                     rectGetsAdjustedFrmClient.Height, _
                     transparency)
