@@ -51,6 +51,7 @@ Namespace Infragistics.Win.Design
                     If Not lb.SelectedItem Is Nothing AndAlso lb.WasItemClicked Then
                         value = lb.SelectedItem
                     End If
+                    lb.Dispose()
                 End If
             End If
             Return value
