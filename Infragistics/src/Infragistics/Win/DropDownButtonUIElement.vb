@@ -125,13 +125,15 @@ Namespace Infragistics.Win
                         permission.Assert()
                     End If
 
-                    controlElement.Control.Focus()
-
-                    ' Revert the assert.
-                    '
-                    If permission IsNot Nothing Then
-                        CodeAccessPermission.RevertAssert()
-                    End If
+                    Try
+                        controlElement.Control.Focus()
+                    Finally
+                        ' Revert the assert.
+                        '
+                        If permission IsNot Nothing Then
+                            CodeAccessPermission.RevertAssert()
+                        End If
+                    End Try
                 Catch
                 End Try
             End If
