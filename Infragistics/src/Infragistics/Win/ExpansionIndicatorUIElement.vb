@@ -121,6 +121,10 @@ Namespace Infragistics.Win
                 Return MyBase.OnMouseDown(e, adjustableArea, captureMouseForElement)
             End If
 
+            If Not Me.IsOpen AndAlso Not Me.CanExpand Then
+                Return False
+            End If
+
             ' Flipped before Toggle and Invalidate, so an override of Toggle and the redraw both
             ' see the new state.
             Me.isOpenState = Not Me.isOpenState
