@@ -233,9 +233,9 @@ Namespace Infragistics.Win
 
             Dim newSize As Single = baseFont.SizeInPoints
 
-            ' The explicit size is scaled only when it differs from the base size. For example, a
+            ' The explicit size is always scaled. For example, a
             ' size of 12 with a factor of 1.5 on a 9pt base gives 18pt.
-            If _sizeInPoints > 0 AndAlso Me._sizeInPoints <> baseFont.SizeInPoints Then
+            If Me._sizeInPoints * scalingFactor > 0 Then
                 newSize = Me._sizeInPoints * scalingFactor
             End If
 
@@ -325,6 +325,7 @@ Namespace Infragistics.Win
                     ff.Dispose()
 
                 Catch
+                    newName = baseFont.Name
                 End Try
 
             Else
