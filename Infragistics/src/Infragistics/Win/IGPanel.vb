@@ -75,6 +75,13 @@ Namespace Infragistics.Win
 			Me.VerifyAutoScroll()
 		End Sub
 
+		Protected Overrides Sub OnHandleCreated(ByVal e As System.EventArgs)
+			MyBase.OnHandleCreated(e)
+
+			' Activate the subclasser if necessary
+			Me.VerifyAutoScroll()
+		End Sub
+
 		Protected Overrides Sub OnVisibleChanged(ByVal e As System.EventArgs)
 			MyBase.OnVisibleChanged(e)
 
@@ -169,6 +176,12 @@ Namespace Infragistics.Win
 
 			' Activate the subclasser
 			Dim sc As PanelSubClasser = TryCast(Me.subClasser, PanelSubClasser)
+			If Not sc.Handle.Equals(Me.Handle) Then
+				If Not sc.Handle.Equals(IntPtr.Zero) Then
+					sc.ReleaseHandle()
+				End If
+				sc.AssignHandle(Me.Handle)
+			End If
 			sc.Active = True
 
 		End Sub
