@@ -539,7 +539,7 @@ Namespace Infragistics.Win
                 ' and 360 becomes 0, which turns rotation off. The equality test above uses the
                 ' raw value, so setting 450 while 90 is stored still passes it and dirties the
                 ' children again.
-                Me._angle = Math.Abs(value Mod 360)
+                Me._angle = ((value Mod 360) + 360) Mod 360
 
                 If Not Me.IsDrawing Then
                     Me.DirtyChildElements(True)
@@ -728,6 +728,7 @@ Namespace Infragistics.Win
                                                 New Point(rotated.Left, rotated.Bottom), New Point(rotated.Right, rotated.Top)}
 
                     rotationMatrix.TransformPoints(points)
+                    rotationMatrix.Dispose()
 
                     Dim left As Integer = Math.Min(Math.Min(Math.Min(points(0).X, points(1).X), points(2).X), points(3).X)
                     Dim top As Integer = Math.Min(Math.Min(Math.Min(points(0).Y, points(1).Y), points(2).Y), points(3).Y)
@@ -786,10 +787,9 @@ Namespace Infragistics.Win
         ''' <param name="drawParams">Structure containing drawing information for the element.</param>
         ''' <param name="phase">The drawing phase corresponding to the drawParams - it will be either FirstPass or BeforeChildren. </param>
         Protected Overrides Sub BeforeDrawChild(ByRef drawParams As Infragistics.Win.UIElementDrawParams, ByVal phase As Infragistics.Win.DrawPhase)
-            ' The rotation here depends on the angle alone, which is the same test
-            ' WantsDrawNotifications uses. RotateText and Vertical do not change whether the
-            ' graphics are rotated in this hook.
-            If Me._angle <> 0 Then
+            ' The rotation here uses the same test as the clip rect, so the graphics are rotated
+            ' only when the whole element is. WantsDrawNotifications tests the angle alone.
+            If Me.DrawUsingAngle Then
 
                 ' The container saves the current graphics state, and AfterDrawChild ends it,
                 ' which restores the transform in effect before the rotation. The field holds a
