@@ -212,6 +212,10 @@ Namespace Infragistics.Win
 						disabledImage.Dispose()
 					End If
 
+					If imageAttributes IsNot Nothing Then
+						imageAttributes.Dispose()
+					End If
+
 				End If
 		 End If
 	  End Sub
@@ -321,7 +325,7 @@ Namespace Infragistics.Win
 		#Region "Constructor"
 		  
 		  Public Sub New(ByVal element As ImageUIElementBase, ByVal defaultName As String, ByVal defaultDescription As String)
-			 MyBase.New(element, defaultName, Nothing)
+			 MyBase.New(element, defaultName, defaultDescription)
 		  End Sub
 		  
 		  Public Sub New(ByVal element As ImageUIElementBase, ByVal defaultName As String)
