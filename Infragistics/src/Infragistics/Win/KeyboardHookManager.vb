@@ -183,9 +183,10 @@ Namespace Infragistics.Win
         End Function
 
         Private Shared Sub RaiseKeyHookEvent(ByVal e As KeyHookEventArgs)
-            If Not keyHookDelegate Is Nothing Then
+            Dim handler As KeyHookEventHandler = keyHookDelegate
+            If Not handler Is Nothing Then
                 ' Handlers receive Nothing as the sender.
-                keyHookDelegate.Invoke(Nothing, e)
+                handler.Invoke(Nothing, e)
             End If
         End Sub
 
