@@ -396,7 +396,7 @@ Namespace Infragistics.Win.Misc
 					Return
 				End If
 
-				If Me.m_imageSize.Width < 0 OrElse Me.m_imageSize.Height < 0 Then
+				If Value.Width < 0 OrElse Value.Height < 0 Then
 					Throw New ArgumentOutOfRangeException(SR.GetString("LE__Exception_0"), SR.GetString("LE__Exception_1"))
 				End If
 
@@ -950,12 +950,9 @@ Namespace Infragistics.Win.Misc
 			If Me.AutoSize AndAlso Me.Created Then
 				Dim newSize As Size
 				Try
-					' In height-only mode the cached preferred size is only marked stale here when
-					' the control is not height-only. Otherwise the cached value is reused unless
-					' UpdateAutoSize already marked it stale.
-					If Not Me.AutoSizeHeightOnly Then
-						Me.isPreferredSizeDirty = True
-					End If
+					' The cached preferred size is always marked stale here. In height-only mode
+					' it depends on the width being set.
+					Me.isPreferredSizeDirty = True
 
 					' During a bounds change ClientSize still holds the old size. The flag and the
 					' proposed width let RequiredImageAndTextSize measure against the width being
