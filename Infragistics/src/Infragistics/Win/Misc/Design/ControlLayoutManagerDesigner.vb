@@ -26,12 +26,13 @@ Namespace Infragistics.Win.Misc.Design
 					' CreateSubKey makes the key on first read. The setter only opens it, so it
 					' depends on this getter having run first, which OnSetComponentDefaults does
 					' before showing the dialog.
-					Dim key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Infragistics\Misc")
-					If key IsNot Nothing Then
-						' A missing value reads as False. A stored Boolean is written as the text
-						' "True" or "False", which Convert.ToBoolean parses back.
-						suppress = Convert.ToBoolean(key.GetValue("SuppressContainerControlResolutionDialog", False))
-					End If
+					Using key As RegistryKey = Registry.CurrentUser.CreateSubKey("Software\Infragistics\Misc")
+						If key IsNot Nothing Then
+							' A missing value reads as False. A stored Boolean is written as the text
+							' "True" or "False", which Convert.ToBoolean parses back.
+							suppress = Convert.ToBoolean(key.GetValue("SuppressContainerControlResolutionDialog", False))
+						End If
+					End Using
 				Catch
 				End Try
 				Return suppress
@@ -42,10 +43,11 @@ Namespace Infragistics.Win.Misc.Design
 					permission.Assert()
 					' OpenSubKey returns Nothing when the key does not exist, and then nothing is
 					' stored.
-					Dim key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Infragistics\Misc", True)
-					If key IsNot Nothing Then
-						key.SetValue("SuppressContainerControlResolutionDialog", value)
-					End If
+					Using key As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Infragistics\Misc", True)
+						If key IsNot Nothing Then
+							key.SetValue("SuppressContainerControlResolutionDialog", value)
+						End If
+					End Using
 				Catch
 				End Try
 			End Set
