@@ -447,7 +447,7 @@ Namespace Infragistics.Win.Misc.Design
 					Dim container As ControlLayoutManagerBase = TryCast(context.Instance, ControlLayoutManagerBase)
 					' False hides the suppress check box, because this path is an explicit edit
 					' rather than the prompt shown on drop.
-					Dim dialog As ResolveControlContainerDialog = New ResolveControlContainerDialog(container, False)
+					Using dialog As ResolveControlContainerDialog = New ResolveControlContainerDialog(container, False)
 
 					' execute the dialog
 					If editorService.ShowDialog(dialog) = System.Windows.Forms.DialogResult.OK Then
@@ -455,6 +455,7 @@ Namespace Infragistics.Win.Misc.Design
 						' value instead.
 						Return dialog.ContainerControl
 					End If
+					End Using
 				End If
 			End If
 
