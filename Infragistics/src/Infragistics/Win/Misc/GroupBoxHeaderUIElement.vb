@@ -830,7 +830,7 @@ Namespace Infragistics.Win.Misc
                         locIn.Offset(padtopOrLeft, 0)
                         ei.Rect = New Rectangle(locIn, gb.ExpansionIndicatorSize)
                         'add the remainder to the offset below
-                        workRect.X = ei.Rect.Right - 1 + padBottomOrRight
+                        workRect.X = ei.Rect.Right + padBottomOrRight
                     Else
                         ' The indicator is pinned to the far end. For example, with workRect.Right
                         ' = 200, a width of 16 and an offset of 3, X = 200 - 1 - 16 - 3 = 180.
