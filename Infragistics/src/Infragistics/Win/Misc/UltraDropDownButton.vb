@@ -432,7 +432,7 @@ Namespace Infragistics.Win.Misc
         Protected Overrides Function IsInputKey(ByVal keyData As Keys) As Boolean
             ' Down, with or without modifier bits, counts as an input key, so it reaches the key
             ' handlers instead of moving focus.
-            If (keyData And Keys.Down) = Keys.Down Then
+            If (keyData And Keys.KeyCode) = Keys.Down Then
                 Return True
             End If
 
