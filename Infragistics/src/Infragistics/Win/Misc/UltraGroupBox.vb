@@ -1791,6 +1791,7 @@ Namespace Infragistics.Win.Misc
                 Me.UIElement.DirtyChildElements()
                 Me.UIElement.VerifyChildElements()
 
+                Me.IsInitializing = False
                 Me.RefreshControlSize()
 
             End If
