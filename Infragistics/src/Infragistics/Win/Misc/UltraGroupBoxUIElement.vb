@@ -150,8 +150,9 @@ Namespace Infragistics.Win.Misc
             ' Stays empty when there is no image, so the image subtracts nothing from the space
             ' for the caption.
             Dim imageSize As Size = System.Drawing.Size.Empty
-            If appData.Image IsNot Nothing Then
-                imageSize = TryCast(appData.Image, System.Drawing.Image).Size
+            Dim headerImage As System.Drawing.Image = TryCast(appData.Image, System.Drawing.Image)
+            If headerImage IsNot Nothing Then
+                imageSize = headerImage.Size
             End If
 
             If groupBoxControl.HeaderIsHorizontal Then
@@ -315,7 +316,7 @@ Namespace Infragistics.Win.Misc
                         currentFont = groupBoxControl.Font
                     End If
 
-                    Dim format As StringFormat = New StringFormat()
+                    Using format As StringFormat = New StringFormat()
                     If groupBoxControl.WrapText = False Then
                         format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
                     End If
@@ -335,6 +336,7 @@ Namespace Infragistics.Win.Misc
                     Else
                         Me.cachedCaptionSize = System.Drawing.Size.Ceiling(DrawUtility.MeasureString(g, captionText, currentFont, PointF.Empty, format))
                     End If
+                    End Using
                 Finally
                     If currentFont IsNot groupBoxControl.Font Then
                         currentFont.Dispose()
