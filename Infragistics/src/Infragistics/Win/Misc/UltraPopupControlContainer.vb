@@ -486,7 +486,7 @@ Namespace Infragistics.Win.Misc
 
 				' With no owner, a form is placed off-screen at (-10000, -10000), kept out of the
 				' taskbar, made topmost and activated so the drop-down has an owner window. It is
-				' closed in OnDropDownManagerCloseUp.
+				' closed in OnDropDownManagerCloseUp, or below when the drop-down does not open.
 				Dim nullOwnerForm As New Form()
 				owner = nullOwnerForm
 				Me.nullOwnerForm = nullOwnerForm
@@ -519,6 +519,10 @@ Namespace Infragistics.Win.Misc
 				UltraPopupControlContainer.AddToDropDownList(Me, Me.popupControlValue)
 
 				Me.OnOpened(EventArgs.Empty)
+			ElseIf Me.nullOwnerForm IsNot Nothing Then
+				Me.nullOwnerForm.Close()
+				Me.nullOwnerForm = Nothing
+				Me.popupOwner = Nothing
 			End If
 
 		End Sub
