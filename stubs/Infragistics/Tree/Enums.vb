@@ -133,6 +133,7 @@ Namespace Infragistics.Win.Printing
         BorderStyle
         Footer
         Header
+        Height
         Margins
         Padding
         Page

@@ -858,12 +858,17 @@ Namespace Infragistics.Win.Printing
 				Return Me.heightValue
 			End Get
 			Set(ByVal value As Integer)
+				If value = Me.heightValue Then
+					Return
+				End If
+
 				' The size check runs only when the value actually changes.
 				If Not (Me.Document Is Nothing) AndAlso Not Me.heightValue = value Then
 					Me.Document.VerifyPageSectionSizeChangeSupported()
 				End If
 
 				Me.heightValue = value
+				Me.NotifyPropChange(UltraPrintDocumentPropertyIds.Height)
 			End Set
 		End Property
 
