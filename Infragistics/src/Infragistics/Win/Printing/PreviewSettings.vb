@@ -106,11 +106,11 @@ Public Class PreviewSettings
     End Function
 
     ''' <summary>
-    ''' This writes the field directly, so no ZoomMode notification is raised. ResetZoom,
-    ''' ResetAcceptsFocus and ResetPageNumberDisplayStyle go through their setters instead.
+    ''' This goes through the setter, so a ZoomMode notification is raised when the value changes,
+    ''' as with ResetZoom, ResetAcceptsFocus and ResetPageNumberDisplayStyle.
     ''' </summary>
     Public Overridable Sub ResetZoomMode()
-        Me._zoomMode = Me.control.DefaultZoomMode
+        Me.ZoomMode = Me.control.DefaultZoomMode
     End Sub
 
 #End Region ' ZoomMode
