@@ -443,6 +443,11 @@ Namespace Infragistics.Win.Printing
             Me.NotifyPropChange(UltraPrintDocumentPropertyIds.Page, propChangeInfo)
             Return
          End If
+
+         If Me.appearanceHolder IsNot Nothing AndAlso propChangeInfo.Source Is Me.appearanceHolder Then
+            Me.NotifyPropChange(UltraPrintDocumentPropertyIds.Appearance, propChangeInfo)
+            Return
+         End If
       End Sub
 
       Protected Sub NotifyDesignEnvironmentOfChange()
@@ -649,7 +654,7 @@ Namespace Infragistics.Win.Printing
       ''' </summary>
       ''' <param name="filename">Name of the persistence file </param>
       Public Sub SaveAsBinary(ByVal filename As String)
-         Dim stream As System.IO.FileStream = New System.IO.FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+         Dim stream As System.IO.FileStream = New System.IO.FileStream(filename, FileMode.Create, FileAccess.Write)
          Try
             Me.Save(stream, False)
          Finally
@@ -671,7 +676,7 @@ Namespace Infragistics.Win.Printing
       ''' </summary>
       ''' <param name="filename">Name of the persistence file </param>
       Public Sub SaveAsXml(ByVal filename As String)
-         Dim stream As System.IO.FileStream = New System.IO.FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+         Dim stream As System.IO.FileStream = New System.IO.FileStream(filename, FileMode.Create, FileAccess.Write)
          Try
             Me.Save(stream, True)
          Finally
