@@ -631,11 +631,13 @@ Namespace Infragistics.Win.Printing
 				targetDocument.PrintController = New StandardPrintController
 			End If
 
-			targetDocument.Print()
-
-			' The controller that was set before this call is put back, so preview generation and
-			' later prints keep their own controller.
-			targetDocument.PrintController = originalController
+			Try
+				targetDocument.Print()
+			Finally
+				' The controller that was set before this call is put back, so preview generation and
+				' later prints keep their own controller.
+				targetDocument.PrintController = originalController
+			End Try
 		End Sub
 
 #End Region ' Print
@@ -1025,7 +1027,11 @@ Namespace Infragistics.Win.Printing
 
 			End If
 
-			localPrintDocument.Print()
+			Try
+				localPrintDocument.Print()
+			Finally
+				localPrintDocument.PrintController = originalPrintController
+			End Try
 
 			Me._pageInfo = previewController.PreviewPages
 			' The ruler units follow the resolution the preview controller rendered at, so rulers
