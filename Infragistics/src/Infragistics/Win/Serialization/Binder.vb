@@ -23,6 +23,7 @@ Namespace Infragistics.Win.Serialization
 			End If
 
 			Dim type As Type = Nothing
+			Dim savedAssemblyName As String = assemblyName
 
 			Try
 				' The saved assembly name, whatever version it carries, is replaced with the one
@@ -35,8 +36,8 @@ Namespace Infragistics.Win.Serialization
 
 			type = System.Type.[GetType](String.Format("{0}, {1}", typeName, assemblyName))
 			If type Is Nothing Then
-				' The base binder receives the rewritten assembly name, not the saved one.
-				Return MyBase.BindToType(assemblyName, typeName)
+				' The base binder receives the saved assembly name, not the rewritten one.
+				Return MyBase.BindToType(savedAssemblyName, typeName)
 			Else
 				Return type
 			End If
