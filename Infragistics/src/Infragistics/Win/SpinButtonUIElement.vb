@@ -124,6 +124,7 @@ Namespace Infragistics.Win
                 Me.orientationValue = Value
 
                 Me.ResetSpinButtons()
+                Me.DirtyChildElements(Not Me.IsDrawing)
             End Set
         End Property
 
@@ -574,9 +575,11 @@ Namespace Infragistics.Win
             ' fit into the rect or else we don't paint the image at all.
             '
             If rectSrc.Width > rectClip.Height Then
+                remapAttributes.Dispose()
                 Return False
             End If
             If rectSrc.Width > rectClip.Width Then
+                remapAttributes.Dispose()
                 Return False
             End If
 
@@ -589,6 +592,7 @@ Namespace Infragistics.Win
                 ' Optimization - use invalidRect vs ClipRect for TestValid
                 ' 
                 If Not XPThemes.ScrollBar.DrawScrollThumb(thumbOrientation, drawParams, spinButtonElem.Rect, drawParams.InvalidRect, spinButtonElem.ButtonState, False) Then
+                    remapAttributes.Dispose()
                     Return False
                 End If
             End If
