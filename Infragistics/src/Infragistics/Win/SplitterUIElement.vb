@@ -83,8 +83,8 @@ Namespace Infragistics.Win
                 range.leftRightAdjustmentBar.Height = rectParent.Height
                 range.leftRightAdjustmentBar.Width = rectThis.Width - 3
 
-                ' The drag bar is offset 1 pixel right and 1 pixel down.
-                range.leftRightAdjustmentBar.Offset(rectThis.Left + 1, rectParent.Top + 1)
+                ' The drag bar is offset 1 pixel right.
+                range.leftRightAdjustmentBar.Offset(rectThis.Left + 1, rectParent.Top)
 			End If
 		End Sub
 
