@@ -1511,14 +1511,17 @@ Namespace Infragistics.Win
 #Region "GetFocused"
 
 			Public Overrides Function GetFocused() As AccessibleObject
-				' The base answer is used first. After that, the owner itself is returned only
-				' when it holds focus.
+				' The base answer is used first, then a focused child control. After that, the
+				' owner itself is returned only when it holds focus.
 				Dim ao As AccessibleObject = MyBase.GetFocused()
 				If ao IsNot Nothing Then
 					Return ao
 				End If
 
 				ao = GetFocusedChildControl()
+				If ao IsNot Nothing Then
+					Return ao
+				End If
 
 				If Me.Owner.Focused Then
 					Return Me
