@@ -331,6 +331,7 @@ Namespace Infragistics.Win
 			Else
 				dlg.ShowDialog()
 			End If
+			dlg.Dispose()
 		End Sub
 	End Class
 
