@@ -86,7 +86,7 @@ Namespace Infragistics.Win
                 Return
             End If
 
-            Dim dialog As New Infragistics.Shared.UltraPropertyPageDialog(TargetControl)
+            Using dialog As New Infragistics.Shared.UltraPropertyPageDialog(TargetControl)
             Dim uiService As IUIService = TryCast(Me.GetService(GetType(IUIService)), IUIService)
 
             ' IUIService shows the dialog through the design host. Without it, the dialog is shown
@@ -97,6 +97,7 @@ Namespace Infragistics.Win
             End If
 
             dialog.ShowDialog()
+            End Using
         End Sub
 
     End Class
