@@ -38,6 +38,10 @@ Namespace Infragistics.Win.UltraWinDock.Design
 
             Dim pane As DockableControlPane = TryCast(context.Instance, DockableControlPane)
 
+            If pane Is Nothing Then
+                Return False
+            End If
+
             ' This check comes before the manager checks, because ControlPanes holds the current
             ' control and would otherwise reject it.
             If pane.Control Is value Then
