@@ -1,5 +1,6 @@
 #Region "Imports"
 
+Imports System.Collections.Generic
 Imports System.ComponentModel.Design
 Imports System.ComponentModel.Design.Serialization
 Imports System.Text
@@ -31,9 +32,10 @@ Namespace Infragistics.Win.UltraWinDock.Design
             Dim serializationResult As Object = baseSerializer.Deserialize(manager, codeObject)
             ' Add an event handler to the Serialization Manager - this is where all of the real work is done
             AddHandler manager.SerializationComplete, AddressOf OnSerializerDeserializationComplete
-            ' Kept in a field so the completion handler can reach it. It is Nothing when the
+            ' Kept in a list so the completion handler can reach it. It is Nothing when the
             ' result is not a dock manager, and then InitializeComponent is skipped.
             dockManager = TryCast(serializationResult, UltraDockManager)
+            If dockManager IsNot Nothing Then pendingDockManagers.Add(dockManager)
 
             Return serializationResult
         End Function
@@ -50,9 +52,10 @@ Namespace Infragistics.Win.UltraWinDock.Design
             Debug.Assert(serMgr IsNot Nothing, "serMgr is null")
             ' Runs from SerializationComplete, so all other objects deserialized in the same
             ' session exist by the time the dock manager initializes.
-            If dockManager IsNot Nothing Then
-                dockManager.InitializeComponent()
-            End If
+            For Each pending As UltraDockManager In pendingDockManagers
+                pending.InitializeComponent()
+            Next pending
+            pendingDockManagers.Clear()
 
             ' The handler detaches itself so it fires once per session. The next Deserialize call
             ' attaches it again.
@@ -207,6 +210,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
 #Region "Member Variables"
 
         Private dockManager As UltraDockManager = Nothing
+        Private pendingDockManagers As New List(Of UltraDockManager)()
 
 #End Region ' Member Variables
 
