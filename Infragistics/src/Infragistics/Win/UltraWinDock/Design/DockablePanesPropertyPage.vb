@@ -101,7 +101,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
             End If
 
             If dithered Then
-                DitheredWindowTypeImageEndIndex = Me.imageListImages.Images.Count
+                DitheredWindowTypeImageEndIndex = Me.imageListImages.Images.Count - 1
             Else
                 WindowTypeImageEndIndex = Me.imageListImages.Images.Count - 1
             End If
@@ -512,7 +512,11 @@ Namespace Infragistics.Win.UltraWinDock.Design
             End Property
 
             Protected Sub Reinitialize()
-                Me.Text = Me.m_pane.ToString()
+                If TypeOf Me.Tag Is Control Then
+                    Me.Text = DirectCast(Me.Tag, Control).Name
+                Else
+                    Me.Text = Me.m_pane.ToString()
+                End If
                 For Each node As TreeNode In Me.Nodes
                     If TypeOf node Is PaneTreeNode Then
                         Dim node2 As PaneTreeNode = CType(node, PaneTreeNode)
