@@ -53,7 +53,7 @@ Namespace Infragistics.Win.UltraWinDock
             End If
 
             ' Neither object had a manager
-            If pane0.Manager Is Nothing AndAlso pane0.Manager Is pane1.Manager Then
+            If pane0 IsNot Nothing AndAlso pane1 IsNot Nothing AndAlso pane0.Manager Is Nothing AndAlso pane0.Manager Is pane1.Manager Then
                 Return 0
             End If
 
@@ -543,9 +543,8 @@ Namespace Infragistics.Win.UltraWinDock
         ''' <seealso cref="Remove"/>
         ''' <seealso cref="RemoveAt"/>
         Public Sub Clear()
-            ' The owner group and the manager are told about each removed pane only when a manager
-            ' is attached. The list itself is always cleared.
-            If Me.manager IsNot Nothing Then
+            ' The owner group is told about each removed pane, and the manager too when one is
+            ' attached. The list itself is always cleared.
                 For Each pane As DockablePaneBase In Me
                     ' The handler is detached before the notifications, so changes a pane makes
                     ' while being removed do not come back through this collection.
@@ -559,7 +558,6 @@ Namespace Infragistics.Win.UltraWinDock
                         Me.manager.PaneRemoved(pane)
                     End If
                 Next
-            End If
 
             Me.InternalClear()
             Me.NotifyPropChange(PropertyIds.PaneClear)
