@@ -1424,7 +1424,7 @@ Namespace Infragistics.Win.UltraWinDock
                     Return False
                 End If
 
-                Return Me.Closed
+                Return Not Me.Closed
             End Get
         End Property
 
@@ -1458,7 +1458,7 @@ Namespace Infragistics.Win.UltraWinDock
                     Return False
                 End If
 
-                Return Me.Closed
+                Return Not Me.Closed
             End Get
         End Property
 
@@ -2017,6 +2017,7 @@ Namespace Infragistics.Win.UltraWinDock
                 End If
 
                 Me.RepositionToGroup(CType(relativePane, DockableGroupPane))
+                Return
             Else
 
                 If TypeOf relativePane Is DockAreaPane OrElse TypeOf Me Is DockAreaPane Then
@@ -2606,22 +2607,22 @@ Namespace Infragistics.Win.UltraWinDock
 
             ' Negative limits, including the -1 default, mean no limit. The minimum is applied
             ' before the maximum.
-            If minSize.Width >= 0 AndAlso result.Width < minSize.Width Then
+            If width AndAlso minSize.Width >= 0 AndAlso result.Width < minSize.Width Then
                 result.Width = minSize.Width
             End If
 
             ' The maximum applies only when it is larger than the minimum, so the minimum wins
             ' when the two conflict. Example: minimum width 50, maximum 40 and request 30 give 50;
             ' minimum 50, maximum 150 and request 200 give 150.
-            If maxSize.Width >= 0 AndAlso maxSize.Width > minSize.Width AndAlso result.Width > maxSize.Width Then
+            If width AndAlso maxSize.Width >= 0 AndAlso maxSize.Width > minSize.Width AndAlso result.Width > maxSize.Width Then
                 result.Width = maxSize.Width
             End If
 
-            If minSize.Height >= 0 AndAlso result.Height < minSize.Height Then
+            If height AndAlso minSize.Height >= 0 AndAlso result.Height < minSize.Height Then
                 result.Height = minSize.Height
             End If
 
-            If maxSize.Height >= 0 AndAlso maxSize.Height > minSize.Height AndAlso result.Height > maxSize.Height Then
+            If height AndAlso maxSize.Height >= 0 AndAlso maxSize.Height > minSize.Height AndAlso result.Height > maxSize.Height Then
                 result.Height = maxSize.Height
             End If
 
