@@ -316,9 +316,9 @@ Namespace Infragistics.Win.UltraWinDock
 
 					If knownDropElement Is Nothing Then
 
-						' A second lookup at the same point. If it still finds nothing, the drop
-						' becomes floating below.
-						Dim knownDropElement2 As UIElement = Me.ElementFromPoint(mousePoint, False)
+						' A second lookup at the same point that ignores control panes. If it
+						' still finds nothing, the drop becomes floating below.
+						Dim knownDropElement2 As UIElement = Me.ElementFromPoint(mousePoint, True)
 						dropElement = knownDropElement2
 						knownDropElement = Me.GetKnownDropElement(knownDropElement2, Me._dragPane)
 					End If
