@@ -119,7 +119,7 @@ Namespace Infragistics.Win.UltraWinDock
             End If
 
             ' Where the maximum ends up below the minimum, it is raised so the minimum wins.
-            If maximum.Width < minimum.Width AndAlso maximum.Height > 0 Then
+            If maximum.Width < minimum.Width AndAlso maximum.Width > 0 Then
                 maximum.Width = minimum.Width
             End If
 
