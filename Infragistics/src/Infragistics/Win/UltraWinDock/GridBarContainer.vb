@@ -588,6 +588,10 @@ Namespace Infragistics.Win.UltraWinDock
             ' Hide the current flyout pane.
             Me.HideFlyoutPane(False)
 
+            If pane Is Nothing Then
+                Return
+            End If
+
             Dim e As CancelableControlPaneEventArgs = Nothing
 
             If pane IsNot Nothing Then
@@ -871,6 +875,12 @@ Namespace Infragistics.Win.UltraWinDock
             End If
 
             Me.UpdateFlyoutSizeFromPane()
+
+            If Me.IsVertical Then
+                Me.flyoutSize.Width += Me.Manager.SplitterBarWidth
+            Else
+                Me.flyoutSize.Height += Me.Manager.SplitterBarWidth
+            End If
 
             Me.ShowFlyoutImmediately()
         End Sub
