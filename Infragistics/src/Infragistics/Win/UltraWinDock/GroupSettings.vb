@@ -533,7 +533,7 @@ Namespace Infragistics.Win.UltraWinDock
                 Me.tabAreaAppearanceHolder.Reset()
                 Me.tabAreaAppearanceHolder = Nothing
             End If
-            Me.Dispose()
+            MyBase.OnDispose()
         End Sub ' OnDispose
 
         ''' <summary>
