@@ -116,11 +116,11 @@ Namespace Infragistics.Win.UltraWinDock
                 ' If we are not selected yet, then the MouseDown will select the pane,
                 ' so don't allow the drag manager to handle it. Under VS.NET 2005, it
                 ' seems to move a pane (if not selected) beforing mouse down.
-                If TypeOf element Is TabItemUIElement AndAlso Not pane.IsActive Then
+                If TypeOf element Is TabItemUIElement AndAlso pane IsNot Me.Group.SelectedTabPane Then
                     Return False
                 End If
 
-                ' Inactive panes never reach the drag manager, so their first mouse down only
+                ' Unselected panes never reach the drag manager, so their first mouse down only
                 ' selects them.
                 If Me.Manager.DragManager.ProcessMouseDown(element, e) Then
                     Return True
