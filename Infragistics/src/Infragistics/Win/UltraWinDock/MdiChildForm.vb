@@ -374,12 +374,12 @@ Namespace Infragistics.Win.UltraWinDock
                     Exit Sub
                 End If
 
-                Dim dword As Integer = message.LParam.ToInt32()
+                Dim dword As Integer = CInt((message.LParam.ToInt64() << 32) >> 32)
 
                 ' LParam is read as a packed screen point: the low 16 bits are X and the bits
                 ' above are Y. Example: &H00C80064 gives X = 100 and Y = 200, which PointToClient
                 ' then converts to form coordinates for Show.
-                Dim low As Integer = dword And 65535
+                Dim low As Integer = (dword << 16) >> 16
                 Dim high As Integer = dword >> 16
 
                 Dim clientPoint As Point = Me.PointToClient(New Point(low, high))
