@@ -96,12 +96,13 @@ Namespace Infragistics.Win.UltraWinDock.Menus
             End Property 'DisplayRectangle
 
             Protected Overrides Sub WndProc(ByRef m As Message)
-                ' Only the four messages listed are handled below; every other message goes
+                ' Only the messages listed are handled below; every other message goes
                 ' straight to the default procedure and returns.
                 Select Case m.Msg
 
                     Case NativeWindowMethods.WM_ERASEBKGND, NativeWindowMethods.WM_WINDOWPOSCHANGING, _
-                         NativeWindowMethods.WM_NCCALCSIZE, NativeWindowMethods.WM_PRINT
+                         NativeWindowMethods.WM_NCCALCSIZE, NativeWindowMethods.WM_PRINT, _
+                         &H82, NativeWindowMethods.WM_NCPAINT
 
                     Case Else
                         MyBase.WndProc(m)
@@ -115,11 +116,11 @@ Namespace Infragistics.Win.UltraWinDock.Menus
                         Try
                             g = Graphics.FromHdc(m.WParam)
                             Dim e As New PaintEventArgs(g, Me.DisplayRectangle)
-                            ' The result is set to zero only when the menu reports that it erased
+                            ' The result is set to nonzero only when the menu reports that it erased
                             ' the background. Either way, the default procedure is not called for
                             ' this message.
                             If Me.menu.EraseBackground(e) Then
-                                m.Result = New IntPtr(0)
+                                m.Result = New IntPtr(1)
                             End If
                         Finally
                             If Not g Is Nothing Then
