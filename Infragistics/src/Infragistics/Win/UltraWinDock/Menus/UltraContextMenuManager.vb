@@ -556,7 +556,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
                     Return
                 End If
 
-                If Me._imageSize.Width < 0 OrElse Me._imageSize.Height < 0 Then
+                If Value.Width < 0 OrElse Value.Height < 0 Then
                     Throw New ArgumentOutOfRangeException(SR.GetString("LE_V2_Exception_32"), _
                                                             SR.GetString("LE_V2_Exception_33"))
                 End If
@@ -847,7 +847,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 
 #Region "ShouldSerializeMenuItems"
         Protected Function ShouldSerializeMenuItems() As Boolean
-            Return Me.MenuItems.Count > 0
+            Return Me.MenuItems IsNot Nothing AndAlso Me.MenuItems.Count > 0
         End Function
 #End Region 'ShouldSerializeMenuItems
 
@@ -1378,7 +1378,8 @@ Namespace Infragistics.Win.UltraWinDock.Menus
                         ' exactly one re-measure.
                         If manager.dirtyMenus Then
                             manager.dirtyMenus = False
-                            manager.ToggleOwnerDrawState()
+                            manager.ResetOwnerDrawState(False, Me.MenuItems)
+                            manager.ResetOwnerDrawState(True, Me.MenuItems)
                         Else
                             manager.ResetOwnerDrawState(True, Me.MenuItems)
                         End If
