@@ -84,7 +84,19 @@ Namespace Infragistics.Win.UltraWinDock.Menus
 		End Function
 
 		Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+			If disposing Then
+				Me.ReleaseHolder(Me.appearanceHolder)
+				Me.ReleaseHolder(Me.checkedAppearanceHolder)
+				Me.ReleaseHolder(Me.selectedAppearanceHolder)
+			End If
 			MyBase.Dispose(disposing)
+		End Sub
+
+		Private Sub ReleaseHolder(ByVal holder As AppearanceHolder)
+			If holder IsNot Nothing Then
+				RemoveHandler holder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+				holder.Reset()
+			End If
 		End Sub
 
 		''' <summary>
