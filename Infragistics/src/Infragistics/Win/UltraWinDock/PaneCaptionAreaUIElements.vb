@@ -676,8 +676,10 @@ Namespace Infragistics.Win.UltraWinDock
 
                         If vertical Then
                             workRect.X = workRect.X + paneRect.Width
+                            workRect.Width = workRect.Width - paneRect.Width
                         Else
                             workRect.Y = workRect.Y + paneRect.Height
+                            workRect.Height = workRect.Height - paneRect.Height
                         End If
                     End If
                 End If
