@@ -140,13 +140,13 @@ Namespace Infragistics.Win.UltraWinDock
 
 				Select Case Me.PaneButton
 					Case PaneButton.Minimize
-						If Me.Pane.Minimized Then
+						If Me.Pane IsNot Nothing AndAlso Me.Pane.Minimized Then
 							buttonType = ThemedWindow.SystemButtonType.Restore
 						Else
 							buttonType = ThemedWindow.SystemButtonType.Minimize
 						End If
 					Case PaneButton.Maximize
-						If Me.Pane.Maximized Then
+						If Me.Pane IsNot Nothing AndAlso Me.Pane.Maximized Then
 							buttonType = ThemedWindow.SystemButtonType.Restore
 						Else
 							buttonType = ThemedWindow.SystemButtonType.Maximize
@@ -184,7 +184,7 @@ Namespace Infragistics.Win.UltraWinDock
 					   drawParams.InvalidRect)
 				End If
 			Else
-				Return XPThemes.Explorer.DrawPinButton(Not Me.Pane.IsUnpinned, ButtonState, drawParams, Me.Rect, drawParams.InvalidRect, True)
+				Return XPThemes.Explorer.DrawPinButton(Not (Me.Pane IsNot Nothing AndAlso Me.Pane.IsUnpinned), ButtonState, drawParams, Me.Rect, drawParams.InvalidRect, True)
 			End If
 		End Function
 
@@ -396,7 +396,7 @@ Namespace Infragistics.Win.UltraWinDock
 		Protected Overrides Sub OnMouseLeave()
 			Dim manager As UltraDockManager = Me.UltraDockManager
 
-			If manager IsNot Nothing AndAlso Me.Enabled Then
+			If manager IsNot Nothing Then
 				manager.HideToolTip()
 			End If
 
@@ -419,7 +419,8 @@ Namespace Infragistics.Win.UltraWinDock
 			' Applies to the Office2003 toolbar style when the mouse is neither down nor over.
 			' Back colours and border become transparent, and the fore colour depends on the
 			' caption style. Each one is set only if it was requested and not already set.
-			If Me.UltraDockManager.CaptionButtonStyleResolved = UIElementButtonStyle.Office2003ToolbarButton AndAlso _
+			If Me.UltraDockManager IsNot Nothing AndAlso _
+			   Me.UltraDockManager.CaptionButtonStyleResolved = UIElementButtonStyle.Office2003ToolbarButton AndAlso _
 			   Not Me.IsMouseDown AndAlso _
 			   Not Me.IsMouseOver Then
 
