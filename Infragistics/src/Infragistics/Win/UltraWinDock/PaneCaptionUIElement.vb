@@ -149,10 +149,10 @@ Namespace Infragistics.Win.UltraWinDock
 			' Office2003 Style captions
 			Dim manager As UltraDockManager = pane.Manager
 			Dim office2003Style As Boolean = manager IsNot Nothing AndAlso manager.CaptionStyleResolved = CaptionStyle.Office2003
-			' The 17 pixel cap applies only when workRect.Height is at least 19. Otherwise the
-			' button takes the full cross size less one, e.g. a height of 18 gives 17 and a height
-			' of 14 gives 13.
-			If office2003Style AndAlso workRect.Height >= PaneCaptionUIElement.MAX_BUTTON_SIZE + 2 Then
+			' The 17 pixel cap applies only when the cross size is at least 19. Otherwise the
+			' button takes the full cross size less one, e.g. a cross size of 18 gives 17 and a
+			' cross size of 14 gives 13.
+			If office2003Style AndAlso btnDim >= PaneCaptionUIElement.MAX_BUTTON_SIZE + 2 Then
 				btnDim = PaneCaptionUIElement.MAX_BUTTON_SIZE
 			Else
 				btnDim -= 1
