@@ -2198,6 +2198,10 @@ Namespace Infragistics.Win.UltraWinDock
 				Me.NotifyPropChange(PropertyIds.HotTrackingSlidingGroupAppearance, propChange)
 			ElseIf Me.HasSlidingGroupAppearance AndAlso propChange.Source Is Me.slidingGroupAppearanceHolder.RootAppearance Then
 				Me.NotifyPropChange(PropertyIds.SlidingGroupAppearance, propChange)
+			ElseIf Me.HasSelectedTabAppearance AndAlso propChange.Source Is Me.selectedTabAppearanceHolder.RootAppearance Then
+				Me.NotifyPropChange(PropertyIds.SelectedTabAppearance, propChange)
+			ElseIf Me.HasSelectedSlidingGroupAppearance AndAlso propChange.Source Is Me.selectedSlidingGroupAppearanceHolder.RootAppearance Then
+				Me.NotifyPropChange(PropertyIds.SelectedSlidingGroupAppearance, propChange)
 			End If
 
 			' Always runs, whether or not a holder matched, so the base class sees every
@@ -2288,6 +2292,18 @@ Namespace Infragistics.Win.UltraWinDock
 				RemoveHandler Me.appearanceHolderValue.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				Me.appearanceHolderValue.Reset()
 				Me.appearanceHolderValue = Nothing
+			End If
+
+			If Not Me.selectedTabAppearanceHolder Is Nothing Then
+				RemoveHandler Me.selectedTabAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+				Me.selectedTabAppearanceHolder.Reset()
+				Me.selectedTabAppearanceHolder = Nothing
+			End If
+
+			If Not Me.selectedSlidingGroupAppearanceHolder Is Nothing Then
+				RemoveHandler Me.selectedSlidingGroupAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+				Me.selectedSlidingGroupAppearanceHolder.Reset()
+				Me.selectedSlidingGroupAppearanceHolder = Nothing
 			End If
 
 			Me.Dispose()
