@@ -2283,7 +2283,7 @@ Namespace Infragistics.Win.UltraWinDock
                             Case TabStyle.VisualStudio
                                 Dim controlDark As Color = SystemColors.ControlDark
                                 Dim brightness As Single = controlDark.GetBrightness() * 0.8F
-                                XPItemColor.ColorFromHLS(controlDark.GetHue(), CType(System.Math.Max(brightness, 0.0F), Single), controlDark.GetSaturation())
+                                controlDark = XPItemColor.ColorFromHLS(controlDark.GetHue(), CType(System.Math.Max(brightness, 0.0F), Single), controlDark.GetSaturation())
 
                                 appearance.ForeColor = controlDark
                             Case TabStyle.Flat
