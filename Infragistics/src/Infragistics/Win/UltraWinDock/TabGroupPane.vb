@@ -254,14 +254,14 @@ Namespace Infragistics.Win.UltraWinDock
                     Me._originalControlBounds = Rectangle.Empty
 				End If
 
-                If reposition Then
-                    Me.IsBeingRepositioned = False
-                End If
-
                 ' IDataErrorInfo support
                 ' Hook the control reference...
                 '
                 Me.HookContainedControl()
+
+                If reposition Then
+                    Me.IsBeingRepositioned = False
+                End If
 
 
 				Me.PropertyChanged(PropertyIds.Control)
@@ -840,6 +840,10 @@ Namespace Infragistics.Win.UltraWinDock
                 Return
             End If
 
+            If manager Is Nothing Then
+                Me.UnhookContainedControl()
+            End If
+
             MyBase.InitControl(manager)
 
             ' A pane docked in a dock area is forced back to pinned and out of the MDI state when
@@ -1368,15 +1372,15 @@ Namespace Infragistics.Win.UltraWinDock
 		Public Shadows Sub Clear()
 			Me.OnBeforeClear(EventArgs.Empty)
 
-			If Not Me._manager Is Nothing Then
-				' Each pane is detached and reported to the manager before the list is emptied,
-				' while the panes can still be enumerated.
-				For Each pane As DockableControlPane In Me
-					RemoveHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+			' Each pane is detached and reported to the manager, if any, before the list is
+			' emptied, while the panes can still be enumerated.
+			For Each pane As DockableControlPane In Me
+				RemoveHandler pane.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
+				If Not Me._manager Is Nothing Then
 					Me._manager.ControlPaneRemoved(pane)
-				Next
-			End If
+				End If
+			Next
 
 			Me.InternalClear()
 
