@@ -627,7 +627,7 @@ Namespace Infragistics.Win.UltraWinDock
             ' areas stop laying themselves out.
             '
             Dim originalLayoutSuspendCount As Integer = Me.layoutSuspendCount
-            Me.layoutSuspendCount = 0
+            Me.layoutSuspendCount += 1
 
             Try
                 ' Copy the layout info from the deserialized manager into this one.
@@ -712,6 +712,12 @@ Namespace Infragistics.Win.UltraWinDock
                 ' Decrement the layoutSuspendCount.
                 '
                 Me.layoutSuspendCount = originalLayoutSuspendCount
+
+                ' 5/7/07
+                ' BR23000 Optimized repainting of form.
+                If nativeRedrawDisabled Then
+                    NativeWindowMethods.SetRedraw(Me.HostControl, True, True)
+                End If
             End Try
 
             ' 3/03/05
@@ -728,11 +734,6 @@ Namespace Infragistics.Win.UltraWinDock
                 End If
             End If
 
-            ' 5/7/07
-            ' BR23000 Optimized repainting of form.
-            If nativeRedrawDisabled Then
-                NativeWindowMethods.SetRedraw(Me.HostControl, True, True)
-            End If
         End Sub 'Load
 
         ' 9/15/03 UWT552 - UWT628
@@ -939,7 +940,7 @@ Namespace Infragistics.Win.UltraWinDock
         End Sub 'SaveAsBinary
 
         Public Sub SaveAsBinary(ByVal filename As String)
-            Dim stream As New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim stream As New FileStream(filename, FileMode.Create, FileAccess.Write)
 
             Try
                 Me.Save(stream, False)
@@ -968,7 +969,7 @@ Namespace Infragistics.Win.UltraWinDock
         End Sub 'SaveAsXML
 
         Public Sub SaveAsXML(ByVal filename As String)
-            Dim stream As New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim stream As New FileStream(filename, FileMode.Create, FileAccess.Write)
 
             Try
                 Me.Save(stream, True)
