@@ -942,7 +942,7 @@ Namespace Infragistics.Win.UltraWinDock
                 ' instead of the dockarea
                 For i As Integer = dockArea.Panes.Count - 1 To 0 Step -1
                     Dim pane As DockablePaneBase = dockArea.Panes(i)
-                    MovePanes(pane, dockAreaClone, i, flatten)
+                    MovePanes(pane, dockAreaClone, 0, flatten)
                 Next
             Else
                 MovePanes(paneToReposition, newParent, index, flatten)
@@ -1057,7 +1057,7 @@ Namespace Infragistics.Win.UltraWinDock
             If groupPane IsNot Nothing Then
                 ' If no child has a parent in the state we are toggling to,
                 ' we don't want to toggle the state of the group pane.
-                If floatPane AndAlso groupPane.HasControlPaneWithDockedParent OrElse Not floatPane AndAlso groupPane.HasControlPaneWithFloatingParent Then
+                If floatPane AndAlso groupPane.HasControlPaneWithFloatingParent OrElse Not floatPane AndAlso groupPane.HasControlPaneWithDockedParent Then
                     ' Index of the next child to process; it advances only past group panes, which
                     ' remain in this collection.
                     Dim currGroup As Integer = 0
@@ -1257,7 +1257,7 @@ Namespace Infragistics.Win.UltraWinDock
                     area.InitializeFrom(pane.Parent, PropertyCategories.All)
                 End If
 
-                Me.MovePanes(pane, area, index, False)
+                Me.MovePanes(pane, area, 0, False)
             End If
 
             ' set the size 
@@ -1337,8 +1337,8 @@ Namespace Infragistics.Win.UltraWinDock
                     ' cycle through child panes backwards
                     For i As Integer = oldPaneAsGroup.Panes.Count - 1 To 0 Step -1
                         Dim childPane As DockablePaneBase = oldPaneAsGroup.Panes(i)
-                        ' Each child is inserted at its old index i while walking backwards.
-                        Me.MovePanes(childPane, area, i, False)
+                        ' Each child is inserted at 0 while walking backwards, keeping the order.
+                        Me.MovePanes(childPane, area, 0, False)
                     Next
                 Else
                     ' AS 12/2/06
