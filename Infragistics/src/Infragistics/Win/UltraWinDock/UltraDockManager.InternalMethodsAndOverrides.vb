@@ -314,7 +314,7 @@ Partial Public Class UltraDockManager
 
 
 								ElseIf isDocked Then
-									If Not paneIsDocked Then
+									If paneIsDocked Then
 										If cp.ParentDocked Is oldGroupPane Then
 											cp.SetParentDocked(pane)
 										End If
@@ -611,7 +611,7 @@ Partial Public Class UltraDockManager
 	Private Function IsFirstVisiblePaneWithCaption(ByVal group As DockableGroupPane, ByVal pane As DockablePaneBase) As Boolean
 		Dim paneStyleTabGroup As Boolean = group.ChildPaneStyle = ChildPaneStyle.TabGroup
 		For Each child As DockablePaneBase In group.Panes
-			If pane.IsVisible Then
+			If child.IsVisible Then
 				If Not paneStyleTabGroup OrElse child Is group.SelectedTabPane Then
 
 					If child.SettingsResolved.ShowCaption = DefaultableBoolean.True Then
