@@ -175,6 +175,16 @@ Namespace Infragistics.Win.UltraWinDock
                 ' then those still referenced by a DockAreaPane, a control pane or a non-docked
                 ' area are taken back out. Whatever remains belongs to no pane and is destroyed
                 ' below.
+                Dim leftoverArea As WindowDockingArea
+                For Each leftoverArea In Me.UnusedWindowDockingAreas
+                    If Not Me.WindowDockingAreas.Contains(leftoverArea) Then Me.WindowDockingAreas.Add(leftoverArea)
+                Next leftoverArea
+
+                Dim leftoverWindow As DockableWindow
+                For Each leftoverWindow In Me.UnusedDockableWindows
+                    If Not Me.DockableWindows.Contains(leftoverWindow) Then Me.DockableWindows.Add(leftoverWindow)
+                Next leftoverWindow
+
                 Me.UnusedWindowDockingAreas.Clear()
                 Me.UnusedDockableWindows.Clear()
 
