@@ -32,8 +32,8 @@ Namespace Infragistics.Win.UltraWinDock
             Dim uta As UnpinnedTabArea = Me.GetUnpinnedAreaForPane(pane)
             If Nothing Is uta Then Return
 
-            ' Passing True means the tooltip is not shown while no form is active.
-            ShowToolTip(uta, tooltip, True)
+            ' Passing False means the tooltip is not shown while no form is active.
+            ShowToolTip(uta, tooltip, False)
         End Sub
 
         ''' <summary>
@@ -61,9 +61,9 @@ Namespace Infragistics.Win.UltraWinDock
             If Not Me.ShowToolTips Then Return
             If Nothing Is tooltip OrElse tooltip.Length = 0 Then Return
 
-            ' With showAlways set, nothing is shown while no form is active. A SecurityException
+            ' Unless showAlways is set, nothing is shown while no form is active. A SecurityException
             ' from the Assert is swallowed, and the tooltip is then shown anyway.
-            If showAlways Then
+            If Not showAlways Then
                 Dim uiPermission As New UIPermission(UIPermissionWindow.AllWindows)
                 Try
                     uiPermission.Assert()
