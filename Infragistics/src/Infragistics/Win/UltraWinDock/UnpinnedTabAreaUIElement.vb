@@ -133,6 +133,11 @@ Namespace Infragistics.Win.UltraWinDock
                     workRect.Width -= requiredSize.Width + UnpinnedTabArea.InterGroupSpace
                 End If
             Next tab
+
+            ' Dispose any elements from the old collection that were not reused
+            If oldElements IsNot Nothing Then
+                oldElements.DisposeElements()
+            End If
         End Sub
 
     End Class
