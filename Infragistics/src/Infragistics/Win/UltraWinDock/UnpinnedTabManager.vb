@@ -158,7 +158,7 @@ Namespace Infragistics.Win.UltraWinDock
 
             Dim controlPane As DockableControlPane = TryCast(tab, DockableControlPane)
 
-            If controlPane Is Nothing OrElse Not controlPane.IsUnpinned Then
+            If controlPane Is Nothing OrElse Not controlPane.IsUnpinned OrElse dockManager Is Nothing Then
                 Return
             End If
 
