@@ -40,8 +40,8 @@ Namespace Infragistics.Win.UltraWinEditors
         ''' </summary>
         ''' <param name="ownerContext">The context object that was provided by the owner</param>
         Public Overrides Function GetDataType(ByVal ownerContext As Object) As Type
-            ' Base default; CurrencyEditorOwner overrides this with Decimal.
-            Return GetType(Int32)
+            ' Matches the boxed Decimal value and limits supplied by the control.
+            Return GetType(Decimal)
         End Function
 
         ''' <summary>
