@@ -825,7 +825,7 @@ Namespace Infragistics.Win.UltraWinEditors
                         If childCount <= 0 Then
                             Return Nothing
                         End If
-                        Return child.GetChild(childCount)
+                        Return child.GetChild(childCount - 1)
                     Case AccessibleNavigation.Down, AccessibleNavigation.Right
                         navigatePrevious = (direction = AccessibleNavigation.Down)
                         navigateNext = Not navigatePrevious
