@@ -920,11 +920,11 @@ Namespace Infragistics.Win.UltraWinEditors
             '
             If Me.CheckState = System.Windows.Forms.CheckState.Unchecked Then
                 ' Cycle without ThreeState: Unchecked to Checked to Unchecked. With ThreeState:
-                ' Unchecked to Checked, then Checked and Indeterminate alternate. Every step goes
+                ' Unchecked to Checked to Indeterminate to Unchecked. Every step goes
                 ' through the CheckState setter, so it can be cancelled.
                 Me.CheckState = System.Windows.Forms.CheckState.Checked
             ElseIf Me.CheckState = System.Windows.Forms.CheckState.Indeterminate Then
-                Me.CheckState = System.Windows.Forms.CheckState.Checked
+                Me.CheckState = System.Windows.Forms.CheckState.Unchecked
             ElseIf Me.ThreeState Then
                 Me.CheckState = System.Windows.Forms.CheckState.Indeterminate
             Else
