@@ -2613,7 +2613,7 @@ Namespace Infragistics.Win.UltraWinEditors
                 Me.dontEnterEditModeOnFocus = True
 
                 ' HideSelection is set directly on the editor's text box.
-                CType(Me.ControlEditor.TextBox, TextBoxBase).HideSelection = False
+                CType(Me.ControlEditor.TextBox, TextBoxBase).HideSelection = True
 
                 Me.dontEnterEditModeOnFocus = origDFF
             End If
@@ -2934,7 +2934,9 @@ Namespace Infragistics.Win.UltraWinEditors
                     Return Me.GetSelected()
                 End If
 
-                index -= 1
+                If DirectCast(MyBase.Owner, UltraComboEditor).SelectedIndex >= 0 Then
+                    index -= 1
+                End If
 
                 Return Me.GetChildControlAccessibleObject(index)
             End Function
