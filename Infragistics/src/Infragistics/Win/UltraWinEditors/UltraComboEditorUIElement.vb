@@ -98,14 +98,15 @@ Namespace Infragistics.Win.UltraWinEditors
         End Function
 
         ''' <summary>
-        ''' Only the OnMouseEnter style changes with hover, so children are rebuilt only then to
-        ''' show or hide the button.
+        ''' Children are rebuilt under the OnMouseEnter style to show or hide the button, and under
+        ''' AlwaysInEditMode so the active look follows hover.
         ''' </summary>
         Protected Overrides Sub OnMouseEnter()
             Me.mouseOver = True
             Dim textEditor As UltraComboEditor = TryCast(Me.Control, UltraComboEditor)
 
-            If textEditor.DropDownButtonDisplayStyle = ButtonDisplayStyle.OnMouseEnter Then
+            If textEditor.DropDownButtonDisplayStyle = ButtonDisplayStyle.OnMouseEnter OrElse _
+                textEditor.AlwaysInEditMode = True Then
                 Me.DirtyChildElements(True)
             End If
 
