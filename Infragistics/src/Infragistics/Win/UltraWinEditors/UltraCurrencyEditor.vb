@@ -190,7 +190,9 @@ Namespace Infragistics.Win.UltraWinEditors
 
                         ' Since Text was affected, recreate Text element.
                         ' 
-                        Me.UIElement.DirtyChildElements(True)
+                        If Not Me.UIElement Is Nothing Then
+                            Me.UIElement.DirtyChildElements(True)
+                        End If
 
                         ' Notify property listeners of changed properties.
                         '
