@@ -243,7 +243,7 @@ Namespace Infragistics.Win.UltraWinEditors
         ''' </summary>
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetShowFontTypeIndicator()
-            _showFontTypeIndicator = defaultShowFontTypeIndicator
+            Me.ShowFontTypeIndicator = defaultShowFontTypeIndicator
         End Sub
 
         ''' <summary>
@@ -251,7 +251,7 @@ Namespace Infragistics.Win.UltraWinEditors
         ''' </summary>
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetShowFontNamesInFont()
-            _showFontNamesInFont = defaultShowFontNamesInFont
+            Me.ShowFontNamesInFont = defaultShowFontNamesInFont
         End Sub
 
         ''' <summary>
