@@ -450,11 +450,11 @@ Namespace Infragistics.Win.UltraWinEditors
 				Return True
 			End If
 
-			Dim val1 As Integer = System.Convert.ToInt32(Me.editorValue, Me.FormatProvider)
+			Dim val1 As Double = System.Convert.ToDouble(Me.editorValue, Me.FormatProvider)
 			If Me.NumericType = Win.UltraWinEditors.NumericType.Integer Then
-				Return val1 <> 0
+				Return System.Convert.ToInt32(val1) <> 0
 			ElseIf Me.NumericType = Win.UltraWinEditors.NumericType.[Double] Then
-				Dim val2 As Integer = System.Convert.ToInt32(0, Me.FormatProvider)
+				Dim val2 As Double = System.Convert.ToDouble(0, Me.FormatProvider)
 				Return val1 <> val2
 			Else
 				Return True
@@ -466,11 +466,11 @@ Namespace Infragistics.Win.UltraWinEditors
 		''' </summary>
 		''' <returns>A boolean indicating whether the property value has changed from its default.</returns>
 		Protected Function ShouldSerializeMinValue() As Boolean
-			Dim val1 As Integer = System.Convert.ToInt32(Me.controlMinValue, Me.FormatProvider)
+			Dim val1 As Double = System.Convert.ToDouble(Me.controlMinValue, Me.FormatProvider)
 			If Me.NumericType = Win.UltraWinEditors.NumericType.Integer Then
-				Return val1 <> defaultMinValue
+				Return System.Convert.ToInt32(val1) <> defaultMinValue
 			ElseIf Me.NumericType = Win.UltraWinEditors.NumericType.[Double] Then
-				Dim val2 As Integer = System.Convert.ToInt32(defaultMinValue, Me.FormatProvider)
+				Dim val2 As Double = System.Convert.ToDouble(defaultMinValue, Me.FormatProvider)
 				Return val1 <> val2
 			Else
 				Return True
@@ -482,11 +482,11 @@ Namespace Infragistics.Win.UltraWinEditors
 		''' </summary>
 		''' <returns>A boolean indicating whether the property value has changed from its default.</returns>
 		Protected Function ShouldSerializeMaxValue() As Boolean
-			Dim val1 As Integer = System.Convert.ToInt32(Me.controlMaxValue, Me.FormatProvider)
+			Dim val1 As Double = System.Convert.ToDouble(Me.controlMaxValue, Me.FormatProvider)
 			If Me.NumericType = Win.UltraWinEditors.NumericType.Integer Then
-				Return val1 <> defaultMaxValue
+				Return System.Convert.ToInt32(val1) <> defaultMaxValue
 			ElseIf Me.NumericType = Win.UltraWinEditors.NumericType.[Double] Then
-				Dim val2 As Integer = System.Convert.ToInt32(defaultMaxValue, Me.FormatProvider)
+				Dim val2 As Double = System.Convert.ToDouble(defaultMaxValue, Me.FormatProvider)
 				Return val1 <> val2
 			Else
 				Return True
