@@ -535,6 +535,11 @@ Namespace Infragistics.Win.UltraWinEditors
                 Return Me.ValueList.SelectedIndex
             End Get
             Set(ByVal value As Integer)
+                If Me.inInit Then
+                    Me.storedCheckedIndex = value
+                    Return
+                End If
+
                 Me.VerifyEditorIsInEditMode()
 
                 If Me.OptionSetEditor.IsInEditMode Then
@@ -840,7 +845,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Public Sub OnLeaveEditor(ByVal editor As EmbeddableEditorBase)
             ' Only the option set editor is in an editing state when the UltraOptionSet is in the editing state.
             If Me.OptionSetEditor.IsInEditMode Then
-                Me.Editor.ExitEditMode(True, True)
+                Me.OptionSetEditor.ExitEditMode(True, True)
                 Me.ControlUIElement.DirtyChildElements()
             End If
         End Sub
@@ -920,7 +925,7 @@ Namespace Infragistics.Win.UltraWinEditors
             Dim propsThatMustBeNotResolved As AppearancePropFlags = requestedProps And
                 (AppearancePropFlags.ImageBackground Or AppearancePropFlags.BackGradientStyle)
 
-            requestedProps = requestedProps And Not AppearancePropFlags.ImageBackground
+            requestedProps = requestedProps And Not propsThatMustBeNotResolved
 
             Me.Appearance.MergeData(appearance, requestedProps)
 
@@ -1830,12 +1835,12 @@ Namespace Infragistics.Win.UltraWinEditors
                     Return Me.GetFocused()
                 End If
 
-                index -= 1
+                If Me.Owner.Focused Then index -= 1
                 If 0 = index AndAlso optionSet.CheckedItem IsNot Nothing Then
                     Return Me.GetSelected()
                 End If
 
-                index -= 1
+                If optionSet.CheckedItem IsNot Nothing Then index -= 1
                 Return MyBase.GetChild(index)
             End Function
 
