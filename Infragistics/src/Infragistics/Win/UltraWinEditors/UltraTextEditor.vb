@@ -579,7 +579,7 @@ Namespace Infragistics.Win.UltraWinEditors
                 requestedProps = requestedProps And Not AppearancePropFlags.ImageBackground
             End If
 
-            If (requestedProps And AppearancePropFlags.Cursor) <> 0 AndAlso appData.HasPropertyBeenSet(AppearancePropFlags.Cursor) Then
+            If (requestedProps And AppearancePropFlags.Cursor) <> 0 AndAlso Not appData.HasPropertyBeenSet(AppearancePropFlags.Cursor) Then
                 If appData.Cursor Is Nothing Then
                     appData.Cursor = Me.Cursor
                 End If
@@ -861,7 +861,7 @@ Namespace Infragistics.Win.UltraWinEditors
                 Return False
             End If
 
-            If (keyData And Keys.Space) = Keys.Space Then
+            If (keyData And Keys.KeyCode) = Keys.Space Then
                 Return False
             End If
 
