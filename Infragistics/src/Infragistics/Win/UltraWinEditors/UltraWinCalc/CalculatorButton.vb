@@ -567,6 +567,7 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 			Me.ResetVisible()
 			Me.ResetKeyCode()
 			Me.ResetKeyCodeAlternate()
+			Me.ResetType()
 			Me._accessibleDescription = Nothing
 		End Sub
 
