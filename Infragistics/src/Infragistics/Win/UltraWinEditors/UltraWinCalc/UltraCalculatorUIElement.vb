@@ -304,9 +304,9 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 					buttonIndex += 1
 				Next
 
-				' The next column starts from the unwidened button, so columns advance by a fixed
-				' pitch of button width plus spacing.
-				calcButtonRect.X = calcButtonRect.Right + calcButtonHorzSpacing
+				' The next column starts after the widened button, so columns advance by the
+				' button width plus the incremental space plus spacing.
+				calcButtonRect.X = calcButtonRect.Right + incrementalSpace + calcButtonHorzSpacing
 			Next
 		End Sub
 
