@@ -1869,6 +1869,10 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
                             i += 1
                         End If
 
+                        If i >= text.Length Then
+                            Return Nothing
+                        End If
+
                         ' An empty array rather than Nothing, so ParseString skips
                         ' HandleParseError and simply has nothing to push after ClearAll.
                         If IsToken(text.Chars(i)) OrElse Char.IsDigit(text.Chars(i)) Then
