@@ -498,6 +498,7 @@ Namespace Infragistics.Win.UltraWinEditors
         End Sub
 
         Protected Overrides Sub OnFontChanged(ByVal e As System.EventArgs)
+            MyBase.OnFontChanged(e)
 
             ' AutoSizeControl runs whether or not AutoSize is on; the implementation decides what
             ' to do.
@@ -510,6 +511,7 @@ Namespace Infragistics.Win.UltraWinEditors
         End Sub
 
         Protected Overrides Sub OnParentFontChanged(ByVal e As System.EventArgs)
+            MyBase.OnParentFontChanged(e)
             Me.AutoSizeControl()
 
             If Me.ControlUIElement IsNot Nothing Then
