@@ -444,7 +444,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' in the drop highlight space
                 '
                 If clientPoint.Y > Me.Rect.Bottom - UltraExplorerBar.DRAG_SCROLL_AREA_HEIGHT Then
-                    distance = clientPoint.Y - Me.Rect.Bottom - UltraExplorerBar.DRAG_SCROLL_AREA_HEIGHT
+                    distance = clientPoint.Y - Me.Rect.Bottom + UltraExplorerBar.DRAG_SCROLL_AREA_HEIGHT
                     Return True
                 End If
             End If
