@@ -752,7 +752,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                             ' Fire ItemDropped
                             '
-                            Dim dragActionForEventArgs As ItemDragAction = If(Me.ItemDragDropInfo.DragItem.DragOperationType = ItemDragOperation.Move, ItemDragAction.Move, ItemDragAction.Copy)
+                            Dim dragActionForEventArgs As ItemDragAction = Me.ItemDragDropInfo.DragAction
                             Dim e As New ItemDroppedEventArgs(Me.ItemDragDropInfo.DragItem, dragActionForEventArgs, dragGroup)
                             Me.FireEvent(UltraExplorerBarEventIds.ItemDropped, e)
 
