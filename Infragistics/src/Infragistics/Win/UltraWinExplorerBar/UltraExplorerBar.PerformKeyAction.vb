@@ -849,7 +849,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                                     If lastPartiallyVisibleItem Is Nothing Then
 
-                                        If Not crrentGroupElement.Group.IsActivateable Then
+                                        If crrentGroupElement Is Nothing OrElse Not crrentGroupElement.Group.IsActivateable Then
                                             Continue For
                                         End If
 
@@ -1124,7 +1124,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 #End If ' DEBUG
             End Select
 
-            Return False
+            Return True
         End Function
 
 #End Region 'PerformKeyAction
