@@ -270,6 +270,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Captured before the selection changes. The order matters: before image,
                 ' animation rectangle, pre-animation tasks, then after image.
                 Me.GetControlAsBitmap(g)
+                g.Dispose()
 
                 ' Determine and set the rect of the animation
                 Me.SetAnimationRect(newSelectedGroup)
@@ -990,7 +991,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         Private Sub SetVisibleStatusOfContainedControls(ByVal visible As Boolean)
             For Each childControl As Control In Me.Controls
                 If TypeOf childControl Is UltraControlBase Then
-                    childControl.Visible = True
+                    childControl.Visible = visible
                 End If
             Next childControl
         End Sub
