@@ -491,7 +491,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
                         Dim resolvedImage As Image = Nothing
                         If appearance.Image IsNot Nothing Then
-                            resolvedImage = TryCast(appearance.GetImage(Me.Groups(i).NavigationOverflowButtonImageList), Image)
+                            resolvedImage = TryCast(appearance.GetImage(group.NavigationOverflowButtonImageList), Image)
                         Else
                             resolvedImage = DefaultNavigationOverflowButtonImage
                         End If
