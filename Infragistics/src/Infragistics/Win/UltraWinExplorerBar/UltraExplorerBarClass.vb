@@ -875,7 +875,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             ' When the control key is pressed, QueryDragDropInfo is not called, so refresh
             ' the drag-drop info.
             '
-            If e.KeyData = Keys.Control AndAlso Me.isInDragOperation Then
+            If e.KeyCode = Keys.ControlKey AndAlso Me.isInDragOperation Then
                 Dim currentCursor As System.Windows.Forms.Cursor = System.Windows.Forms.Cursor.Current
                 Dim pt As Point = Me.PointToClient(System.Windows.Forms.Cursor.Position)
                 Me.RefreshDragDropInfo(pt, currentCursor)
@@ -1492,7 +1492,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                                         Exit Select
                                 End Select
 
-                                Continue For
+                                Return True
                             End If
                         End If
                     End If
