@@ -934,17 +934,19 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetItemAreaOuterMargins()
-            ' This assigns the field directly, so the handler attached in the ItemAreaOuterMargins
-            ' getter is not attached to this new object.
+            ' This assigns the field directly, so the handler is attached here as in the
+            ' ItemAreaOuterMargins getter.
             Me._itemAreaOuterMargins = New Margins(-1, -1, -1, -1, False)
+            AddHandler Me._itemAreaOuterMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.NotifyPropChange(PropertyIds.ItemAreaOuterMargins)
         End Sub
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetItemAreaInnerMargins()
-            ' This assigns the field directly, so the handler attached in the ItemAreaInnerMargins
-            ' getter is not attached to this new object.
+            ' This assigns the field directly, so the handler is attached here as in the
+            ' ItemAreaInnerMargins getter.
             Me._itemAreaInnerMargins = New Margins(-1, -1, -1, -1, False)
+            AddHandler Me._itemAreaInnerMargins.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             Me.NotifyPropChange(PropertyIds.ItemAreaInnerMargins)
         End Sub
 
@@ -1034,10 +1036,10 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Me._headerButtonStyle = source._headerButtonStyle
             Me._headerVisible = source._headerVisible
 
-            ' Margins are a reference type, so this assigns the source's margins objects
-            ' themselves. Both settings objects then share the same instances.
-            Me._itemAreaInnerMargins = source._itemAreaInnerMargins
-            Me._itemAreaOuterMargins = source._itemAreaOuterMargins
+            ' Margins are a reference type, so each one is copied into a new object owned by
+            ' this settings object.
+            Me._itemAreaInnerMargins = Me.CopyMargins(source._itemAreaInnerMargins)
+            Me._itemAreaOuterMargins = Me.CopyMargins(source._itemAreaOuterMargins)
 
             Me._itemSort = source._itemSort
             ' The comparer is shared by reference, not copied.
@@ -1049,6 +1051,16 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Me._style = source._style
             Me.tagValue = source.tagValue
         End Sub
+
+        Private Function CopyMargins(ByVal source As Margins) As Margins
+            If source Is Nothing Then
+                Return Nothing
+            End If
+
+            Dim copy As New Margins(source.Left, source.Top, source.Right, source.Bottom, False)
+            AddHandler copy.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+            Return copy
+        End Function
 
 #End Region ' InitializeFrom
 
