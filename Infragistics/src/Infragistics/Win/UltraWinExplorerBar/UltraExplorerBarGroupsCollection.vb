@@ -259,16 +259,18 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
             ' Set the explorerBar.ActiveItem to null as per the design document.
             '
-            Me._explorerBar.ActiveItem = Nothing
+            If Not Me._explorerBar Is Nothing Then
+                Me._explorerBar.ActiveItem = Nothing
 
-            ' Also set the explorerBar.ActiveGroup to null.
-            '
-            Me._explorerBar.ActiveGroup = Nothing
+                ' Also set the explorerBar.ActiveGroup to null.
+                '
+                Me._explorerBar.ActiveGroup = Nothing
 
-            ' explorerBar.SelectedGroup should be set to null when Clear is called on the 
-            ' explorer bar's groups collection.
-            '
-            Me._explorerBar.InternalSetSelectedGroup(Nothing)
+                ' explorerBar.SelectedGroup should be set to null when Clear is called on the 
+                ' explorer bar's groups collection.
+                '
+                Me._explorerBar.InternalSetSelectedGroup(Nothing)
+            End If
 
             ' call to base class to actually clear list
             Me.InternalClear()
@@ -332,7 +334,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Dim group As New UltraExplorerBarGroup()
 
             'let insert handle verifications
-            Me.InsertHelper(group, index)
+            index = Me.InsertHelper(group, index)
 
             If index > -1 Then
                 Return group
@@ -345,7 +347,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Dim group As New UltraExplorerBarGroup(key)
 
             'let insert handle verifications
-            Me.InsertHelper(group, index)
+            index = Me.InsertHelper(group, index)
 
             If index > -1 Then
                 Return group
@@ -360,7 +362,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             group.Text = text
 
             'let insert handle verifications
-            Me.InsertHelper(group, index)
+            index = Me.InsertHelper(group, index)
 
             If index > -1 Then
                 Return group
@@ -376,7 +378,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 
         ''' <summary>
         ''' Returns the requested index, or -1 if GroupAdding was cancelled. Unlike AddHelper, there
-        ''' is no IsBeingRepositioned check, so GroupAdding always fires here.
+        ''' is no IsBeingRepositioned check, so GroupAdding fires here whenever there is an owning bar.
         ''' </summary>
         Friend Function InsertHelper(ByVal group As UltraExplorerBarGroup, ByVal index As Integer) As Integer
             'We need to ability to cancel events so we can add a flag to the 
@@ -385,7 +387,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             'Insert call.
             Dim e As New CancelableGroupEventArgs(group, False)
 
-            Me.ExplorerBar.FireEvent(UltraExplorerBarEventIds.GroupAdding, e)
+            If Not Me.ExplorerBar Is Nothing Then Me.ExplorerBar.FireEvent(UltraExplorerBarEventIds.GroupAdding, e)
 
             If Not e.Cancel Then
                 Me.InternalInsert(index, group)
@@ -612,6 +614,10 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             '
             If Me.Count = 1 Then Exit Sub
 
+            If newIndex >= Me.Count Then
+                Throw New ArgumentException("Can't reposition group - invalid index specified")
+            End If
+
             ' if it didn't move don't do anything
             If oldIndex <> newIndex Then
                 Me.InternalRemoveAt(oldIndex)
@@ -669,7 +675,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 Throw New ArgumentException(SR.GetString("LER_Exception_2", value.GetType().Name))
             End If
 
-            Me.InternalInsert(index, group)
+            Me.InsertHelper(group, index)
         End Sub
 
         Private ReadOnly Property IList_IsFixedSize() As Boolean Implements IList.IsFixedSize
