@@ -653,6 +653,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 			Me._indent = source._indent
 			Me._style = source._style
 			Me._useDefaultImage = source._useDefaultImage
+			Me._separatorStyle = source._separatorStyle
 			Me._reserveImageSpace = source._reserveImageSpace
 		End Sub
 
