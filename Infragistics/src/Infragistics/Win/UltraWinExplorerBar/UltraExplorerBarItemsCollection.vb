@@ -380,7 +380,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' <returns>Newly created UltraExplorerBarItem object.</returns>
 		 Public Function Insert( ByVal index As Integer ) As UltraExplorerBarItem
 			Dim newItem As UltraExplorerBarItem = New UltraExplorerBarItem()
-			Me.InsertHelper(newItem, index)
+			index = Me.InsertHelper(newItem, index)
 
 			' Make sure the index is not -1 before we do anything with it
 			If (index > -1) Then
@@ -399,7 +399,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' <returns>Newly created UltraExplorerBarItem object.</returns>
 		 Public Function Insert(ByVal index As Integer, ByVal key As String) As UltraExplorerBarItem
 			Dim newItem As UltraExplorerBarItem = New UltraExplorerBarItem(key)
-			Me.InsertHelper(newItem, index)
+			index = Me.InsertHelper(newItem, index)
 
 			' Make sure the index is not -1 before we do anything with it
 			If (index > -1) Then
@@ -421,7 +421,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		 Public Function Insert(ByVal index As Integer, ByVal key As String, ByVal text As String) As UltraExplorerBarItem
 			Dim newItem As UltraExplorerBarItem = New UltraExplorerBarItem(key)
 			newItem.Text = text
-			Me.InsertHelper(newItem, index)
+			index = Me.InsertHelper(newItem, index)
 
 			' Make sure the index is not -1 before we do anything with it
 			If (index > -1) Then
@@ -769,7 +769,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 Throw New ArgumentException(SR.GetString("LER_Exception_5", New Object() {value.GetType().Name}))
             End If
 
-            Me.InternalInsert(index, itemInsert)
+            Me.InsertHelper(itemInsert, index)
         End Sub
 
         Private ReadOnly Property IsFixedSize() As Boolean Implements IList.IsFixedSize
