@@ -403,6 +403,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Me.ResetShowToolTips()
             Me.ResetTag()
             Me.ResetUseMnemonics()
+            Me.ResetShowInkButton()
         End Sub
 
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
@@ -466,6 +467,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Me._hotTracking = sourceSettingsBase._hotTracking
             Me._maxLines = sourceSettingsBase._maxLines
             Me._showToolTips = sourceSettingsBase._showToolTips
+            Me._useMnemonics = sourceSettingsBase._useMnemonics
             Me._showInkButton = sourceSettingsBase._showInkButton
         End Sub
 
