@@ -75,10 +75,19 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' customize button, and base children start at 10.
                 If Me.ExplorerBar.Style = UltraExplorerBarStyle.OutlookNavigationPane Then
 
+                    Dim navSelectedGroup As UltraExplorerBarGroup = Me.ExplorerBar.SelectedGroup
+                    Dim selectedItemCount As Integer = 0
+                    If navSelectedGroup IsNot Nothing AndAlso navSelectedGroup.SettingsResolved.Style <> GroupStyle.ControlContainer Then
+                        selectedItemCount = navSelectedGroup.VisibleItems.Count
+                    End If
+
                     If index = 0 Then
 
                         ' Add the navigation pane summary header for the current group
-                        Return Me.ExplorerBar.SelectedGroup.NavigationPaneHeaderAccesibleObject
+                        If navSelectedGroup Is Nothing Then
+                            Return Nothing
+                        End If
+                        Return navSelectedGroup.NavigationPaneHeaderAccesibleObject
                     End If
 
                     ' Each step subtracts the size of the block it skipped, so index is relative
@@ -86,11 +95,11 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     index = index - 1
 
                     ' Add visible items for the current group next
-                    If index < Me.ExplorerBar.SelectedGroup.VisibleItems.Count Then
-                        Return Me.ExplorerBar.SelectedGroup.VisibleItems(index).AccessibilityObject
+                    If index < selectedItemCount Then
+                        Return navSelectedGroup.VisibleItems(index).AccessibilityObject
                     End If
 
-                    index = index - Me.ExplorerBar.SelectedGroup.VisibleItems.Count
+                    index = index - selectedItemCount
                     If index = 0 Then
                         Return Me.ExplorerBar.SplitterBarAccessibleObject
                     End If
@@ -141,7 +150,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                                 index = index - 1
                             End If
 
-                            If visibleGroup.ExpandedResolved Then
+                            If visibleGroup.ExpandedResolved AndAlso visibleGroup.SettingsResolved.Style <> GroupStyle.ControlContainer Then
                                 If index < visibleGroup.VisibleItems.Count Then
 
                                     Return visibleGroup.VisibleItems(index).AccessibilityObject
@@ -260,7 +269,9 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                                     ' found wins.
                                     If Not Me.ExplorerBar.IsLastVisibleGroup(Me.ExplorerBar.SelectedGroup) Then
                                         Dim nextGroup As UltraExplorerBarGroup = Me.ExplorerBar.VisibleGroups(Me.ExplorerBar.SelectedGroup.VisibleIndex + 1)
-                                        scrollButtonElement = CType(nextGroup.UIElement.GetDescendant(GetType(ListbarScrollButtonUIElement)), ListbarScrollButtonUIElement)
+                                        If nextGroup.UIElement IsNot Nothing Then
+                                            scrollButtonElement = CType(nextGroup.UIElement.GetDescendant(GetType(ListbarScrollButtonUIElement)), ListbarScrollButtonUIElement)
+                                        End If
                                     Else
                                         For Each childElement As UIElement In Me.ExplorerBar.UIElement.ChildElements
                                             If TypeOf childElement Is ListbarScrollButtonUIElement Then
