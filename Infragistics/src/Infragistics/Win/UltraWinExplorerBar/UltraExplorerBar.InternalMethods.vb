@@ -99,7 +99,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         <Browsable(False)> _
         Public Sub SaveAsBinary(ByVal filename As String)
             ' The file is closed in Finally even when SaveHelper throws.
-            Dim file As New System.IO.FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            Dim file As New System.IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
             Try
                 Me.SaveHelper(file, True)
             Finally
@@ -125,7 +125,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         ''' </remarks>
         <Browsable(False)> _
         Public Sub SaveAsXml(ByVal filename As String)
-            Dim file As New System.IO.FileStream(filename, IO.FileMode.OpenOrCreate, IO.FileAccess.Write)
+            Dim file As New System.IO.FileStream(filename, IO.FileMode.Create, IO.FileAccess.Write)
             Try
                 Me.SaveHelper(file, False)
             Finally
@@ -401,6 +401,8 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                         Me.scrollBar.ScrollBarLook = Me._scrollBarLook
                     End If
                 ElseIf ScrollbarsSetting.Disabled = Me.Scrollbars Then
+                    Me.scrollBar.Enabled = False
+                Else
                     Me.scrollBar.Enabled = True
                 End If
 
@@ -413,7 +415,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     Dim scrollAreaRect As Drawing.Rectangle = UltraExplorerBarUtility.RectMinusMargins(Me.ControlUIElement.RectInsideBorders, Me.MarginsResolved)
 
                     ' Height is floored at 0 so a collapsed control never passes a negative value.
-                    Dim height As Integer = Math.Max(Me.Height, 0)
+                    Dim height As Integer = Math.Max(scrollAreaRect.Height, 0)
 
                     ' Don't reset the scroll position. We need to keep its current value.
                     '
@@ -452,8 +454,9 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' exit path.
                 Me._isDisplayingDesignerDialog = True
 
-                Dim dialog As New DesignerDialog(Me, initialTab)
-                dialog.ShowDialog(Me.FindForm())
+                Using dialog As New DesignerDialog(Me, initialTab)
+                    dialog.ShowDialog(Me.FindForm())
+                End Using
             Catch ex As Exception
                 If Me Is Nothing Then
                     Throw ex
@@ -478,8 +481,9 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         End Sub
 
         Friend Sub LoadLayout()
-            Dim dialog As New LoadSaveDialog(Me, LoadSaveDialogType.Load)
-            dialog.ShowDialog(Me)
+            Using dialog As New LoadSaveDialog(Me, LoadSaveDialogType.Load)
+                dialog.ShowDialog(Me)
+            End Using
         End Sub
 
         Friend Sub OnDragSplitterBegin()
@@ -712,7 +716,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 Me.ResetImageListSmall()
             End If
             Me.ResetImageSizeLarge()
-            Me.ResetImageListSmall()
+            Me.ResetImageSizeSmall()
             Me.ResetImageTransparentColor()
             Me.ResetItemSettings()
             Me.ResetMargins()
@@ -735,8 +739,9 @@ Namespace Infragistics.Win.UltraWinExplorerBar
         End Sub
 
         Friend Sub SaveLayout()
-            Dim dialog As New LoadSaveDialog(Me, LoadSaveDialogType.Save)
-            dialog.ShowDialog(Me)
+            Using dialog As New LoadSaveDialog(Me, LoadSaveDialogType.Save)
+                dialog.ShowDialog(Me)
+            End Using
         End Sub
 
         ' Made this protected internal so it can be called from the UltraExplorerBarGroup class.
