@@ -928,7 +928,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 If firstInBand Then
                     rectHeader.Y = rect.Top + bandHeaderHeight + band.GroupHeaderHeight
-                    rectHeader.Height = rect.Height - (bandHeaderHeight - band.GroupHeaderHeight)
+                    rectHeader.Height = rect.Height - (bandHeaderHeight + band.GroupHeaderHeight)
                 End If
 
                 rectHeader.X = vh.Header.GetOnScreenOrigin(csr, True)
