@@ -1005,9 +1005,12 @@ Namespace Infragistics.Win.UltraWinGrid
 			Dim minDistance As Integer = 0
 			Dim distance As Integer = 0
 
-			For i As Integer = 0 To Me.ChildElements.Count - 1
+			Dim cardRegion As UIElement = Me.GetDescendant(GetType(CardAreaScrollRegionUIElement))
+			Dim cardElements As UIElementsCollection = If(cardRegion IsNot Nothing, cardRegion.ChildElements, Me.ChildElements)
 
-				current = TryCast(Me.ChildElements(i), RowUIElementBase)
+			For i As Integer = 0 To cardElements.Count - 1
+
+				current = TryCast(cardElements(i), RowUIElementBase)
 				If current IsNot Nothing AndAlso current.Row IsNot Nothing Then
 
 					' Check to see if the cell is in a compatible selection region
@@ -1625,7 +1628,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		End Sub
 
 		Friend Function OnMouseWheel(ByVal e As MouseEventArgs) As Boolean
-			Dim action As Infragistics.Win.UltraWinScrollBar.ScrollBarAction = If(e.Delta > 0, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.LineDown, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.LineUp)
+			Dim action As Infragistics.Win.UltraWinScrollBar.ScrollBarAction = If(e.Delta > 0, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.LineUp, Infragistics.Win.UltraWinScrollBar.ScrollBarAction.LineDown)
 			Dim mousePoint As New Point(e.X, e.Y)
 			Dim handled As Boolean = False
 
@@ -1749,7 +1752,8 @@ Namespace Infragistics.Win.UltraWinGrid
 						End If
 					End If
 				Catch
-					Return
+					Me.DirtyChildElements()
+					Throw
 				End Try
 			End If
 
