@@ -51,6 +51,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 If imageElement Is Nothing Then
                     imageElement = New ImageUIElement(Me, DirectCast(currentCellValue, System.Drawing.Image))
+                Else
+                    imageElement.Image = DirectCast(currentCellValue, System.Drawing.Image)
                 End If
 
                 Dim imageAppearance As New AppearanceData
