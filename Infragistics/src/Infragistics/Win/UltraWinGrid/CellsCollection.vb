@@ -94,6 +94,10 @@ Namespace Infragistics.Win.UltraWinGrid
 
             ' An unknown key gives an index of -1 from IndexOf, and the list indexer rejects a
             ' negative index.
+            If index < 0 Then
+                Return False
+            End If
+
             Return Not (Nothing Is Me.List(index))
         End Function
 
