@@ -313,7 +313,6 @@ Namespace Infragistics.Win.UltraWinGrid
                             hasColumnsItem = True
                             hasCellValuesItem = True
                         Case FilterComparisionOperator.GreaterThan
-                            hasEmptyTextItem = True
                             hasColumnsItem = True
                             hasDBNullItem = True
                             hasSpecialOperandsItem = True
