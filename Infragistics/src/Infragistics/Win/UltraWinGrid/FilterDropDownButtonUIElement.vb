@@ -221,7 +221,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 ' The image is drawn through the remap table built above. Each listed gray shade
                 ' is replaced by a color derived from the header's appearance.
-                drawParams.DrawImage(buttonImage, dest, New Rectangle(Point.Empty, dest.Size), iAtt)
+                drawParams.DrawImage(buttonImage, dest, New Rectangle(Point.Empty, buttonImage.Size), iAtt)
 
                 ' ImageAttributes is disposed right after the single draw that uses it.
                 If Not iAtt Is Nothing Then
