@@ -247,7 +247,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				appData.ForeColorDisabled = foreColorDisabled
 			End If
 
-			requestedPropFlags = requestedPropFlags And Not unresolvedPropsToProcess
+			requestedPropFlags = requestedPropFlags And Not ((requestedPropFlags And onlyResolveTheseProps) Xor unresolvedPropsToProcess)
 
 		End Sub
 
