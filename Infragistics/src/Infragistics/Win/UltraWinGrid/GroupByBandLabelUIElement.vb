@@ -22,7 +22,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Me.buttonDef = buttonDef
             ' Update the caption on an existing text element so it shows before the next
             ' positioning pass.
-            Dim textElement As TextUIElement = CType(UIElement.ExtractExistingElement(childElementsCollection, GetType(TextUIElement), True), TextUIElement)
+            Dim textElement As TextUIElement = CType(UIElement.ExtractExistingElement(childElementsCollection, GetType(TextUIElement), False), TextUIElement)
             If textElement IsNot Nothing Then
                 textElement.Text = buttonDef.Caption
             End If
