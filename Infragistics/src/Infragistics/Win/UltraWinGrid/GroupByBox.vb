@@ -770,7 +770,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' Each default is applied only when it was requested and nothing earlier set it, so
             ' the explicit BandLabelAppearance always wins.
             If (requestedProps And AppearancePropFlags.ForeColor) <> 0 AndAlso Not appData.HasPropertyBeenSet(AppearancePropFlags.ForeColor) Then
-                appData.ForeColor = SystemColors.Control
+                appData.ForeColor = SystemColors.ControlText
             End If
             If (requestedProps And AppearancePropFlags.BorderColor) <> 0 AndAlso Not appData.HasPropertyBeenSet(AppearancePropFlags.BorderColor) Then
                 appData.BorderColor = SystemColors.Control
@@ -829,6 +829,15 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.bandLabelAppearanceHolder.Reset()
 
                 Me.bandLabelAppearanceHolder = Nothing
+            End If
+
+            If Not promptAppearanceHolder Is Nothing Then
+
+                RemoveHandler Me.promptAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+
+                Me.promptAppearanceHolder.Reset()
+
+                Me.promptAppearanceHolder = Nothing
             End If
 
             MyBase.OnDispose()
