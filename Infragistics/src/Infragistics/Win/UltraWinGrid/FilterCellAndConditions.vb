@@ -102,9 +102,8 @@ Namespace Infragistics.Win.UltraWinGrid
         '
         Friend Overrides ReadOnly Property ActivationResolved() As Activation
             Get
-                ' This tests the column's own FilterOperandStyle, while Hidden tests the resolved
-                ' one.
-                If Infragistics.Win.UltraWinGrid.FilterOperandStyle.Disabled = Me.Column.FilterOperandStyle Then
+                ' This tests the resolved FilterOperandStyle, as Hidden does.
+                If Infragistics.Win.UltraWinGrid.FilterOperandStyle.Disabled = Me.Column.FilterOperandStyleResolved Then
                     Return [Activation].Disabled
                 End If
 
@@ -158,7 +157,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 Dim operatorEditor As EmbeddableEditorBase = Me.Column.FilterOperatorEditor
 
-                If operatorEditor.IsInEditMode AndAlso operatorEditor.IsValid Then
+                If operatorEditor IsNot Nothing AndAlso operatorEditor.IsInEditMode AndAlso operatorEditor.IsValid Then
                     ' The operator value is stored before FireFilterCellValueChangedHelper runs,
                     ' so handlers and the applied filter both see the new operator.
                     Me.FilterRow.SetOperatorValue(Me.Column, operatorEditor.Value)
