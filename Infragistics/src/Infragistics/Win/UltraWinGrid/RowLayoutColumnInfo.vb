@@ -94,8 +94,8 @@ Namespace Infragistics.Win.UltraWinGrid
                         DeserializeTag(entry)
 
                     Case "Key"
-                        Me.Key = DirectCast(Utils.DeserializeProperty( _
-                    entry, GetType(String), Me.Key), String)
+                        MyBase.Key = DirectCast(Utils.DeserializeProperty( _
+                    entry, GetType(String), MyBase.Key), String)
                     Case "LabelPosition"
                         Me._labelPosition = DirectCast(Utils.DeserializeProperty( _
                             entry, GetType(LabelPosition), Me._labelPosition), LabelPosition)
