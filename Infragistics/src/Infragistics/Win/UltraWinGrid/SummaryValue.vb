@@ -230,7 +230,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If TypeOf val Is IFormattable Then
                         Return CType(val, IFormattable).ToString(Nothing, formatProvider)
                     Else
-                        Return val.ToString()
+                        Return If(val Is Nothing, String.Empty, val.ToString())
                     End If
                 Else
                     Dim text As String = Nothing
