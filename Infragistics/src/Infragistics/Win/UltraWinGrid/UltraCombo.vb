@@ -1667,14 +1667,14 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' Negative lengths are rejected. The open text box gets the new limit directly
                     ' only while editing.
                     If Value < 0 Then
-                        Throw New ArgumentException("MaxLength", SR.GetString("LER_UltraCombo_MaxLength_Exception"))
+                        Throw New ArgumentException(SR.GetString("LER_UltraCombo_MaxLength_Exception"), "MaxLength")
                     End If
 
                     Me._maxLength = Value
 
                     Me.NotifyPropChange(PropertyIds.MaxLength)
 
-                    If Me._internalEditor.IsInEditMode Then
+                    If Me._internalEditor IsNot Nothing AndAlso Me._internalEditor.IsInEditMode Then
                         Me._internalEditor.TextBox.MaxLength = Value
                     End If
 
@@ -3805,18 +3805,21 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
 
                 ' Index 1 maps to the selected item when a row is selected. Other indexes are
-                ' shifted down by two before they reach the base children.
+                ' shifted down past the editor and, when present, the selected item before
+                ' they reach the base children.
                 index -= 1
-                If index = 0 AndAlso DirectCast(Owner, UltraCombo).SelectedRow IsNot Nothing Then
-                    Return Me.GetSelected
-                End If
+                If DirectCast(Owner, UltraCombo).SelectedRow IsNot Nothing Then
+                    If index = 0 Then
+                        Return Me.GetSelected
+                    End If
 
-                index -= 1
+                    index -= 1
+                End If
                 Return MyBase.GetChild(index)
             End Function 'GetChild
 
             Public Overrides Function GetChildCount() As Integer
-                Return MyBase.GetChildCount + 1
+                Return MyBase.GetChildCount + If(DirectCast(Owner, UltraCombo).SelectedRow IsNot Nothing, 2, 1)
             End Function 'GetChildCount
 
             Public Overrides Function GetFocused() As AccessibleObject
