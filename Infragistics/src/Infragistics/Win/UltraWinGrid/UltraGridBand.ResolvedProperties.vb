@@ -276,7 +276,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' card views will show the card header captions. So only reserve the space
                 ' for those bands that are going to be showing cards.
                 ' 
-                If CardScrollbars.Horizontal <> Me.CardScrollbarsResolved Then
+                If Not Me.CardView OrElse CardScrollbars.Horizontal <> Me.CardScrollbarsResolved Then
                     Return 0
                 End If
 
@@ -378,7 +378,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' We do want to show add rows when data sorted by group by columns as it won't 
                 ' neccessarily interfere with the group in which the add row is placed.
                 '
-                If Me.HasGroupBySortColumns Then
+                If Me.AnyDescendantBandHasGroupByColumns() Then
                     Return False
                 End If
 
@@ -434,7 +434,7 @@ Namespace Infragistics.Win.UltraWinGrid
                         Return False
                     End If
 
-                    If Me.HasSortedColumns AndAlso TypeOf activeRow Is UltraGridGroupByRow Then
+                    If Me Is activeRow.Band AndAlso Me.HasSortedColumns AndAlso TypeOf activeRow Is UltraGridGroupByRow Then
                         Dim groupByRow As UltraGridGroupByRow = DirectCast(activeRow, UltraGridGroupByRow)
 
                         ' Don't complicate things for the user by showing add rows for
@@ -460,6 +460,16 @@ Namespace Infragistics.Win.UltraWinGrid
                 Return True
             End Get
         End Property
+
+        Private Function AnyDescendantBandHasGroupByColumns() As Boolean
+            For Each band As UltraGridBand In Me.Layout.Bands
+                If band IsNot Me AndAlso band.IsDescendantOfBand(Me) AndAlso band.HasGroupBySortColumns Then
+                    Return True
+                End If
+            Next
+
+            Return False
+        End Function
 
         Friend ReadOnly Property AllowColMovingResolved As AllowColMoving
             Get
@@ -851,7 +861,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Math.Max keeps the shift from going negative if the expansion indicator is wider
                 ' than the pre-row selector. With widths 20 and 11, integer division gives (20 -
                 ' 11) \ 2 = 4, so the indent grows by 4 before it is negated.
-                groupByRowIndent -= Math.Max(0, (UltraGridBand.PRE_ROW_SELECTOR_WIDTH - UltraGridBand.EXPANSION_INDICATOR_WIDTH) \ 2)
+                groupByRowIndent += Math.Max(0, (UltraGridBand.PRE_ROW_SELECTOR_WIDTH - UltraGridBand.EXPANSION_INDICATOR_WIDTH) \ 2)
             End If
 
             ' The result is negated, so group-by rows are offset by a negative amount. With
