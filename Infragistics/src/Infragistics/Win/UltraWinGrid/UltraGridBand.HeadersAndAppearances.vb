@@ -650,7 +650,9 @@ Namespace Infragistics.Win.UltraWinGrid
 										If Not Me._layout Is Nothing Then
 											Me._layout.SynchronizedColListsDirty = True
 
-											Me._layout.GetColScrollRegions(False).DirtyMetrics()
+											If Not Me._layout.GetColScrollRegions(False) Is Nothing Then
+												Me._layout.GetColScrollRegions(False).DirtyMetrics()
+											End If
 										End If
 
 										Me.ClearCachedHeightValues()
