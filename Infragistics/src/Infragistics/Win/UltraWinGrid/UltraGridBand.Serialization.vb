@@ -180,7 +180,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				Utils.SerializeProperty(info, "RowLayouts", Me.rowLayouts)
 			End If
 
-			If (Me.ShouldSerializeScrollTipField()) Then
+			If Not String.IsNullOrEmpty(Me._specialRowPromptField) Then
 				Utils.SerializeProperty(info, "SpecialRowPromptField", Me.SpecialRowPromptField)
 			End If
 
