@@ -416,9 +416,9 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 Me._layoutItemDimensionsCellArea = Me.gridBagRowLayoutManager.GetLayoutItemDimensions(cardCellAreaContainer, Nothing)
             Else
-                ' In row view, this width includes the row selector and borders, as measured from
-                ' the RowSelector origin.
-                Dim totalExtentLayout As Integer = Me.GetExtentLayout()
+                ' In row view, this width is the cell area alone, as measured from the
+                ' RowCellArea origin.
+                Dim totalExtentLayout As Integer = Me.GetExtentLayout(False, BandOrigin.RowCellArea)
 
                 ' Layout the header area into its container and get the GridBagLayoutItemDimensionsCollection that
                 ' contains the bounds of each of its elements
