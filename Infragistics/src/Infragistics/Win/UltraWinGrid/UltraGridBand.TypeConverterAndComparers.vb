@@ -205,6 +205,8 @@ Namespace Infragistics.Win.UltraWinGrid
                     Dim bandColMoving As AllowColMoving = overrideObj.AllowColMoving
                     If bandColMoving = AllowColMoving.WithinBand OrElse bandColMoving = AllowColMoving.WithinGroup Then
                         Return GridBagLayoutAllowMoving.AllowAll
+                    ElseIf bandColMoving = AllowColMoving.NotAllowed Then
+                        Return GridBagLayoutAllowMoving.None
                     End If
                 End If
 
