@@ -1140,7 +1140,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me._cellAppearanceHolder.Reset()
                 ' Notifies only when an appearance existed, so resetting an empty appearance
                 ' leaves the designer's dirty state alone.
-                Me.NotifyPropChange(PropertyIds.Appearance)
+                Me.NotifyPropChange(PropertyIds.CellAppearance)
             End If
 		End Sub
 
