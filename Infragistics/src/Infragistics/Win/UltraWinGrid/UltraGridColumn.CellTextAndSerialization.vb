@@ -76,11 +76,11 @@ Namespace Infragistics.Win.UltraWinGrid
 
                 Dim colSpacing As Integer = Me._band.CellSpacingResolved
                 Dim colBorderThickness As Integer = Me.Layout.GetBorderThickness(Me._band.BorderStyleCellResolved)
-                ' Worked example: maxColWidth 200, spacing 4 and border thickness 1 give 200 - 4 +
-                ' 2 = 198. Every measured width is clamped to this value. If maxColWidth is
-                ' smaller than the spacing, the value can go negative, which the assert below
+                ' Worked example: maxColWidth 200, spacing 4 and border thickness 1 give 200 - 4 -
+                ' 2 = 194. Every measured width is clamped to this value. If maxColWidth is
+                ' smaller than the spacing and borders, the value can go negative, which the assert below
                 ' checks for.
-                Dim availableCellTextWidth As Integer = maxColWidth - colSpacing + 2 * colBorderThickness
+                Dim availableCellTextWidth As Integer = maxColWidth - colSpacing - 2 * colBorderThickness
 
                 Dim cellTextWidth As Integer = 0
 
