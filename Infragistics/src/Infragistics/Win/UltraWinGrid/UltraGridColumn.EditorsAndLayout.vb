@@ -628,17 +628,17 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     ' Exit edit mode if this call is going to change the editor.
                     '
-                    Dim currentEditor As EmbeddableEditorBase = Me.Editor
+                    Dim currentEditor As EmbeddableEditorBase = If(Nothing Is Me.Layout, Nothing, Me.Editor)
                     Dim exitEditMode As Boolean = True
                     If Not Nothing Is Value AndAlso currentEditor Is Value Then
                         exitEditMode = False
                     End If
                     ' Clearing the editor when the current one is already the default leaves the
                     ' effective editor unchanged, so edit mode is kept.
-                    If Nothing Is Value AndAlso currentEditor Is Me.GetDefaultEditor(Nothing) Then
+                    If Nothing Is Value AndAlso Not Nothing Is Me.Layout AndAlso currentEditor Is Me.GetDefaultEditor(Nothing) Then
                         exitEditMode = False
                     End If
-                    Dim grid As UltraGrid = TryCast(Me.Layout.Grid, UltraGrid)
+                    Dim grid As UltraGrid = If(Nothing Is Me.Layout, Nothing, TryCast(Me.Layout.Grid, UltraGrid))
                     ' Edit mode is left before the new editor is stored, so the cell exits through
                     ' the editor it entered with.
                     If exitEditMode AndAlso Not Nothing Is grid Then
