@@ -797,6 +797,7 @@ Namespace Infragistics.Win.UltraWinGrid
         [ShowCalculatingText]
         [Formula]
         [FormulaErrorAppearance]
+        [FormulaErrorValue]
         [MergedCellAppearance]
         [MergedCellContentArea]
         [MergedCellStyle]

@@ -337,7 +337,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' Reference comparison again: a separately boxed equal value counts as a change.
                 If Me._formulaErrorValue IsNot value Then
                     Me._formulaErrorValue = value
-                    Me.NotifyPropChange(PropertyIds.Formula)
+                    Me.NotifyPropChange(PropertyIds.FormulaErrorValue)
                 End If
             End Set
         End Property
