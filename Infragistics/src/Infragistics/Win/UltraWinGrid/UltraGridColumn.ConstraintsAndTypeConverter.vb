@@ -951,7 +951,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		End Function
 
 		''' <summary>
-		''' The collection is edited in place by the dialog, and the same object is always returned.
+		''' The collection is edited in place by the dialog, and the same object is returned.
 		''' A missing context, instance, provider or editor service skips the dialog.
 		''' </summary>
 		Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, _
@@ -972,11 +972,11 @@ Namespace Infragistics.Win.UltraWinGrid
 				' Make sure we have one
 				'
 				If Not Nothing Is editorService AndAlso Not Nothing Is value AndAlso TypeOf value Is ColumnsCollection Then
-					' Any exception from the dialog is discarded, and the original value is still
-					' returned.
+					' Any exception from the dialog is passed on to the designer, which reports it.
 					Try
 						editorService.ShowDialog(New ColumnEditorDialog(TryCast(value, ColumnsCollection)))
 					Catch ex As Exception
+						Throw
 					End Try
 				End If
 			End If
