@@ -669,6 +669,7 @@ Namespace Infragistics.Win.UltraWinGrid
 			Me.ResetMinWidth()
 			Me.ResetNullable()
 			Me.ResetPromptChar()
+			Me.ResetPadChar()
 			Me.ResetProportionalResize()
 			Me.ResetSortIndicator()
 			Me.ResetStyle()
