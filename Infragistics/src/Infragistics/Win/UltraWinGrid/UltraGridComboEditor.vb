@@ -275,7 +275,9 @@ Namespace Infragistics.Win.UltraWinGrid
 					If owner.MustSelectFromList(ownerContext) Then
 						Dim val As String = Me.ValueList.GetText(destinationVal, index)
 
-						Return (val IsNot Nothing)
+						If val Is Nothing Then
+							Return False
+						End If
 					ElseIf owner.EnsureValueIsInList(ownerContext) Then
 						' check to see if the text is a member of the value list
 						Dim val As Object = Me.ValueList.GetValue(GetDisplayValue(), index)
