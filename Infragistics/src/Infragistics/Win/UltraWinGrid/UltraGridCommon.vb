@@ -324,7 +324,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Private ReadOnly Property IsDraggable() As Boolean Implements ISelectableItem.IsDraggable
             Get
-                Return True
+                Return Me.Draggable
             End Get
         End Property
 
@@ -620,7 +620,11 @@ Namespace Infragistics.Win.UltraWinGrid
             ' The source holder is cloned, not shared. If the source has none, this box keeps its
             ' own.
             If Not source.appearanceHolder Is Nothing Then
+                If Me.appearanceHolder IsNot Nothing Then
+                    RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                End If
                 Me.appearanceHolder = source.appearanceHolder.Clone()
+                AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
             End If
 
             ' If the source has no prompt of its own, this passes Nothing, and the setter turns
