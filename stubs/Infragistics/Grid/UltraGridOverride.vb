@@ -45,6 +45,7 @@ Namespace Infragistics.Win.UltraWinGrid
             [SummaryValueAppearance]
             [MaskLiterals]
             [RowSelectorHeader]
+            [FilterRowAppearance]
         End Enum
 
         Private _layout As UltraGridLayout

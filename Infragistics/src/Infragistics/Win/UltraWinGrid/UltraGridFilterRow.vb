@@ -416,7 +416,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         Friend Function GetIdealOperandCellHeight(ByVal column As UltraGridColumn) As Integer
             ' We should use the max of the active and non-active appearances.
-            Dim metricsBasedHeight As Integer = Math.Max(Me.Band.GetBLOverrideAppearanceFontHeight(UltraGridOverride.OverrideAppearanceIndex.FilterOperatorAppearance), _
+            Dim metricsBasedHeight As Integer = Math.Max(Me.Band.GetBLOverrideAppearanceFontHeight(UltraGridOverride.OverrideAppearanceIndex.FilterRowAppearance), _
                 Me.Band.GetBLOverrideAppearanceFontHeight(UltraGridOverride.OverrideAppearanceIndex.FilterRowAppearanceActive))
 
             ' Unlike the operator cell height there is no 18-pixel floor here; e.g. a font height
