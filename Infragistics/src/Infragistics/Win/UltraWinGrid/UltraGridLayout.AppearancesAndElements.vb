@@ -551,12 +551,12 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' 3/28/05 - NAS 5.2 Extenders - User Interface (UIElement) Traversal
                 ' Moved the code returning the system values to this function
                 appData.BackColor = preferenceBack
-                context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.BackColor
+                context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.BackColor
             ElseIf setForeColor Then
                 ' 3/28/05 - NAS 5.2 Extenders - User Interface (UIElement) Traversal
                 ' Moved the code returning the system values to this function
                 appData.ForeColor = preferenceFore
-                context.UnresolvedProps = context.UnresolvedProps Xor AppearancePropFlags.ForeColor
+                context.UnresolvedProps = context.UnresolvedProps And Not AppearancePropFlags.ForeColor
             End If
 
         End Sub
