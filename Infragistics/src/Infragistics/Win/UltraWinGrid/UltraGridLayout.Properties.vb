@@ -178,7 +178,8 @@ Namespace Infragistics.Win.UltraWinGrid
                                     OrElse Me.ShouldSerializeLoadStyle() _
                                     OrElse Me.ShouldSerializeCaptionVisible() _
                                     OrElse Me.ShouldSerializeNewColumnLoadStyle() _
-                                    OrElse Me.ShouldSerializeNewBandLoadStyle()
+                                    OrElse Me.ShouldSerializeNewBandLoadStyle() _
+                                    OrElse Me.ShouldSerializeGroupByBox()
 
         End Function
 
@@ -1098,7 +1099,15 @@ Namespace Infragistics.Win.UltraWinGrid
             End Get
             Set(ByVal Value As UltraGridOverride)
                 If Not Value Is Me.overrideObj Then
+                    If Not Me.overrideObj Is Nothing Then
+                        RemoveHandler Me.overrideObj.SubObjectPropChanged, _
+                            Me.SubObjectPropChangeHandler
+                    End If
                     Me.overrideObj = Value
+                    If Not Me.overrideObj Is Nothing Then
+                        AddHandler Me.overrideObj.SubObjectPropChanged, _
+                            Me.SubObjectPropChangeHandler
+                    End If
                     Me.NotifyPropChange(PropertyIds.Override, Nothing)
                 End If
             End Set
