@@ -64,7 +64,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             'Navigation for row layout cell up and down
-            If currentCell.Band.UseRowLayoutResolved Then
+            If currentCell Is Nothing OrElse currentCell.Band.UseRowLayoutResolved Then
                 ' SSP 5/17/05 BR03808
                 ' If currentCell is null then no navigation will take place.
                 '
@@ -146,7 +146,7 @@ TakeCell:
                                     ' MRS 3/4/2009 - TFS14526
                                     ' Ensure that the cell is navigatable before returning it.
                                     ' ----------------------------------------------------------
-                                    Dim selectionStrategy As ISelectionStrategy = If(Not Me._grid Is Nothing, CType(Me._grid, ISelectionManager).GetSelectionStrategy(currentCell), Nothing)
+                                    Dim selectionStrategy As ISelectionStrategy = If(Not Me._grid Is Nothing, CType(Me._grid, ISelectionManager).GetSelectionStrategy(currentCell_), Nothing)
                                     ' With no grid or no selection strategy, any found cell is
                                     ' taken. Otherwise a cell the strategy refuses is skipped and
                                     ' the search goes on.
@@ -415,7 +415,7 @@ CheckNextColumn:
                 Not CType(Me._grid, ISelectionManager).GetSelectionStrategy(currentCell).CanItemBeNavigatedTo(currentCell, shiftKeyDown, ctlKeyDown)) AndAlso _
                 Not currentCell Is activeCell)
 
-                currentCell = Me.GetNextCell(first, activeRow, currentCell, shiftKeyDown, ctlKeyDown, False, False, False)
+                currentCell = Me.GetNextCell(first, row, currentCell, shiftKeyDown, ctlKeyDown, False, False, False)
 
             End While
 
