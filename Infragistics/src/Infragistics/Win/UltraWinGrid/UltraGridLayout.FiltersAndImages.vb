@@ -263,8 +263,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.filterRowCache = Nothing
 
                 For i As Integer = 0 To tempFilterRowCache.Length - 1 Step 6
-                    If TypeOf tempFilterRowCache(4 + i) Is Image Then
-                        DirectCast(tempFilterRowCache(4 + i), Image).Dispose()
+                    If TypeOf tempFilterRowCache(5 + i) Is Image Then
+                        DirectCast(tempFilterRowCache(5 + i), Image).Dispose()
                     End If
                 Next
             End If
