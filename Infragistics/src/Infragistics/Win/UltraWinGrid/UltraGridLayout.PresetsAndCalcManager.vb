@@ -289,7 +289,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim suspended As Boolean = CalcManagerNotificationsSuspended
 
             If Not suspended Then
-                Grid.UnRegisterFromCalcManager()
+                SuspendCalcManagerNotifications()
             End If
 
             _calcReference = Nothing
@@ -502,7 +502,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
         ''' <summary>
         ''' Collects rows shown in any row scroll region, each at most once across all regions. When
-        ''' excludeGroupByRows is False, the loop also climbs each row's parent chain, so ancestors
+        ''' excludeRowAncestors and excludeGroupByRows are both False, the loop also climbs each row's parent chain, so ancestors
         ''' are tested against the same filters. Card rows are expanded into the rows drawn inside
         ''' their card area. The result is ordered by RowComparerByRelation, not by region or scroll
         ''' position.
@@ -541,7 +541,7 @@ Namespace Infragistics.Win.UltraWinGrid
                                 ' ancestor shared by many visible rows is examined only once.
                                 visited(row) = DBNull.Value
 
-                                If excludeGroupByRows OrElse row Is Nothing Then
+                                If excludeRowAncestors OrElse excludeGroupByRows OrElse row Is Nothing Then
                                     Exit Do
                                 End If
 
