@@ -383,7 +383,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' The grid is kept while deserializing, so one assigned before loading survives. The
             ' print options are always restored to their defaults.
             If Not deserializing AndAlso Me._grid IsNot Nothing Then
-                Me._grid = Nothing
+                Me.Grid = Nothing
             End If
 
             Me._columnClipMode = Win.UltraWinGrid.ColumnClipMode.[Default]
