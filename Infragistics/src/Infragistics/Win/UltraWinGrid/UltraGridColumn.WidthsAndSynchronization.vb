@@ -1358,11 +1358,11 @@ Namespace Infragistics.Win.UltraWinGrid
                 Me.GetColumnWidthRange(byMouse, adjustGroupWidthAlso, minWidth, maxWidth)
             End If
 
-            ' The minimum is applied first. The maximum applies only when it is strictly greater
-            ' than the minimum, so a maximum of 0 means no upper limit.
+            ' The minimum is applied first. The maximum applies only when it is positive and not
+            ' below the minimum, so a maximum of 0 means no upper limit.
             newWidth = Math.Max(newWidth, minWidth)
 
-            If maxWidth > minWidth Then
+            If maxWidth > 0 AndAlso maxWidth >= minWidth Then
                 newWidth = Math.Min(newWidth, maxWidth)
             End If
 
