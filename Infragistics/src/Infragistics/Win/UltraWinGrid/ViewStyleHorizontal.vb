@@ -643,7 +643,7 @@ Namespace Infragistics.Win.UltraWinGrid
             ' if the rows are on the same band then we're on the same tier
             ' because we'd already have created a header
             '
-            If row.Band Is row.Band Then
+            If row.Band Is lastRow.Band Then
                 sameTier = True
                 visibleRow.SetTop(context.lastRowInserted.GetTop() - visibleRow.GetTotalHeight())
 
