@@ -74,6 +74,16 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ProgressBarControl_ShowsThePartOfItsRange_WhenTheRangeStartsAboveZero()
+            Dim progress As New ProgressBarControl()
+            progress.Properties.ShowTitle = True
+            progress.Properties.Maximum = 200
+            progress.Properties.Minimum = 100
+            progress.Position = 150
+            Assert.Equal("50%", progress.Text)
+        End Sub
+
+        <Fact>
         Public Sub SimpleButton_Click_NeedsTheReleaseOverTheButton()
             Dim button As New SimpleButton()
             button.Bounds = New Rectangle(0, 0, 80, 24)
@@ -293,6 +303,15 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ComboBoxEdit_Items_NoLongerHoldTheRemovedLastItem()
+            Dim combo As New ComboBoxEdit()
+            combo.Properties.Items.AddRange(New Object() {"Apple", "Banana", "Cherry"})
+            combo.Properties.Items.Remove("Cherry")
+            Assert.Equal(-1, combo.Properties.Items.IndexOf("Cherry"))
+            Assert.False(combo.Properties.Items.Contains("Cherry"))
+        End Sub
+
+        <Fact>
         Public Sub TimeEdit_TypedDigitsAndSpinStepTheSelectedPart_WithinTheDay()
             Dim edit As New TimeEdit()
             edit.Properties.HourFormat = DevExpress.XtraEditors.Controls.HourFormat.Hour24
@@ -413,6 +432,19 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ColorEdit_ShowsTheColorThatAFormatHandlerMakesOfANumber()
+            Dim item As New DevExpress.XtraEditors.Repository.RepositoryItemColorEdit()
+            AddHandler item.FormatEditValue, Sub(s, e)
+                                                 If TypeOf e.Value Is Integer Then
+                                                     e.Value = Color.FromArgb(CInt(e.Value))
+                                                     e.Handled = True
+                                                 End If
+                                             End Sub
+            Dim argb As Integer = Color.SteelBlue.ToArgb()
+            Assert.Equal(item.GetDisplayText(Color.FromArgb(argb)), item.GetDisplayText(argb))
+        End Sub
+
+        <Fact>
         Public Sub DateEdit_TypedTextIsParsedOnLeaving_AndDateOnErrorDecidesBadText()
             Dim edit As New DateEdit()
             Dim start As New DateTime(2024, 3, 5)
@@ -508,6 +540,28 @@ Namespace InfragisticsTests
                 edit.SelectedItem = Nothing
                 Assert.Null(edit.EditValue)
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub RepositoryItemTextEdit_Assign_TakesValidateOnEnterKey()
+            Dim source As New DevExpress.XtraEditors.Repository.RepositoryItemTextEdit()
+            source.ValidateOnEnterKey = True
+            Dim copy As New DevExpress.XtraEditors.Repository.RepositoryItemTextEdit()
+            copy.Assign(source)
+            Assert.True(copy.ValidateOnEnterKey)
+        End Sub
+
+        <Fact>
+        Public Sub EditorClassInfoCollection_FindsAnEditorRegisteredAgain_AfterRemoveOrClear()
+            Dim editors As New DevExpress.XtraEditors.Registrator.EditorClassInfoCollection()
+            Dim info As New DevExpress.XtraEditors.Registrator.EditorClassInfo("TextEdit", GetType(TextEdit), GetType(DevExpress.XtraEditors.Repository.RepositoryItemTextEdit), GetType(DevExpress.XtraEditors.ViewInfo.TextEditViewInfo), GetType(DevExpress.XtraEditors.Drawing.TextEditPainter))
+            editors.Add(info)
+            editors.Remove(info)
+            editors.Add(info)
+            Assert.Same(info, editors("TextEdit"))
+            editors.Clear()
+            editors.Add(info)
+            Assert.Same(info, editors("TextEdit"))
         End Sub
 
         <Fact>
