@@ -1,5 +1,7 @@
 ' Tests of the rules the core files of the control suite (Infragistics) hold: FontData, ValueList, key action mappings.
+Imports System.Drawing.Printing
 Imports Infragistics.Win
+Imports Infragistics.Win.Printing
 
 Namespace InfragisticsTests
 
@@ -30,6 +32,17 @@ Namespace InfragisticsTests
                     Assert.True(f.Bold)
                     Assert.Equal(14.0F, f.SizeInPoints)
                     Assert.Equal(baseFont.FontFamily.Name, f.FontFamily.Name)
+                End Using
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Appearance_CreateFont_ScalesASizeEqualToTheBaseSize()
+            Dim app As New Appearance()
+            app.FontData.SizeInPoints = 9
+            Using baseFont As New Font(FontFamily.GenericSansSerif, 9)
+                Using f As Font = app.CreateFont(baseFont, 2)
+                    Assert.Equal(18.0F, f.SizeInPoints)
                 End Using
             End Using
         End Sub
@@ -148,6 +161,62 @@ Namespace InfragisticsTests
             Assert.False(m.IsActionAllowed(TestAction.Expand, 0))
             Assert.False(m.IsActionAllowed(TestAction.Expand, 1 Or 2))
             Assert.False(m.IsActionAllowed(TestAction.MovePrevious, 0))
+        End Sub
+
+#End Region
+
+#Region "Printing"
+
+        <Fact>
+        Public Sub UltraPrintDocument_SaveOverALongerFile_LeavesOnlyTheNewSave()
+            Dim file As String = System.IO.Path.GetTempFileName()
+            Try
+                Dim longer As New UltraPrintDocument()
+                longer.Header.TextLeft = New String("x"c, 4000)
+                Dim shorter As New UltraPrintDocument()
+                shorter.Header.TextLeft = "Title"
+
+                longer.SaveAsXml(file)
+                shorter.SaveAsXml(file)
+                Dim loaded As New UltraPrintDocument()
+                loaded.LoadFromXml(file)
+                Assert.Equal("Title", loaded.Header.TextLeft)
+
+                longer.SaveAsBinary(file)
+                shorter.SaveAsBinary(file)
+                Using saved As New System.IO.MemoryStream()
+                    shorter.SaveAsBinary(saved)
+                    Assert.Equal(saved.ToArray(), System.IO.File.ReadAllBytes(file))
+                End Using
+            Finally
+                System.IO.File.Delete(file)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub UltraPrintDocument_SectionHeightChange_RaisesPropertyChanged()
+            Dim document As New UltraPrintDocument()
+            Dim changes As New List(Of Infragistics.Shared.PropChangeInfo)()
+            AddHandler document.PropertyChanged, Sub(s, e) changes.Add(e.ChangeInfo)
+            document.Header.Height = document.Header.Height + 20
+            Assert.Single(changes)
+            Assert.NotNull(changes(0).FindPropId(UltraPrintDocumentPropertyIds.Height))
+        End Sub
+
+        <Fact>
+        Public Sub UltraPrintPreview_FailedPrintOrPreview_PutsBackTheDocumentsController()
+            ' No printer is installed here, so both printing and preview generation throw.
+            Dim document As New UltraPrintDocument()
+            Dim own As PrintController = New StandardPrintController()
+            document.PrintController = own
+            Using preview As New UltraPrintPreviewControl()
+                preview.AutoGeneratePreview = False
+                preview.Document = document
+                Assert.ThrowsAny(Of Exception)(Sub() preview.Print(False))
+                Assert.Same(own, document.PrintController)
+                Assert.ThrowsAny(Of Exception)(Sub() preview.GeneratePreview(True))
+                Assert.Same(own, document.PrintController)
+            End Using
         End Sub
 
 #End Region

@@ -177,6 +177,64 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+#Region "Settings the controls check"
+
+        <Fact>
+        Public Sub UltraButton_NegativeImageSize_IsRejected_AndAValidOneTakenAfterwards()
+            Dim button As New UltraButton()
+            Assert.Throws(Of ArgumentOutOfRangeException)(Sub() button.ImageSize = New Size(-1, 16))
+            Assert.Equal(Size.Empty, button.ImageSize)
+            button.ImageSize = New Size(16, 16)
+            Assert.Equal(New Size(16, 16), button.ImageSize)
+        End Sub
+
+        <Fact>
+        Public Sub UltraDropDownButton_OnlyDownIsAnInputKey_NotKeysSharingItsBits()
+            Dim button As New UltraDropDownButton()
+            Dim isInputKey As MethodInfo = GetType(UltraDropDownButton).GetMethod("IsInputKey", BindingFlags.Instance Or BindingFlags.NonPublic)
+            Assert.True(CBool(isInputKey.Invoke(button, New Object() {Keys.Down})))
+            Assert.True(CBool(isInputKey.Invoke(button, New Object() {Keys.Down Or Keys.Alt})))
+            For Each key As Keys In New Keys() {Keys.Delete, Keys.Insert, Keys.F9, Keys.F10}
+                Assert.False(CBool(isInputKey.Invoke(button, New Object() {key})), key.ToString())
+            Next
+        End Sub
+
+        <Fact>
+        Public Sub UltraGroupBox_HeaderImageGivenAsAnImageListIndex_LaysOut()
+            Dim box As New UltraGroupBox()
+            box.Text = "Caption"
+            box.Bounds = New Rectangle(0, 0, 200, 150)
+            box.HeaderAppearance.Image = 0
+            Using form As Form = ShowOnForm(box)
+                box.UIElement.DirtyChildElements()
+                box.UIElement.VerifyChildElements()
+                Assert.True(box.UIElement.ChildElements.Count > 0)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraExpandableGroupBox_ViewStyleSetDuringInit_ResizesTheCollapsedBoxAtEndInit()
+            Dim direct As New UltraExpandableGroupBox()
+            Dim initialized As New UltraExpandableGroupBox()
+            For Each box As UltraExpandableGroupBox In New UltraExpandableGroupBox() {direct, initialized}
+                box.Text = "Caption"
+                box.Bounds = New Rectangle(0, 0, 200, 150)
+            Next
+            Using form As Form = ShowOnForm(direct, initialized)
+                direct.Expanded = False
+                initialized.Expanded = False
+                Dim before As Integer = initialized.Height
+                direct.ViewStyle = GroupBoxViewStyle.Office2003
+                CType(initialized, System.ComponentModel.ISupportInitialize).BeginInit()
+                initialized.ViewStyle = GroupBoxViewStyle.Office2003
+                CType(initialized, System.ComponentModel.ISupportInitialize).EndInit()
+                Assert.NotEqual(before, direct.Height)
+                Assert.Equal(direct.Height, initialized.Height)
+            End Using
+        End Sub
+
+#End Region
+
     End Class
 
 End Namespace
