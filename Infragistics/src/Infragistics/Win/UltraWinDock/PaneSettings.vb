@@ -2211,7 +2211,7 @@ Namespace Infragistics.Win.UltraWinDock
 
 		''' <summary>
 		''' The manager reference is cleared first. Then each holder is unhooked before being reset,
-		''' so its Reset raises no further notifications through this object. Dispose is called
+		''' so its Reset raises no further notifications through this object. The base OnDispose runs
 		''' last, after every holder reference is dropped.
 		''' </summary>
 		Protected Overrides Sub OnDispose()
@@ -2306,7 +2306,7 @@ Namespace Infragistics.Win.UltraWinDock
 				Me.selectedSlidingGroupAppearanceHolder = Nothing
 			End If
 
-			Me.Dispose()
+			MyBase.OnDispose()
 		End Sub
 
 		''' <summary>
