@@ -285,6 +285,112 @@ Namespace InfragisticsTests
             Assert.False(item.MenuItems(0).OwnerDraw)
         End Sub
 
+        <Fact>
+        Public Sub SaveAsXml_OverALongerLayoutFile_WritesOnlyTheNewLayout()
+            Dim file As String = Path.GetTempFileName()
+            Try
+                Dim manager As UltraDockManager = Nothing
+                Using form As Form = NewHost(manager)
+                    manager.DockControls(New Control() {Named("A"), Named("B"), Named("C")}, DockedLocation.DockedLeft, ChildPaneStyle.TabGroup)
+                    manager.DockControls(New Control() {Named("D"), Named("E")}, DockedLocation.DockedRight, ChildPaneStyle.HorizontalSplit)
+                    manager.SaveAsXML(file)
+                End Using
+                Dim longer As Long = New FileInfo(file).Length
+
+                Using form As Form = NewHost(manager)
+                    Dim a As Control = Named("A")
+                    manager.DockControls(New Control() {a}, DockedLocation.DockedTop, ChildPaneStyle.HorizontalSplit)
+                    ' The shorter layout replaces the file; no tail of the longer one is left to spoil the XML.
+                    manager.SaveAsXML(file)
+                    Assert.True(New FileInfo(file).Length < longer)
+
+                    manager.PaneFromControl(a).ToggleDockState()
+                    manager.LoadFromXML(file)
+                    Assert.Equal(DockedLocation.DockedTop, manager.PaneFromControl(a).DockAreaPane.DockedLocation)
+                End Using
+            Finally
+                IO.File.Delete(file)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub RepositionToPane_IntoAnotherDockArea_MovesThePaneThere()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A"), b As Control = Named("B"), c As Control = Named("C")
+                manager.DockControls(New Control() {a, b}, DockedLocation.DockedLeft, ChildPaneStyle.HorizontalSplit)
+                Dim right As DockAreaPane = manager.DockControls(New Control() {c}, DockedLocation.DockedRight, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+
+                ' A dock area has no parent group; moving into it as the same group is done, not refused.
+                Dim pane As DockableControlPane = manager.PaneFromControl(b)
+                pane.RepositionToPane(right, PanePosition.SameGroup)
+                Application.DoEvents()
+                Assert.Same(right, pane.DockAreaPane)
+                Assert.Equal(DockedLocation.DockedRight, pane.DockAreaPane.DockedLocation)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Dock_AnAreaOfThreePanesToAnotherSide_KeepsTheirOrder()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A"), b As Control = Named("B"), c As Control = Named("C")
+                Dim left As DockAreaPane = manager.DockControls(New Control() {a, b, c}, DockedLocation.DockedLeft, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+
+                ' The new area starts empty; the panes go in from last to first, each at the front.
+                Dim area As DockAreaPane = left.Dock(DockedSide.Right)
+                Application.DoEvents()
+                Assert.Equal(DockedLocation.DockedRight, area.DockedLocation)
+                Assert.Equal(3, area.Panes.Count)
+                Assert.Same(manager.PaneFromControl(a), area.Panes(0))
+                Assert.Same(manager.PaneFromControl(b), area.Panes(1))
+                Assert.Same(manager.PaneFromControl(c), area.Panes(2))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FlyoutSize_SetWhileThePaneIsFlownOut_IsKept()
+            Dim manager As UltraDockManager = Nothing
+            Using form As Form = NewHost(manager)
+                Dim a As Control = Named("A")
+                manager.DockControls(New Control() {a}, DockedLocation.DockedLeft, ChildPaneStyle.HorizontalSplit)
+                form.Show()
+                Application.DoEvents()
+                Dim pane As DockableControlPane = manager.PaneFromControl(a)
+                pane.Unpin()
+                pane.Flyout(False, False)
+                Application.DoEvents()
+                Assert.Same(pane, manager.FlyoutPane)
+
+                ' The flyout control is the pane's size plus the splitter bar; the pane keeps the size it was given.
+                pane.FlyoutSize = New Size(250, 250)
+                Application.DoEvents()
+                Assert.Equal(250, pane.FlyoutSize.Width)
+                pane.FlyoutSize = New Size(180, 250)
+                Application.DoEvents()
+                Assert.Equal(180, pane.FlyoutSize.Width)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ContextMenu_OwnedByTheManager_PopsUpAfterAPropertyChange()
+            Dim manager As New UltraContextMenuManager()
+            Dim menu As New UltraContextMenuManager.UltraContextMenu()
+            menu.Owner = manager
+            Dim item As New UltraMenuItem("Item")
+            menu.MenuItems.Add(item)
+            Dim onPopup As Reflection.MethodInfo = GetType(Menu).Assembly.GetType("System.Windows.Forms.ContextMenu").GetMethod("OnPopup", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+
+            ' The manager has no menu of its own; the menu that pops up is the one measured again.
+            manager.ImageSize = New Size(24, 24)
+            onPopup.Invoke(menu, New Object() {EventArgs.Empty})
+            Assert.True(item.OwnerDraw)
+        End Sub
+
     End Class
 
 End Namespace
