@@ -53,7 +53,11 @@ Namespace Infragistics.Win.UltraWinGrid
 
 
                 If Not src.bandLabelAppearanceHolder Is Nothing Then
+                    If Me.bandLabelAppearanceHolder IsNot Nothing Then
+                        RemoveHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    End If
                     Me.bandLabelAppearanceHolder = src.bandLabelAppearanceHolder.Clone()
+                    AddHandler Me.bandLabelAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 Me.BandLabelBorderStyle = src.BandLabelBorderStyle
