@@ -36,6 +36,66 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub CellButton_ShowsTheNewPictureOnceItsCellsImageIsChanged()
+            Using form As New Form()
+                form.Show()
+                Dim grid As New UltraGrid()
+                grid.Size = New Size(400, 300)
+                form.Controls.Add(grid)
+                Dim pictures As New DataTable()
+                pictures.Columns.Add("Picture", GetType(Image))
+                Dim before As New Bitmap(8, 8), after As New Bitmap(8, 8)
+                pictures.Rows.Add(before)
+                grid.SetDataBinding(pictures, Nothing)
+                Dim column As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Picture")
+                column.Style = ColumnStyle.Button
+                column.ButtonDisplayStyle = UltraWinGrid.ButtonDisplayStyle.Always
+                Application.DoEvents()
+                Dim button As UIElement = grid.Rows(0).Cells("Picture").GetUIElement().GetDescendant(GetType(CellButtonUIElement))
+                Assert.Same(before, DirectCast(button.GetDescendant(GetType(ImageUIElement)), ImageUIElement).Image)
+                grid.Rows(0).Cells("Picture").Value = after
+                grid.Size = New Size(420, 300)
+                Application.DoEvents()
+                button = grid.Rows(0).Cells("Picture").GetUIElement().GetDescendant(GetType(CellButtonUIElement))
+                Assert.Same(after, DirectCast(button.GetDescendant(GetType(ImageUIElement)), ImageUIElement).Image)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub CellsHasCell_IsFalseForAKeyThatNoColumnHas()
+            Using form As New Form()
+                Dim grid As UltraGrid = BoundGrid(form)
+                Assert.False(grid.Rows(0).Cells.HasCell("Height"))
+                Assert.Equal("Kari", grid.Rows(0).Cells("Name").Text)
+                Assert.True(grid.Rows(0).Cells.HasCell("Name"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraCombo_ANegativeMaxLengthIsRejectedNamingMaxLength()
+            Using combo As New UltraCombo()
+                combo.MaxLength = 10
+                Dim e As ArgumentException = Assert.Throws(Of ArgumentException)(Sub() combo.MaxLength = -1)
+                Assert.Equal("MaxLength", e.ParamName)
+                Assert.Equal(10, combo.MaxLength)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub GroupByBox_BandLabelsWithoutAForeColorDrawTheirCaptionInControlText()
+            Using form As New Form()
+                Dim grid As UltraGrid = BoundGrid(form)
+                Dim drawn As New AppearanceData()
+                grid.DisplayLayout.GroupByBox.ResolveBandLabelAppearance(drawn, AppearancePropFlags.ForeColor)
+                Assert.Equal(SystemColors.ControlText, drawn.ForeColor)
+                grid.DisplayLayout.GroupByBox.BandLabelAppearance.ForeColor = Color.Red
+                drawn = New AppearanceData()
+                grid.DisplayLayout.GroupByBox.ResolveBandLabelAppearance(drawn, AppearancePropFlags.ForeColor)
+                Assert.Equal(Color.Red, drawn.ForeColor)
+            End Using
+        End Sub
+
         ''' <summary>The example's form, shown; its grid, combo and drop down are found by name.</summary>
         Private Shared Function ShowExample() As Form
             Dim form As Form = InfragisticsExample.GridExample.BuildForm()
