@@ -532,6 +532,63 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub DisplayLayout_SavedAndLoadedKeepsABandsSpecialRowPromptField()
+            Dim saved As New MemoryStream()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                grid.DisplayLayout.Bands(0).SpecialRowPromptField = "Name"
+                grid.DisplayLayout.Save(saved)
+            End Using
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                saved.Position = 0
+                grid.DisplayLayout.Load(saved)
+                Assert.Equal("Name", grid.DisplayLayout.Bands(0).SpecialRowPromptField)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ALockedWidthColumnKeepsItsWidthWhenItsHeadersBorderIsDragged()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Age")
+                age.LockedWidth = True
+                Dim width As Integer = age.Width
+                Dim r As Rectangle = age.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.Right - 1, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", r.Right + 59, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.Right + 59, r.Y + 5)
+                Application.DoEvents()
+                Assert.Equal(width, age.Width)
+                ' A MaxWidth equal to the MinWidth holds the width set in code as well.
+                Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
+                name.MinWidth = 80
+                name.MaxWidth = 80
+                name.Width = 150
+                Assert.Equal(80, name.Width)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Column_ResetPutsThePadCharBack()
+            Dim column As New UltraGridColumn("Code")
+            column.PadChar = "*"c
+            column.Reset()
+            Assert.Equal(" "c, column.PadChar)
+        End Sub
+
+        <Fact>
+        Public Sub Column_AnEditorSetBeforeTheColumnIsInABandIsKeptAndCanBeReset()
+            Dim column As New UltraGridColumn("Code")
+            Dim editor As New EditorWithText()
+            column.Editor = editor
+            Assert.Same(editor, column.Editor)
+            column.Editor = Nothing
+            column.Editor = editor
+            Assert.Same(editor, column.Editor)
+        End Sub
+
     End Class
 
 End Namespace
