@@ -573,6 +573,10 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 				Return
 			End If
 
+			If newIndex >= Me.Count Then
+				Throw New ArgumentException("Can't reposition item - invalid index specified")
+			End If
+
 			' don't bother doing anything if the specified index is the same
 			' as our current index.
 			If currentIndex <> newIndex Then
