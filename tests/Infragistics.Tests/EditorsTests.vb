@@ -401,6 +401,72 @@ Namespace InfragisticsTests
 
 #End Region
 
+#Region "Check state, option set, calculator layout and font"
+
+        <Fact>
+        Public Sub UltraCheckEditor_ThreeStateMnemonic_CyclesThroughAllThreeStates()
+            Dim check As New UltraCheckEditor()
+            check.Text = "&Active"
+            check.ThreeState = True
+            check.UseMnemonics = True
+            check.Bounds = New Rectangle(10, 10, 120, 22)
+            Using form As Form = ShowOnForm(check)
+                Dim mnemonic As Reflection.MethodInfo = GetType(Control).GetMethod("ProcessMnemonic", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                Dim states As New List(Of CheckState)()
+                For i As Integer = 1 To 3
+                    Assert.True(CBool(mnemonic.Invoke(check, New Object() {"a"c})))
+                    states.Add(check.CheckState)
+                Next
+                Assert.Equal(New CheckState() {CheckState.Checked, CheckState.Indeterminate, CheckState.Unchecked}, states.ToArray())
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraOptionSet_CheckedIndexSetBeforeItsItemsInInit_IsCheckedAtEndInit()
+            ' The order of designer code: the index may come before the items are loaded.
+            Dim options As New UltraOptionSet()
+            options.BeginInit()
+            options.CheckedIndex = 1
+            options.Items.Add("a", "Alpha")
+            options.Items.Add("b", "Beta")
+            options.EndInit()
+            Assert.Equal(1, options.CheckedIndex)
+            Assert.Equal("b", options.Value)
+        End Sub
+
+        <Fact>
+        Public Sub UltraCalculator_ResizedWithItsCustomButtons_ButtonsDoNotOverlap()
+            ' With the custom buttons and without the memory buttons, at this width each column of
+            ' buttons is widened by more than the spacing between columns.
+            Dim calculator As New UltraCalculator()
+            calculator.Bounds = New Rectangle(0, 0, 260, 240)
+            Using form As Form = ShowOnForm(calculator)
+                calculator.ShowMemoryButtons = False
+                calculator.ShowCustomButtons = True
+                calculator.Width = 205
+                calculator.Refresh()
+                Dim rects As List(Of Rectangle) = calculator.UIElement.ChildElements.OfType(Of CalculatorButtonUIElement)().Select(Function(b) b.Rect).ToList()
+                Assert.True(rects.Count > 20)
+                For i As Integer = 0 To rects.Count - 1
+                    For j As Integer = i + 1 To rects.Count - 1
+                        Assert.False(rects(i).IntersectsWith(rects(j)), String.Format("{0} overlaps {1}", rects(i), rects(j)))
+                    Next
+                Next
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraNumericEditor_SettingItsFont_RaisesFontChanged()
+            Using numeric As New UltraNumericEditor()
+                Dim changes As Integer = 0
+                AddHandler numeric.FontChanged, Sub(s, e) changes += 1
+                numeric.Font = New Font(numeric.Font.FontFamily, 14)
+                Assert.Equal(1, changes)
+            End Using
+        End Sub
+
+#End Region
+
 #Region "Mask input and display"
 
         <Fact>

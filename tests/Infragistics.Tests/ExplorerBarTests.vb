@@ -151,6 +151,43 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub ListbarStyle_PageUp_ActivatesTheFirstVisibleItemOfTheGroup()
+            Dim bar As UltraExplorerBar = NewBar("A")
+            bar.Style = UltraExplorerBarStyle.Listbar
+            Using form As Form = ShowOnForm(bar)
+                bar.ActiveItem = bar.Groups(0).Items(1)
+                SendKey(bar, Keys.PageUp)
+                Assert.Same(bar.Groups(0).Items(0), bar.ActiveItem)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub PerformAction_AnAllowedActionCarriedOut_ReturnsTrue()
+            Dim bar As UltraExplorerBar = NewBar("A")
+            Using form As Form = ShowOnForm(bar)
+                bar.ActiveItem = bar.Groups(0).Items(0)
+                Assert.True(bar.PerformAction(UltraExplorerBarAction.ActivateNextGroupOrItem))
+                Assert.Same(bar.Groups(0).Items(1), bar.ActiveItem)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Mnemonic_ClicksOnlyTheFirstMatchingItemAndReportsTheKeyHandled()
+            Dim bar As New UltraExplorerBar()
+            Dim group As UltraExplorerBarGroup = bar.Groups.Add("A", "A")
+            group.Items.Add("open", "&Open")
+            group.Items.Add("other", "&Other")
+            Dim clicked As New List(Of String)()
+            AddHandler bar.ItemClick, Sub(s, e) clicked.Add(e.Item.Key)
+            Using form As Form = ShowOnForm(bar)
+                Dim mnemonic As MethodInfo = GetType(Control).GetMethod("ProcessMnemonic", BindingFlags.Instance Or BindingFlags.NonPublic)
+                Assert.True(CBool(mnemonic.Invoke(bar, New Object() {"o"c})))
+                Assert.Equal(New String() {"open"}, clicked.ToArray())
+                Assert.Same(group.Items("open"), bar.ActiveItem)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub Settings_ResolveFromItemToGroupToControl()
             Dim bar As UltraExplorerBar = NewBar("A")
             Dim group As UltraExplorerBarGroup = bar.Groups(0)
