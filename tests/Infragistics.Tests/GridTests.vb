@@ -36,6 +36,66 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub CellButton_ShowsTheNewPictureOnceItsCellsImageIsChanged()
+            Using form As New Form()
+                form.Show()
+                Dim grid As New UltraGrid()
+                grid.Size = New Size(400, 300)
+                form.Controls.Add(grid)
+                Dim pictures As New DataTable()
+                pictures.Columns.Add("Picture", GetType(Image))
+                Dim before As New Bitmap(8, 8), after As New Bitmap(8, 8)
+                pictures.Rows.Add(before)
+                grid.SetDataBinding(pictures, Nothing)
+                Dim column As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Picture")
+                column.Style = ColumnStyle.Button
+                column.ButtonDisplayStyle = UltraWinGrid.ButtonDisplayStyle.Always
+                Application.DoEvents()
+                Dim button As UIElement = grid.Rows(0).Cells("Picture").GetUIElement().GetDescendant(GetType(CellButtonUIElement))
+                Assert.Same(before, DirectCast(button.GetDescendant(GetType(ImageUIElement)), ImageUIElement).Image)
+                grid.Rows(0).Cells("Picture").Value = after
+                grid.Size = New Size(420, 300)
+                Application.DoEvents()
+                button = grid.Rows(0).Cells("Picture").GetUIElement().GetDescendant(GetType(CellButtonUIElement))
+                Assert.Same(after, DirectCast(button.GetDescendant(GetType(ImageUIElement)), ImageUIElement).Image)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub CellsHasCell_IsFalseForAKeyThatNoColumnHas()
+            Using form As New Form()
+                Dim grid As UltraGrid = BoundGrid(form)
+                Assert.False(grid.Rows(0).Cells.HasCell("Height"))
+                Assert.Equal("Kari", grid.Rows(0).Cells("Name").Text)
+                Assert.True(grid.Rows(0).Cells.HasCell("Name"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraCombo_ANegativeMaxLengthIsRejectedNamingMaxLength()
+            Using combo As New UltraCombo()
+                combo.MaxLength = 10
+                Dim e As ArgumentException = Assert.Throws(Of ArgumentException)(Sub() combo.MaxLength = -1)
+                Assert.Equal("MaxLength", e.ParamName)
+                Assert.Equal(10, combo.MaxLength)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub GroupByBox_BandLabelsWithoutAForeColorDrawTheirCaptionInControlText()
+            Using form As New Form()
+                Dim grid As UltraGrid = BoundGrid(form)
+                Dim drawn As New AppearanceData()
+                grid.DisplayLayout.GroupByBox.ResolveBandLabelAppearance(drawn, AppearancePropFlags.ForeColor)
+                Assert.Equal(SystemColors.ControlText, drawn.ForeColor)
+                grid.DisplayLayout.GroupByBox.BandLabelAppearance.ForeColor = Color.Red
+                drawn = New AppearanceData()
+                grid.DisplayLayout.GroupByBox.ResolveBandLabelAppearance(drawn, AppearancePropFlags.ForeColor)
+                Assert.Equal(Color.Red, drawn.ForeColor)
+            End Using
+        End Sub
+
         ''' <summary>The example's form, shown; its grid, combo and drop down are found by name.</summary>
         Private Shared Function ShowExample() As Form
             Dim form As Form = InfragisticsExample.GridExample.BuildForm()
@@ -470,6 +530,63 @@ Namespace InfragisticsTests
                 Assert.Equal("Trondheim", combo.Text)
                 Assert.Equal(2, combo.SelectedRow.Index)
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub DisplayLayout_SavedAndLoadedKeepsABandsSpecialRowPromptField()
+            Dim saved As New MemoryStream()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                grid.DisplayLayout.Bands(0).SpecialRowPromptField = "Name"
+                grid.DisplayLayout.Save(saved)
+            End Using
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                saved.Position = 0
+                grid.DisplayLayout.Load(saved)
+                Assert.Equal("Name", grid.DisplayLayout.Bands(0).SpecialRowPromptField)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ExampleGrid_ALockedWidthColumnKeepsItsWidthWhenItsHeadersBorderIsDragged()
+            Using form As Form = ShowExample()
+                Dim grid As UltraGrid = DirectCast(form.Controls("PeopleGrid"), UltraGrid)
+                Dim age As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Age")
+                age.LockedWidth = True
+                Dim width As Integer = age.Width
+                Dim r As Rectangle = age.Header.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.Right - 1, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseMove", r.Right + 59, r.Y + 5)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.Right + 59, r.Y + 5)
+                Application.DoEvents()
+                Assert.Equal(width, age.Width)
+                ' A MaxWidth equal to the MinWidth holds the width set in code as well.
+                Dim name As UltraGridColumn = grid.DisplayLayout.Bands(0).Columns("Name")
+                name.MinWidth = 80
+                name.MaxWidth = 80
+                name.Width = 150
+                Assert.Equal(80, name.Width)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Column_ResetPutsThePadCharBack()
+            Dim column As New UltraGridColumn("Code")
+            column.PadChar = "*"c
+            column.Reset()
+            Assert.Equal(" "c, column.PadChar)
+        End Sub
+
+        <Fact>
+        Public Sub Column_AnEditorSetBeforeTheColumnIsInABandIsKeptAndCanBeReset()
+            Dim column As New UltraGridColumn("Code")
+            Dim editor As New EditorWithText()
+            column.Editor = editor
+            Assert.Same(editor, column.Editor)
+            column.Editor = Nothing
+            column.Editor = editor
+            Assert.Same(editor, column.Editor)
         End Sub
 
     End Class
