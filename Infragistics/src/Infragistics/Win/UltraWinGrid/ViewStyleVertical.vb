@@ -76,12 +76,11 @@ Namespace Infragistics.Win.UltraWinGrid
                         Continue For
                     End If
 
-                    ' Bands past the visible area end the loop.
+                    ' Bands past the visible area are skipped.
                     '
                     If origin > scrollPosition + presentationWidth Then
-                        ' Leaving the loop here also skips every later band, including bands that
-                        ' use fixed headers.
-                        Exit For
+                        ' Only this band is skipped; later bands are still checked.
+                        Continue For
                     End If
                 ElseIf band.HiddenResolved Then
                     Continue For
@@ -275,10 +274,12 @@ Namespace Infragistics.Win.UltraWinGrid
             ' long.
             Dim retValue As ViewStyleSpecialFlags = MyBase.CalculateRowSpecialFlags(visibleRow, lastVisibleRow)
 
-            ' Remove the short parent connector flag and add the long one.
+            ' When the short parent connector flag is set, remove it and add the long one.
             '
-            retValue = retValue And (Not ViewStyleSpecialFlags.DrawShortParentConnector)
-            retValue = retValue Or ViewStyleSpecialFlags.DrawLongParentConnector
+            If (retValue And ViewStyleSpecialFlags.DrawShortParentConnector) = ViewStyleSpecialFlags.DrawShortParentConnector Then
+                retValue = retValue And (Not ViewStyleSpecialFlags.DrawShortParentConnector)
+                retValue = retValue Or ViewStyleSpecialFlags.DrawLongParentConnector
+            End If
 
             Return retValue
         End Function
