@@ -1815,15 +1815,15 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
                     Dim mask As String = Nothing
 
                     If sensedType <> EditAsType.DateTime Then
-                        Me.MaskEditor.GetMaskForType(Me.currentDataType, Me.CultureInfo)
+                        mask = Me.MaskEditor.GetMaskForType(Me.currentDataType, Me.CultureInfo)
                     End If
 
                     If (mask Is Nothing OrElse mask.Length <= 0) Then
                         mask = Me.GetMaskForEditAsType(sensedType)
                     End If
 
-                    ' The event carries the runtime type, the sensed kind, and the mask
-                    ' GetMaskForEditAsType gives for that kind.
+                    ' The event carries the runtime type, the sensed kind, and the mask for the
+                    ' runtime type, or the one GetMaskForEditAsType gives for that kind.
                     Dim e As New DataTypeChangedEventArgs(Me.currentDataType, sensedType, mask)
                     Me.OnDataTypeChanged(e)
                 End If
