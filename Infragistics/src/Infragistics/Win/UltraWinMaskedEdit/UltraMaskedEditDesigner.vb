@@ -38,12 +38,12 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
                 End If
 
                 ' Autosized controls never get top or bottom sizing, so the height stays fixed.
-                ' When the base rules include Visible, only moving is allowed. Otherwise the
-                ' control is locked, with left and right sizing.
+                ' Moving and left and right sizing are always allowed. When the base rules include
+                ' Visible, the control is visible; otherwise it is locked.
                 Dim rules As System.Windows.Forms.Design.SelectionRules = System.Windows.Forms.Design.SelectionRules.Moveable
 
                 If (System.Windows.Forms.Design.SelectionRules.Visible And MyBase.SelectionRules) <> 0 Then
-                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Visible
+                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Visible Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
                 Else
                     rules = rules Or System.Windows.Forms.Design.SelectionRules.Locked Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
                 End If
