@@ -380,7 +380,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return appt.RecurringAppointmentRoot.Action.Enabled
             End Get
             Set(ByVal value As Boolean)
-                If Me.enabledValue <> value Then
+                If Me.Enabled <> value Then
                     Dim dirtyAppt As Boolean = True
                     Dim appt As Appointment = Me.Appointment
 
@@ -465,7 +465,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return appt.RecurringAppointmentRoot.Action.Parameters
             End Get
             Set(ByVal value As String)
-                If value <> Me.parametersValue Then
+                If value <> Me.Parameters Then
                     Dim dirtyAppt As Boolean = True
                     Dim appt As Appointment = Me.Appointment
 
@@ -548,7 +548,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return appt.RecurringAppointmentRoot.Action.Type
             End Get
             Set(ByVal value As AppointmentActionType)
-                If value <> Me.typeValue Then
+                If value <> Me.Type Then
                     Dim dirtyAppt As Boolean = True
                     Dim appt As Appointment = Me.Appointment
 
