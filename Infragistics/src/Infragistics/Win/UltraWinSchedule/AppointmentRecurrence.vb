@@ -1767,7 +1767,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' End of recurrence. 
             Dim rangeNoLimitEnd As DateTime
             Select Case task
-                Case RecurrenceEngineTaskType.CalculateRangeEndDate, RecurrenceEngineTaskType.GetNextOccurrence
+                Case RecurrenceEngineTaskType.CalculateRangeEndDate
                     rangeNoLimitEnd = DateTime.MaxValue
                 Case Else
                     rangeNoLimitEnd = Me.EndOfRecurrence
@@ -2078,7 +2078,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Dim occurrenceIsInRange As Boolean = Me.IsOccurrenceInRange(occurrenceDate, rangeStartDate, rangeEndDate)
 
                         ' Increment count.
-                        If occurrenceIsInRange Then
+                        If occurrenceDate.Date >= Me.RangeStartDate.Date Then
                             count += 1
                         End If
 
@@ -2621,7 +2621,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     ' Loop from first to last day.
                     Dim i As Integer = 1
-                    While i < daysOfMonths
+                    While i <= daysOfMonths
 
                         ' If day of week equals day of week of pattern -and occurrence equals occurrence of 
                         ' pattern, return date. Add one day to date otherwise.
