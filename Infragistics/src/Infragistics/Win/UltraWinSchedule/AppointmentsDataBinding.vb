@@ -335,6 +335,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Overrides Sub Reset()
             ' Each setter below rebuilds descriptors and notifies only when its value actually
             ' changes. The base reset runs last, after all local settings are cleared.
+            Me.AllDayEventMember = String.Empty
             Me.AllPropertiesMember = String.Empty
             Me.AllPropertiesMemberSerializationMode = DateSerializationMode.SerializeDatesAsUniversalTime
             Me.DataKeyMember = String.Empty
