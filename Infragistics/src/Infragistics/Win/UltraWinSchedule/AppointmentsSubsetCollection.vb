@@ -158,6 +158,8 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Sub RemoveAt(ByVal index As Integer)
             ' Deletes the appointment from the calendar's Appointments, not just from this view,
             ' and then drops it from the list at the same index.
+            Me.VerifyCollectionIsUpToDate()
+
             Dim appToRemove As Appointment = CType(Me.GetItem(index), Appointment)
 
             Me.owningCalendarInfo.Appointments.Remove(appToRemove)
