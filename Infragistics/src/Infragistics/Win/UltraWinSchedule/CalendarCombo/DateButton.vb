@@ -1326,9 +1326,13 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 		Private Sub System_Collections_IList_Remove(ByVal value As Object) Implements IList.Remove
 			Dim dateButton As DateButton = TryCast(value, DateButton)
 
+			If Not Me.Contains(dateButton) Then
+				Return
+			End If
+
 			Me.Remove(dateButton)
 
-			' The owner is cleared after removal, even when the button was not in the collection.
+			' The owner is cleared after removal.
 			dateButton.InitOwningControl(Nothing)
 		End Sub ' IList_Remove
 
@@ -1435,7 +1439,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
 			' With no room left after padding, nothing is added back, so the area ends up with no
 			' buttons.
-			If rect.Height = 0 OrElse rect.Width = 0 Then
+			If rect.Height <= 0 OrElse rect.Width <= 0 Then
 				Return
 			End If
 
