@@ -194,8 +194,8 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 														  SpecialKeys.Ctrl, _
 														  SpecialKeys.AltShift),
 													 New KeyActionMapping(Keys.Tab, CalendarComboAction.CloseUp, _
-														  CalendarComboState.None, _
-														  CalendarComboState.MonthPopupDisplayed Or CalendarComboState.DroppedDown, _
+														  CalendarComboState.MonthPopupDisplayed, _
+														  CalendarComboState.DroppedDown, _
 														  SpecialKeys.AltCtrl, _
 														  SpecialKeys.None),
 													 New KeyActionMapping(Keys.Tab, CalendarComboAction.PreviousControl, _
@@ -429,7 +429,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.FirstVisibleDay, CType(CalendarComboState.MonthPopupDisplayed, Long), CType(CalendarComboState.ActiveDay Or CalendarComboState.VisibleMonths Or CalendarComboState.DroppedDown, Long)), _
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.LastVisibleDayKeepSelection, CType(CalendarComboState.MonthPopupDisplayed, Long), CType(CalendarComboState.ActiveDay Or CalendarComboState.VisibleMonths Or CalendarComboState.DroppedDown, Long)), _
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.LastVisibleDay, CType(CalendarComboState.MonthPopupDisplayed, Long), CType(CalendarComboState.ActiveDay Or CalendarComboState.VisibleMonths Or CalendarComboState.DroppedDown, Long)), _
-				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.CloseUp, CType(CalendarComboState.None, Long), CType(CalendarComboState.MonthPopupDisplayed Or CalendarComboState.DroppedDown, Long)), _
+				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.CloseUp, CType(CalendarComboState.MonthPopupDisplayed, Long), CType(CalendarComboState.DroppedDown, Long)), _
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.PreviousControl, CType(CalendarComboState.MonthPopupDisplayed Or CalendarComboState.DroppedDown, Long), CType(CalendarComboState.None, Long)), _
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.NextControl, CType(CalendarComboState.MonthPopupDisplayed Or CalendarComboState.DroppedDown, Long), CType(CalendarComboState.None, Long)), _
 				New KeyActionMappingsBase.ActionStateMapping(CalendarComboAction.ToggleDaySelection, CType(CalendarComboState.MonthPopupDisplayed, Long), CType(CalendarComboState.ActiveDay Or CalendarComboState.VisibleMonths Or CalendarComboState.DroppedDown, Long)), _
