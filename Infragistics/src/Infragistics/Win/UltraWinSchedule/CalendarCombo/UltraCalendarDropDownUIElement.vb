@@ -71,7 +71,7 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
             Dim sizeInfo = Me.CalendarCombo.ComboMonthSizeInfo
 
-            If Me.Rect.Width <> Me.Control.Bounds.Width AndAlso _
+            If Me.Rect.Width <> Me.Control.Bounds.Width OrElse _
                 Me.Rect.Height <> Me.Control.Bounds.Height Then
                 Me.Rect = New Rectangle(Me.Rect.X, _
                     Me.Rect.Y, _
