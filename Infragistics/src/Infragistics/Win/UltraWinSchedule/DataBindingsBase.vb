@@ -250,9 +250,15 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Sub SetDataBinding(ByVal dataSource As Object, ByVal dataMember As String)
             ' Unlike the property setters, this raises no change notification and stores
             ' dataMember as given, including Nothing.
+            If (Not Me._dataSource Is Nothing AndAlso TypeOf Me._dataSource Is IComponent) Then
+                RemoveHandler CType(Me._dataSource, System.ComponentModel.IComponent).Disposed, New EventHandler(AddressOf Me.OnDataSourceDisposed)
+            End If
             Me._dataSource = dataSource
             Me._dataMember = dataMember
             SetDataBindingHelper()
+            If (Not Me._dataSource Is Nothing AndAlso TypeOf Me._dataSource Is IComponent) Then
+                AddHandler CType(Me._dataSource, System.ComponentModel.IComponent).Disposed, New EventHandler(AddressOf Me.OnDataSourceDisposed)
+            End If
         End Sub
 
         '******************** FOR SYNCHRONIZATION IMPLEMENTATION ONLY **********************
@@ -372,34 +378,44 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Case ListChangedType.ItemMoved
                         ' A move to the same index falls through to a full sync.
                         If e.NewIndex >= 0 AndAlso e.OldIndex >= 0 AndAlso e.NewIndex <> e.OldIndex Then
+                            Dim movedItem As IDataBoundItem = Nothing
                             For Each item As IDataBoundItem In Me.ItemList
-                                If item.ListIndex = e.OldIndex Then
-                                    item.ListIndex = e.NewIndex
+                                If movedItem Is Nothing AndAlso item.ListIndex = e.OldIndex Then
+                                    movedItem = item
+                                ElseIf e.OldIndex < e.NewIndex AndAlso item.ListIndex > e.OldIndex AndAlso item.ListIndex <= e.NewIndex Then
+                                    item.ListIndex = item.ListIndex - 1
                                     item.ListObject = Me.CurrencyManagerList(item.ListIndex)
-                                    Return
+                                ElseIf e.OldIndex > e.NewIndex AndAlso item.ListIndex >= e.NewIndex AndAlso item.ListIndex < e.OldIndex Then
+                                    item.ListIndex = item.ListIndex + 1
+                                    item.ListObject = Me.CurrencyManagerList(item.ListIndex)
                                 End If
                             Next
+                            If Not movedItem Is Nothing Then
+                                movedItem.ListIndex = e.NewIndex
+                                movedItem.ListObject = Me.CurrencyManagerList(movedItem.ListIndex)
+                                Return
+                            End If
                         End If
                         Me.SyncListObjects()
                     Case ListChangedType.ItemAdded
                         If e.NewIndex >= 0 Then
                             Dim add As Boolean
                             ' The creator gets the row before existing notes are shifted; when it
-                            ' rejects the row nothing changes and no full sync runs.
+                            ' rejects the row the notes are still shifted and no full sync runs.
                             Dim item As IDataBoundItem = Me.DataBoundItemCreator(e.NewIndex, Me.CurrencyManagerList(e.NewIndex), add)
+                            For Each existingItem As IDataBoundItem In Me.ItemList
+                                ' The list already holds the new row. Inserting at 2 moves
+                                ' notes at 2 and 3 to 3 and 4, and each rereads its row at the
+                                ' new index.
+                                If existingItem.ListIndex >= e.NewIndex Then
+                                    existingItem.ListIndex = existingItem.ListIndex + 1
+                                    existingItem.ListObject = Me.CurrencyManagerList(existingItem.ListIndex)
+                                End If
+                            Next
                             If add Then
-                                For Each existingItem As IDataBoundItem In Me.ItemList
-                                    ' The list already holds the new row. Inserting at 2 moves
-                                    ' notes at 2 and 3 to 3 and 4, and each rereads its row at the
-                                    ' new index.
-                                    If existingItem.ListIndex >= e.NewIndex Then
-                                        existingItem.ListIndex = existingItem.ListIndex + 1
-                                        existingItem.ListObject = Me.CurrencyManagerList(existingItem.ListIndex)
-                                    End If
-                                Next
                                 Me.ItemList.Add(item)
-                                Me.ItemList.DirtyList(False)
                             End If
+                            Me.ItemList.DirtyList(False)
                         Else
                             Me.SyncListObjects()
                         End If
@@ -407,6 +423,20 @@ Namespace Infragistics.Win.UltraWinSchedule
                         ' The row is already gone from the list, so a note moving from 4 to 3
                         ' rereads the same row it had before.
                         If e.NewIndex >= 0 Then
+                            ' Before the shift, only the deleted row's note carries NewIndex; the
+                            ' first such note in ItemList order is removed.
+                            Dim removed As Boolean = False
+                            Dim i As Int32
+                            For i = 0 To Me.ItemList.Count - 1
+                                Dim item As IDataBoundItem = CType(Me.ItemList(i), IDataBoundItem)
+
+                                If item.ListIndex = e.NewIndex Then
+                                    Me.ItemList.RemoveAt(i)
+                                    removed = True
+                                    Exit For
+                                End If
+                            Next
+
                             For Each existingItem As IDataBoundItem In Me.ItemList
                                 If existingItem.ListIndex > e.NewIndex Then
                                     existingItem.ListIndex = existingItem.ListIndex - 1
@@ -414,18 +444,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                                 End If
                             Next
 
-                            ' After the shift, the deleted note and the note that followed it both
-                            ' carry NewIndex; the first of them in ItemList order is removed.
-                            Dim i As Int32
-                            For i = 0 To Me.ItemList.Count - 1
-                                Dim item As IDataBoundItem = CType(Me.ItemList(i), IDataBoundItem)
-
-                                If item.ListIndex = e.NewIndex Then
-                                    Me.ItemList.RemoveAt(i)
-                                    Me.ItemList.DirtyList(False)
-                                    Return
-                                End If
-                            Next
+                            If removed Then
+                                Me.ItemList.DirtyList(False)
+                                Return
+                            End If
                         End If
                         Me.SyncListObjects()
                     Case ListChangedType.Reset
@@ -527,7 +549,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         Protected Overridable Sub SyncListObjects()
             ' In design mode no notes are built from rows and isSynchronized stays False.
-            If Me.bindingManager Is Nothing OrElse Me._ownerCalendarInfo.DesignMode Then
+            If Me.bindingManager Is Nothing OrElse Me._ownerCalendarInfo.DesignMode OrElse Me.CurrencyManagerList Is Nothing Then
                 Return
             End If
 
