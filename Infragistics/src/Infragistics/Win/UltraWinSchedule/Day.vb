@@ -570,7 +570,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			End Get
 
 			Set(ByVal value As Boolean)
-				If Me IsNot Me.CalendarInfo.ActiveDay Then
+				If value AndAlso Me IsNot Me.CalendarInfo.ActiveDay Then
 					Me.CalendarInfo.ActiveDay = Me
 				End If
 			End Set
