@@ -837,7 +837,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 If Me._headerAppearance Is Nothing Then
                     Me._headerAppearance = New AppearanceHolder
-                    AddHandler Me._headerAppearance.Appearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    AddHandler Me._headerAppearance.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.CalendarLook Is Nothing Then
