@@ -347,14 +347,14 @@ Namespace Infragistics.Win.UltraWinSchedule
                 '
                 If destinationType Is GetType(InstanceDescriptor) AndAlso TypeOf value Is DayOfYear Then
 
-                    ' Get the default constructor
+                    ' Get the constructor that takes the day number
                     '
-                    Dim defConstructor As ConstructorInfo = GetType(DayOfYear).GetConstructor(New Type() {})
+                    Dim defConstructor As ConstructorInfo = GetType(DayOfYear).GetConstructor(New Type() {GetType(Integer)})
 
-                    ' GetConstructor with an empty type array matches only a public parameterless
+                    ' GetConstructor with a single Integer type matches only the public day number
                     ' constructor. When none is found, the base converter handles the conversion.
                     If defConstructor IsNot Nothing Then
-                        Return New InstanceDescriptor(defConstructor, New Object() {}, False)
+                        Return New InstanceDescriptor(defConstructor, New Object() {CType(value, DayOfYear).DayNumber}, False)
                     End If
                 End If
 
