@@ -129,16 +129,19 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
         '''<exclude/>
         Protected Overrides Sub DrawBorders(ByRef drawParams As Infragistics.Win.UIElementDrawParams)
 
-			' The first visible day draws no divider, so no line appears at the strip's left edge.
-			If Me.isFirstVisibleDay Then
-				Return
-			End If
-
 			Dim bounds As Rectangle = Me.Rect
 			Dim borderPen As Pen = drawParams.GetPen(Infragistics.Win.DrawCache.PenType.Solid, drawParams.AppearanceData.BorderColor)
 
-			' Rectangle.Bottom is exclusive, so Bottom - 1 keeps the line inside this element.
-			drawParams.Graphics.DrawLine(borderPen, New Point(bounds.Left, bounds.Top), New Point(bounds.Left, bounds.Bottom - 1))
+			' The first visible day draws no divider, so no line appears at the strip's left edge.
+			If Not Me.isFirstVisibleDay Then
+				' Rectangle.Bottom is exclusive, so Bottom - 1 keeps the line inside this element.
+				drawParams.Graphics.DrawLine(borderPen, New Point(bounds.Left, bounds.Top), New Point(bounds.Left, bounds.Bottom - 1))
+			End If
+
+			' The last visible day closes the strip at its right edge.
+			If Me.isLastVisibleDay Then
+				drawParams.Graphics.DrawLine(borderPen, New Point(bounds.Right - 1, bounds.Top), New Point(bounds.Right - 1, bounds.Bottom - 1))
+			End If
 		End Sub
 
 		Protected Overrides Sub DrawForeground(ByRef drawParams As Infragistics.Win.UIElementDrawParams)
