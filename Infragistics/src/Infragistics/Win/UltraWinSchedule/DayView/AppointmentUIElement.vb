@@ -535,7 +535,7 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
             Dim displayText As String = String.Empty
 
             If element.Editor.DataFilter IsNot Nothing Then
-                element.Editor.GetDataFilteredDestinationValue(value, ConversionDirection.OwnerToEditor, element.Owner, element.OwnerContext)
+                value = element.Editor.GetDataFilteredDestinationValue(value, ConversionDirection.OwnerToEditor, element.Owner, element.OwnerContext)
 
                 displayText = DirectCast(element.Editor.GetDataFilteredDestinationValue(value, ConversionDirection.EditorToDisplay, element.Owner, element.OwnerContext), String)
             Else
