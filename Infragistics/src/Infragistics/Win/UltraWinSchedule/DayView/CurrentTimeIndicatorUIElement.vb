@@ -71,6 +71,10 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
             Dim office2003 As Boolean = Me.IsViewStyleOffice2003
             Dim visualStudio2005 As Boolean = Me.IsViewStyleVisualStudio2005
 
+            If Not office2003 AndAlso Not visualStudio2005 Then
+                Return
+            End If
+
             ' A pen is created for each draw and disposed at the end.
             Dim borderPen As Pen = If(office2003, Utilities.CreatePen(Outlook2003Colors.GetTodayBorderColor(Me.IsViewStyleOffice2003)), Utilities.CreatePen(VisualStudio2005ColorTable.Colors.ToolBorder))
 
