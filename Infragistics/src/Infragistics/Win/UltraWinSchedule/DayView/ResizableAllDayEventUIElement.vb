@@ -82,9 +82,10 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
         '''<exclude/>
         Protected Overrides Sub OnCaptureAborted()
 			Dim view As UltraDayView = TryCast(Me.Control, UltraDayView)
-			If Not view Is Nothing Then
+			If Not view Is Nothing AndAlso Not view.allDayEventResizeInfo Is Nothing Then
 				' Escape or lost capture puts the appointment's original dates back.
 				view.allDayEventResizeInfo.RestoreOriginalAppointmentInfo()
+				view.allDayEventResizeInfo = Nothing
 			End If
 		End Sub
 
