@@ -94,7 +94,7 @@ Namespace Infragistics.Win.UltraWinSchedule.DayView
             Else
                 descriptorAreaElement.Initialize(True)
             End If
-            descriptorRect.X = curDescriptorLastPosition
+            descriptorRect.X = rect.X + curDescriptorLastPosition
             descriptorRect.Width = descriptorAreaWidth
             descriptorAreaElement.Rect = descriptorRect
 
