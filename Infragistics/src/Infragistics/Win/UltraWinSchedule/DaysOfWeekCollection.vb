@@ -173,10 +173,10 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             Dim dow As DayOfWeek = Nothing
 
-            ' This runs down from six days after the given day to one day after it, wrapping with
-            ' Mod. For day 2 it checks 1, 0, 6, 5, 4 and 3. The given day itself is not examined,
-            ' so Nothing is returned when it is the only visible day.
-            For i As Integer = Me.Count + CInt(dayOfTheWeek) - 1 To CInt(dayOfTheWeek) + 1 Step -1
+            ' This runs down from six days after the given day to the given day, wrapping with
+            ' Mod. For day 2 it checks 1, 0, 6, 5, 4, 3 and finally 2. The given day is checked
+            ' last, and Nothing is returned only when no day is visible.
+            For i As Integer = Me.Count + CInt(dayOfTheWeek) - 1 To CInt(dayOfTheWeek) Step -1
                 dow = Me.Item(CType((i Mod Me.Count), DayOfWeekEnum))
 
                 If dow.Visible Then
