@@ -181,9 +181,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 					calInfo.GetLogicalDayExtent(headerDate, dayStart, dayEnd)
 				End If
 
-				' Both ends are inclusive, so an appointment ending exactly at dayStart still
-				' counts.
-				If appt.StartDateTime > dayEnd OrElse appt.EndDateTime < dayStart Then
+				' An appointment ending exactly at dayStart does not overlap this day unless
+				' it has no duration.
+				If appt.StartDateTime > dayEnd OrElse appt.EndDateTime < dayStart OrElse (appt.EndDateTime = dayStart AndAlso appt.StartDateTime < dayStart) Then
 					Return False
 				End If
 			Else
