@@ -296,10 +296,10 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 				' side is dropped. The shared edge is then drawn once, by the previous day's right
 				' side.
 				If Me.DisplaysSpecialBorders AndAlso Me.PreviousDayDisplaysSpecialBorders Then
-					Return Border3DSide.Top Or Border3DSide.Right Or Border3DSide.Bottom
+					Return Me.cachedBorderSides And Not Border3DSide.Left
 				End If
 
-				Return Border3DSide.All
+				Return Me.cachedBorderSides
 			End Get
 		End Property
 
