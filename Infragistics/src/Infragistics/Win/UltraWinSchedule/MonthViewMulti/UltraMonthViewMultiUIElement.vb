@@ -165,7 +165,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
                 ' ScrollButtonSize for both sides.
                 Dim leftRect As Rectangle = New Rectangle(rect.Left + monthHeaderPadding + borderOffset, rect.Top + monthHeaderPaddingVert + borderOffset, scrollButtonSize, scrollButtonSize)
 
-                Dim right As Integer = rect.Left + monthHeaderPadding + sizeInfo.MaxMonthAreaSize.Width
+                Dim right As Integer = rect.Left + sizeInfo.MaxMonthAreaSize.Width
 
                 ' Mirrors the left button against the right edge of the maximum month area width.
                 Dim rightRect As Rectangle = New Rectangle(right - (borderOffset + monthHeaderPadding + scrollButtonSize), rect.Top + borderOffset + monthHeaderPaddingVert, scrollButtonSize, scrollButtonSize)
