@@ -294,6 +294,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
                 ' if the border style is partially invisible.
                 dowHeaderAreaElement.Rect = New Rectangle(area.Location, elementSize)
                 area.Y += elementSize.Height
+                area.Height -= elementSize.Height
 
                 Me.ChildElements.Add(dowHeaderAreaElement)
             End If
