@@ -88,7 +88,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				End If
 
 				Dim monthView As UltraMonthViewSingle = CType(Me.Control, UltraMonthViewSingle)
-				Dim dayElement As DayUIElement = CType(Me.Parent, DayUIElement)
+				Dim dayElement As DayUIElement = TryCast(Me.GetAncestor(GetType(DayUIElement)), DayUIElement)
 				Dim calendarDay As Day = Nothing
 				calendarDay = monthView.CalendarInfo.GetDay(dayElement.Date, False)
 
