@@ -359,9 +359,15 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 					Return Me.dayOfWeekValue.LongDescriptionResolved
 				End If
 				If Me.GetWidthOfWidestDayOfWeek(headerFont, True) < colWidth Then
+					If localFont IsNot Nothing Then
+						localFont.Dispose()
+					End If
 					Return Me.dayOfWeekValue.ShortDescriptionResolved
 				End If
 
+				If localFont IsNot Nothing Then
+					localFont.Dispose()
+				End If
 				Return Me.dayOfWeekValue.LongDescriptionResolved.Substring(0, 1)
 			End If
 			' Short uses the first character of the short description; any other style gives an
