@@ -310,6 +310,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
                         Dim parentDayElement As Infragistics.Win.UltraWinSchedule.WeekView.DayUIElement = TryCast(Me.Parent, Infragistics.Win.UltraWinSchedule.WeekView.DayUIElement)
                         If parentDayElement Is Nothing Then
+                            Me.isResizing = False
                             Return True
                         End If
 
@@ -547,7 +548,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             Dim currentDate As Date = UltraCalendarInfo.RemoveTime(dayUIElement.Date)
             Dim monthView As UltraMonthViewSingle = TryCast(Me.Control, UltraMonthViewSingle)
 
-            Dim calendarInfo As UltraCalendarInfo = monthView.CalendarInfo
+            Dim calendarInfo As UltraCalendarInfo = CType(Me.Control, UltraMonthViewSingleBase).CalendarInfo
 
             Dim difference As TimeSpan = currentDate.Subtract(startDate)
 
