@@ -160,11 +160,11 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
                 If holidayImage IsNot Nothing Then
                     imageElement = New ImageUIElement(Me, holidayImage)
+
+                    Me.ChildElements.Add(imageElement)
+
+                    scheduleControl.AlignImageUIElement(imageElement, scheduleControl.ConvertHAlignVAlignToContentAlignment(clientAppearance.ImageHAlign, clientAppearance.ImageVAlign))
                 End If
-
-                Me.ChildElements.Add(imageElement)
-
-                scheduleControl.AlignImageUIElement(imageElement, scheduleControl.ConvertHAlignVAlignToContentAlignment(clientAppearance.ImageHAlign, clientAppearance.ImageVAlign))
             End If
 
             Dim displayFont As Font = scheduleControl.Font
