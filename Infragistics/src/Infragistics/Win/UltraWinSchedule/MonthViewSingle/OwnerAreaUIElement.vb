@@ -139,7 +139,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                 ' index can be easily computed and match the visible position.
                 Me.ChildElements.Add(ownerUIElement)
 
-                If showScrollbar Then
+                If showScrollbar AndAlso visiblePosition = 0 Then
                     Dim sbRect As Rectangle = rect
 
                     ' The scrollbar sits just under the owner columns and spans the full width of
