@@ -148,7 +148,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
         ''' requested by the caller.</param>
         Protected Overrides Sub InitAppearance(ByRef appearance As Infragistics.Win.AppearanceData, ByRef requestedProps As Infragistics.Win.AppearancePropFlags)
 
-            If Not Me._ownerHeaderUIElement Is Nothing Then
+            If Not Me.OwnerHeaderUIElement Is Nothing Then
 
                 ' If a background image is requested and not yet set, the flag is removed from the
                 ' request. Then ResolveOwnerHeaderAppearance does not put the header's background
