@@ -83,22 +83,23 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                     height = boundsRect.Height - (height * (weekCount - 1))
                 End If
 
+                Dim rowHeight As Integer = height
                 If (week = 0) AndAlso (Me.CanMergeAdjacentBorders()) Then
                     ' When the border style allows merging, the first row is one pixel taller, and
                     ' every later row starts one pixel lower.
-                    height += 1
+                    rowHeight += 1
                 End If
 
                 ' The week number comes from CalendarInfo for the week's first visible date.
                 Dim weekObj As Week = monthView.CalendarInfo.GetWeek(startDate)
 
                 Dim weekNumberUIElement As WeekNumberUIElement = New WeekNumberUIElement(Me, weekObj.WeekNumber, startDate, week)
-                Dim weekRect As Rectangle = New Rectangle(boundsRect.Left, top, width, height)
+                Dim weekRect As Rectangle = New Rectangle(boundsRect.Left, top, width, rowHeight)
                 weekNumberUIElement.Rect = weekRect
                 Me.ChildElements.Add(weekNumberUIElement)
 
                 ' increase the top position
-                top += height
+                top += rowHeight
 
                 ' increment the day count with 7 days for the next week
                 startDate = startDate.AddDays(7)
