@@ -124,11 +124,9 @@ Public Class SingleDayAppointmentTimeRangeUIElement
             ' Only draw clock in the appointment start time. The start time (clock) must be drawn with either 
             ' the background color of the resolved appointment or the background color of the appointment date.
             If appDataRef.BackColor = Color.Transparent Then
-                If appt.StartDateTime.Hour >= 12 Then
-                    requestedPropsRef = AppearancePropFlags.BackColor
-                    appDataRef.BackColor = Color.Empty
-                    mv.ResolveDayAppearance(appt.StartDateTime.Date, appDataRef, requestedPropsRef, appt.Owner)
-                End If
+                requestedPropsRef = AppearancePropFlags.BackColor
+                appDataRef.BackColor = Color.Empty
+                mv.ResolveDayAppearance(appt.StartDateTime.Date, appDataRef, requestedPropsRef, appt.Owner)
             End If
 
             Dim startTimeClock As New ImageUIElement(Me, Clock.GetClockImage(appt.StartDateTime, appDataRef))
