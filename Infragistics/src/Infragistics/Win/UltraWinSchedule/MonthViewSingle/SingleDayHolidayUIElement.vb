@@ -82,9 +82,9 @@ Public Class SingleDayHolidayUIElement
             Dim img As Image = DirectCast(appData.Image, Image)
             If Not img Is Nothing Then
                 imageElem = New ImageUIElement(Me, img)
+                Me.ChildElements.Add(imageElem)
+                ms.AlignImageUIElement(imageElem, ms.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, appData.ImageVAlign))
             End If
-            Me.ChildElements.Add(imageElem)
-            ms.AlignImageUIElement(imageElem, ms.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, appData.ImageVAlign))
 
         End If
 
