@@ -164,13 +164,13 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
 				If Not img Is Nothing Then
 					imageElem = New ImageUIElement(Me, img)
+
+					Me.ChildElements.Add(imageElem)
+
+					ctl.AlignImageUIElement(imageElem, _
+						ctl.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, _
+							appData.ImageVAlign))
 				End If
-
-				Me.ChildElements.Add(imageElem)
-
-				ctl.AlignImageUIElement(imageElem, _
-					ctl.ConvertHAlignVAlignToContentAlignment(appData.ImageHAlign, _
-						appData.ImageVAlign))
 			End If
 
 			Dim font As Font = ctl.Font
@@ -222,7 +222,6 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				Dim width As Integer = System.Math.Max(rect.Width, Note.EDIT_MODE_RECT_WIDTH)
 				Dim height As Integer = System.Math.Max(rect.Height, Note.EDIT_MODE_RECT_HEIGHT)
 				embElem.Rect = New Rectangle(rect.Left, rect.Top, width, height)
-				embElem.Rect = rect
 				Dim textBox As EditorWithText = TryCast(embElem.Editor, EditorWithText)
 				If Not textBox Is Nothing Then
 					textBox.AcceptsReturn = True
