@@ -148,11 +148,13 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				imageElement = Nothing
 				Dim appearanceImage As Image = DirectCast(appearance.Image, Image)
 				If appearanceImage IsNot Nothing Then imageElement = New ImageUIElement(Me, appearanceImage)
-				Me.ChildElements.Add(imageElement)
+				If imageElement IsNot Nothing Then
+					Me.ChildElements.Add(imageElement)
 
-				' position and set the alignment of the image element
-				'
-				umvs.AlignImageUIElement(imageElement, umvs.ConvertHAlignVAlignToContentAlignment(appearance.ImageHAlign, appearance.ImageVAlign))
+					' position and set the alignment of the image element
+					'
+					umvs.AlignImageUIElement(imageElement, umvs.ConvertHAlignVAlignToContentAlignment(appearance.ImageHAlign, appearance.ImageVAlign))
+				End If
 			End If
 
 			' Add the text element
