@@ -309,9 +309,9 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 										Else
 
 											' Example: nextDate Wednesday and daysSpanned 2 give
-											' Friday 00:00, which is combinable when Friday is no
+											' Thursday 00:00, which is combinable when Thursday is no
 											' later than lastDate.
-											Dim tempEndDate As DateTime = nextDate.AddDays(daysSpanned)
+											Dim tempEndDate As DateTime = nextDate.AddDays(daysSpanned - 1)
 											' If the end date of this daypart that we are about to show
 											' is within the active range, it is combinable. If not,
 											' we should replace it with the last active DayUIElement's
@@ -323,7 +323,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 											' be visible again.
 											' 
 											'
-											Dim isCombinableDayPart As Boolean = tempEndDate.Date <= lastDate
+											Dim isCombinableDayPart As Boolean = tempEndDate.Date <= lastDate AndAlso visibleActivities.IsEndDate(activitiesForDate(j), tempEndDate)
 											Dim rectWidth As Integer = 0
 
 											If isCombinableDayPart Then
@@ -1014,8 +1014,8 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			End Property
 
 			Public Overrides Sub DoDefaultAction()
-				' The default action only re-selects a week that is already selected.
-				If (Me.State And AccessibleStates.Selected) <> AccessibleStates.Selected Then
+				' The default action selects a week that is not already selected.
+				If (Me.State And AccessibleStates.Selected) = AccessibleStates.Selected Then
 					Return
 				End If
 
