@@ -536,7 +536,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
 		Private ReadOnly Property ISelectableItem_IsSelectable As Boolean Implements Infragistics.Shared.ISelectableItem.IsSelectable
 			Get
-				Return Me.LockedResolved AndAlso Not Visible
+				Return Not Me.LockedResolved AndAlso Visible
 			End Get
 		End Property
 
@@ -916,8 +916,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 						Me.UndirtyBoundPropertyValue(NotePropIds.All)
 					Finally
 						DataBindingsBase.EndEdit(Me.BindingListObject)
+						dataBinding.WireDataSource(True)
 					End Try
-					dataBinding.WireDataSource(True)
 				End If
 			End If
 		End Sub
@@ -968,8 +968,10 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Dim value As Object = descriptor.GetValue(Me.BindingListObject)
 					If value IsNot DBNull.Value Then
 						Dim source As Note = FromBytes(DirectCast(value, Byte()))
-						Me.InitializeFrom(source, True, False)
-						Me.usedAllProperties = True
+						If source IsNot Nothing Then
+							Me.InitializeFrom(source, True, False)
+							Me.usedAllProperties = True
+						End If
 					End If
 				End If
 			End If
