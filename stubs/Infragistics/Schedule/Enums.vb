@@ -388,6 +388,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         AllDayEventAreaAppearance
         AllDayEventMember
         AllPropertiesMember
+        AllPropertiesMemberSerializationMode
         AllowAllDayEvents
         AllowColumnResizing
         AllowFocus

@@ -275,10 +275,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return Me._allPropertiesMemberSerializationMode
             End Get
             Set(ByVal Value As DateSerializationMode)
-                ' Notifies on every assignment, equal value or not, using the AllPropertiesMember
-                ' id.
+                ' Notifies on every assignment, equal value or not.
                 Me._allPropertiesMemberSerializationMode = Value
-                Me.NotifyPropChange(PropertyIds.AllPropertiesMember)
+                Me.NotifyPropChange(PropertyIds.AllPropertiesMemberSerializationMode)
             End Set
         End Property
 
@@ -302,6 +301,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Return Me.DateMember IsNot Nothing _
                 OrElse Me.DescriptionMember IsNot Nothing _
                 OrElse Me.OwnerKeyMember IsNot Nothing _
+                OrElse Me.DataKeyMember IsNot Nothing _
                 OrElse Me.AllPropertiesMember IsNot Nothing _
                 OrElse Me.DateTimeFormatString IsNot Nothing _
                 OrElse Me._allPropertiesMemberSerializationMode <> DateSerializationMode.SerializeDatesAsUniversalTime _
