@@ -1373,7 +1373,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return Not Me.Visible OrElse _
                     Me.Locked OrElse _
                     Me.AppointmentActionsEnabled <> DefaultableBoolean.Default OrElse _
-                    Me.EmailAddress.Length > 1 OrElse _
+                    Me.EmailAddress.Length > 0 OrElse _
                      ShouldSerializeAlternateMonthDayAppearance() OrElse _
                      ShouldSerializeHeaderAppearance() OrElse _
                      ShouldSerializeDayAppearance() OrElse _
