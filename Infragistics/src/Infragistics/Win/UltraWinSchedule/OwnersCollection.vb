@@ -160,7 +160,8 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Next
 
                 deserializedItems = Nothing
-
+            Else
+                Me.AddOwnerHelper(Me.UnassignedOwner)
             End If
         End Sub
 
@@ -626,6 +627,8 @@ Namespace Infragistics.Win.UltraWinSchedule
             Catch
                 ' I don't know why, but there have been some exceptions when
                 ' programmatically deleting owners.
+                bindings.WireDataSource(True)
+                Return
             End Try
 
             ' The owners we remove from the datasource will still have the listindex set so
