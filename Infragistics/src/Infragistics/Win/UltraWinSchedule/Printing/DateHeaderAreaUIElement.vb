@@ -226,7 +226,7 @@ Partial Friend Class DateHeaderFormatManager
 			Case DateHeaderSection.Weekly
 				Dim weeklyFormat As String
 				If startDate.Year = endDate.Year Then
-					weeklyFormat = Me.GetDateCaptionFormat(DateHeaderCaptionFormat.WeeklyWithYear)
+					weeklyFormat = Me.GetDateCaptionFormat(DateHeaderCaptionFormat.WeeklyWithoutYear)
 				Else
 					weeklyFormat = Me.GetDateCaptionFormat(DateHeaderCaptionFormat.WeeklyWithYear)
 				End If
@@ -319,16 +319,16 @@ Partial Friend Class DateHeaderFormatManager
 				If format.IndexOf("MMM") >= 0 Then
 					Dim monthInfo As MonthOfYear = calInfo.MonthsOfYear([date].Month)
 					If monthInfo.LongDescription IsNot Nothing AndAlso Not monthInfo.LongDescription.Length = 0 OrElse monthInfo.ShortDescription IsNot Nothing AndAlso Not monthInfo.ShortDescription.Length = 0 Then
-						resFormat.Replace("MMM", monthInfo.ShortDescriptionResolved)
-						resFormat.Replace("MMMM", monthInfo.LongDescriptionResolved)
+						resFormat.Replace("MMMM", QuoteFormatLiteral(monthInfo.LongDescriptionResolved))
+						resFormat.Replace("MMM", QuoteFormatLiteral(monthInfo.ShortDescriptionResolved))
 					End If
 				End If
 				' Find if we need a substitute weekday name
 				If format.IndexOf("ddd") >= 0 Then
 					Dim dayInfo As DayOfWeek = calInfo.DaysOfWeek([date].DayOfWeek)
 					If dayInfo.LongDescription IsNot Nothing AndAlso Not dayInfo.LongDescription.Length = 0 OrElse dayInfo.ShortDescription IsNot Nothing AndAlso Not dayInfo.ShortDescription.Length = 0 Then
-						resFormat.Replace("ddd", dayInfo.ShortDescriptionResolved)
-						resFormat.Replace("dddd", dayInfo.LongDescriptionResolved)
+						resFormat.Replace("dddd", QuoteFormatLiteral(dayInfo.LongDescriptionResolved))
+						resFormat.Replace("ddd", QuoteFormatLiteral(dayInfo.ShortDescriptionResolved))
 					End If
 				End If
 				' ToString runs with the current culture. Only the tokens replaced above change
@@ -337,6 +337,13 @@ Partial Friend Class DateHeaderFormatManager
 			End If
 		End If
 		Return [date].ToString(format)
+	End Function
+
+	Private Shared Function QuoteFormatLiteral(ByVal text As String) As String
+		If String.IsNullOrEmpty(text) Then
+			Return String.Empty
+		End If
+		Return "'" & text.Replace("\", "\\").Replace("'", "\'") & "'"
 	End Function
 
 
