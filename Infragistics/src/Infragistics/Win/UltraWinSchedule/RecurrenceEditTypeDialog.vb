@@ -128,15 +128,18 @@ Public Class RecurrenceEditTypeDialog
         Dim g As System.Drawing.Graphics = Me.CreateGraphics()
 
         If Not g Is Nothing Then
-            Dim format As New StringFormat()
-            format.Trimming = StringTrimming.Word
-            Dim textSize As Size = DrawUtility.MeasureString(g, Me.lblDescription.Text, Me.Font, RecurrenceEditTypeDialog.DESCRIPTION_LABEL_WIDTH, format).ToSize()
+            Try
+                Using format As New StringFormat()
+                    format.Trimming = StringTrimming.Word
+                    Dim textSize As Size = DrawUtility.MeasureString(g, Me.lblDescription.Text, Me.Font, RecurrenceEditTypeDialog.DESCRIPTION_LABEL_WIDTH, format).ToSize()
 
-            If textSize.Height > labelHeight Then
-                labelHeight = textSize.Height
-            End If
-
-            g.Dispose()
+                    If textSize.Height > labelHeight Then
+                        labelHeight = textSize.Height
+                    End If
+                End Using
+            Finally
+                g.Dispose()
+            End Try
         End If
 
         Me.lblDescription.Height = labelHeight
