@@ -102,7 +102,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Operator
 
 		Public Overrides Function GetHashCode() As Integer
-			Return MyBase.GetHashCode()
+			Return Me._startDateTime.GetHashCode() Xor Me._endDateTime.GetHashCode() Xor RuntimeHelpers.GetHashCode(Me._owner)
 		End Function
 
 		Public Shared Operator <>(ByVal a As SelectableTimeSlot, ByVal b As Object) As Boolean
