@@ -643,10 +643,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                     End If
             End Select
 
-            ' Stamps the cache with the current version, so the next SelectedDaysCount returns
+            ' Moves the version and recounts, so the next SelectedDaysCount returns
             ' this value without a rescan.
-            Me.selectedDaysCountCache = Me.MaxSelectedDaysCount
-            Me.selectedCountCollectionVersion = Me.Version
+            Me.CollectionChanged()
+            Me.CountSelectedItems()
 
         End Sub
 
@@ -1062,7 +1062,8 @@ Namespace Infragistics.Win.UltraWinSchedule
                         startDateRange.Reset(startDateRange.StartDate, startDate.AddDays(-1))
                     End If
                     wasRemvoed = True
-                ElseIf Not endDateRange Is Nothing Then
+                End If
+                If Not startDateRange Is endDateRange AndAlso Not endDateRange Is Nothing Then
 
                     ' Adjust the start date of endDateRange to be one day after endDate
                     If endDateRange.EndDate = endDate Then
@@ -1358,7 +1359,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' Create a new selected date range collection using the copy of the existing collection.
             ' The change under consideration will be already applied to this transient collection.
             Dim newDateRanges As SelectedDateRanges = Me.GetReusableSelectedDateRangesCollection(True, Me.isAlternateCollection)
-            newDateRanges.internalRemoveItem(dateRange)
+            newDateRanges.internalRemoveDates(dateRange.StartDate, dateRange.EndDate)
 
             Dim args As New BeforeSelectedDateRangeChangeEventArgs(newDateRanges, False, False)
             Me.FireBeforeSelectedDateRangeChangeHelper(args)
