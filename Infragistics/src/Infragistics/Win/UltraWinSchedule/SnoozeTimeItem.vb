@@ -26,13 +26,16 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <summary>
         ''' Rebuilt on every read from the current localized strings, so parsing follows the current
         ''' resource culture. The match is not anchored and may start anywhere in the text. The
-        ''' interval group accepts only digits, with no sign or decimal point.
+        ''' interval group accepts digits with an optional fraction after the current culture's
+        ''' decimal separator, and no sign.
         ''' </summary>
         Private Shared ReadOnly Property Pattern() As String
             Get
                 Dim buff As StringBuilder = New StringBuilder()
 
-                buff.Append("(?<interval>([0-9]([0-9])*))(\s)*")
+                buff.Append("(?<interval>([0-9]([0-9])*)(")
+                buff.Append(Regex.Escape(CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator))
+                buff.Append("[0-9]+)?)(\s)*")
 
                 buff.Append("(?<unittype>")
                 ' Unit strings go in unescaped, so any regex metacharacter in a localized value
@@ -299,9 +302,8 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' <param name="snooze">A String containing a SnoozeTimeItem to convert.</param>
         ''' <returns>A SnoozeTimeItem instance</returns>
         Public Shared Narrowing Operator CType(ByVal snooze As String) As SnoozeTimeItem
-            ' IgnoreCase affects only the match. The unit comparisons below use plain string
-            ' equality, so a captured unit that differs in case from the resource string reaches
-            ' no branch and the item becomes Minutes.
+            ' IgnoreCase affects the match, and the unit comparisons below also ignore case, so a
+            ' captured unit that differs in case from the resource string still reaches its branch.
             Dim re As New Regex(Pattern, RegexOptions.Singleline Or RegexOptions.IgnoreCase)
             Dim match As Match = Nothing
 
@@ -316,39 +318,39 @@ Namespace Infragistics.Win.UltraWinSchedule
             If match.Success Then
                 ' Stays Minutes when the captured unit equals none of the five strings.
                 Dim units As SnoozeIntervalUnits = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Minutes
-                ' Integer.Parse throws OverflowException for a digit run beyond Int32.MaxValue;
-                ' that exception is not turned into InvalidCastException.
-                Dim intervalValue As Integer = Integer.Parse(match.Groups("interval").Value)
+                ' The conversion throws OverflowException for a value beyond Int32.MaxValue;
+                ' that exception is not turned into InvalidCastException. A fraction is truncated.
+                Dim intervalValue As Integer = CInt(Math.Truncate(Double.Parse(match.Groups("interval").Value, CultureInfo.CurrentCulture)))
                 ' Any text captured by beforeafter marks the item as Before; without the indicator
                 ' the After variant is chosen.
                 Dim beforeAppointment As Boolean = match.Groups("beforeafter").Length > 0
                 Dim [unit] As String = match.Groups("unittype").Value
 
                 ' Handle case where 12 hours is represented as ".5 day".
-                If [unit] = DayUnit AndAlso Double.Parse(match.Groups("interval").Value) = 0.5 Then
+                If String.Equals([unit], DayUnit, StringComparison.CurrentCultureIgnoreCase) AndAlso Double.Parse(match.Groups("interval").Value, CultureInfo.CurrentCulture) = 0.5 Then
                     [unit] = HourUnit
                     intervalValue = 12
                 End If
 
-                If [unit] = MinuteUnit Then
+                If String.Equals([unit], MinuteUnit, StringComparison.CurrentCultureIgnoreCase) Then
                     If (beforeAppointment) Then
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MinutesBefore
                     Else
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Minutes
                     End If
-                ElseIf [unit] = HourUnit Then
+                ElseIf String.Equals([unit], HourUnit, StringComparison.CurrentCultureIgnoreCase) Then
                     If (beforeAppointment) Then
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore
                     Else
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours
                     End If
-                ElseIf [unit] = DayUnit Then
+                ElseIf String.Equals([unit], DayUnit, StringComparison.CurrentCultureIgnoreCase) Then
                     If (beforeAppointment) Then
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore
                     Else
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Days
                     End If
-                ElseIf [unit] = WeekUnit Then
+                ElseIf String.Equals([unit], WeekUnit, StringComparison.CurrentCultureIgnoreCase) Then
                     If (beforeAppointment) Then
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore
                     Else
@@ -358,7 +360,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     ' Days with interval 21. The multiplication throws OverflowException above
                     ' 306,783,378 weeks.
                     intervalValue *= 7
-                ElseIf [unit] = MonthUnit Then
+                ElseIf String.Equals([unit], MonthUnit, StringComparison.CurrentCultureIgnoreCase) Then
                     If (beforeAppointment) Then
                         units = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MonthsBefore
                     Else
@@ -470,18 +472,18 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             ' round the format 
             If Not round Then
-                ' Integer division truncates at each step, and the steps cascade: 1500 minutes
-                ' become 25 hours, then 1 day; 90 minutes become 1 hour.
+                ' Each step rolls up only when the count divides evenly: 1500 minutes
+                ' become 25 hours and stay there; 90 minutes stay 90 minutes.
                 If myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Minutes OrElse myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MinutesBefore Then
-                    If myInterval >= 60 Then
+                    If myInterval >= 60 AndAlso myInterval Mod 60 = 0 Then
                         myUnit = CType(If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours), SnoozeIntervalUnits)
                         myInterval = myInterval \ 60
                     End If
                 End If
 
                 If myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours OrElse myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore Then
-                    ' Strictly greater, so 24 hours stays "24 hours" while 25 hours becomes 1 day.
-                    If myInterval > 24 Then
+                    ' Strictly greater, so 24 hours stays "24 hours" while 48 hours become 2 days.
+                    If myInterval > 24 AndAlso myInterval Mod 24 = 0 Then
                         myUnit = CType(If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Days), SnoozeIntervalUnits)
                         myInterval = myInterval \ 24
                     End If
@@ -494,12 +496,12 @@ Namespace Infragistics.Win.UltraWinSchedule
                         myInterval = myInterval \ 30
                     ElseIf myInterval >= 7 Then
                         ' VB / is floating division and Math.Round rounds half to even. So 7 to 10
-                        ' days round to 1 and print the singular week text with 1. From 14 days
-                        ' the count is myInterval \ 7, so 20 days give 2.
+                        ' days round to 1 and print the singular week text with 1. From 11 days
+                        ' the count is the rounded value, so 20 days give 3.
                         If (Math.Round(CDbl(myInterval / 7))) < 1.5 Then
                             s = String.Format(If(isBefore, WeekBeforeStart, WeekAfterStart), 1)
                         Else
-                            s = String.Format(If(isBefore, WeeksBeforeStart, WeeksAfterStart), myInterval \ 7)
+                            s = String.Format(If(isBefore, WeeksBeforeStart, WeeksAfterStart), CInt(Math.Round(CDbl(myInterval / 7))))
                         End If
                         ' The week text returns here and skips the Select below.
                         Return s
