@@ -194,6 +194,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 					reminderElement = TryCast(Infragistics.Win.UIElement.ExtractExistingElement(existingElements, GetType(ImageUIElement), True), ImageUIElement)
 					If reminderElement Is Nothing Then
 						reminderElement = New ImageUIElement(Me, reminder)
+					Else
+						reminderElement.Image = reminder
 					End If
 				End If
 
@@ -201,6 +203,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 					recurrenceElement = TryCast(Infragistics.Win.UIElement.ExtractExistingElement(existingElements, GetType(ImageUIElement), True), ImageUIElement)
 					If recurrenceElement Is Nothing Then
 						recurrenceElement = New ImageUIElement(Me, recurrence)
+					Else
+						recurrenceElement.Image = recurrence
 					End If
 				End If
 
