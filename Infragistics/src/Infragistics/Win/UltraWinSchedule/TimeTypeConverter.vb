@@ -373,10 +373,11 @@ Namespace Infragistics.Win.UltraWinSchedule
                 populating = True
                 Dim currentDateTime As DateTime = startTime
                 Dim selIndex As Int32 = -1
-                ' The comparison uses the whole DateTime, so an exact match requires the list's
-                ' date as well. A value that falls between two entries selects the earlier one,
+                ' Only the time of day is compared: the value is moved onto the list's date
+                ' first. A value that falls between two entries selects the earlier one,
                 ' for example 9:10 selects 9:00. A value after the last entry leaves the index at
                 ' -1, which clears the selection.
+                startValue = startTime.Date.Add(startValue.TimeOfDay)
                 While currentDateTime <= endTime
                     If selIndex < 0 AndAlso currentDateTime = startValue Then
                         selIndex = Me.Items.Count
