@@ -56,6 +56,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 ' The time is captured once, so the seed and the comparison use the same instant.
                 Dim now As DateTime = DateTime.Now
+                now = now.AddTicks(-(now.Ticks Mod TimeSpan.TicksPerSecond))
 
                 Dim oldValue As Object = value
 
