@@ -272,6 +272,13 @@ Namespace Infragistics.Win.UltraWinSchedule
                     _dataBindingsForOwners = Nothing
                 End If
 
+                If Not _dataBindingsForNotes Is Nothing Then
+                    RemoveHandler _dataBindingsForNotes.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                    _dataBindingsForNotes.SetDataBinding(Nothing, Nothing)
+                    _dataBindingsForNotes.BindingContext = Nothing
+                    _dataBindingsForNotes = Nothing
+                End If
+
                 If Not _reminderDialog Is Nothing Then
                     _reminderDialog.Dispose()
                     _reminderDialog = Nothing
@@ -1712,7 +1719,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End If
 
             Dim firstDate As DateTime = Me.GetDateForFirstDayOfWeek(week, year)
-            For i As Integer = 0 To 5
+            For i As Integer = 0 To 6
                 If Me.IsDateEnabled(firstDate.AddDays(i)) Then
                     Return True
                 End If
@@ -2153,7 +2160,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ByVal categories As CalendarInfoCategories, _
             ByVal serializeDatesAsUniversalTime As Boolean)
 
-            Dim stream As FileStream = New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim stream As FileStream = New FileStream(filename, FileMode.Create, FileAccess.Write)
 
             Try
                 Me.Save(stream, categories, serializeDatesAsUniversalTime)
@@ -2197,7 +2204,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ByVal categories As CalendarInfoCategories, _
             ByVal serializeDatesAsUniversalTime As Boolean)
 
-            Dim stream As FileStream = New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim stream As FileStream = New FileStream(filename, FileMode.Create, FileAccess.Write)
 
             Try
                 Me.SaveAsXml(stream, categories, serializeDatesAsUniversalTime)
@@ -2598,6 +2605,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' Don't fire any events while we are loading object state
             ' since we could have a mixed state of stuff until we are done
             Me.loadingDeserializedProps = True
+            Try
 
             ' Appearances
             If 0 <> (categories And CalendarInfoCategories.AppearancesCollection) Then
@@ -2752,7 +2760,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Me._allowAllDayEvents = cis.allowAllDayaEvents
             End If
 
-            Me.loadingDeserializedProps = False
+            Finally
+                Me.loadingDeserializedProps = False
+            End Try
 
         End Sub
 
@@ -3100,6 +3110,14 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return True
             Catch ex As Exception
                 restoreAppearances = True
+
+                If Not Me.Appointments.Contains(appointment) AndAlso Not destination.Appointments.Contains(appointment) Then
+                    appointment = Me.Appointments.Add(appointment)
+
+                    If wasSelected Then
+                        appointment.Selected = wasSelected
+                    End If
+                End If
             Finally
                 If restoreAppearances Then
                     appointment.SetAppearancesCollection(Me.Appearances)
@@ -4980,10 +4998,11 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Shared Sub ExportICalendar(ByVal appointment As Appointment, ByVal stream As System.IO.Stream)
             Dim iCalendar As String
             iCalendar = UltraCalendarInfo.ExportICalendar(appointment)
+            Dim bytes As Byte() = New System.Text.UTF8Encoding(False).GetBytes(iCalendar)
             stream.Write( _
-                New System.Text.ASCIIEncoding().GetBytes(iCalendar), _
+                bytes, _
                 0, _
-                iCalendar.Length)
+                bytes.Length)
         End Sub
 
         ''' <summary>
@@ -5014,10 +5033,11 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public Shared Sub ExportICalendar(ByVal appointments() As Appointment, ByVal stream As System.IO.Stream)
             Dim iCalendar As String
             iCalendar = UltraCalendarInfo.ExportICalendar(appointments)
+            Dim bytes As Byte() = New System.Text.UTF8Encoding(False).GetBytes(iCalendar)
             stream.Write( _
-                New System.Text.ASCIIEncoding().GetBytes(iCalendar), _
+                bytes, _
                 0, _
-                iCalendar.Length)
+                bytes.Length)
         End Sub
 
 #End Region
