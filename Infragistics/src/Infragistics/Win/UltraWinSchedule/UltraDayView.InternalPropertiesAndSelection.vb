@@ -167,6 +167,8 @@ Namespace Infragistics.Win.UltraWinSchedule
                         ' otherwise we can make a timeslot with a height zero and 
                         ' an endtime earlier than the starttime
                         Me._timeSlotHeight = System.Math.Max(1, (scrollableHeight - nonScrollableHeight) \ Me.TotalTimeSlots)
+                    Else
+                        Me._timeSlotHeight = Me.calculatedTimeSlotHeight
                     End If
 
 
