@@ -708,6 +708,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                     If Me.nonWorkingHourTimeSlotAppearanceHolder Is Nothing Then
                         Me.nonWorkingHourTimeSlotAppearanceHolder = New AppearanceHolder
+                        AddHandler Me.nonWorkingHourTimeSlotAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     End If
 
                     Me.nonWorkingHourTimeSlotAppearanceHolder.Collection = Me.Appearances
