@@ -220,12 +220,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 				Dim logicalGroupIndex As Integer, logicalColumnIndex As Integer
 				Select Case Me._groupingStyle
 					Case DayViewGroupingStyle.OwnerWithinDate
-						logicalGroupIndex = Me.VisibleDays.IndexOf([date])
+						logicalGroupIndex = Me.VisibleDays.IndexOf([date].Date)
 						logicalColumnIndex = Me.GetOwnerIndex(owner)
 						Exit Select
 					Case DayViewGroupingStyle.DateWithinOwner
 						logicalGroupIndex = Me.GetOwnerIndex(owner)
-						logicalColumnIndex = Me.VisibleDays.IndexOf([date])
+						logicalColumnIndex = Me.VisibleDays.IndexOf([date].Date)
 						Exit Select
 					Case Else
 						' Here, we are only concerned when there's grouping on *and* when there's
