@@ -449,7 +449,9 @@ Partial Public Class UltraDayView
 	Friend Sub StopCurrentTimeIndicatorTimer()
 
 		If Not Me.currentTimeIndicatorTimer Is Nothing Then
+			Me.currentTimeIndicatorTimer.Enabled = False
 			RemoveHandler Me.currentTimeIndicatorTimer.Tick, AddressOf Me.OnCurrentTimeIndicatorTimerTick
+			Me.currentTimeIndicatorTimer.Dispose()
 			Me.currentTimeIndicatorTimer = Nothing
 		End If
 
