@@ -127,7 +127,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' 30 = 1, so FirstVisibleTimeSlotIndex + 1.
                 Dim prevTimeSlotIndex As Integer = Me.FirstVisibleTimeSlotIndex + (minutesOffset \ interval)
 
-                prevTimeSlot = Me.TimeSlotFromDateAndIndex(appt.EndDateTime, prevTimeSlotIndex)
+                prevTimeSlot = Me.TimeSlotFromDateAndIndex(appt.StartDateTime, prevTimeSlotIndex)
                 Me.EnsureTimeSlotVisible(prevTimeSlotIndex, False)
             End If
 
@@ -240,6 +240,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     ' disabled Saturday and Monday is the closest after it, the offset is 2.
                     offset = CInt(Fix(closestStartDate.Subtract(startDate).TotalDays))
                     newDateRange.OffsetStartAndEndDates(offset)
+                    offset += 1
                 End If
 
                 If startDate > Me.CalendarInfo.MaxDate.Date Then
@@ -372,6 +373,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     ' days back.
                     offset = CInt(Fix(closestStartDate.Subtract(startDate).TotalDays))
                     newDateRange.OffsetStartAndEndDates(offset)
+                    offset -= 1
                 End If
 
                 If startDate < Me.CalendarInfo.MinDate.Date Then
