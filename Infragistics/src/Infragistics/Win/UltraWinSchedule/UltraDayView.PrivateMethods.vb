@@ -470,12 +470,12 @@ Namespace Infragistics.Win.UltraWinSchedule
 			'
 			Dim firstVisibleDay As DateTime = VisibleDays.FirstVisibleDay.Date
 			Dim dayOfWeek As DayOfWeek = Me.CalendarInfo.DaysOfWeek(firstVisibleDay.DayOfWeek)
-			Dim timeStartEnd As New DateTime(1, 1, 1, dayOfWeek.WorkDayStartTime.Hour, dayOfWeek.WorkDayStartTime.Minute, 0)
+			Dim timeStartEnd As New DateTime(firstVisibleDay.Year, firstVisibleDay.Month, firstVisibleDay.Day, dayOfWeek.WorkDayStartTime.Hour, dayOfWeek.WorkDayStartTime.Minute, 0)
 
 			' The end is one minute short of the next slot, which matches the inclusive slot ends
 			' used elsewhere. For example, with a 30-minute interval and an 8:00 work day start,
 			' the range is 8:00 to 8:29. Only the hour and minute of WorkDayStartTime are kept;
-			' the date part is year 1.
+			' the date part is the first visible day.
 			Me._selectedTimeSlotRange = New SelectedTimeSlotRange(Me, timeStartEnd, timeStartEnd.AddMinutes(CInt(Me.TimeSlotInterval) - 1))
 
 		End Sub
