@@ -1942,12 +1942,12 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' If it is the tab, arrows or escape key let the control
             ' process it otherwise we lose control of our own
             ' arrow key/tab actions
-            If ((keyData And Keys.Right) = Keys.Right) OrElse _
-               ((keyData And Keys.Left) = Keys.Left) OrElse _
-               ((keyData And Keys.Up) = Keys.Up) OrElse _
-               ((keyData And Keys.Down) = Keys.Down) OrElse _
-               ((keyData And Keys.Escape) = Keys.Escape) OrElse _
-               ((keyData And Keys.Tab) = Keys.Tab) Then
+            If ((keyData And Keys.KeyCode) = Keys.Right) OrElse _
+               ((keyData And Keys.KeyCode) = Keys.Left) OrElse _
+               ((keyData And Keys.KeyCode) = Keys.Up) OrElse _
+               ((keyData And Keys.KeyCode) = Keys.Down) OrElse _
+               ((keyData And Keys.KeyCode) = Keys.Escape) OrElse _
+               ((keyData And Keys.KeyCode) = Keys.Tab) Then
 
                 ' Matching keys are kept by the control instead of being used for dialog
                 ' navigation. Other keys fall back to the base check.
