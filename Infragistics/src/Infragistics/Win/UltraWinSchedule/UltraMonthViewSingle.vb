@@ -3996,7 +3996,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     End If
 
                     If Not calendarAreaUIElem Is Nothing AndAlso Not calendarAreaUIElem.AccessibilityInstance Is Nothing Then
-                        child = Me.monthViewSingleControl.AccessibilityObject.GetFocused()
+                        child = calendarAreaUIElem.AccessibilityInstance.GetFocused()
 
                         If Not child Is Nothing Then
                             Return child
@@ -4035,7 +4035,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     End If
 
                     If Not calendarAreaUIElem Is Nothing AndAlso Not calendarAreaUIElem.AccessibilityInstance Is Nothing Then
-                        child = Me.monthViewSingleControl.AccessibilityObject.GetSelected()
+                        child = calendarAreaUIElem.AccessibilityInstance.GetSelected()
                         If Not child Is Nothing Then
                             Return child
                         End If
