@@ -509,7 +509,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Get
                 Dim uwc As UltraScheduleControlBase = TryCast(Me.owner, UltraScheduleControlBase)
 
-                Return uwc.IsDesignMode
+                Return Not uwc Is Nothing AndAlso uwc.IsDesignMode
             End Get
         End Property	' DesignMode
 
@@ -537,6 +537,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' Searches the control's main element tree for the embeddable element whose context is
             ' ownerContext.
             Dim ctlUIElem As IUltraControlElement = TryCast(Me.owner, IUltraControlElement)
+            If ctlUIElem Is Nothing Then Return Nothing
             Dim vgUiElement As UIElement = ctlUIElem.MainUIElement
 
             ' Without a main element there is no tree to search.
