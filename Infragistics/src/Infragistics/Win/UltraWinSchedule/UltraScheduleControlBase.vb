@@ -1039,6 +1039,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                                 Return
                             Else
                                 formatString = formatString.Substring(0, i) & formatString.Substring(i + 1, formatString.Length - (i + 1))
+                                Return
                             End If
                         End If
                     Next
