@@ -3257,6 +3257,10 @@ Namespace Infragistics.Win.UltraWinSchedule
 				Me.DisposeAppearanceHolder(Me.memoFieldValueAppearanceHolder)
 				Me.DisposeAppearanceHolder(Me.memoFieldLabelAppearanceHolder)
 				Me.DisposeAppearanceHolder(Me.memoTitleAppearanceHolder)
+				Me.DisposeAppearanceHolder(Me.notesAreaAppearanceHolder)
+				Me.DisposeAppearanceHolder(Me.notesAreaHeaderAppearanceHolder)
+				Me.DisposeAppearanceHolder(Me.calendarDetailsHeaderAppearanceHolder)
+				Me.DisposeAppearanceHolder(Me.calendarDetailsDescriptionAppearanceHolder)
 
 				' Disposing the container also disposes the CalendarInfo and CalendarLook that
 				' this document created. Instances assigned from outside were never added to it,
