@@ -652,7 +652,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     If newDate <= Me.GetEarliestThumbDate() Then
                         Me.vScrollBar.Value = Me.vScrollBar.Minimum
                     Else
-                        If Me.vScrollBar.Value < Me.vScrollBar.Maximum Then
+                        If (Me.vScrollBar.Value + numberOfWeeks) <= Me.vScrollBar.Maximum Then
                             Me.vScrollBar.Value = Me.vScrollBar.Value + numberOfWeeks
                         Else
                             ' slider is being incremented past the max. Set it to the last spot
@@ -1279,7 +1279,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Dim pivotDay As Day = TryCast(Me.pivotItem, Day)
                 Me.FindDayUIElement(pivotDay.Date)
                 ' For a Day pivot the search starts at the top of that day. With shift set it
-                ' starts there going upward, so only earlier days are searched.
+                ' starts at its bottom going upward, so that day and earlier days are searched.
                 Return Me.GetNextVisibleActivity(pivotDay.Date, shift)
             End If
 
@@ -1341,7 +1341,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             End If
 
             If shift Then
-                Dim topPoint As New System.Drawing.Point(dayElement.Rect.Left, dayElement.Rect.Top)
+                Dim topPoint As New System.Drawing.Point(dayElement.Rect.Left, dayElement.Rect.Bottom - 1)
                 Return Me.GetPreviousVisibleActivity(startDate, topPoint)
             End If
 
@@ -2465,7 +2465,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' add the flag if we have more than 0 selected
                 ' check for appointments, holidays and notes all together.
                 '
-                If Me.CalendarInfo.SelectedAppointments.Count > 0 Then
+                If Me.SelectedDateRanges.SelectedDaysCount > 0 Then
                     result = result Or UltraWeekViewState.SelectedDays
                 End If
 
