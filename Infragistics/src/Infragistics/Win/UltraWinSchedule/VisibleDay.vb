@@ -50,6 +50,11 @@ Namespace Infragistics.Win.UltraWinSchedule
 			If startTime <= endTime Then
 				calendarStart = New DateTime(Me.dateValue.Year, Me.dateValue.Month, Me.dateValue.Day, startTime.Hour, startTime.Minute, 0)
 				calendarEnd = New DateTime(Me.dateValue.Year, Me.dateValue.Month, Me.dateValue.Day, endTime.Hour, endTime.Minute, 0)
+				' An end on a later date, such as midnight after the last time slot, ends on the
+				' following day.
+				If endTime.Date > startTime.Date Then
+					calendarEnd = calendarEnd.AddDays(1)
+				End If
 			Else
 				calendarStart = New DateTime(Me.dateValue.Year, Me.dateValue.Month, Me.dateValue.Day, endTime.Hour, endTime.Minute, 0)
 				calendarEnd = New DateTime(Me.dateValue.Year, Me.dateValue.Month, Me.dateValue.Day, startTime.Hour, startTime.Minute, 0)
