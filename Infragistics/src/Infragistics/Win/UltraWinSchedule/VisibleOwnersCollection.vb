@@ -67,7 +67,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Property
 		Default Public Shadows ReadOnly Property Item(ByVal key As String) As Owner
 			Get
-				Return TryCast(MyBase.GetItem(key), Owner)
+				Return TryCast(Me.GetItem(key), Owner)
 			End Get
 		End Property
 
