@@ -223,7 +223,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' it.
 				if Me.m_holidays Is Nothing Then
 					Me.m_holidays = New HolidaysSubsetCollection(Me.owningCalendarInfo, _
-													Me.m_firstDate, Me.LastDate)
+													Me.FirstDate, Me.LastDate)
 				End If
 
 				Return Me.m_holidays
@@ -238,7 +238,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Get
 				if Me.m_notes Is Nothing Then
 					Me.m_notes = New NotesSubsetCollection(Me.owningCalendarInfo, _
-													Me.m_firstDate, Me.LastDate)
+													Me.FirstDate, Me.LastDate)
 				End If
 
 				Return Me.m_notes
@@ -450,7 +450,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		''' </summary>
 		Friend Function IsSelectedHelper(ByVal selectedDateRanges As SelectedDateRanges) As Boolean
 			' Return true, if all the days of the week are in the selected ranges collection
-			Dim currentDate As DateTime = Me.m_firstDate
+			Dim currentDate As DateTime = Me.FirstDate
 
 			Dim i As Integer
 			For i = 0 To 6
