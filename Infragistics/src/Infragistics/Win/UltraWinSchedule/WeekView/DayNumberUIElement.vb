@@ -231,7 +231,6 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
                 img = CType(resolvedAppearance.Image, Image)
                 If Not (img Is Nothing) Then
                     newImageElement = New ImageUIElement(Me, img)
-                End If
                 ' add the new image element
                 '
                 Me.ChildElements.Add(newImageElement)
@@ -240,6 +239,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
                 '
                 ultraControl.AlignImageUIElement(newImageElement, _
                     ultraControl.ConvertHAlignVAlignToContentAlignment(resolvedAppearance.ImageHAlign, resolvedAppearance.ImageVAlign))
+                End If
 
 
 
