@@ -1095,6 +1095,8 @@ Namespace Infragistics.Win.UltraWinScrollBar
             Me._smallChange = smallChange
             Me._largeChange = largeChange
 
+            Me.ScrollThumbVersionChanged()
+
 
             ' Raise the property change notifications for the values that changed.
             '
@@ -1138,13 +1140,13 @@ Namespace Infragistics.Win.UltraWinScrollBar
                 Throw New ArgumentOutOfRangeException(SR.GetString("LE_ArgumentOutOfRangeException_112"), largeChange, SR.GetString("LE_ArgumentOutOfRangeException_111"))
             End If
 
-            ' Empty or inverted ranges return maximum, and largeChange 0 returns minimum.
+            ' Empty or inverted ranges return maximum, and largeChange 0 returns maximum.
             ' Otherwise the page is capped to the range size. For 0..100, largeChange 10 gives 91,
             ' and largeChange 500 is capped at 101, giving 0.
             If minimum >= maximum Then
                 aMaximum = maximum
             ElseIf largeChange = 0 Then
-                aMaximum = minimum
+                aMaximum = maximum
             Else
                 Dim aLargeChange As Integer = Math.Min(largeChange, maximum - minimum + 1)
                 aMaximum = maximum - aLargeChange + 1
@@ -1361,7 +1363,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
                         spaceInThumb = rectWork.Right - ptCurrentMouse.X - Me.scrollThumbSize.Width
                     End If
 
-                    maxSpaceInThumb = rectWork.Width - Me.scrollThumbSize.Width + 1
+                    maxSpaceInThumb = rectWork.Width - Me.scrollThumbSize.Width
                 End If
 
                 ' Use a percentage calculation and the max length available
@@ -2168,8 +2170,8 @@ Namespace Infragistics.Win.UltraWinScrollBar
             End Sub
 
             Private Function GetItemType(ByVal index As Integer) As ItemType
-                ' Indexes past the child count map to -1, which matches no item type.
-                If index > Me.GetChildCount() Then
+                ' Indexes at or past the child count map to -1, which matches no item type.
+                If index >= Me.GetChildCount() Then
                     Return CType(-1, ItemType)
                 End If
 
