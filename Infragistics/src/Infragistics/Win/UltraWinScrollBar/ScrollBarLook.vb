@@ -978,7 +978,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
         Public Sub ResetTrackAppearanceHorizontal()
             If Me.HasTrackAppearanceHorizontal Then
                 Me.trackAppearanceHorizontalHolder.Reset()
-                Me.NotifyPropChange(ScrollBarPropertyIds.TrackAppearance)
+                Me.NotifyPropChange(ScrollBarPropertyIds.TrackAppearanceHorizontal)
             End If
         End Sub
 #End Region
@@ -1378,7 +1378,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
                 Return
             End If
             If Me.HasTrackAppearanceVertical AndAlso propChangeInfo.Source Is Me.trackAppearanceVerticalHolder.RootAppearance Then
-                Me.NotifyPropChange(ScrollBarPropertyIds.TrackAppearance, propChangeInfo)
+                Me.NotifyPropChange(ScrollBarPropertyIds.TrackAppearanceVertical, propChangeInfo)
                 Return
             End If
         End Sub
