@@ -97,13 +97,15 @@ Namespace Infragistics.Win.UltraWinTabControl.Design
         End Sub 'cmbTabControl_SelectedIndexChanged
 
         ''' <summary>
-        ''' The conversion runs before the result is set. DoConversion swallows errors in design
-        ''' mode, so the dialog can still close with OK after a cancelled conversion.
+        ''' The conversion runs before the result is set. DoConversion reports errors in design
+        ''' mode and sets the result to Cancel, so a cancelled conversion does not close with OK.
         ''' </summary>
         Private Sub cmdOK_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 
             DoConversion()
-            Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            If Me.DialogResult <> System.Windows.Forms.DialogResult.Cancel Then
+                Me.DialogResult = System.Windows.Forms.DialogResult.OK
+            End If
             Me.Close()
         End Sub 'cmdOK_Click
 
@@ -367,11 +369,13 @@ Namespace Infragistics.Win.UltraWinTabControl.Design
                         transaction = Nothing
                     End If
 
-                    ' Outside design mode the error is rethrown; in the designer it is swallowed
-                    ' after the cancel.
+                    ' Outside design mode the error is rethrown; in the designer it is shown
+                    ' after the cancel and the dialog result is set to Cancel.
                     If Not Me.tabControl.IsDesignMode Then
                         Throw
                     End If
+                    System.Windows.Forms.MessageBox.Show(Me, ex.Message, Me.Text, System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                    Me.DialogResult = System.Windows.Forms.DialogResult.Cancel
                 Finally
                     ' Set flag back
                     Me.tabControl.ConvertingInboxTab = False
