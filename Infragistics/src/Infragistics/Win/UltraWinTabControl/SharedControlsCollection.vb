@@ -180,9 +180,11 @@ Namespace Infragistics.Win.UltraWinTabControl
         Public Sub AddRange(controls As Control())
             ' Unlike Add, no duplicate check is made here. Controls are moved and hooked one by
             ' one, then the whole array is appended in a single call.
+            Dim added As New ArrayList(controls.Length)
             For i As Integer = 0 To controls.Length - 1
                 Dim c As Control = controls(i)
                 If c IsNot Nothing Then
+                    added.Add(c)
                     OnControlAdded(c)
 
                     ' Hook up dispose event for control.
@@ -193,7 +195,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 End If
             Next
 
-            MyBase.List.AddRange(controls)
+            MyBase.List.AddRange(added)
         End Sub
 
 #End Region ' AddRange
@@ -621,7 +623,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 
                 ' Within one parent, a lower Controls index sorts first; e.g. indexes 1 and 4 give
                 ' -1.
-                If xParent Is yParent Then
+                If xParent IsNot Nothing AndAlso xParent Is yParent Then
                     Dim xIndex As Integer = xParent.Controls.IndexOf(xControl)
                     Dim yIndex As Integer = yParent.Controls.IndexOf(yControl)
 
