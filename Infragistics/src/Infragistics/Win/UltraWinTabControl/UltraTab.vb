@@ -325,7 +325,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         ''' Argument order differs from the public overloads, where state comes last.
         ''' </summary>
         Private Sub ITabItem_ResolveAppearance(state As UltraWinTabs.TabState, ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags) Implements UltraWinTabs.ITabItem.ResolveAppearance
-            Me.ResolveAppearance(appearance, requestedProps, state)
+            Me.ResolveAppearanceCore(appearance, requestedProps, state)
         End Sub
 
 #End Region ' ITabItem Interface Implementation
@@ -1325,7 +1325,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                         If _tabControl IsNot Nothing AndAlso _tabControl.Initialized AndAlso _tabControl.IsDesignMode Then
                             ' Runs the Enabled setter, which in design mode writes through the
                             ' page's property descriptor.
-                            Me.Enabled = Me.Enabled
+                            Me.Enabled = Me._enabled
                         End If
                     End If
                 End If
@@ -1611,7 +1611,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                     Throw New InvalidOperationException(SR.GetString("LE_V2_Exception_2"))
                 End If
 
-                Dim tabCount As Integer = _tabControl.Tabs.Count
+                Dim tabCount As Integer = _tabControl.VisibleTabs.Count
                 If value < 0 OrElse value >= tabCount Then
                     Throw New ArgumentOutOfRangeException()
                 End If
@@ -1885,6 +1885,10 @@ Namespace Infragistics.Win.UltraWinTabControl
         ''' <param name="requestedProps">The requested properties (to be updated with those properties that have been resolved).</param>
         ''' <param name="state">The state for which to resolve.</param>
         Public Sub ResolveAppearance(ByRef appearance As AppearanceData, requestedProps As AppearancePropFlags, state As UltraWinTabs.TabState)
+            Me.ResolveAppearanceCore(appearance, requestedProps, state)
+        End Sub
+
+        Private Sub ResolveAppearanceCore(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags, state As UltraWinTabs.TabState)
             ' Hot tracking settings are resolved first, except for the wizard and note page styles.
             '
             If (state And UltraWinTabs.TabState.Hot) = UltraWinTabs.TabState.Hot Then
