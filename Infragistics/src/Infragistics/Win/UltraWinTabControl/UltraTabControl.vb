@@ -232,7 +232,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                 ' without this check. IsDefined also rejects any value that is not exactly one
                 ' defined member.
                 If Not System.Enum.IsDefined(GetType(UltraTabControlAction), value) Then
-                    Throw New ArgumentException(SR.GetString(SR.GetString("LE_V2_Exception_12")))
+                    Throw New ArgumentException(SR.GetString("LE_V2_Exception_12"))
                 End If
                 MyBase.ActionCode = value
             End Set
