@@ -199,7 +199,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 						' Only these properties pass the initialized state to PositionTabPages.
 						' The first group repositions with the default arguments.
 						layoutInvalid = True
-						Me._tabManager.Dirty(False, False, True)
+						Me._tabManager.Dirty(True, False, True)
 
 					Case UltraTabControlPropertyId.SortDirection, _
 						 UltraTabControlPropertyId.SortMember
