@@ -145,6 +145,10 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' no longer reach this control.
 				Me.UnWireDataSource()
 
+				If TypeOf Me._dataSource Is IComponent Then
+					RemoveHandler DirectCast(Me._dataSource, IComponent).Disposed, New EventHandler(AddressOf Me.OnDataSourceDisposed)
+				End If
+
 				If Not (Me._license Is Nothing) Then
 					Me._license.Dispose()
 					Me._license = Nothing
