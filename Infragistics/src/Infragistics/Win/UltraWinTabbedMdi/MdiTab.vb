@@ -493,9 +493,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 				Me._form = value
 
-				If Me._form Is Nothing Then
-					Me.formSettings = Nothing
-				End If
+				Me.formSettings = Nothing
 
 				Me.HookForm()
 			End Set
