@@ -3440,7 +3440,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Protected Overrides Sub OnScrollTimerTick(ByVal sender As Object, ByVal e As System.EventArgs)
                 ' Scrolls the drop group's tab row by one tab per timer tick in the direction last
                 ' recorded by ProcessTabRowAreaDrop.
-                If MyBase.IsDragging AndAlso Me.dropAction = MdiTabDropAction.None AndAlso Me.scrollDirection <> Infragistics.Win.UltraWinTabs.DragScrollDirection.None Then
+                If MyBase.IsDragging AndAlso Me.dropAction <> MdiTabDropAction.None AndAlso Me.scrollDirection <> Infragistics.Win.UltraWinTabs.DragScrollDirection.None Then
 
                     Dim scrollType As Infragistics.Win.UltraWinTabs.ScrollType = If(Me.scrollDirection = Infragistics.Win.UltraWinTabs.DragScrollDirection.Next, Infragistics.Win.UltraWinTabs.ScrollType.Next, Infragistics.Win.UltraWinTabs.ScrollType.Previous)
 
