@@ -279,7 +279,10 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 				If Me.MdiTabGroupControl.Focused Then
 					' Focus reports the manager's active tab rather than a tab looked up in this
 					' group.
-					Return Me.MdiTabGroupControl.TabGroup.Manager.ActiveTab.AccessibilityObject
+					Dim activeTab As MdiTab = Me.MdiTabGroupControl.TabGroup.Manager.ActiveTab
+					If activeTab IsNot Nothing Then
+						Return activeTab.AccessibilityObject
+					End If
 				End If
 
 				Return Nothing
