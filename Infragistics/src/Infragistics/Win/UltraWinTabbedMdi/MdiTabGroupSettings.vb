@@ -1855,8 +1855,8 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Return Not Me._spaceBeforeTabs.IsDefault
         End Function
         Public Sub ResetSpaceBeforeTabs()
-            ' Writes the field directly, so no change notice is raised for this reset.
-            Me._spaceBeforeTabs = New DefaultableInteger
+            ' Goes through the setter, so a change is raised when the value differs.
+            Me.SpaceBeforeTabs = New DefaultableInteger
         End Sub
 
 #End Region ' SpaceBeforeTabs
@@ -1950,6 +1950,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             Me.ResetShowTabListButton()
             Me.ResetTabListButtonAppearance()
             Me.ResetMinTabWidth()
+            Me.ResetMaxTabWidth()
             Me.ResetSpaceAfterTabs()
             Me.ResetSpaceBeforeTabs()
 
