@@ -894,8 +894,8 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
             End If
 
-            ' The base Dispose runs last, after every holder has been unhooked and released.
-            Me.Dispose()
+            ' The base OnDispose runs last, after every holder has been unhooked and released.
+            MyBase.OnDispose()
         End Sub 'OnDispose
 
 
