@@ -236,11 +236,11 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                     Return
                 End If
 
-                Me._viewStyle = value
-
                 If Not System.Enum.IsDefined(GetType(ViewStyle), value) Then
                     Throw New System.ComponentModel.InvalidEnumArgumentException(SR.GetString(Nothing, "LE_V2_Exception_8"), CInt(value), GetType(ViewStyle))
                 End If
+
+                Me._viewStyle = value
 
                 ' A view style changes tab metrics in every group, so all of them are dirtied
                 ' before the redraw.
@@ -1283,7 +1283,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Public Sub SaveAsBinary(ByVal filename As String)
             ' The file is created if missing, and Finally closes the stream even when saving
             ' fails.
-            Dim fileStream As New System.IO.FileStream(filename, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
+            Dim fileStream As New System.IO.FileStream(filename, System.IO.FileMode.Create, System.IO.FileAccess.Write)
             Try
                 Me.Save(fileStream, False)
             Finally
@@ -1306,7 +1306,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         Public Sub SaveAsXml(ByVal filename As String)
             ' The file is created if missing, and Finally closes the stream even when saving
             ' fails.
-            Dim fileStream As New System.IO.FileStream(filename, System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
+            Dim fileStream As New System.IO.FileStream(filename, System.IO.FileMode.Create, System.IO.FileAccess.Write)
             Try
                 Me.Save(fileStream, True)
             Finally
