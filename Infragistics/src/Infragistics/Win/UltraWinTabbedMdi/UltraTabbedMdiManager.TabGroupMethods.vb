@@ -994,7 +994,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			appearanceValues(2) = MdiTab.ResolveTabFontAppearance(tabGroup, TabState.Selected Or TabState.Hot, groupTabSettings, globalTabSettings)
 			appearanceValues(3) = MdiTab.ResolveTabFontAppearance(tabGroup, TabState.Selected, groupTabSettings, globalTabSettings)
 			appearanceValues(4) = MdiTab.ResolveTabFontAppearance(tabGroup, TabState.Hot, groupTabSettings, globalTabSettings)
-			appearanceValues(5) = MdiTab.ResolveTabFontAppearance(tabGroup, TabState.Selected, groupTabSettings, globalTabSettings)
+			appearanceValues(5) = MdiTab.ResolveTabFontAppearance(tabGroup, TabState.Normal, groupTabSettings, globalTabSettings)
 
 			Return Utilities.CreateLargestFont(appearanceValues, baseFont)
 		End Function
