@@ -387,7 +387,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 							End If
 						End If
 					Case "SplitterAppearance"
-						Dim ah As AppearanceHolder = DirectCast(Utils.DeserializeProperty(se, GetType(AppearanceHolder), Me.appearanceHolder), AppearanceHolder)
+						Dim ah As AppearanceHolder = DirectCast(Utils.DeserializeProperty(se, GetType(AppearanceHolder), Me.splitterAppearanceHolder), AppearanceHolder)
 						If (Me.splitterAppearanceHolder IsNot Nothing) Then
 							Me.splitterAppearanceHolder.InitializeFrom(ah)
 						Else
