@@ -158,7 +158,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If (Me.IsMdiParentSubclassed) Then
 				Dim c As Control = TryCast(sender, Control)
 				If Not c Is Nothing Then
-					RemoveHandler c.HandleCreated, AddressOf Me.OnMdiClientHandleCreated
+					RemoveHandler c.HandleCreated, AddressOf Me.OnMdiParentHandleCreated
 				End If
 			End If
 		End Sub
@@ -1283,7 +1283,8 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			' remove all of our child tabGroup first
 			If (tabGroup.HasTabGroups) Then
 				Dim child As MdiTabGroup
-				For Each child In tabGroup.TabGroups
+				For childIndex As Integer = tabGroup.TabGroups.Count - 1 To 0 Step -1
+					child = tabGroup.TabGroups(childIndex)
 					' Children pass True so they neither hand their extent to a sibling nor
 					' trigger RemoveUnusedTabGroups. Only the group being removed at the top does
 					' that.
