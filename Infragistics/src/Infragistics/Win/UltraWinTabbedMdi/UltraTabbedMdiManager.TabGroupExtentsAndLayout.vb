@@ -381,7 +381,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             ' The tab group to resize is typically the next one,
             ' but if that group is at the end we have to use the previous one
             '
-            Dim index3 As Integer = If(index2 = count - 1, index2 - 1, index2 + 1)
+            Dim index3 As Integer = If(index2 = tabGroup.ParentCollection.Count - 1, index2 - 1, index2 + 1)
             Dim tabGroup2 As MdiTabGroup = tabGroup.ParentCollection(index3)
 
             Dim adjStackedExtent2 As Integer = Me.GetMinimumTabGroupExtent(tabGroup2)
@@ -392,7 +392,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             ' below its minimum then make room for it
             '
             If adjExtent2 <= adjStackedExtent2 Then
-                newExtent += adjExtent2
+                newExtent += adjExtent2 - adjStackedExtent2
                 adjExtent2 = adjStackedExtent2
             End If
 
@@ -841,6 +841,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             ElseIf createIfNull AndAlso (Me.MdiParent IsNot Nothing) AndAlso Not Me.IsRestoringTabs AndAlso Not Me.restoringTabGroup AndAlso form IsNot Nothing AndAlso form.IsMdiChild AndAlso form.MdiParent Is Me.MdiParent AndAlso Not form.IsDisposed AndAlso Not form.Disposing AndAlso Not Me.IsDisposing Then
 
                 Me.CreateTabsForForms(New Form() {form})
+                tab = Me.GetTabFromForm(form)
             End If
 
             Return tab
