@@ -727,10 +727,10 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
         ''' </summary>
         Private scrollStartTime As DateTime = DateTime.MaxValue
         ''' <summary>
-        ''' ResetScrollInfo sets None instead. Either way, the first hover over an arrow only
+        ''' Starts as None, as ResetScrollInfo sets it, so the first hover over an arrow only
         ''' records the start time.
         ''' </summary>
-        Private scrollDirection As DragScrollDirection = DragScrollDirection.Next
+        Private scrollDirection As DragScrollDirection = DragScrollDirection.None
         Private lastScrollTime As DateTime = DateTime.MaxValue
         Private scrollDelay As TimeSpan = InitialScrollDelay
         Private dragOverTab As ITabItem = Nothing
