@@ -478,6 +478,8 @@ Public Class TabDragManager
         End If
 
         Me.isValidDropLocation = False
+        Me._dragSourceControl = Nothing
+        Me.tabBeingDragged = Nothing
         System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default
     End Sub
 
