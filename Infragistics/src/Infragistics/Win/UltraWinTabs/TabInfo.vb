@@ -1227,7 +1227,7 @@ Namespace Infragistics.Win.UltraWinTabs
 			' The timer holds a handler on this element, so it is released before disposal;
 			' otherwise a tick could reach a disposed element.
 			Me.StopTimer()
-			Me.Dispose()
+			MyBase.OnDispose()
 		End Sub
 
 		''' <summary>
@@ -1251,7 +1251,7 @@ Namespace Infragistics.Win.UltraWinTabs
 
 				' Resolve the IsTextTruncted property for the TabItem.
 				'
-				Dim isTruncated As Boolean = If(Not tab.Text Is Nothing, tab.Text.Length = ImageAndTextElement.TextElement.CharactersRendered, True)
+				Dim isTruncated As Boolean = If(Not tab.Text Is Nothing, tab.Text.Length <> ImageAndTextElement.TextElement.CharactersRendered, False)
 
 				' Allow TabInfo to process InternalMouseHoverTab.
 				'
