@@ -615,7 +615,7 @@ Namespace Infragistics.Win.UltraWinTabs
             ' This compares the tab text length with the character count the text element recorded
             ' while drawing. The count exists only because TrackCharactersRendered is switched on
             ' in PositionChildElements.
-            Dim requiresToolTip As Boolean = tabItem.Text Is Nothing OrElse tabItem.Text.Length = Me.TextElement.CharactersRendered
+            Dim requiresToolTip As Boolean = tabItem.Text IsNot Nothing AndAlso tabItem.Text.Length <> Me.TextElement.CharactersRendered
 
             tabMgr.InternalMouseHoverTab(Me, tabItem, requiresToolTip)
         End Sub
