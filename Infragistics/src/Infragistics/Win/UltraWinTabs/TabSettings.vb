@@ -1045,7 +1045,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 End If
 
                 ' A negative width throws NotSupportedException, not an argument exception.
-                If Value.Width < 0 OrElse Value.Width < 0 Then
+                If Value.Width < 0 OrElse Value.Height < 0 Then
                     Throw New NotSupportedException(SR.GetString("LE_NotSupportedException_162"))
                 End If
 
@@ -1154,7 +1154,7 @@ Namespace Infragistics.Win.UltraWinTabs
                 End If
 
                 ' A negative width throws NotSupportedException, as in ImageSize.
-                If Value.Width < 0 OrElse Value.Width < 0 Then
+                If Value.Width < 0 OrElse Value.Height < 0 Then
                     Throw New NotSupportedException(SR.GetString("LE_NotSupportedException_163"))
                 End If
 
@@ -1292,6 +1292,9 @@ Namespace Infragistics.Win.UltraWinTabs
             Me.ImageList = Nothing
             Me.ScrollArrowStyle = ScrollArrowStyleDefault
             Me.TabsPerRow = TabsPerRowDefault
+            Me.TabHeight = TabHeightDefault
+            Me.ScaleImages = ScaleImageDefault
+            Me.MaxTabWidth = MaxTabWidthDefault
         End Sub
 
         ''' <summary>
@@ -1330,7 +1333,8 @@ Namespace Infragistics.Win.UltraWinTabs
             Me.ImageList IsNot Nothing OrElse
             Me.ScrollArrowStyle <> ScrollArrowStyleDefault OrElse
             Me.ShouldSerializedPadding() OrElse
-            Me.TabsPerRow <> 3
+            Me.TabsPerRow <> 3 OrElse
+            Me.MaxTabWidth <> MaxTabWidthDefault
 
         End Function
 
