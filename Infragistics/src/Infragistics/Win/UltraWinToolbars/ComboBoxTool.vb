@@ -320,7 +320,14 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' set the text
                     Dim textBoxTool As TextBoxTool = Me
                     If textBoxTool IsNot Nothing Then
-                        Dim valueListItem As ValueListItem = TryCast(Me.SelectedItem, ValueListItem)
+                        Dim valueListItem As ValueListItem = Nothing
+                        If value IsNot Nothing Then
+                            Dim index As Integer = CType(Me.ValueList, IValueList).SelectedItemIndex
+                            CType(Me.ValueList, IValueList).GetText(value, index)
+                            If index >= 0 AndAlso index < Me.ValueList.ValueListItems.Count Then
+                                valueListItem = Me.ValueList.ValueListItems(index)
+                            End If
+                        End If
 
                         If valueListItem IsNot Nothing Then
                             If valueListItem.DisplayText IsNot Nothing Then
@@ -774,7 +781,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 									Else
 										If Me.DropDownStyle = Infragistics.Win.DropDownStyle.Default Then
 											If Me.ExtraSharedProps IsNot Nothing Then
-												Me.ExtraSharedProps.toolValue = returnVal
+												Me.ExtraSharedProps.toolValue = editString
 											End If
 										Else
 											If Me.ExtraSharedProps IsNot Nothing Then
@@ -970,8 +977,16 @@ Namespace Infragistics.Win.UltraWinToolbars
                     If Value IsNot Me.valueListField Then
                         Me.owningTool.VerifyCanBeModified()
 
+                        If Me.valueListField IsNot Nothing Then
+                            RemoveHandler Me.valueListField.SubObjectPropChanged, Me.owningTool.GetSubObjectPropChangeHandler()
+                        End If
+
                         ' Set the new ValueList object.
                         Me.valueListField = Value
+
+                        If Me.valueListField IsNot Nothing Then
+                            AddHandler Me.valueListField.SubObjectPropChanged, Me.owningTool.GetSubObjectPropChangeHandler()
+                        End If
 
                         ' Fire a PropChanged event.
                         Me.owningTool.CallNotifyPropChange(PropertyIds.ValueList)
