@@ -214,6 +214,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 						Return False
 					End If
 				Catch
+					Return False
 				End Try
 
 				Return True
