@@ -728,8 +728,8 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' A Nothing provider means the current culture, matching SizeInPoints.ToString() in
             ' GetImageEditorFont, so the displayed size parses back. NumberStyles.Float also
             ' accepts a sign, surrounding spaces and an exponent.
-            If Not Double.TryParse(fontSizeTool.Text, NumberStyles.Float, Nothing, fontSizeValue) Then
-                ' An unparsable entry keeps the size of the current drawing font.
+            If Not Double.TryParse(fontSizeTool.Text, NumberStyles.Float, Nothing, fontSizeValue) OrElse fontSizeValue <= 0 Then
+                ' An unparsable or non-positive entry keeps the size of the current drawing font.
                 Return Me.imgEditor.DrawingFont.Size
             End If
             Return CType(fontSizeValue, Single)
@@ -1449,6 +1449,8 @@ Namespace Infragistics.Win.UltraWinToolbars
             CustomizeDialogImageEditor.dialogY = Me.Location.Y
             CustomizeDialogImageEditor.dialogWidth = Me.ClientSize.Width
             CustomizeDialogImageEditor.dialogHeight = Me.ClientSize.Height
+
+            MyBase.OnClosed(e)
         End Sub
 
         ''' <summary>
