@@ -148,7 +148,12 @@ Namespace Infragistics.Win.UltraWinToolbars
             If Me.opSave.Checked Then
                 ' FileMode.Create truncates an existing file before SaveAsBinary or SaveAsXml
                 ' runs, so the file's earlier contents are gone even if the save then fails.
-                Dim fs As New System.IO.FileStream(Me.txtFilename.Text, System.IO.FileMode.Create)
+                Dim fs As System.IO.FileStream = Nothing
+                Try
+                    fs = New System.IO.FileStream(Me.txtFilename.Text, System.IO.FileMode.Create)
+                Catch
+                    ' fs stays Nothing and the save error is shown below
+                End Try
                 If Not fs Is Nothing Then
                     ' reset the stream
                     fs.Seek(0, System.IO.SeekOrigin.Begin)
@@ -184,7 +189,12 @@ Namespace Infragistics.Win.UltraWinToolbars
                 End If
             Else                ' loading
                 ' physically load the file
-                Dim fs As New System.IO.FileStream(Me.txtFilename.Text, System.IO.FileMode.Open)
+                Dim fs As System.IO.FileStream = Nothing
+                Try
+                    fs = New System.IO.FileStream(Me.txtFilename.Text, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+                Catch
+                    ' fs stays Nothing and the load error is shown below
+                End Try
                 If Not fs Is Nothing Then
                     fs.Seek(0, System.IO.SeekOrigin.Begin)
                     Try
