@@ -630,7 +630,8 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 ' Resets the customizations of the whole current collection, not only the selected
                 ' tool. The old row is then restored, clamped to the new row count.
-                Me.CurrentSelectedToolsCollection.ResetCustomizations()
+                Dim tools As ToolsCollection = Me.CurrentSelectedToolsCollection
+                If tools IsNot Nothing Then tools.ResetCustomizations()
 
                 Me.LoadToolsList()
 
