@@ -67,6 +67,11 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 				End If
 			Next
 
+			' The placement check ran before the instance list was filled, so run it again now.
+			If Me.cboDestinationType.SelectedIndex <> -1 Then
+				Me.cboDestinationType_SelectedIndexChanged(Me.cboDestinationType, EventArgs.Empty)
+			End If
+
 			' OK stays disabled when no other tool type is available to convert to.
 			Me.btnOk.Enabled = (Me.cboDestinationType.Items.Count > 0)
 		End Sub
