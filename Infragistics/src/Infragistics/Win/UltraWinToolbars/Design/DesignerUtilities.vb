@@ -738,7 +738,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                                                             ByVal e As Infragistics.Win.UltraWinToolbars.ToolClickEventArgs) As Boolean
             If e.Tool.Key = "insert_new_tool" Then
                 Dim dlg As CustomizeDialogNewTool = _
-                    New CustomizeDialogNewTool(managerBeingDesigned, customizer, String.Empty, sourceTool.OwnerIsMenuInternal, sourceTool.OwnerIsToolbarInternal, sourceTool.IsVertical, If(TypeOf sourceTool.OwnerInternal Is TaskPaneToolbarMenuTool, TaskPaneFilterMode.OnlyIncludeNonTaskPaneTools, TaskPaneFilterMode.OnlyIncludeTaskPaneTools))
+                    New CustomizeDialogNewTool(managerBeingDesigned, customizer, String.Empty, sourceTool.OwnerIsMenuInternal, sourceTool.OwnerIsToolbarInternal, sourceTool.IsVertical, If(TypeOf sourceTool.OwnerInternal Is TaskPaneToolbarMenuTool, TaskPaneFilterMode.OnlyIncludeTaskPaneTools, TaskPaneFilterMode.OnlyIncludeNonTaskPaneTools))
 
                 DropDownManager.SuspendAutoCloseUp()
 
@@ -1372,6 +1372,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 
             ' measure string extent
             size = DrawUtility.MeasureString(e.Graphics, wrapper.ToString(), e.Font, 10000, format).ToSize()
+            format.Dispose()
 
             ' draw combo box associated with the tool
             '
@@ -1458,6 +1459,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                         attributes.ClearColorKey()
                         e.Graphics.DrawImage(image, rect11, 0, 0, rect11.Width, rect11.Height, GraphicsUnit.Pixel, attributes)
                     End Try
+                    attributes.Dispose()
                 End If
             End If
 
@@ -1497,6 +1499,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 
                 ' if the bitmap was valid then draw it
                 e.Graphics.DrawImage(theArrowBitmap, rect12, 0, 0, rect12.Width, rect12.Height, GraphicsUnit.Pixel, attributes)
+                attributes.Dispose()
 
                 Dim popupTool As PopupToolBase = tool.PopupTool
 
