@@ -349,7 +349,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 			'
 			Me.lblHorzLineTop.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
 			Me.lblHorzLineTop.BorderStyle = System.Windows.Forms.BorderStyle.Fixed3D
-			Me.lblHorzLineTop.Location = New System.Drawing.Point(4, 69)
+			Me.lblHorzLineTop.Location = New System.Drawing.Point(4, 57)
 			Me.lblHorzLineTop.Name = "lblHorzLineTop"
 			Me.lblHorzLineTop.Size = New System.Drawing.Size(498, 3)
 			Me.lblHorzLineTop.TabIndex = 12
