@@ -762,8 +762,17 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 		Private Sub ProcessPendingListViewChecks(ByVal list As ListView, ByVal argList As ArrayList, ByVal tools As ToolsCollectionBase)
 			Dim e As ItemCheckEventArgs
 			Dim item As ListViewItem
-			For Each e In argList
+			' The pending events are copied and the list emptied first, so an ItemCheck raised
+			' while they are processed queues a fresh deferred call.
+			Dim pending As New ArrayList(argList)
+			argList.Clear()
+			For Each e In pending
 				item = list.Items(e.Index)
+				If TypeOf item.Tag Is UltraToolbar Then
+					tools = DirectCast(item.Tag, UltraToolbar).Tools
+				Else
+					tools = DirectCast(item.Tag, PopupMenuTool).Tools
+				End If
 
 				If e.NewValue = CheckState.Checked Then
 					Me.EnsureToolsAreSelected(tools)
@@ -771,9 +780,6 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 					Me.UncheckToolHelper(tools)
 				End If
 			Next e
-
-			' Emptying the list lets the next ItemCheck queue a fresh deferred call.
-			argList.Clear()
 		End Sub
 
 #End Region 'ProcessPendingListViewChecks
