@@ -64,7 +64,9 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                     cs.OnComponentChanging(ManagerBeingDesigned, Nothing)
                     cs.OnComponentChanged(ManagerBeingDesigned, Nothing, Nothing, Nothing)
                 Catch
-                    Me.dragTransaction.Cancel()
+                    If Not Me.dragTransaction Is Nothing Then
+                        Me.dragTransaction.Cancel()
+                    End If
                     Me.dragTransaction = Nothing
                     Throw
                 End Try
