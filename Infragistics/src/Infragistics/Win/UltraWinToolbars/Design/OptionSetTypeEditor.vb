@@ -64,8 +64,8 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                         tool = TryCast(CType(ctxtInstance, CustomizeToolSurrogate).Tool, StateButtonTool)
 
                     End If
-                    ' Any other kind of instance gets Nothing back instead of the original value.
-                    If tool Is Nothing Then Return Nothing
+                    ' Any other kind of instance gets the original value back.
+                    If tool Is Nothing Then Return value
 
 
                     Dim current As OptionSet = TryCast(value, OptionSet)
@@ -81,7 +81,10 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                     ' DropDownControl blocks until CloseDropDown is called. This handler is what
                     ' reads the selection and calls it.
                     AddHandler Me.editorForm.Closing, AddressOf Me.OnEditorFormClosing
+                    Me.selectedOptionSet = String.Empty
                     edSvc.DropDownControl(Me.editorForm)
+                    RemoveHandler Me.editorForm.Closing, AddressOf Me.OnEditorFormClosing
+                    Me.editorForm.Dispose()
 
                     ' An empty selection keeps the original value.
                     If Me.selectedOptionSet <> String.Empty Then
