@@ -66,7 +66,12 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 					Me.editorForm = New OptionSetsCollectionTypeEditorForm(optionSetsCollection)
 
 					' Display the UI control.
-					Me.edSvc.ShowDialog(Me.editorForm)
+					Try
+						Me.edSvc.ShowDialog(Me.editorForm)
+					Finally
+						Me.editorForm.Dispose()
+						Me.editorForm = Nothing
+					End Try
 
 				End If
 
