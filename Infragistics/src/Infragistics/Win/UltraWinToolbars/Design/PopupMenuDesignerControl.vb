@@ -178,7 +178,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
             ' A negative insertion index means append at the end.
             Dim insertAt As Integer = listTarget.CurrentInsertionIndex
             If insertAt < 0 Then
-                insertAt = currentMenu.Tools.Count
+                insertAt = listTarget.Items.Count
             End If
             ' Get the new insertion index so we can keep the correct selection after the insert
             Dim newInsertionIndex As Integer = insertAt
@@ -312,7 +312,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
             End If
 
             ' newInsertionIndex is a list row, separators included, not a collection index.
-            If newInsertionIndex <= listTarget.Items.Count Then
+            If newInsertionIndex < listTarget.Items.Count Then
                 listTarget.SelectedIndex = newInsertionIndex
             End If
 
@@ -518,6 +518,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
         End Sub
 
         Private Sub ResetPopupMenuList()
+            Me.cboPopupMenus.Items.Clear()
             DesignerUtilities.AddCollectionToolsToList(Me.toolbarBeingDesigned.Tools, _
                                                  Me.cboPopupMenus.Items, _
                                                  Nothing, _
