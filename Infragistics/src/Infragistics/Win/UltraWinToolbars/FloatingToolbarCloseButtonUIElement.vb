@@ -69,7 +69,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					End If
 				End If
 
-                Dim attr As System.Drawing.Imaging.ImageAttributes = New System.Drawing.Imaging.ImageAttributes()
+                Using attr As System.Drawing.Imaging.ImageAttributes = New System.Drawing.Imaging.ImageAttributes()
 
                 ' Map all pink pixels to the foreground color.
                 '
@@ -94,6 +94,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 destRect.Offset(imageRect.Left + ((imageRect.Width - closeImage.Width) \ 2), imageRect.Top + ((imageRect.Height - closeImage.Height) \ 2))
 
                 drawParams.DrawImage(closeImage, destRect, srcRect, attr)
+                End Using
             End If
         End Sub
 
