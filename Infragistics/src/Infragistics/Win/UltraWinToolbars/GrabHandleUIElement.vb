@@ -223,7 +223,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim sizeX As Integer = 2
             Dim sizeY As Integer = 2
             If Me.IsVertical Then
-                x += 2
+                x += 4
                 Do
                     ' The light square, offset by one pixel, is drawn first and the dark one on
                     ' top, so only a light edge shows to the right and below. Dots are 4 pixels
