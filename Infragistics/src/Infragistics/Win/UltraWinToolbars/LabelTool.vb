@@ -156,10 +156,11 @@ Namespace Infragistics.Win.UltraWinToolbars
                     textWidth = Me.GetTextSize().Width
                 End If
 
-                ' Both paddings are added on both sides whether or not an image shows. Text 40
-                ' wide with no image gives 40 + 2*DEFAULT_TEXT_PADDING + 2*DEFAULT_IMAGE_PADDING.
+                ' The image padding is added on both sides only when an image shows; the text
+                ' padding always is, since LabelToolUIElement insets the text by it even without
+                ' an image. Text 40 wide with no image gives 40 + 2*DEFAULT_TEXT_PADDING.
                 ' The height stays the base minimum.
-                minSize.Width = textWidth + imageWidth + 2 * ToolBase.DEFAULT_TEXT_PADDING + 2 * ToolBase.DEFAULT_IMAGE_PADDING
+                minSize.Width = textWidth + imageWidth + 2 * ToolBase.DEFAULT_TEXT_PADDING + 2 * imagePadding
                 Return minSize
 
             End Get
