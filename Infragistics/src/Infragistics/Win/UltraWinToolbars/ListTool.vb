@@ -533,7 +533,6 @@ Namespace Infragistics.Win.UltraWinToolbars
                         dlg.ShowDialog(Me.ToolbarsManagerInControl.FindContainer())
 
                         If dlg.IndexToActivate <> -1 Then
-                            Me.SelectedItemIndex = dlg.IndexToActivate
                             Me.DoDefaultActionForItem(dlg.IndexToActivate)
                         End If
 
