@@ -993,7 +993,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 #Region "RemoveAt"
 
     Public Sub RemoveAt(ByVal index As Integer) Implements System.Collections.IList.RemoveAt
-      If index > Me.Count OrElse index < 0 Then
+      If index >= Me.Count OrElse index < 0 Then
         Throw New ArgumentException(SR.GetString("LE_V2_Exception_8"))
       End If
 
