@@ -703,16 +703,19 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' Properties specific to menus
                 If Me.iconAreaAppearanceHolder IsNot Nothing Then
                     Me.iconAreaAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+                    RemoveHandler Me.iconAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     AddHandler Me.iconAreaAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Me.iconAreaExpandedAppearanceHolder IsNot Nothing Then
                     Me.iconAreaExpandedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+                    RemoveHandler Me.iconAreaExpandedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     AddHandler Me.iconAreaExpandedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Me.sideStripAppearanceHolder IsNot Nothing Then
                     Me.sideStripAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+                    RemoveHandler Me.sideStripAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     AddHandler Me.sideStripAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
             End If
