@@ -89,6 +89,11 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Private Sub lstItems_DrawItem(ByVal sender As Object, ByVal e As System.Windows.Forms.DrawItemEventArgs)
+            ' An empty listbox that gains focus raises DrawItem with index -1; there is no item to draw.
+            If e.Index < 0 OrElse e.Index >= Me.lstItems.Items.Count Then
+                Return
+            End If
+
             Dim isEnabled As Boolean = Me.IsItemEnabled(e.Index)
             Dim itemText As String = TryCast(Me.lstItems.Items(e.Index), String)
 
