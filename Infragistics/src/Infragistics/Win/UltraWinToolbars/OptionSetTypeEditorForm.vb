@@ -216,8 +216,8 @@ Namespace Infragistics.Win.UltraWinToolbars
 #End Region
 
         Private Sub lvOptionSets_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
-            ' A right-button release closes the form and commits the current selection.
-            If e.Button = MouseButtons.Right Then Me.Close()
+            ' A left-button release closes the form and commits the current selection.
+            If e.Button = MouseButtons.Left Then Me.Close()
         End Sub
 
         ''' <summary>
