@@ -265,7 +265,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 		''' <param name="index"></param>
 		''' <remarks></remarks>
 		Public Sub RemoveAt(ByVal index As Integer)
-			If index > Me.Count OrElse index < 0 Then
+			If index >= Me.Count OrElse index < 0 Then
 				Throw New ArgumentException(SR.GetString("LE_V2_Exception_8"))
 			End If
 
