@@ -106,6 +106,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         <EditorBrowsable(EditorBrowsableState.Advanced)> _
         Public Sub ResetControl()
             Me.ExtraSharedProps.Control = Nothing
+            Me.controlName = Nothing
         End Sub
 
 #End Region
