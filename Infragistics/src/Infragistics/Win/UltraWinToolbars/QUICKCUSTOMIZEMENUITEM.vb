@@ -79,7 +79,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     End If
 
                     Dim rectScreen As Rectangle = ctrl.RectangleToScreen(Me.Rect)
-                    Dim popupRectScreen As Rectangle = popupCtrl.RectangleToScreen(tool.MenuAgent.PopupControl.Bounds)
+                    Dim popupRectScreen As Rectangle = If(popupCtrl.Parent Is Nothing, popupCtrl.Bounds, popupCtrl.Parent.RectangleToScreen(popupCtrl.Bounds))
 
                     Select Case tool.DropDownLocation
                         Case DropDownLocation.Below
@@ -263,6 +263,8 @@ Namespace Infragistics.Win.UltraWinToolbars
                 cornerShadowMediumPen.Dispose()
 
                 drawParams.Graphics.Clip = clipBefore
+                clipBefore.Dispose()
+                clipRegion.Dispose()
             End If
             ' --------------------------------------------------------------------------------
         End Sub
@@ -534,9 +536,9 @@ Namespace Infragistics.Win.UltraWinToolbars
                     Dim resultRegion As Region = MyBase.Region
 
                     If Me.IsVertical Then
-                        resultRegion.Exclude(New Region(New Rectangle(elementRect.Left + 1, elementRect.Top, elementRect.Width - 2, 2)))
+                        resultRegion.Exclude(New Rectangle(elementRect.Left + 1, elementRect.Top, elementRect.Width - 2, 2))
                     Else
-                        resultRegion.Exclude(New Region(New Rectangle(elementRect.Left, elementRect.Top + 1, 2, elementRect.Height - 2)))
+                        resultRegion.Exclude(New Rectangle(elementRect.Left, elementRect.Top + 1, 2, elementRect.Height - 2))
                     End If
 
                     Return resultRegion
