@@ -559,7 +559,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				' checking HasPropertyBeenSet, so while the tool is open on a toolbar they replace
 				' any value an earlier phase set.
 				If ( requestedProps And AppearancePropFlags.BorderColor ) <> 0 AndAlso Me.OwnerIsToolbarInternal AndAlso Me.IsOpen AndAlso manager.IsXpOr2003OrVS2005Style Then
-					If manager.Style = ToolbarStyle.Office2000 Then
+					If manager.Style = ToolbarStyle.Office2000 OrElse Me.ToolbarsManager.MSColors Is Nothing Then
 						appearance.BorderColor = Infragistics.Shared.XPItemColor.MenuDroppedBorder
 					Else
 						appearance.BorderColor = Me.ToolbarsManager.MSColors.PopupMenuBorder
