@@ -4,6 +4,7 @@
 Namespace Infragistics.Win.UltraWinToolbars
 
     Public Enum PropertyIds
+        AccessibleDescription
         AccessibleName
         ActiveCaptionAppearance
         AllowAllUp

@@ -208,7 +208,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 					Me._accessibleDescription = Value
 
-					Me.NotifyPropChange(PropertyIds.AccessibleName)
+					Me.NotifyPropChange(PropertyIds.AccessibleDescription)
 				End If
 			End Set
 		End Property
