@@ -267,6 +267,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' Successive separators collapse into one group break. A trailing separator
                 ' produces nothing.
                 Dim separatorFound As Boolean = False
+                Try
 
                 ' Walk the items of the menu.
                 '
@@ -304,8 +305,10 @@ Namespace Infragistics.Win.UltraWinToolbars
                     separatorFound = False
                 Next
 
-                Marshal.FreeCoTaskMem(textbuff)
-                Marshal.FreeCoTaskMem(infostringbuf)
+                Finally
+                    Marshal.FreeCoTaskMem(textbuff)
+                    Marshal.FreeCoTaskMem(infostringbuf)
+                End Try
 
             Catch
             End Try
