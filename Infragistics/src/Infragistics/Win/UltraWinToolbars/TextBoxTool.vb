@@ -673,6 +673,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If Me.IsRootTool Then
 				Me.ResetEditAppearance()
 				Me.ResetText()
+				Me.ResetCharacterCasing()
 				Me.ResetLocked()
 				Me.ResetMaxLength()
 				Me.ResetPasswordChar()
@@ -1542,6 +1543,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 				End Get
 				Set(ByVal Value As Integer)
 					If Value <> Me.m_maxLength Then
+
+						' Call VerifyCanBeModified on the owning ToolsCollection
+						'
+						Me.owningTool.VerifyCanBeModified()
 						Me.m_maxLength = Value
 						Me.owningTool.CallNotifyPropChange(PropertyIds.MaxLength)
 					End If
