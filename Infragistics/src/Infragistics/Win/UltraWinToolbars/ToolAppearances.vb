@@ -946,38 +946,47 @@ Namespace Infragistics.Win.UltraWinToolbars
 			If Not Me.ToolbarsManager Is Nothing Then
 				If Not appearanceHolder Is Nothing Then
 					Me.appearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not appearanceOnMenuHolder Is Nothing Then
 					Me.appearanceOnMenuHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.appearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.appearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not appearanceOnToolbarHolder Is Nothing Then
 					Me.appearanceOnToolbarHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.appearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.appearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not hotTrackAppearanceHolder Is Nothing Then
 					Me.hotTrackAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not hotTrackAppearanceOnMenuHolder Is Nothing Then
 					Me.hotTrackAppearanceOnMenuHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.hotTrackAppearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.hotTrackAppearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not hotTrackAppearanceOnToolbarHolder Is Nothing Then
 					Me.hotTrackAppearanceOnToolbarHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.hotTrackAppearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.hotTrackAppearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not pressedAppearanceHolder Is Nothing Then
 					Me.pressedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not pressedAppearanceOnMenuHolder Is Nothing Then
 					Me.pressedAppearanceOnMenuHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.pressedAppearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.pressedAppearanceOnMenuHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 				If Not pressedAppearanceOnToolbarHolder Is Nothing Then
 					Me.pressedAppearanceOnToolbarHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.pressedAppearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.pressedAppearanceOnToolbarHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 			End If
