@@ -344,9 +344,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         <EditorBrowsable(EditorBrowsableState.Never)> _
         Public Sub ResetMaxWidth()
-            ' The reset goes through the setter only when the tool allows width properties, since
-            ' the setter would otherwise throw.
-            If Me.Tool.ShouldSerializeWidthProperties Then
+            ' The reset goes through the setter only when there is no tool or the tool allows width
+            ' properties, since the setter would otherwise throw.
+            If Me.Tool Is Nothing OrElse Me.Tool.ShouldSerializeWidthProperties Then
                 Me.MaxWidth = -1
             End If
         End Sub
@@ -384,7 +384,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         <EditorBrowsable(EditorBrowsableState.Never)> _
         Public Sub ResetMinWidth()
-            If Me.Tool.ShouldSerializeWidthProperties Then
+            If Me.Tool Is Nothing OrElse Me.Tool.ShouldSerializeWidthProperties Then
                 Me.MinWidth = -1
             End If
         End Sub
@@ -421,7 +421,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         <EditorBrowsable(EditorBrowsableState.Never)> _
         Public Sub ResetWidth()
-            If Me.Tool.ShouldSerializeWidthProperties Then
+            If Me.Tool Is Nothing OrElse Me.Tool.ShouldSerializeWidthProperties Then
                 Me.Width = -1
             End If
         End Sub
