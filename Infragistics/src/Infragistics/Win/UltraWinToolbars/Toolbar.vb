@@ -666,6 +666,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 #Region "OnPreMouseDown"
         Protected Overloads Overrides Function OnPreMouseDown(ByRef msgInfo As MouseMessageInfo) As Boolean
+            If Me.ToolbarsManager Is Nothing Then
+                Return MyBase.OnPreMouseDown(msgInfo)
+            End If
+
             ' In design mode a click first selects the manager in the designer.
             If Me.ToolbarsManager.IsDesignMode Then
                 Me.ToolbarsManager.EnsureComponentIsSelectedInDesigner()
@@ -751,7 +755,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 For i As Integer = 0 To row.Toolbars.Count - 1
                     Dim tool As UltraToolbar = TryCast(row.Toolbars(i), UltraToolbar)
 
-                    If tool.VisibleResolved = False Then
+                    If tool Is Nothing OrElse tool.VisibleResolved = False Then
                         Continue For
                     End If
 
