@@ -291,7 +291,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub
 
         Public Sub RemoveAt(ByVal index As Integer)
-            If index > Me.Count OrElse index < 0 Then
+            If index >= Me.Count OrElse index < 0 Then
                 ' Invalid index.
                 Throw New System.ArgumentException(SR.GetString("LE_V2_Exception_8"))
             End If
