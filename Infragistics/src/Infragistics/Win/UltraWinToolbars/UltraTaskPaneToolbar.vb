@@ -813,7 +813,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                             Throw New System.ArgumentException(SR.GetString("LE_V2_Exception_126"))
                         End If
 
-                        value = Me.Tools(index)
+                        If index >= 0 Then value = Me.Tools(index)
                     End If
 
                     Me._homeTaskPaneTool = value
@@ -2117,9 +2117,10 @@ Namespace Infragistics.Win.UltraWinToolbars
                         Throw New System.ArgumentException(SR.GetString("LE_V2_Exception_126"))
                     End If
 
-                    ' Swaps in the instance held by this toolbar's Tools under that key. The
-                    ' stored selection is therefore never an instance from another collection.
-                    newTool = Me.Tools(index)
+                    ' Swaps in the instance held by this toolbar's Tools under that key. With a
+                    ' manager attached, the stored selection is therefore never an instance from
+                    ' another collection.
+                    If index >= 0 Then newTool = Me.Tools(index)
                 End If
 
                 ' Fire off the BeforeTaskPaneToolSelected
@@ -2387,6 +2388,8 @@ Namespace Infragistics.Win.UltraWinToolbars
             Else
                 navTool = TryCast(tool, TaskPaneNavigationTool)
             End If
+
+            If navTool Is Nothing Then Return True
 
             Select Case navTool.ToolType
 
@@ -3421,6 +3424,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Public Sub Clear()
                 Array.Clear(items, 0, _count)
                 _count = 0
+                position = PositionDefault
             End Sub
 
             ''' <summary>
