@@ -1526,7 +1526,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Set(ByVal value As String)
                 If Not String.Equals(value, Me.m_accessibleDescription) Then
                     Me.m_accessibleDescription = value
-                    Me.NotifyPropChange(PropertyIds.AccessibleName)
+                    Me.NotifyPropChange(PropertyIds.AccessibleDescription)
                 End If
             End Set
         End Property
@@ -3755,7 +3755,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         Friend ReadOnly Property HasCapture() As Boolean
             Get
-                Return Me.ToolbarsManager.ToolbarWithCapture.Equals(Me)
+                Return Object.Equals(Me.ToolbarsManager.ToolbarWithCapture, Me)
             End Get
         End Property
 
