@@ -38,7 +38,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 Dim sec As New SecurityPermission(SecurityPermissionFlag.UnmanagedCode)
                 sec.Assert()
 
-                Return CreateFloatingToolbarWindowFull(toolbar)
+                Return If(CreateFloatingToolbarWindowFull(toolbar), CreateFloatingToolbarWindowBase(toolbar))
             Catch
 
                 Return CreateFloatingToolbarWindowBase(toolbar)
@@ -593,7 +593,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 For containerIndex = 0 To containerCount - 1
                     ' A container is dropped when another manager already docks within it. With 3
                     ' containers, one of them claimed, 2 are returned.
-                    If managers(managerIndex).DockWithinContainer Is containers(containerIndex) Then
+                    If containers(containerIndex) IsNot Nothing AndAlso managers(managerIndex).DockWithinContainer Is containers(containerIndex) Then
                         containers(containerIndex) = Nothing
                         removedCount += 1
                     End If
