@@ -859,7 +859,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     ' 
                     uts = TryCast(formatter.Deserialize(stream), UltraToolbarsStreamer)
                 Catch e As Exception
-                    Throw New ApplicationException(SR.GetString(SR.GetString("LE_V2_Exception_108")), e)
+                    Throw New ApplicationException(SR.GetString("LE_V2_Exception_108"), e)
                 End Try
 
                 If Not uts Is Nothing Then
