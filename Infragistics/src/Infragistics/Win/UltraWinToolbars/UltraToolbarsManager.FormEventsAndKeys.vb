@@ -372,6 +372,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                         Dim key As RegistryKey = Registry.CurrentUser.CreateSubKey(UltraToolbarsManager.REG_KEY)
                         If Not key Is Nothing Then
                             suppressResolutionDialog = Convert.ToBoolean(key.GetValue("SuppressDockWithinContainerResolutionDialog", False))
+                            key.Close()
                         End If
 
                     Catch
@@ -387,8 +388,10 @@ Namespace Infragistics.Win.UltraWinToolbars
                             ' parent it
                             working_form = dockDialog.SelectedDockWithinContainer
                             dockDialog.Close()
+                            dockDialog.Dispose()
                         Else
                             dockDialog.Close()
+                            dockDialog.Dispose()
                             Return
                         End If
                     End If
@@ -1331,7 +1334,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim theToplevelForm As Form = Nothing
             Dim theDockArea As UltraToolbarsDockArea = Nothing
 
-            While Nothing Is theToplevelForm AndAlso Nothing Is theDockArea AndAlso Not theControl Is Nothing
+            While Nothing Is theToplevelForm AndAlso Not theControl Is Nothing
                 If Nothing Is theDockArea Then
                     theDockArea = TryCast(theControl, UltraToolbarsDockArea)
                 End If
