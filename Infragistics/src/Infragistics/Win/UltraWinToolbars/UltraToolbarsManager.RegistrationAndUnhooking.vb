@@ -99,9 +99,13 @@ Namespace Infragistics.Win.UltraWinToolbars
                 customizerDisplayName = toolID.ToString()
             End If
 
-            ' The lock covers only the Add, not the Contains check above.
+            ' The lock covers the Add and a second Contains check, not the Contains check above.
             System.Threading.Monitor.Enter(ToolTypes)
             Try
+                If ToolTypes.Contains(toolID) Then
+                    Return RegisterToolType(provider, toolID, customizerDisplayName, instanceNameBase, isCustom)
+                End If
+
                 ' Otherwise, add the new tool to the list.
                 '
                 ToolTypes.Add(toolID, New ToolDefinition(provider, toolID, customizerDisplayName, instanceNameBase.Replace(" ", ""), isCustom))
