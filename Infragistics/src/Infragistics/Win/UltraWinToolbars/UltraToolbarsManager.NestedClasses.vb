@@ -933,7 +933,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             End Sub
 
             ''' <summary>
-            ''' Child order: toolbars, then the focused accessible object when one exists, then the
+            ''' Child order: toolbars, then the focused accessible object when one exists and this is the top dock area, then the
             ''' base children. Example: with 2 toolbars and a focused object, index 2 is the focused
             ''' object and index 3 maps to base child 0. Any exception yields Nothing.
             ''' </summary>
@@ -945,7 +945,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                     index -= Me.ownerDockArea.ToolbarCount
 
-                    If Me.ownerDockArea.ToolbarsManager.HasFocusedAccessibleObject() Then
+                    If Me.ownerDockArea.DockedPosition = DockedPosition.Top AndAlso Me.ownerDockArea.ToolbarsManager.HasFocusedAccessibleObject() Then
                         If index = 0 Then
                             Return Me.ownerDockArea.ToolbarsManager.GetFocusedAccessibleObject()
                         End If
