@@ -1069,8 +1069,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 ' Dispose the menuExpandButton2003 object, if any.
                 '
-                If Me.menuExpandButton2003 IsNot Nothing Then
-                    Me.menuExpandButton2003.Dispose()
+                ' The field is read, not the property: the property would build the image first
+                ' and throw without Office 2003 colours, so the base Dispose below never ran.
+                If Me._menuExpandButton2003 IsNot Nothing Then
+                    Me._menuExpandButton2003.Dispose()
                     Me._menuExpandButton2003 = Nothing
                 End If
 
@@ -1088,6 +1090,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     End If
                 End If
             End If
+            MyBase.Dispose(disposing)
         End Sub
 
 #End Region ' Dispose
@@ -1300,6 +1303,12 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 If Not Value Is Nothing AndAlso Value.MdiMergeable Then
                     Throw New InvalidOperationException(SR.GetString("LE_V2_Exception_118"))
+                End If
+
+                ' Assigning the current child again changes nothing; going through the swap would
+                ' unhook its merged tools and its parent link without merging them back.
+                If Value Is Me.m_activeMdiChildManager Then
+                    Return
                 End If
 
                 ' Redraw is turned off for the whole swap, and the Finally block turns it back on
