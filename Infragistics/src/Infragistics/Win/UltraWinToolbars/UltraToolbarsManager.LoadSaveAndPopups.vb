@@ -1075,7 +1075,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub 'SaveAsBinary 
 
         Public Sub SaveAsBinary(ByVal filename As String, ByVal saveCustomizations As Boolean)
-            Dim file As New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim file As New FileStream(filename, FileMode.Create, FileAccess.Write)
             Try
                 Me.SaveHelper(file, True, saveCustomizations)
             Finally
@@ -1089,7 +1089,7 @@ Namespace Infragistics.Win.UltraWinToolbars
         End Sub 'SaveAsXml
 
         Public Sub SaveAsXml(ByVal filename As String, ByVal saveCustomizations As Boolean)
-            Dim file As New FileStream(filename, FileMode.OpenOrCreate, FileAccess.Write)
+            Dim file As New FileStream(filename, FileMode.Create, FileAccess.Write)
 
             Try
                 Me.SaveHelper(file, False, saveCustomizations)
