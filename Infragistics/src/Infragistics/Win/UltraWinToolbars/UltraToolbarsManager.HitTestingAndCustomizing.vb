@@ -720,8 +720,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 					' Add the toolbars if not initialized. AddToolbarsToDockArea checks for that.
 					Me.AddToolbarsToDockArea( dockArea.DockedPosition )
 				End If
-			ElseIf Not Me.Initialized AndAlso Me.cachedDockAreas Is Nothing Then
-				Me.cachedDockAreas = New ArrayList()
+			ElseIf Not Me.Initialized Then
+				If Me.cachedDockAreas Is Nothing Then Me.cachedDockAreas = New ArrayList()
+				Me.cachedDockAreas.Add( dockArea )
 			End If
 		End Sub 'DockAreaInitialized
 
