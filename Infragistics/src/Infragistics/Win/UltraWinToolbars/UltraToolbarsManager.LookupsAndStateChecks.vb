@@ -581,12 +581,14 @@ Namespace Infragistics.Win.UltraWinToolbars
             Dim importer As New ImportMainMenuDialog(Me)
 
             importer.ShowDialog(Me.FindContainer())
+            importer.Dispose()
         End Sub
 
         Friend Sub ImportToolbarControls()
             Dim importer As New ImportToolbarControlsDialog(Me)
 
             importer.ShowDialog(Me.FindContainer())
+            importer.Dispose()
         End Sub
 
         Friend Function InternalGetService(ByVal service As Type) As Object
@@ -1241,6 +1243,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Else
                 result = Size.Ceiling(DrawUtility.MeasureString(g, stringToMeasure, libFont, 10000, sf))
             End If
+            sf.Dispose()
             ' Padding is 3 pixels, or 10 for bold fonts. A measured bold width of 40 becomes 50.
             result.Width += 3
             If libFont.Bold Then
