@@ -344,7 +344,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				' The threshold is a 4x4 square around the capture point. Rectangle.Contains
 				' excludes the right and bottom edges, so for a capture point of (100,100) the
 				' drag starts at x 97 or 102, or at y 97 or 102.
-				Dim threshholdRect As New Rectangle(Me.toolbarCapturePoint.X - standardYOffset, Me.toolbarCapturePoint.Y - standardYOffset, standardYOffset * 2, standardYOffset * 2)
+				Dim threshholdRect As New Rectangle(Me.toolCapturePoint.X - standardYOffset, Me.toolCapturePoint.Y - standardYOffset, standardYOffset * 2, standardYOffset * 2)
 				' if we havent moved outside of the threshhold, then just exit
 				If threshholdRect.Contains(screenDragPoint) Then
 					Return
@@ -609,6 +609,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 								' A copy leaves the original in place, so it is inserted at the
 								' unadjusted index.
 								toColl.InternalInsertAt(Me.draggedTool, toIndex, False)
+								toIndex_Modified = toIndex
 							End If
 							atLeastOneChangeMade = True
 
@@ -1237,6 +1238,8 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Not insertAtDead Then
 					' reposition the toolbar to the new location
 					'
+					Dim oldRow As Integer = Me.toolbarBeingDragged.DockedRow
+					Dim oldCol As Integer = Me.toolbarBeingDragged.DockedColumn
 					Me.RepositionToolbar(Me.toolbarBeingDragged, newPos, newRow, newCol, isRelative)
 
 					' allow the dock area to perform a layout operation
@@ -1245,9 +1248,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 					End If
 
 
-					If Me.toolbarBeingDragged.DockedPosition <> newPos _
-						OrElse Me.toolbarBeingDragged.DockedRow <> newRow _
-						OrElse Me.toolbarBeingDragged.DockedColumn <> newCol Then
+					If Me.toolbarBeingDragged.DockedPosition <> currentValue _
+						OrElse Me.toolbarBeingDragged.DockedRow <> oldRow _
+						OrElse Me.toolbarBeingDragged.DockedColumn <> oldCol Then
 
 						' Let the design environment know that the layout changed.
 						'
