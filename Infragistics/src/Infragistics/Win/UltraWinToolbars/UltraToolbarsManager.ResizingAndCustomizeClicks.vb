@@ -43,10 +43,12 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 			Dim frameRect As Rectangle = Rectangle.Empty
 
-			If Me.toolResizeInitialEdge = ToolResizeEdges.Left OrElse Me.toolResizeInitialEdge = ToolResizeEdges.Right Then
+			If Me.toolResizeInitialEdge = ToolResizeEdges.Left OrElse Me.toolResizeInitialEdge = ToolResizeEdges.Top Then
 				frameRect = New Rectangle(toolResizeInitialRect.X + 1, toolResizeInitialRect.Y + 1, toolResizeInitialRect.Width - 1, toolResizeInitialRect.Height - 1)
+			ElseIf Me.toolResizeInitialEdge = ToolResizeEdges.Right Then
+				frameRect = New Rectangle(toolResizeInitialRect.X, toolResizeInitialRect.Y + 1, toolResizeInitialRect.Width, toolResizeInitialRect.Height - 1)
 			Else
-				frameRect = New Rectangle(toolResizeInitialRect.X + 1, toolResizeInitialRect.Y + 1, toolResizeInitialRect.Width - 1, toolResizeInitialRect.Height - 1)
+				frameRect = New Rectangle(toolResizeInitialRect.X + 1, toolResizeInitialRect.Y, toolResizeInitialRect.Width - 1, toolResizeInitialRect.Height)
 			End If
 
 			' ControlPaint.DrawReversibleFrame inverts screen pixels, so drawing the same
@@ -173,7 +175,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				ElseIf toolResizeInitialEdge = ToolResizeEdges.Top Then
 					newFrame = New Rectangle(newRect.X + 1, newRect.Y + 1, newRect.Width - 1, newRect.Height - 1)
 				Else
-					newFrame = New Rectangle(newRect.X + 1, newRect.Y + 1, newRect.Width - 1, newRect.Height - 1)
+					newFrame = New Rectangle(newRect.X + 1, newRect.Y, newRect.Width - 1, newRect.Height)
 				End If
 
 				ControlPaint.DrawReversibleFrame(newFrame, SystemColors.Control, FrameStyle.Thick)
@@ -734,12 +736,11 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' For task pane toolbars we capture to the dialog
                 ' so that we get a mouse up processing to clear any hover highlight.
                 If e.Button = MouseButtons.Left AndAlso Me.CustomizeDialog IsNot Nothing AndAlso _
-                    tool IsNot Nothing AndAlso tool.OwnerIsToolbarInternal AndAlso tool.OwningToolbarInternal.OwningTaskPaneToolbar IsNot Nothing _
-                    OrElse tool.OwnerIsMenuInternal AndAlso TypeOf tool.OwningMenuInternal Is TaskPaneToolbarMenuTool Then
+                    tool IsNot Nothing AndAlso (tool.OwnerIsToolbarInternal AndAlso tool.OwningToolbarInternal.OwningTaskPaneToolbar IsNot Nothing _
+                    OrElse tool.OwnerIsMenuInternal AndAlso TypeOf tool.OwningMenuInternal Is TaskPaneToolbarMenuTool) Then
 
-                    ' Reached for a left click on a task pane toolbar tool with a dialog present.
-                    ' Because AndAlso binds tighter than OrElse, it is also reached for any tool
-                    ' whose owning menu is a TaskPaneToolbarMenuTool.
+                    ' Reached for a left click, with a dialog present, on a task pane toolbar tool
+                    ' or on a tool whose owning menu is a TaskPaneToolbarMenuTool.
                     Me.CustomizeDialog.SetCapture(True)
                 End If
 
