@@ -126,6 +126,10 @@ Namespace Infragistics.Win.UltraWinTree
             Set(ByVal Value As Object)
                 Dim columnSet As UltraTreeColumnSet = TryCast(Value, UltraTreeColumnSet)
 
+                If columnSet Is Nothing Then
+                    Throw New ArgumentException()
+                End If
+
                 ' This goes through Remove and then an insert, so a single assignment raises two
                 ' ColumnSets notifications.
                 Me.RemoveAt(index)
@@ -228,11 +232,11 @@ Namespace Infragistics.Win.UltraWinTree
 
         Public Sub Clear()
 
-            ' Don't bother with removing the sub items if this collection isn't
-            ' parented because this collection only gets wired in to the control
-            ' after being disaplayed.
+            ' Remove the sub items even if this collection isn't parented yet,
+            ' because sets can be added before this collection gets wired in to
+            ' the control after being disaplayed.
             '
-            If Me.Control IsNot Nothing Then
+            If Me.Count > 0 Then
                 ' Walking from the end keeps the remaining indexes valid while items are removed.
                 ' Notifications are suppressed here and raised once below.
                 For i As Integer = Me.Count - 1 To 0 Step -1
