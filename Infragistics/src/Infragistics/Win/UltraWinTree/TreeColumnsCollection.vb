@@ -260,6 +260,9 @@ Namespace Infragistics.Win.UltraWinTree
 			' Columns rather than ColumnSets.
 			Me.InternalRemove(value)
 
+			' Verify if the column we removed was the node's text column
+			Me.VerifyNodeTextColumn(value)
+
 			' Tell the column to reset its collection reference
 			value.InitColumnSet(Nothing)
 
