@@ -307,7 +307,9 @@ Namespace Infragistics.Win.UltraWinTree
                 Dim isOnHeader As Boolean = TypeOf element Is UltraTreeNodeColumnHeaderUIElement
 
                 Dim dragType As UltraTreeNodeColumnDragManager.DragType = If(isOnHeader, UltraTreeNodeColumnDragManager.DragType.HeaderSpanResize, UltraTreeNodeColumnDragManager.DragType.CellSpanResize)
-                CreateDragStrategy(column, dragType)
+                If Not CreateDragStrategy(column, dragType) Then
+                    Return False
+                End If
 
                 Dim dragItemsHaveVisibleHeaders As Boolean = columnSet.SettingsResolved.HeadersInSeparateArea
 
