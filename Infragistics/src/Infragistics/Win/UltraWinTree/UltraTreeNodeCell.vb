@@ -593,7 +593,8 @@ Namespace Infragistics.Win.UltraWinTree
                         Exit Select
 
                     Case "Key"
-                        Me.Key = DirectCast(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Me.Key), String)
+                        ' The key always follows the column, so the stored entry is read and not applied.
+                        Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(String), Nothing)
 
                         Exit Select
 
@@ -688,6 +689,7 @@ Namespace Infragistics.Win.UltraWinTree
                 If TypeOf entry.Value Is UltraTreeNodeCell Then
                     Dim cell As UltraTreeNodeCell = DirectCast(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(UltraTreeNodeCell), Nothing), UltraTreeNodeCell)
                     If Not cell Is Nothing Then
+                        AddHandler cell.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                         Me.InternalAdd(cell)
                     End If
                     Continue For
@@ -951,8 +953,15 @@ Namespace Infragistics.Win.UltraWinTree
                         MyBase.InternalRemove(i)
                         i = i - 1
                     ElseIf index < i Then
-                        MyBase.InternalRemove(i - 1)
-                        i = i - 2
+                        ' A cell whose column lies further left moves into its placeholder slot.
+                        ' If that slot already holds the column's cell, this one is removed.
+                        If Nothing Is list(index) Then
+                            list(index) = cell
+                            list(i) = Nothing
+                        Else
+                            MyBase.InternalRemove(i)
+                            i = i - 1
+                        End If
                     ElseIf index > i Then
                         ' A cell whose column lies further right gets a placeholder inserted
                         ' before it, moving it toward its index. For example, with 3 columns and
