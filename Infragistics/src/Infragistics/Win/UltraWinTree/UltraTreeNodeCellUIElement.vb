@@ -135,8 +135,8 @@ Namespace Infragistics.Win.UltraWinTree
         Public Overrides Function [GetDescendant](ByVal type As System.Type, ByVal contexts() As Object) As UIElement
 
             If Not type Is Nothing AndAlso _
-                     type Is Me.GetType OrElse _
-                     type.IsSubclassOf(Me.GetType) Then
+                     (type Is Me.GetType OrElse _
+                     type.IsSubclassOf(Me.GetType)) Then
                 ' Check if the contexts array contains 2 objects: a node object and a column object
                 ' and see if those contexts match this element's.
                 If Not contexts Is Nothing AndAlso contexts.Length = 2 Then
