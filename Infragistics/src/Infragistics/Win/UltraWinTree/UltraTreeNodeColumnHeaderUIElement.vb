@@ -261,7 +261,7 @@ Namespace Infragistics.Win.UltraWinTree
 		Public Overrides Function GetDescendant(ByVal type As System.Type, ByVal contexts() As Object) As UIElement
 
 			If type IsNot Nothing AndAlso _
-				type Is MyBase.GetType() OrElse type.IsSubclassOf(MyBase.GetType()) Then
+				(type Is MyBase.GetType() OrElse type.IsSubclassOf(MyBase.GetType())) Then
 
 				' Matches only when exactly two contexts are given, one node and one column in
 				' either order, and both are this header's own instances.
@@ -473,10 +473,10 @@ Namespace Infragistics.Win.UltraWinTree
 			' with padding 2 allows at most 16.
 			imageSize.Height = Math.Min(imageSize.Height, insideRect.Height - padding.Height * 2)
 
-			' When the capped height is below the image's own height, the height is recomputed
-			' from the width and the aspect ratio.
+			' When the capped height is below the image's own height, the width is recomputed
+			' from the height and the aspect ratio.
 			If imageSize.Height < image.Height Then
-				imageSize.Height = CInt(Math.Truncate(imageSize.Width / aspectRatio))
+				imageSize.Width = CInt(Math.Truncate(imageSize.Height * aspectRatio))
 			End If
 
 			Dim middle As New Point(insideRect.Left + insideRect.Width \ 2, insideRect.Top + insideRect.Height \ 2)
