@@ -1170,7 +1170,7 @@ Namespace Infragistics.Win.UltraWinTree
 						Me._preferredCellSize = CType(Utils.DeserializeProperty(entry, GetType(Size), Me._preferredCellSize), Size)
 
 					Case "PreferredLabelSize"
-						Me._preferredLabelSize = CType(Utils.DeserializeProperty(entry, GetType(Size), Me._preferredCellSize), Size)
+						Me._preferredLabelSize = CType(Utils.DeserializeProperty(entry, GetType(Size), Me._preferredLabelSize), Size)
 
 					Case "SpanX"
 						Me._spanX = CType(Utils.DeserializeProperty(entry, GetType(Integer), Me._spanX), Integer)
