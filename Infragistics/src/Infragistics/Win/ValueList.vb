@@ -512,6 +512,7 @@ Namespace Infragistics.Win
 			' So these relationships would be reinitialized.
 			If source.HasAppearance Then
 				Me.appearanceHolder = source.appearanceHolder.Clone()
+				AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 			End If
 
 			' The copy takes the source's ID, so both lists answer to the same ID.
@@ -775,7 +776,7 @@ Namespace Infragistics.Win
 					Dim item As ValueListItem = Me.ValueListItems.GetItemFromDataValue(tempIndex, value)
 
 					If Not (item Is Nothing) Then
-						Me.DropDown.AddOwnerDrawItem(item, graphics, Me._owner.SizeOfImages, data, mruItemWidth)
+						Me.DropDown.AddOwnerDrawItem(item, graphics, If(Me._owner Is Nothing, System.Drawing.Size.Empty, Me._owner.SizeOfImages), data, mruItemWidth)
 					End If
 					If maxMruItemWidth < mruItemWidth Then
 						maxMruItemWidth = mruItemWidth
@@ -1513,7 +1514,7 @@ Namespace Infragistics.Win
 				' separate drop-down rows.
 				Dim count As Integer = Me.ValueListItems.Count
 
-				If Not (Me.MRUListProvider Is Nothing) Then
+				If Not (Me.MRUListProvider Is Nothing) AndAlso Me.MRUListProvider.SupportsMRUList Then
 					count += Me.MRUListProvider.MRUList.Count
 				End If
 
@@ -1748,7 +1749,7 @@ Namespace Infragistics.Win
 			End If
 			' if there aren't any items then just get out of here...
 			' make the item scroll if there are any items in the combo/listbox
-			If Me.DropDown.Items.Count = 0 Then
+			If Me.DropDown Is Nothing OrElse Me.DropDown.Items.Count = 0 Then
 				Return
 			End If
 			If last Then
@@ -2410,10 +2411,15 @@ Namespace Infragistics.Win
 			For i As Integer = begIndex To Me.ValueListItems.Count - 1
 				item = Me.ValueListItems(i)
 				itmStr = item.DisplayString
-				' Both modes compare whole strings; exact only switches case sensitivity under the
-				' current culture. Example: "ab" matches "AB" when not exact, but never matches
-				' "abc".
-				Dim retVal As Integer = String.Compare( s, itmStr, Not [exact], CultureInfo.CurrentCulture )
+				' Exact compares whole strings with case sensitivity under the current culture;
+				' otherwise the text is matched case-insensitively as a prefix of the item's text.
+				' Example: "ab" matches "AB" and "abc" when not exact.
+				Dim retVal As Integer
+				If [exact] Then
+					retVal = String.Compare( s, itmStr, False, CultureInfo.CurrentCulture )
+				Else
+					retVal = String.Compare( s, 0, itmStr, 0, If(s Is Nothing, 0, s.Length), True, CultureInfo.CurrentCulture )
+				End If
 				If retVal = 0 Then
 					Return i
 				End If
