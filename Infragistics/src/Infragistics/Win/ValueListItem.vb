@@ -98,9 +98,10 @@ Namespace Infragistics.Win
 				Return Me.m_displayText
 			End Get
 			Set(ByVal Value As String)
-				' The notification is raised before the field changes. A handler that reads
-				' DisplayText during the call sees the old text.
+				' The field changes before the notification is raised. A handler that reads
+				' DisplayText during the call sees the new text.
 				If Not String.Equals(Me.m_displayText, Value) Then
+					Me.m_displayText = Value
 					Me.NotifyPropChange(ValueListPropIds.DisplayText)
 				End If
 
@@ -287,7 +288,7 @@ Namespace Infragistics.Win
 			If m = n Then
 				Return Me.DoesTextMatch(testString, False)
 			ElseIf m < n Then
-				Return 0 = String.Compare(text, 0, testString, 0, m, True, System.Globalization.CultureInfo.InstalledUICulture)
+				Return 0 = String.Compare(text, 0, testString, 0, m, True, System.Globalization.CultureInfo.CurrentCulture)
 			End If
 
 			Return False
