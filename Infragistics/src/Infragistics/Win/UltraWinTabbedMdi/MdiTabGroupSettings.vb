@@ -2224,7 +2224,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
             ' call base class method
             '
-            Me.Dispose()
+            MyBase.OnDispose()
 
         End Sub
 
