@@ -601,7 +601,7 @@ Namespace Infragistics.Win.UltraWinTabs
         Protected Overrides Sub OnDispose()
             ' A pending auto-select timer is cancelled as the element goes away.
             Me.StopTimer()
-            Me.Dispose()
+            MyBase.OnDispose()
         End Sub
 
         Protected Overrides Sub OnMouseHover()
