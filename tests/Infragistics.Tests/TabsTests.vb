@@ -148,6 +148,28 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub SaveAsXml_OverALongerLayoutFile_LeavesWellFormedXml()
+            Dim manager As UltraTabbedMdiManager = Nothing
+            Dim path As String = System.IO.Path.Combine(System.IO.Path.GetTempPath(), "TabsTests_layout_" & Guid.NewGuid().ToString("N") & ".xml")
+            Using parent As Form = NewMdiParent(3, manager)
+                Try
+                    manager.TabFromForm(parent.MdiChildren(1)).MoveToNewGroup()
+                    manager.TabFromForm(parent.MdiChildren(2)).MoveToNewGroup()
+                    manager.SaveAsXml(path)
+                    manager.TabFromForm(parent.MdiChildren(1)).MoveToGroup(manager.TabGroups(0))
+                    manager.TabFromForm(parent.MdiChildren(2)).MoveToGroup(manager.TabGroups(0))
+                    manager.SaveAsXml(path)
+                    ' The shorter layout must be the whole file: nothing of the longer one may follow it.
+                    Dim document As New System.Xml.XmlDocument()
+                    document.Load(path)
+                Finally
+                    System.IO.File.Delete(path)
+                    manager.Dispose()
+                End Try
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
