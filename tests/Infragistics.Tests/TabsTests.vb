@@ -170,6 +170,21 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub TabGroupExtent_WhenTheNeighbourWouldShrinkBelowItsMinimum_KeepsTheGroupsTotal()
+            Dim manager As UltraTabbedMdiManager = Nothing
+            Using parent As Form = NewMdiParent(2, manager)
+                manager.TabFromForm(parent.MdiChildren(1)).MoveToNewGroup()
+                Dim first As MdiTabGroup = manager.TabGroups(0)
+                Dim second As MdiTabGroup = manager.TabGroups(1)
+                Dim total As Integer = first.Extent + second.Extent
+                first.Extent = total + 100
+                Assert.Equal(total, first.Extent + second.Extent)
+                Assert.True(second.Extent > 0)
+                manager.Dispose()
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
