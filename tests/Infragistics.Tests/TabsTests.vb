@@ -185,6 +185,15 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub MdiTabGroupSettings_Reset_RestoresMaxTabWidth()
+            Using manager As New UltraTabbedMdiManager()
+                manager.TabGroupSettings.MaxTabWidth = 120
+                manager.TabGroupSettings.Reset()
+                Assert.False(manager.TabGroupSettings.ShouldSerialize())
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
