@@ -321,6 +321,26 @@ Namespace InfragisticsTests
             Assert.Equal(1, bodyPages)
         End Sub
 
+        <Fact>
+        Public Sub TreeNodeCells_WhenAColumnMovesToTheEnd_KeepEveryCellsSettings()
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
+            Dim columnSet As Infragistics.Win.UltraWinTree.UltraTreeColumnSet = tree.ColumnSettings.ColumnSets.Add("Files")
+            Dim name As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Name")
+            Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Size")
+            Dim kind As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Kind")
+            tree.NodeLevelOverrides(0).ColumnSet = columnSet
+            Dim node As Infragistics.Win.UltraWinTree.UltraTreeNode = tree.Nodes.Add("Letter.txt", "Letter.txt")
+            node.Cells(name).Appearance.BackColor = Color.Red
+            node.Cells(size).Appearance.BackColor = Color.Green
+            node.Cells(kind).Appearance.BackColor = Color.Blue
+            ' Moving the first column to the end puts the later cells before it; each cell keeps its settings.
+            columnSet.Columns.Remove(name)
+            columnSet.Columns.Add(name)
+            Assert.Equal(Color.Red, node.Cells(name).Appearance.BackColor)
+            Assert.Equal(Color.Green, node.Cells(size).Appearance.BackColor)
+            Assert.Equal(Color.Blue, node.Cells(kind).Appearance.BackColor)
+        End Sub
+
     End Class
 
 End Namespace
