@@ -341,6 +341,16 @@ Namespace InfragisticsTests
             Assert.Equal(Color.Blue, node.Cells(kind).Appearance.BackColor)
         End Sub
 
+        <Fact>
+        Public Sub UltraScrollBar_InitializeWithItsMaximumDragValue_WithoutAPage_KeepsTheRange()
+            Dim bar As New UltraScrollBar()
+            ' With no page, the last drag position is Maximum itself, and Initialize takes it back to the same range.
+            bar.Initialize(0, bar.GetMaximumDragValue(0, 100, 0), 1, 0)
+            Assert.Equal(100, bar.Maximum)
+            bar.Value = 60
+            Assert.Equal(60, bar.Value)
+        End Sub
+
     End Class
 
 End Namespace
