@@ -351,6 +351,17 @@ Namespace InfragisticsTests
             Assert.Equal(60, bar.Value)
         End Sub
 
+        <Fact>
+        Public Sub TreeColumns_RemovingTheNodeTextColumn_ClearsItFromTheColumnSet()
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
+            Dim columnSet As Infragistics.Win.UltraWinTree.UltraTreeColumnSet = tree.ColumnSettings.ColumnSets.Add("Files")
+            columnSet.Columns.Add("Name")
+            Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Size")
+            columnSet.NodeTextColumn = size
+            columnSet.Columns.Remove(size)
+            Assert.Null(columnSet.NodeTextColumn)
+        End Sub
+
     End Class
 
 End Namespace
