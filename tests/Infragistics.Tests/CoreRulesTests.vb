@@ -221,6 +221,14 @@ Namespace InfragisticsTests
 
 #End Region
 
+        <Fact>
+        Public Sub ValueList_FindString_WithoutADropDown_MatchesTheStartOfAnItemsText()
+            Dim vl As ValueList = MakeList()
+            ' As on the drop-down's list, the text need only begin an item's text, in any case.
+            Assert.Equal(2, vl.FindString("ban"))
+            Assert.Equal(-1, vl.FindString("nana"))
+        End Sub
+
     End Class
 
 End Namespace
