@@ -505,6 +505,17 @@ Namespace InfragisticsTests
 
 #End Region
 
+        <Fact>
+        Public Sub UltraMaskedEdit_AutoSensedValue_ReportsTheMaskOfTheValuesOwnType()
+            Using masked As New UltraMaskedEdit()
+                Dim masks As New List(Of String)()
+                AddHandler masked.DataTypeChanged, Sub(s, e) masks.Add(e.InputMask)
+                ' A byte senses as an integer, but has no sign: the mask reported is the byte's, without the sign place.
+                masked.Value = CByte(7)
+                Assert.Equal(New String() {"nnnnnnnnn"}, masks.ToArray())
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
