@@ -134,6 +134,9 @@ Namespace Infragistics.Win.UltraWinTree
 			End Get
 			Set(ByVal value As Object)
 				Dim column As UltraTreeNodeColumn = TryCast(value, UltraTreeNodeColumn)
+				If column Is Nothing Then
+					Throw New ArgumentNullException("value")
+				End If
 				' Remove the item from the collection
 				Me.RemoveAt(index)
 
