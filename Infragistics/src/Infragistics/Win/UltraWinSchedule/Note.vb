@@ -1149,8 +1149,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 						Me.UndirtyBoundPropertyValue(propertyId)
 					Finally
 						DataBindingsBase.EndEdit(Me.BindingListObject)
+						dataBinding.WireDataSource(True)
 					End Try
-					dataBinding.WireDataSource(True)
 				End If
 			End If
 		End Sub
