@@ -1644,10 +1644,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.UndirtyBoundPropertyValue(undirtyPropertyId)
                     Finally
                         DataBindingsBase.EndEdit(Me._bindingListObject)
+                        binding.WireDataSource(True)
                     End Try
 
 
-                    binding.WireDataSource(True)
                 End If
             End If
         End Sub
@@ -1737,10 +1737,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.UndirtyBoundPropertyValue(OwnerBindablePropIds.All)
                     Finally
                         DataBindingsBase.EndEdit(Me._bindingListObject)
+                        binding.WireDataSource(True)
                     End Try
 
 
-                    binding.WireDataSource(True)
                 End If
 
             End If
