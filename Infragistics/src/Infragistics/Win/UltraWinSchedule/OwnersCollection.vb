@@ -584,9 +584,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             Finally
                 DataBindingsBase.EndEdit(bindingListObject)
+                bindings.WireDataSource(True)
             End Try
 
-            bindings.WireDataSource(True)
 
             Dim listIndex As Integer
             ' AddNew does not report the new row's position, so it is found by comparing objects.
