@@ -317,6 +317,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             Me.AllPropertiesMember = String.Empty
             Me.AllPropertiesMemberSerializationMode = DateSerializationMode.SerializeDatesAsUniversalTime
             Me.DataKeyMember = String.Empty
+            Me.DateMember = String.Empty
             Me.DateMembersSerializationMode = DateSerializationMode.SerializeDatesAsLocalTime
             Me.DateTimeFormatInfo = Nothing
             Me.DateTimeFormatString = Nothing
