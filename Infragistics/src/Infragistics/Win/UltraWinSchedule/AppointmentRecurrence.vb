@@ -1405,7 +1405,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             ' End of recurrence. 
             Dim rangeNoLimitEnd As DateTime
             Select Case taskType
-                Case RecurrenceEngineTaskType.CalculateRangeEndDate, RecurrenceEngineTaskType.GetNextOccurrence
+                Case RecurrenceEngineTaskType.CalculateRangeEndDate
                     rangeNoLimitEnd = DateTime.MaxValue
                 Case Else
                     rangeNoLimitEnd = Me.EndOfRecurrence
