@@ -634,6 +634,20 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub SelectedDateRanges_RemovedSpanOverTwoRanges_TrimsBothRanges()
+            Dim info As New UltraCalendarInfo()
+            info.SelectedDateRanges.Add(Monday, Monday.AddDays(1))
+            info.SelectedDateRanges.Add(Monday.AddDays(3), Monday.AddDays(5))
+            ' From Tuesday to Friday: Monday and Saturday stay selected.
+            info.SelectedDateRanges.Remove(Monday.AddDays(1), Monday.AddDays(4))
+            Assert.Equal(2, info.SelectedDateRanges.SelectedDaysCount)
+            Assert.True(info.GetDay(Monday, True).Selected)
+            Assert.False(info.GetDay(Monday.AddDays(3), True).Selected)
+            Assert.False(info.GetDay(Monday.AddDays(4), True).Selected)
+            Assert.True(info.GetDay(Monday.AddDays(5), True).Selected)
+        End Sub
+
     End Class
 
 End Namespace
