@@ -648,6 +648,31 @@ Namespace InfragisticsTests
             Assert.True(info.GetDay(Monday.AddDays(5), True).Selected)
         End Sub
 
+        <Fact>
+        Public Sub CalendarInfo_SavedOverALongerFile_HoldsOnlyWhatWasSaved()
+            Dim path As String = IO.Path.GetTempFileName()
+            Try
+                Dim busy As New UltraCalendarInfo()
+                For i As Integer = 0 To 19
+                    busy.Appointments.Add(Monday.AddDays(i).AddHours(9), Monday.AddDays(i).AddHours(10), "Meeting " & i)
+                Next
+                busy.Save(path, CalendarInfoCategories.Appointments)
+                Dim quiet As New UltraCalendarInfo()
+                quiet.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Call")
+                quiet.Save(path, CalendarInfoCategories.Appointments)
+
+                Dim saved As New IO.MemoryStream()
+                quiet.Save(saved, CalendarInfoCategories.Appointments)
+                Assert.Equal(saved.Length, New IO.FileInfo(path).Length)
+                Dim loaded As New UltraCalendarInfo()
+                loaded.Load(path, CalendarInfoCategories.Appointments)
+                Assert.Equal(1, loaded.Appointments.Count)
+                Assert.Equal("Call", loaded.Appointments(0).Subject)
+            Finally
+                IO.File.Delete(path)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
