@@ -673,6 +673,23 @@ Namespace InfragisticsTests
             End Try
         End Sub
 
+        <Fact>
+        Public Sub Recurrence_MonthlyOnTheFourthSaturday_FallsOnTheLastDayOfA28DayFebruary()
+            Dim info As New UltraCalendarInfo()
+            ' 24 January 2015 is the fourth Saturday of its month; in February 2015 it is the 28th.
+            Dim first As New DateTime(2015, 1, 24, 10, 0, 0)
+            Dim appt As Appointment = info.Appointments.Add(first, first.AddHours(1), "Club")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Monthly
+            recurrence.PatternType = RecurrencePatternType.Calculated
+            recurrence.PatternDaysOfWeek = RecurrencePatternDaysOfWeek.Saturday
+            recurrence.PatternOccurrenceOfDayInMonth = RecurrencePatternOccurrenceOfDayInMonth.Fourth
+            appt.Recurrence = recurrence
+
+            Dim starts As List(Of DateTime) = Occurrences(info, New DateTime(2015, 2, 1), New DateTime(2015, 2, 28), "Club")
+            Assert.Equal(New DateTime() {New DateTime(2015, 2, 28, 10, 0, 0)}, starts.ToArray())
+        End Sub
+
     End Class
 
 End Namespace
