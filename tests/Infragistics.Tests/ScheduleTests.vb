@@ -690,6 +690,25 @@ Namespace InfragisticsTests
             Assert.Equal(New DateTime() {New DateTime(2015, 2, 28, 10, 0, 0)}, starts.ToArray())
         End Sub
 
+        <Fact>
+        Public Sub VisibleDay_AppointmentsUpToMidnight_AreTheLateOnesOnly()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Meeting")
+            info.Appointments.Add(Monday.AddHours(23.25), Monday.AddHours(23.75), "Late call")
+            Dim view As New UltraDayView()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 500, 400)
+            Using form As Form = ShowOnForm(view)
+                Dim day As VisibleDay = view.VisibleDays(0)
+                Assert.Equal(Monday, day.Date.Date)
+                ' The last hour of the day ends at midnight of the next one.
+                Dim late As AppointmentsSubsetCollection = day.GetAppointments(Monday.AddHours(23), Monday.AddDays(1))
+                Assert.Equal(1, late.Count)
+                Assert.Equal("Late call", late(0).Subject)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
