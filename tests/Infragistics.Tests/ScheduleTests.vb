@@ -709,6 +709,36 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        Public Class OwnerRow
+            Public Sub New(ByVal key As String)
+                Me.Key = key
+            End Sub
+            Public Property Key As String
+        End Class
+
+        <Fact>
+        Public Sub BoundOwners_WhenARowInsertedFirstIsDeletedAgain_KeepTheOtherRowsOwners()
+            Dim rows As New System.ComponentModel.BindingList(Of OwnerRow)()
+            rows.Add(New OwnerRow("anna"))
+            rows.Add(New OwnerRow("ben"))
+            Dim info As New UltraCalendarInfo()
+            info.DataBindingsForOwners.BindingContext = New BindingContext()
+            info.DataBindingsForOwners.KeyMember = "Key"
+            info.DataBindingsForOwners.DataSource = rows
+            Assert.NotNull(info.Owners("anna"))
+
+            rows.Insert(0, New OwnerRow("carl"))
+            Assert.NotNull(info.Owners("carl"))
+            rows.RemoveAt(0)
+
+            Dim keys As New List(Of String)()
+            For Each owner As Owner In info.Owners
+                If Not owner.IsUnassigned Then keys.Add(owner.Key)
+            Next
+            keys.Sort()
+            Assert.Equal(New String() {"anna", "ben"}, keys.ToArray())
+        End Sub
+
     End Class
 
 End Namespace
