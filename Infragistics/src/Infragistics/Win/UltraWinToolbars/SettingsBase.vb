@@ -542,26 +542,31 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 				If Not Me.appearanceHolder Is Nothing Then
 					Me.appearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.appearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.editAppearanceHolder Is Nothing Then
 					Me.editAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.editAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.hotTrackAppearanceHolder Is Nothing Then
 					Me.hotTrackAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.hotTrackAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.pressedAppearanceHolder Is Nothing Then
 					Me.pressedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.pressedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
 				If Not Me.toolAppearanceHolder Is Nothing Then
 					Me.toolAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+					RemoveHandler Me.toolAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 					AddHandler Me.toolAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 				End If
 
