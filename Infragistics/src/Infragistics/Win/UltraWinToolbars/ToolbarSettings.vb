@@ -990,11 +990,13 @@ Namespace Infragistics.Win.UltraWinToolbars
             If Me.ToolbarsManager IsNot Nothing Then
                 If Not Me.dockedAppearanceHolder Is Nothing Then
                     Me.dockedAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+                    RemoveHandler Me.dockedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     AddHandler Me.dockedAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
 
                 If Not Me.floatingAppearanceHolder Is Nothing Then
                     Me.floatingAppearanceHolder.Collection = Me.ToolbarsManager.Appearances
+                    RemoveHandler Me.floatingAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                     AddHandler Me.floatingAppearanceHolder.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
             End If
