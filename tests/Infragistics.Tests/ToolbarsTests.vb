@@ -30,6 +30,42 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        ''' <summary>A combo box tool with the items 1 "One" and 2 "Two", on a toolbar of a manager on the form.</summary>
+        Private Shared Function NewComboOnToolbar(ByVal form As Form) As ComboBoxTool
+            Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+            Dim combo As New ComboBoxTool("Numbers")
+            combo.ValueList.ValueListItems.Add(1, "One")
+            combo.ValueList.ValueListItems.Add(2, "Two")
+            manager.Tools.Add(combo)
+            Dim toolbar As New UltraToolbar("Standard")
+            manager.Toolbars.Add(toolbar)
+            toolbar.Tools.AddTool("Numbers")
+            Return combo
+        End Function
+
+        <Fact>
+        Public Sub ComboBoxTool_WhenValueSetToAnotherItem_ShowsThatItemsText()
+            Using form As New Form()
+                Dim combo As ComboBoxTool = NewComboOnToolbar(form)
+                combo.Value = 1
+                combo.Value = 2
+                Assert.Equal("Two", combo.Text)
+                Assert.Equal(1, combo.SelectedIndex)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ComboBoxTool_WhenTextNotInListIsSet_KeepsItAsValue()
+            Using form As New Form()
+                Dim combo As ComboBoxTool = NewComboOnToolbar(form)
+                combo.DropDownStyle = DropDownStyle.Default
+                combo.Text = "Three"
+                Assert.Equal("Three", combo.Value)
+                combo.Text = "Two"
+                Assert.Equal(2, combo.Value)
+            End Using
+        End Sub
+
         ''' <summary>Clicks the middle of an element, through its control's mouse handlers.</summary>
         Private Shared Sub ClickElement(ByVal element As UIElement)
             Dim x As Integer = element.Rect.X + element.Rect.Width \ 2
