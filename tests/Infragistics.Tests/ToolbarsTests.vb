@@ -66,6 +66,18 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub TextBoxTool_Reset_PutsCharacterCasingBackToNormal()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                Dim name As New TextBoxTool("Name")
+                manager.Tools.Add(name)
+                name.CharacterCasing = CharacterCasing.Upper
+                name.Reset()
+                Assert.Equal(CharacterCasing.Normal, name.CharacterCasing)
+            End Using
+        End Sub
+
         ''' <summary>Clicks the middle of an element, through its control's mouse handlers.</summary>
         Private Shared Sub ClickElement(ByVal element As UIElement)
             Dim x As Integer = element.Rect.X + element.Rect.Width \ 2
