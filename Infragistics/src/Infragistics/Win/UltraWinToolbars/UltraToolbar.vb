@@ -2821,11 +2821,13 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.InternalSetParentCollection(toolbars)
 
             If Not Me.m_tools Is Nothing Then
+                RemoveHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 AddHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.m_tools.Initialize(DirectCast(Me, IToolsCollectionOwner))
             End If
 
             If Not Me.toolbarSettings Is Nothing Then
+                RemoveHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 AddHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.toolbarSettings.Initialize(Me)
             End If
