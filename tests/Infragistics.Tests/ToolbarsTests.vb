@@ -78,6 +78,14 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub TaskPaneToolbar_HomeToolSetBeforeTheToolbarJoinsAManager_IsKept()
+            Dim pane As New UltraTaskPaneToolbar("Tasks")
+            Dim home As New TaskPaneTool("Home")
+            pane.HomeTaskPaneTool = home
+            Assert.Same(home, pane.HomeTaskPaneTool)
+        End Sub
+
         ''' <summary>Clicks the middle of an element, through its control's mouse handlers.</summary>
         Private Shared Sub ClickElement(ByVal element As UIElement)
             Dim x As Integer = element.Rect.X + element.Rect.Width \ 2
