@@ -217,7 +217,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     formatter.Serialize(stream, ultraToolbarsStreamer)
 
                 Catch ex As Exception
-                    Throw New System.ApplicationException(SR.GetString(SR.GetString("LE_V2_Exception_109")), ex)
+                    Throw New System.ApplicationException(SR.GetString("LE_V2_Exception_109"), ex)
                 End Try
             Else
                 Dim formatter As SoapFormatter = New SoapFormatter(Nothing, New StreamingContext(StreamingContextStates.Persistence, saveCustomizations))
@@ -226,7 +226,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                     formatter.Serialize(stream, ultraToolbarsStreamer)
 
                 Catch ex As Exception
-                    Throw New System.ApplicationException(SR.GetString(SR.GetString("LE_V2_Exception_109")), ex)
+                    Throw New System.ApplicationException(SR.GetString("LE_V2_Exception_109"), ex)
                 End Try
             End If
         End Sub 'SaveHelper
