@@ -511,6 +511,44 @@ Namespace InfragisticsTests
             End Try
         End Sub
 
+        ''' <summary>Two menu bars, the child's on a form in the parent's MDI client, both managers kept out of the
+        ''' merging that MdiChildActivate does: the program links them itself.</summary>
+        <Fact>
+        Public Sub ActiveMdiChildManager_WhenTheActiveChildIsAssignedAgain_StaysMerged()
+            Using parentForm As New Form(), childForm As New Form()
+                parentForm.IsMdiContainer = True
+                childForm.MdiParent = parentForm
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(parentForm)
+                manager.MdiMergeable = False
+                manager.Tools.Add(New PopupMenuTool("File"))
+                Dim menu As New UltraToolbar("Menu")
+                menu.IsMainMenuBar = True
+                manager.Toolbars.Add(menu)
+                menu.Tools.AddTool("File")
+                Dim child As UltraToolbarsManager = NewManagerOnForm(childForm)
+                child.MdiMergeable = False
+                child.Tools.Add(New PopupMenuTool("Window"))
+                Dim childMenu As New UltraToolbar("Menu")
+                childMenu.IsMainMenuBar = True
+                child.Toolbars.Add(childMenu)
+                childMenu.Tools.AddTool("Window")
+                parentForm.Show()
+                childForm.Show()
+                Application.DoEvents()
+
+                manager.ActiveMdiChildManager = child
+                manager.ActiveMdiChildManager = child
+
+                Assert.Same(manager, child.MdiParentManager)
+                Dim keys As New List(Of String)()
+                For Each tool As ToolBase In menu.Tools
+                    If tool.VisibleResolved Then keys.Add(tool.Key)
+                Next
+                Assert.Equal(New String() {"File", "Window"}, keys.ToArray())
+                parentForm.Hide()
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
