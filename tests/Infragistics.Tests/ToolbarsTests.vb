@@ -549,6 +549,18 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub Dispose_OfAManagerOnAForm_RaisesDisposed()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.Toolbars.Add(New UltraToolbar("Standard"))
+                Dim disposed As Boolean = False
+                AddHandler manager.Disposed, Sub(sender, e) disposed = True
+                manager.Dispose()
+                Assert.True(disposed)
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
