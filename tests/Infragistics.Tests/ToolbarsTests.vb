@@ -561,6 +561,35 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub SaveAsXml_OverALongerLayoutFile_LoadsBack()
+            Dim path As String = System.IO.Path.GetTempFileName()
+            Try
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    For i As Integer = 1 To 20
+                        manager.Tools.Add(New ButtonTool("Button" & i))
+                    Next
+                    manager.SaveAsXml(path, True)
+                End Using
+
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    manager.Tools.Add(New ButtonTool("Open"))
+                    manager.SaveAsXml(path, True)
+                End Using
+
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    manager.LoadFromXml(path)
+                    Assert.Equal(1, manager.Tools.Count)
+                    Assert.Equal("Open", manager.Tools(0).Key)
+                End Using
+            Finally
+                File.Delete(path)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
