@@ -590,6 +590,59 @@ Namespace InfragisticsTests
             End Try
         End Sub
 
+        ''' <summary>The property grid as an option set editor sees it: its context, and its editor service.</summary>
+        Private Class PropertyGridStandIn
+            Implements System.Windows.Forms.Design.IWindowsFormsEditorService, System.ComponentModel.ITypeDescriptorContext
+
+            Public Instance As Object
+
+            Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
+            End Sub
+            Public Sub DropDownControl(ByVal control As Control) Implements System.Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
+            End Sub
+            Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
+                Return DialogResult.Cancel
+            End Function
+            Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
+                Return If(serviceType Is GetType(System.Windows.Forms.Design.IWindowsFormsEditorService), Me, Nothing)
+            End Function
+            Public ReadOnly Property Container() As System.ComponentModel.IContainer Implements System.ComponentModel.ITypeDescriptorContext.Container
+                Get
+                    Return Nothing
+                End Get
+            End Property
+            Public ReadOnly Property ContextInstance() As Object Implements System.ComponentModel.ITypeDescriptorContext.Instance
+                Get
+                    Return Me.Instance
+                End Get
+            End Property
+            Public ReadOnly Property PropertyDescriptor() As System.ComponentModel.PropertyDescriptor Implements System.ComponentModel.ITypeDescriptorContext.PropertyDescriptor
+                Get
+                    Return Nothing
+                End Get
+            End Property
+            Public Sub OnComponentChanged() Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanged
+            End Sub
+            Public Function OnComponentChanging() As Boolean Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanging
+                Return True
+            End Function
+        End Class
+
+        <Fact>
+        Public Sub OptionSetEditor_ForSeveralSelectedButtons_KeepsTheOptionSet()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.OptionSets.Add(False, "Align")
+                Dim current As OptionSet = manager.OptionSets("Align")
+                Dim editor As New Infragistics.Win.UltraWinToolbars.Design.OptionSetTypeEditor()
+                Dim grid As New PropertyGridStandIn()
+                ' Two buttons selected at once: the grid's context holds them both.
+                grid.Instance = New Object() {New StateButtonTool("Left"), New StateButtonTool("Right")}
+
+                Assert.Same(current, editor.EditValue(grid, grid, current))
+            End Using
+        End Sub
+
     End Class
 
 End Namespace
