@@ -643,7 +643,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' </remarks>
 		Protected Overridable Sub OnGroupEnteringEditMode(ByVal e As CancelableGroupEventArgs)
 			If e Is Nothing Then
-				Throw New ArgumentException(SR.GetString(SR.GetString("LE_V2_Exception_24")))
+				Throw New ArgumentException(SR.GetString("LE_V2_Exception_24"))
 			End If
 
 			' The caller sees a Cancel set by any handler after this returns.
@@ -665,7 +665,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' </remarks>
 		Protected Overridable Sub OnGroupEnteredEditMode(ByVal e As GroupEventArgs)
 			If e Is Nothing Then
-				Throw New ArgumentException(SR.GetString(SR.GetString("LE_V2_Exception_24")))
+				Throw New ArgumentException(SR.GetString("LE_V2_Exception_24"))
 			End If
 
 			' Handlers run synchronously before this method returns.
@@ -1042,7 +1042,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' </remarks>
 		Protected Overridable Sub OnItemEnteringEditMode(ByVal e As CancelableItemEventArgs)
 			If e Is Nothing Then
-				Throw New ArgumentException(SR.GetString(SR.GetString("LE_V2_Exception_24")))
+				Throw New ArgumentException(SR.GetString("LE_V2_Exception_24"))
 			End If
 
 			Dim _delegate As ItemEnteringEditModeEventHandler = CType(Events(EVENT_ITEMENTERINGEDITMODE), ItemEnteringEditModeEventHandler)
@@ -1064,7 +1064,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
 		''' </remarks>
 		Protected Overridable Sub OnItemEnteredEditMode(ByVal e As ItemEventArgs)
 			If e Is Nothing Then
-				Throw New ArgumentException(SR.GetString(SR.GetString("LE_V2_Exception_24")))
+				Throw New ArgumentException(SR.GetString("LE_V2_Exception_24"))
 			End If
 
 			Dim _delegate As ItemEnteredEditModeEventHandler = CType(Events(EVENT_ITEMENTEREDEDITMODE), ItemEnteredEditModeEventHandler)
