@@ -47,6 +47,33 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraMonthViewSingle_AMultiDayAppointmentEndingOnTheRowsLastDay_ShowsItsEndThere()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            Dim view As New UltraMonthViewSingle()
+            view.CalendarInfo = info
+            view.WeekendDisplayStyle = WeekendDisplayStyleEnum.Full
+            view.Bounds = New Rectangle(0, 0, 700, 600)
+            Using form As Form = ShowOnForm(view)
+                ' The second row's last day; one appointment ends on it, one goes on into the next row.
+                Dim rowEnd As DateTime = view.FirstVisibleDay.Date.AddDays(13)
+                Dim ending As Appointment = info.Appointments.Add(rowEnd.AddDays(-2), rowEnd.AddDays(1), "Ending")
+                ending.AllDayEvent = True
+                Dim goingOn As Appointment = info.Appointments.Add(rowEnd.AddDays(-1), rowEnd.AddDays(3), "Going on")
+                goingOn.AllDayEvent = True
+                form.Refresh()
+                Application.DoEvents()
+                Dim main As Infragistics.Win.UIElement = CType(view, Infragistics.Win.IUltraControlElement).MainUIElement
+                Dim endingElement As MonthViewSingle.MultiDayAppointmentUIElement = CType(main.GetDescendant(GetType(MonthViewSingle.MultiDayAppointmentUIElement), ending), MonthViewSingle.MultiDayAppointmentUIElement)
+                Dim goingOnElement As MonthViewSingle.MultiDayAppointmentUIElement = CType(main.GetDescendant(GetType(MonthViewSingle.MultiDayAppointmentUIElement), goingOn), MonthViewSingle.MultiDayAppointmentUIElement)
+                Assert.True(endingElement.HasStartDate)
+                Assert.True(endingElement.HasEndDate)
+                Assert.True(goingOnElement.HasStartDate)
+                Assert.False(goingOnElement.HasEndDate)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_ADayClickedInTheMultiMonthView_IsTheActiveAndSelectedDay()
             Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
                 form.Show()
