@@ -289,10 +289,10 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				Dim img As Image = DirectCast(resolvedAppearance.Image, Image)
 				If img IsNot Nothing Then
 					imageElement = New ImageUIElement(Me, img)
-				End If
 
-				ChildElements.Add(imageElement)
-				monthView.AlignImageUIElement(imageElement, monthView.ConvertHAlignVAlignToContentAlignment(resolvedAppearance.ImageHAlign, resolvedAppearance.ImageVAlign))
+					ChildElements.Add(imageElement)
+					monthView.AlignImageUIElement(imageElement, monthView.ConvertHAlignVAlignToContentAlignment(resolvedAppearance.ImageHAlign, resolvedAppearance.ImageVAlign))
+				End If
 			End If
 
 			Dim textElement As TextUIElement = New TextUIElement(Me, GetDisplayString())
