@@ -468,10 +468,10 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
 				If appointmentImage IsNot Nothing Then
 					imageElement = New ImageUIElement(Me, appointmentImage)
-				End If
 
-				ChildElements.Add(imageElement)
-				monthViewBase.AlignImageUIElement(imageElement, monthViewBase.ConvertHAlignVAlignToContentAlignment(appointmentAppearance.ImageHAlign, appointmentAppearance.ImageVAlign))
+					ChildElements.Add(imageElement)
+					monthViewBase.AlignImageUIElement(imageElement, monthViewBase.ConvertHAlignVAlignToContentAlignment(appointmentAppearance.ImageHAlign, appointmentAppearance.ImageVAlign))
+				End If
 			End If
 
 			' Determine the font to use
