@@ -239,7 +239,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             Dim currentDate As Date = UltraCalendarInfo.RemoveTime(dayUIElement.Date)
             Dim monthView As UltraMonthViewSingle = TryCast(Me.Control, UltraMonthViewSingle)
 
-            Dim calendarInfo As UltraCalendarInfo = monthView.CalendarInfo
+            Dim calendarInfo As UltraCalendarInfo = CType(Me.Control, UltraMonthViewSingleBase).CalendarInfo
 
             Dim difference As TimeSpan = currentDate.Subtract(startDate)
 
