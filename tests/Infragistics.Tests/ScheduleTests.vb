@@ -74,6 +74,26 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraMonthViewMulti_AltCtrlPageUp_MovesToTheFirstVisibleDayKeepingTheSelection()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            Dim view As New UltraMonthViewMulti()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 400, 300)
+            Using form As Form = ShowOnForm(view)
+                Dim keyDown As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic)
+                ClickDay(view, Monday)
+                keyDown.Invoke(view, New Object() {New KeyEventArgs(Keys.Right Or Keys.Shift)})
+                Assert.Equal(2, info.SelectedDateRanges.SelectedDaysCount)
+                keyDown.Invoke(view, New Object() {New KeyEventArgs(Keys.PageUp Or Keys.Alt Or Keys.Control)})
+                Application.DoEvents()
+                Assert.True(info.ActiveDay.Date < Monday)
+                Assert.True(info.SelectedDateRanges.Exists(Monday))
+                Assert.True(info.SelectedDateRanges.Exists(Monday.AddDays(1)))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_ADayClickedInTheMultiMonthView_IsTheActiveAndSelectedDay()
             Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
                 form.Show()
