@@ -94,6 +94,32 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraMonthViewSingle_MoreOwnersThanFitSideBySide_ShowOneOwnerScrollBar()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            For Each name As String In New String() {"Anna", "Ben", "Cleo", "Dan"}
+                info.Owners.Add(name.ToLower(), name)
+            Next
+            Dim view As New UltraMonthViewSingle()
+            view.CalendarInfo = info
+            view.OwnerDisplayStyle = OwnerDisplayStyle.Separate
+            view.MaximumOwnersInView = 2
+            view.Bounds = New Rectangle(0, 0, 700, 500)
+            Using form As Form = ShowOnForm(view)
+                Dim main As Infragistics.Win.UIElement = CType(view, Infragistics.Win.IUltraControlElement).MainUIElement
+                Dim ownerArea As Infragistics.Win.UIElement = main.GetDescendant(GetType(MonthViewSingle.OwnerAreaUIElement))
+                Dim owners As Integer = 0
+                Dim scrollBars As Integer = 0
+                For Each child As Infragistics.Win.UIElement In ownerArea.ChildElements
+                    If TypeOf child Is MonthViewSingle.OwnerUIElement Then owners += 1
+                    If TypeOf child Is Infragistics.Win.UltraWinScrollBar.ScrollBarUIElement Then scrollBars += 1
+                Next
+                Assert.Equal(2, owners)
+                Assert.Equal(1, scrollBars)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_ADayClickedInTheMultiMonthView_IsTheActiveAndSelectedDay()
             Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
                 form.Show()
