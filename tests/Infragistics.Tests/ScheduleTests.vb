@@ -47,6 +47,79 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraMonthViewSingle_AMultiDayAppointmentEndingOnTheRowsLastDay_ShowsItsEndThere()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            Dim view As New UltraMonthViewSingle()
+            view.CalendarInfo = info
+            view.WeekendDisplayStyle = WeekendDisplayStyleEnum.Full
+            view.Bounds = New Rectangle(0, 0, 700, 600)
+            Using form As Form = ShowOnForm(view)
+                ' The second row's last day; one appointment ends on it, one goes on into the next row.
+                Dim rowEnd As DateTime = view.FirstVisibleDay.Date.AddDays(13)
+                Dim ending As Appointment = info.Appointments.Add(rowEnd.AddDays(-2), rowEnd.AddDays(1), "Ending")
+                ending.AllDayEvent = True
+                Dim goingOn As Appointment = info.Appointments.Add(rowEnd.AddDays(-1), rowEnd.AddDays(3), "Going on")
+                goingOn.AllDayEvent = True
+                form.Refresh()
+                Application.DoEvents()
+                Dim main As Infragistics.Win.UIElement = CType(view, Infragistics.Win.IUltraControlElement).MainUIElement
+                Dim endingElement As MonthViewSingle.MultiDayAppointmentUIElement = CType(main.GetDescendant(GetType(MonthViewSingle.MultiDayAppointmentUIElement), ending), MonthViewSingle.MultiDayAppointmentUIElement)
+                Dim goingOnElement As MonthViewSingle.MultiDayAppointmentUIElement = CType(main.GetDescendant(GetType(MonthViewSingle.MultiDayAppointmentUIElement), goingOn), MonthViewSingle.MultiDayAppointmentUIElement)
+                Assert.True(endingElement.HasStartDate)
+                Assert.True(endingElement.HasEndDate)
+                Assert.True(goingOnElement.HasStartDate)
+                Assert.False(goingOnElement.HasEndDate)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraMonthViewMulti_AltCtrlPageUp_MovesToTheFirstVisibleDayKeepingTheSelection()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            Dim view As New UltraMonthViewMulti()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 400, 300)
+            Using form As Form = ShowOnForm(view)
+                Dim keyDown As MethodInfo = GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic)
+                ClickDay(view, Monday)
+                keyDown.Invoke(view, New Object() {New KeyEventArgs(Keys.Right Or Keys.Shift)})
+                Assert.Equal(2, info.SelectedDateRanges.SelectedDaysCount)
+                keyDown.Invoke(view, New Object() {New KeyEventArgs(Keys.PageUp Or Keys.Alt Or Keys.Control)})
+                Application.DoEvents()
+                Assert.True(info.ActiveDay.Date < Monday)
+                Assert.True(info.SelectedDateRanges.Exists(Monday))
+                Assert.True(info.SelectedDateRanges.Exists(Monday.AddDays(1)))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub UltraMonthViewSingle_MoreOwnersThanFitSideBySide_ShowOneOwnerScrollBar()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            For Each name As String In New String() {"Anna", "Ben", "Cleo", "Dan"}
+                info.Owners.Add(name.ToLower(), name)
+            Next
+            Dim view As New UltraMonthViewSingle()
+            view.CalendarInfo = info
+            view.OwnerDisplayStyle = OwnerDisplayStyle.Separate
+            view.MaximumOwnersInView = 2
+            view.Bounds = New Rectangle(0, 0, 700, 500)
+            Using form As Form = ShowOnForm(view)
+                Dim main As Infragistics.Win.UIElement = CType(view, Infragistics.Win.IUltraControlElement).MainUIElement
+                Dim ownerArea As Infragistics.Win.UIElement = main.GetDescendant(GetType(MonthViewSingle.OwnerAreaUIElement))
+                Dim owners As Integer = 0
+                Dim scrollBars As Integer = 0
+                For Each child As Infragistics.Win.UIElement In ownerArea.ChildElements
+                    If TypeOf child Is MonthViewSingle.OwnerUIElement Then owners += 1
+                    If TypeOf child Is Infragistics.Win.UltraWinScrollBar.ScrollBarUIElement Then scrollBars += 1
+                Next
+                Assert.Equal(2, owners)
+                Assert.Equal(1, scrollBars)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub ExampleForm_ADayClickedInTheMultiMonthView_IsTheActiveAndSelectedDay()
             Using form As Form = InfragisticsExample.ScheduleExample.BuildForm()
                 form.Show()
@@ -632,6 +705,111 @@ Namespace InfragisticsTests
                 Application.DoEvents()
                 Assert.Equal(24, view.TimeSlots.Count)
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub SelectedDateRanges_RemovedSpanOverTwoRanges_TrimsBothRanges()
+            Dim info As New UltraCalendarInfo()
+            info.SelectedDateRanges.Add(Monday, Monday.AddDays(1))
+            info.SelectedDateRanges.Add(Monday.AddDays(3), Monday.AddDays(5))
+            ' From Tuesday to Friday: Monday and Saturday stay selected.
+            info.SelectedDateRanges.Remove(Monday.AddDays(1), Monday.AddDays(4))
+            Assert.Equal(2, info.SelectedDateRanges.SelectedDaysCount)
+            Assert.True(info.GetDay(Monday, True).Selected)
+            Assert.False(info.GetDay(Monday.AddDays(3), True).Selected)
+            Assert.False(info.GetDay(Monday.AddDays(4), True).Selected)
+            Assert.True(info.GetDay(Monday.AddDays(5), True).Selected)
+        End Sub
+
+        <Fact>
+        Public Sub CalendarInfo_SavedOverALongerFile_HoldsOnlyWhatWasSaved()
+            Dim path As String = IO.Path.GetTempFileName()
+            Try
+                Dim busy As New UltraCalendarInfo()
+                For i As Integer = 0 To 19
+                    busy.Appointments.Add(Monday.AddDays(i).AddHours(9), Monday.AddDays(i).AddHours(10), "Meeting " & i)
+                Next
+                busy.Save(path, CalendarInfoCategories.Appointments)
+                Dim quiet As New UltraCalendarInfo()
+                quiet.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Call")
+                quiet.Save(path, CalendarInfoCategories.Appointments)
+
+                Dim saved As New IO.MemoryStream()
+                quiet.Save(saved, CalendarInfoCategories.Appointments)
+                Assert.Equal(saved.Length, New IO.FileInfo(path).Length)
+                Dim loaded As New UltraCalendarInfo()
+                loaded.Load(path, CalendarInfoCategories.Appointments)
+                Assert.Equal(1, loaded.Appointments.Count)
+                Assert.Equal("Call", loaded.Appointments(0).Subject)
+            Finally
+                IO.File.Delete(path)
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub Recurrence_MonthlyOnTheFourthSaturday_FallsOnTheLastDayOfA28DayFebruary()
+            Dim info As New UltraCalendarInfo()
+            ' 24 January 2015 is the fourth Saturday of its month; in February 2015 it is the 28th.
+            Dim first As New DateTime(2015, 1, 24, 10, 0, 0)
+            Dim appt As Appointment = info.Appointments.Add(first, first.AddHours(1), "Club")
+            Dim recurrence As New AppointmentRecurrence()
+            recurrence.PatternFrequency = RecurrencePatternFrequency.Monthly
+            recurrence.PatternType = RecurrencePatternType.Calculated
+            recurrence.PatternDaysOfWeek = RecurrencePatternDaysOfWeek.Saturday
+            recurrence.PatternOccurrenceOfDayInMonth = RecurrencePatternOccurrenceOfDayInMonth.Fourth
+            appt.Recurrence = recurrence
+
+            Dim starts As List(Of DateTime) = Occurrences(info, New DateTime(2015, 2, 1), New DateTime(2015, 2, 28), "Club")
+            Assert.Equal(New DateTime() {New DateTime(2015, 2, 28, 10, 0, 0)}, starts.ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub VisibleDay_AppointmentsUpToMidnight_AreTheLateOnesOnly()
+            Dim info As New UltraCalendarInfo()
+            info.ActiveDay = info.GetDay(Monday, True)
+            info.Appointments.Add(Monday.AddHours(9), Monday.AddHours(10), "Meeting")
+            info.Appointments.Add(Monday.AddHours(23.25), Monday.AddHours(23.75), "Late call")
+            Dim view As New UltraDayView()
+            view.CalendarInfo = info
+            view.Bounds = New Rectangle(0, 0, 500, 400)
+            Using form As Form = ShowOnForm(view)
+                Dim day As VisibleDay = view.VisibleDays(0)
+                Assert.Equal(Monday, day.Date.Date)
+                ' The last hour of the day ends at midnight of the next one.
+                Dim late As AppointmentsSubsetCollection = day.GetAppointments(Monday.AddHours(23), Monday.AddDays(1))
+                Assert.Equal(1, late.Count)
+                Assert.Equal("Late call", late(0).Subject)
+            End Using
+        End Sub
+
+        Public Class OwnerRow
+            Public Sub New(ByVal key As String)
+                Me.Key = key
+            End Sub
+            Public Property Key As String
+        End Class
+
+        <Fact>
+        Public Sub BoundOwners_WhenARowInsertedFirstIsDeletedAgain_KeepTheOtherRowsOwners()
+            Dim rows As New System.ComponentModel.BindingList(Of OwnerRow)()
+            rows.Add(New OwnerRow("anna"))
+            rows.Add(New OwnerRow("ben"))
+            Dim info As New UltraCalendarInfo()
+            info.DataBindingsForOwners.BindingContext = New BindingContext()
+            info.DataBindingsForOwners.KeyMember = "Key"
+            info.DataBindingsForOwners.DataSource = rows
+            Assert.NotNull(info.Owners("anna"))
+
+            rows.Insert(0, New OwnerRow("carl"))
+            Assert.NotNull(info.Owners("carl"))
+            rows.RemoveAt(0)
+
+            Dim keys As New List(Of String)()
+            For Each owner As Owner In info.Owners
+                If Not owner.IsUnassigned Then keys.Add(owner.Key)
+            Next
+            keys.Sort()
+            Assert.Equal(New String() {"anna", "ben"}, keys.ToArray())
         End Sub
 
     End Class

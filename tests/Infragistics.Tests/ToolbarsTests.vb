@@ -30,6 +30,62 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        ''' <summary>A combo box tool with the items 1 "One" and 2 "Two", on a toolbar of a manager on the form.</summary>
+        Private Shared Function NewComboOnToolbar(ByVal form As Form) As ComboBoxTool
+            Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+            Dim combo As New ComboBoxTool("Numbers")
+            combo.ValueList.ValueListItems.Add(1, "One")
+            combo.ValueList.ValueListItems.Add(2, "Two")
+            manager.Tools.Add(combo)
+            Dim toolbar As New UltraToolbar("Standard")
+            manager.Toolbars.Add(toolbar)
+            toolbar.Tools.AddTool("Numbers")
+            Return combo
+        End Function
+
+        <Fact>
+        Public Sub ComboBoxTool_WhenValueSetToAnotherItem_ShowsThatItemsText()
+            Using form As New Form()
+                Dim combo As ComboBoxTool = NewComboOnToolbar(form)
+                combo.Value = 1
+                combo.Value = 2
+                Assert.Equal("Two", combo.Text)
+                Assert.Equal(1, combo.SelectedIndex)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub ComboBoxTool_WhenTextNotInListIsSet_KeepsItAsValue()
+            Using form As New Form()
+                Dim combo As ComboBoxTool = NewComboOnToolbar(form)
+                combo.DropDownStyle = DropDownStyle.Default
+                combo.Text = "Three"
+                Assert.Equal("Three", combo.Value)
+                combo.Text = "Two"
+                Assert.Equal(2, combo.Value)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TextBoxTool_Reset_PutsCharacterCasingBackToNormal()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                Dim name As New TextBoxTool("Name")
+                manager.Tools.Add(name)
+                name.CharacterCasing = CharacterCasing.Upper
+                name.Reset()
+                Assert.Equal(CharacterCasing.Normal, name.CharacterCasing)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub TaskPaneToolbar_HomeToolSetBeforeTheToolbarJoinsAManager_IsKept()
+            Dim pane As New UltraTaskPaneToolbar("Tasks")
+            Dim home As New TaskPaneTool("Home")
+            pane.HomeTaskPaneTool = home
+            Assert.Same(home, pane.HomeTaskPaneTool)
+        End Sub
+
         ''' <summary>Clicks the middle of an element, through its control's mouse handlers.</summary>
         Private Shared Sub ClickElement(ByVal element As UIElement)
             Dim x As Integer = element.Rect.X + element.Rect.Width \ 2
@@ -453,6 +509,138 @@ Namespace InfragisticsTests
             Finally
                 File.Delete(path)
             End Try
+        End Sub
+
+        ''' <summary>Two menu bars, the child's on a form in the parent's MDI client, both managers kept out of the
+        ''' merging that MdiChildActivate does: the program links them itself.</summary>
+        <Fact>
+        Public Sub ActiveMdiChildManager_WhenTheActiveChildIsAssignedAgain_StaysMerged()
+            Using parentForm As New Form(), childForm As New Form()
+                parentForm.IsMdiContainer = True
+                childForm.MdiParent = parentForm
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(parentForm)
+                manager.MdiMergeable = False
+                manager.Tools.Add(New PopupMenuTool("File"))
+                Dim menu As New UltraToolbar("Menu")
+                menu.IsMainMenuBar = True
+                manager.Toolbars.Add(menu)
+                menu.Tools.AddTool("File")
+                Dim child As UltraToolbarsManager = NewManagerOnForm(childForm)
+                child.MdiMergeable = False
+                child.Tools.Add(New PopupMenuTool("Window"))
+                Dim childMenu As New UltraToolbar("Menu")
+                childMenu.IsMainMenuBar = True
+                child.Toolbars.Add(childMenu)
+                childMenu.Tools.AddTool("Window")
+                parentForm.Show()
+                childForm.Show()
+                Application.DoEvents()
+
+                manager.ActiveMdiChildManager = child
+                manager.ActiveMdiChildManager = child
+
+                Assert.Same(manager, child.MdiParentManager)
+                Dim keys As New List(Of String)()
+                For Each tool As ToolBase In menu.Tools
+                    If tool.VisibleResolved Then keys.Add(tool.Key)
+                Next
+                Assert.Equal(New String() {"File", "Window"}, keys.ToArray())
+                parentForm.Hide()
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub Dispose_OfAManagerOnAForm_RaisesDisposed()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.Toolbars.Add(New UltraToolbar("Standard"))
+                Dim disposed As Boolean = False
+                AddHandler manager.Disposed, Sub(sender, e) disposed = True
+                manager.Dispose()
+                Assert.True(disposed)
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub SaveAsXml_OverALongerLayoutFile_LoadsBack()
+            Dim path As String = System.IO.Path.GetTempFileName()
+            Try
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    For i As Integer = 1 To 20
+                        manager.Tools.Add(New ButtonTool("Button" & i))
+                    Next
+                    manager.SaveAsXml(path, True)
+                End Using
+
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    manager.Tools.Add(New ButtonTool("Open"))
+                    manager.SaveAsXml(path, True)
+                End Using
+
+                Using form As New Form()
+                    Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                    manager.LoadFromXml(path)
+                    Assert.Equal(1, manager.Tools.Count)
+                    Assert.Equal("Open", manager.Tools(0).Key)
+                End Using
+            Finally
+                File.Delete(path)
+            End Try
+        End Sub
+
+        ''' <summary>The property grid as an option set editor sees it: its context, and its editor service.</summary>
+        Private Class PropertyGridStandIn
+            Implements System.Windows.Forms.Design.IWindowsFormsEditorService, System.ComponentModel.ITypeDescriptorContext
+
+            Public Instance As Object
+
+            Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
+            End Sub
+            Public Sub DropDownControl(ByVal control As Control) Implements System.Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
+            End Sub
+            Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
+                Return DialogResult.Cancel
+            End Function
+            Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
+                Return If(serviceType Is GetType(System.Windows.Forms.Design.IWindowsFormsEditorService), Me, Nothing)
+            End Function
+            Public ReadOnly Property Container() As System.ComponentModel.IContainer Implements System.ComponentModel.ITypeDescriptorContext.Container
+                Get
+                    Return Nothing
+                End Get
+            End Property
+            Public ReadOnly Property ContextInstance() As Object Implements System.ComponentModel.ITypeDescriptorContext.Instance
+                Get
+                    Return Me.Instance
+                End Get
+            End Property
+            Public ReadOnly Property PropertyDescriptor() As System.ComponentModel.PropertyDescriptor Implements System.ComponentModel.ITypeDescriptorContext.PropertyDescriptor
+                Get
+                    Return Nothing
+                End Get
+            End Property
+            Public Sub OnComponentChanged() Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanged
+            End Sub
+            Public Function OnComponentChanging() As Boolean Implements System.ComponentModel.ITypeDescriptorContext.OnComponentChanging
+                Return True
+            End Function
+        End Class
+
+        <Fact>
+        Public Sub OptionSetEditor_ForSeveralSelectedButtons_KeepsTheOptionSet()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.OptionSets.Add(False, "Align")
+                Dim current As OptionSet = manager.OptionSets("Align")
+                Dim editor As New Infragistics.Win.UltraWinToolbars.Design.OptionSetTypeEditor()
+                Dim grid As New PropertyGridStandIn()
+                ' Two buttons selected at once: the grid's context holds them both.
+                grid.Instance = New Object() {New StateButtonTool("Left"), New StateButtonTool("Right")}
+
+                Assert.Same(current, editor.EditValue(grid, grid, current))
+            End Using
         End Sub
 
     End Class

@@ -321,6 +321,47 @@ Namespace InfragisticsTests
             Assert.Equal(1, bodyPages)
         End Sub
 
+        <Fact>
+        Public Sub TreeNodeCells_WhenAColumnMovesToTheEnd_KeepEveryCellsSettings()
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
+            Dim columnSet As Infragistics.Win.UltraWinTree.UltraTreeColumnSet = tree.ColumnSettings.ColumnSets.Add("Files")
+            Dim name As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Name")
+            Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Size")
+            Dim kind As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Kind")
+            tree.NodeLevelOverrides(0).ColumnSet = columnSet
+            Dim node As Infragistics.Win.UltraWinTree.UltraTreeNode = tree.Nodes.Add("Letter.txt", "Letter.txt")
+            node.Cells(name).Appearance.BackColor = Color.Red
+            node.Cells(size).Appearance.BackColor = Color.Green
+            node.Cells(kind).Appearance.BackColor = Color.Blue
+            ' Moving the first column to the end puts the later cells before it; each cell keeps its settings.
+            columnSet.Columns.Remove(name)
+            columnSet.Columns.Add(name)
+            Assert.Equal(Color.Red, node.Cells(name).Appearance.BackColor)
+            Assert.Equal(Color.Green, node.Cells(size).Appearance.BackColor)
+            Assert.Equal(Color.Blue, node.Cells(kind).Appearance.BackColor)
+        End Sub
+
+        <Fact>
+        Public Sub UltraScrollBar_InitializeWithItsMaximumDragValue_WithoutAPage_KeepsTheRange()
+            Dim bar As New UltraScrollBar()
+            ' With no page, the last drag position is Maximum itself, and Initialize takes it back to the same range.
+            bar.Initialize(0, bar.GetMaximumDragValue(0, 100, 0), 1, 0)
+            Assert.Equal(100, bar.Maximum)
+            bar.Value = 60
+            Assert.Equal(60, bar.Value)
+        End Sub
+
+        <Fact>
+        Public Sub TreeColumns_RemovingTheNodeTextColumn_ClearsItFromTheColumnSet()
+            Dim tree As New Infragistics.Win.UltraWinTree.UltraTree()
+            Dim columnSet As Infragistics.Win.UltraWinTree.UltraTreeColumnSet = tree.ColumnSettings.ColumnSets.Add("Files")
+            columnSet.Columns.Add("Name")
+            Dim size As Infragistics.Win.UltraWinTree.UltraTreeNodeColumn = columnSet.Columns.Add("Size")
+            columnSet.NodeTextColumn = size
+            columnSet.Columns.Remove(size)
+            Assert.Null(columnSet.NodeTextColumn)
+        End Sub
+
     End Class
 
 End Namespace

@@ -1373,7 +1373,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Return Not Me.Visible OrElse _
                     Me.Locked OrElse _
                     Me.AppointmentActionsEnabled <> DefaultableBoolean.Default OrElse _
-                    Me.EmailAddress.Length > 1 OrElse _
+                    Me.EmailAddress.Length > 0 OrElse _
                      ShouldSerializeAlternateMonthDayAppearance() OrElse _
                      ShouldSerializeHeaderAppearance() OrElse _
                      ShouldSerializeDayAppearance() OrElse _
@@ -1644,10 +1644,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.UndirtyBoundPropertyValue(undirtyPropertyId)
                     Finally
                         DataBindingsBase.EndEdit(Me._bindingListObject)
+                        binding.WireDataSource(True)
                     End Try
 
 
-                    binding.WireDataSource(True)
                 End If
             End If
         End Sub
@@ -1737,10 +1737,10 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Me.UndirtyBoundPropertyValue(OwnerBindablePropIds.All)
                     Finally
                         DataBindingsBase.EndEdit(Me._bindingListObject)
+                        binding.WireDataSource(True)
                     End Try
 
 
-                    binding.WireDataSource(True)
                 End If
 
             End If

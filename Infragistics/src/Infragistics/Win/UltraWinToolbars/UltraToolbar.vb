@@ -1526,7 +1526,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             Set(ByVal value As String)
                 If Not String.Equals(value, Me.m_accessibleDescription) Then
                     Me.m_accessibleDescription = value
-                    Me.NotifyPropChange(PropertyIds.AccessibleName)
+                    Me.NotifyPropChange(PropertyIds.AccessibleDescription)
                 End If
             End Set
         End Property
@@ -2821,11 +2821,13 @@ Namespace Infragistics.Win.UltraWinToolbars
             Me.InternalSetParentCollection(toolbars)
 
             If Not Me.m_tools Is Nothing Then
+                RemoveHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 AddHandler Me.m_tools.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.m_tools.Initialize(DirectCast(Me, IToolsCollectionOwner))
             End If
 
             If Not Me.toolbarSettings Is Nothing Then
+                RemoveHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 AddHandler Me.toolbarSettings.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 Me.toolbarSettings.Initialize(Me)
             End If
@@ -3755,7 +3757,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
         Friend ReadOnly Property HasCapture() As Boolean
             Get
-                Return Me.ToolbarsManager.ToolbarWithCapture.Equals(Me)
+                Return Object.Equals(Me.ToolbarsManager.ToolbarWithCapture, Me)
             End Get
         End Property
 

@@ -134,6 +134,9 @@ Namespace Infragistics.Win.UltraWinTree
 			End Get
 			Set(ByVal value As Object)
 				Dim column As UltraTreeNodeColumn = TryCast(value, UltraTreeNodeColumn)
+				If column Is Nothing Then
+					Throw New ArgumentNullException("value")
+				End If
 				' Remove the item from the collection
 				Me.RemoveAt(index)
 
@@ -259,6 +262,9 @@ Namespace Infragistics.Win.UltraWinTree
 			' Unlike RemoveHelper, this path clears the column's column set reference and raises
 			' Columns rather than ColumnSets.
 			Me.InternalRemove(value)
+
+			' Verify if the column we removed was the node's text column
+			Me.VerifyNodeTextColumn(value)
 
 			' Tell the column to reset its collection reference
 			value.InitColumnSet(Nothing)

@@ -289,10 +289,10 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 				Dim img As Image = DirectCast(resolvedAppearance.Image, Image)
 				If img IsNot Nothing Then
 					imageElement = New ImageUIElement(Me, img)
-				End If
 
-				ChildElements.Add(imageElement)
-				monthView.AlignImageUIElement(imageElement, monthView.ConvertHAlignVAlignToContentAlignment(resolvedAppearance.ImageHAlign, resolvedAppearance.ImageVAlign))
+					ChildElements.Add(imageElement)
+					monthView.AlignImageUIElement(imageElement, monthView.ConvertHAlignVAlignToContentAlignment(resolvedAppearance.ImageHAlign, resolvedAppearance.ImageVAlign))
+				End If
 			End If
 
 			Dim textElement As TextUIElement = New TextUIElement(Me, GetDisplayString())
@@ -359,9 +359,15 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 					Return Me.dayOfWeekValue.LongDescriptionResolved
 				End If
 				If Me.GetWidthOfWidestDayOfWeek(headerFont, True) < colWidth Then
+					If localFont IsNot Nothing Then
+						localFont.Dispose()
+					End If
 					Return Me.dayOfWeekValue.ShortDescriptionResolved
 				End If
 
+				If localFont IsNot Nothing Then
+					localFont.Dispose()
+				End If
 				Return Me.dayOfWeekValue.LongDescriptionResolved.Substring(0, 1)
 			End If
 			' Short uses the first character of the short description; any other style gives an

@@ -160,11 +160,11 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 
                 If holidayImage IsNot Nothing Then
                     imageElement = New ImageUIElement(Me, holidayImage)
+
+                    Me.ChildElements.Add(imageElement)
+
+                    scheduleControl.AlignImageUIElement(imageElement, scheduleControl.ConvertHAlignVAlignToContentAlignment(clientAppearance.ImageHAlign, clientAppearance.ImageVAlign))
                 End If
-
-                Me.ChildElements.Add(imageElement)
-
-                scheduleControl.AlignImageUIElement(imageElement, scheduleControl.ConvertHAlignVAlignToContentAlignment(clientAppearance.ImageHAlign, clientAppearance.ImageVAlign))
             End If
 
             Dim displayFont As Font = scheduleControl.Font
@@ -239,7 +239,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             Dim currentDate As Date = UltraCalendarInfo.RemoveTime(dayUIElement.Date)
             Dim monthView As UltraMonthViewSingle = TryCast(Me.Control, UltraMonthViewSingle)
 
-            Dim calendarInfo As UltraCalendarInfo = monthView.CalendarInfo
+            Dim calendarInfo As UltraCalendarInfo = CType(Me.Control, UltraMonthViewSingleBase).CalendarInfo
 
             Dim difference As TimeSpan = currentDate.Subtract(startDate)
 
