@@ -40,12 +40,12 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
                 ' Autosized controls never get top or bottom sizing, so the height stays fixed.
                 ' Moving and left and right sizing are always allowed. When the base rules include
                 ' Visible, the control is visible; otherwise it is locked.
-                Dim rules As System.Windows.Forms.Design.SelectionRules = System.Windows.Forms.Design.SelectionRules.Moveable
+                Dim rules As System.Windows.Forms.Design.SelectionRules = System.Windows.Forms.Design.SelectionRules.Moveable Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
 
                 If (System.Windows.Forms.Design.SelectionRules.Visible And MyBase.SelectionRules) <> 0 Then
-                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Visible Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
+                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Visible
                 Else
-                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Locked Or System.Windows.Forms.Design.SelectionRules.LeftSizeable Or System.Windows.Forms.Design.SelectionRules.RightSizeable
+                    rules = rules Or System.Windows.Forms.Design.SelectionRules.Locked
                 End If
 
                 Return rules
