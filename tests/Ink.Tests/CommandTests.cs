@@ -319,6 +319,9 @@ namespace Ink.Tests
             string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid() + ".png");
             using (Bitmap bitmap = new Bitmap(4, 4))
                 bitmap.Save(file, ImageFormat.Png);
+            // The dialog opens in the pictures folder, here the test's own. Without one, Mono's dialog
+            // starts from the folder it saved last time, and where that is gone, it refuses OK.
+            Environment.SetEnvironmentVariable("XDG_PICTURES_DIR", Environment.CurrentDirectory);
             using (DialogAnswer answer = new DialogAnswer(DialogResult.OK, delegate(Form f)
                 {
                     // Mono's own file dialog: its file-name box is the editable combo box.
