@@ -1341,8 +1341,8 @@ Namespace Infragistics.Win.UltraWinSchedule
             End If
 
             If shift Then
-                Dim topPoint As New System.Drawing.Point(dayElement.Rect.Left, dayElement.Rect.Bottom - 1)
-                Return Me.GetPreviousVisibleActivity(startDate, topPoint)
+                Dim bottomPoint As New System.Drawing.Point(dayElement.Rect.Left, dayElement.Rect.Bottom - 1)
+                Return Me.GetPreviousVisibleActivity(startDate, bottomPoint)
             End If
 
             Dim startPoint As New System.Drawing.Point(dayElement.Rect.Left, dayElement.Rect.Top)
