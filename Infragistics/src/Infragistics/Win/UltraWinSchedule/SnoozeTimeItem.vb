@@ -320,14 +320,15 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Dim units As SnoozeIntervalUnits = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Minutes
                 ' The conversion throws OverflowException for a value beyond Int32.MaxValue;
                 ' that exception is not turned into InvalidCastException. A fraction is truncated.
-                Dim intervalValue As Integer = CInt(Math.Truncate(Double.Parse(match.Groups("interval").Value, CultureInfo.CurrentCulture)))
+                Dim interval As Double = Double.Parse(match.Groups("interval").Value, CultureInfo.CurrentCulture)
+                Dim intervalValue As Integer = CInt(Math.Truncate(interval))
                 ' Any text captured by beforeafter marks the item as Before; without the indicator
                 ' the After variant is chosen.
                 Dim beforeAppointment As Boolean = match.Groups("beforeafter").Length > 0
                 Dim [unit] As String = match.Groups("unittype").Value
 
                 ' Handle case where 12 hours is represented as ".5 day".
-                If String.Equals([unit], DayUnit, StringComparison.CurrentCultureIgnoreCase) AndAlso Double.Parse(match.Groups("interval").Value, CultureInfo.CurrentCulture) = 0.5 Then
+                If String.Equals([unit], DayUnit, StringComparison.CurrentCultureIgnoreCase) AndAlso interval = 0.5 Then
                     [unit] = HourUnit
                     intervalValue = 12
                 End If
