@@ -190,10 +190,12 @@ Namespace Infragistics.Win
         ''' <param name="sender">The ComboBox to be validated.</param>
         ''' <param name="e"></param>
         Private Sub cboFontSize_Validating(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
-            ' Zero and negative sizes pass this check; allControls_ValueChanged rejects them.
+            ' Zero and negative sizes are rejected here along with text that does not parse.
             Try
-                Double.Parse(Me.cboFontSize.Text)
-                ' lastFontSize changes only when the text parses.
+                If Double.Parse(Me.cboFontSize.Text) <= 0 Then
+                    Throw New FormatException()
+                End If
+                ' lastFontSize changes only when the text parses to a size above zero.
                 Me.lastFontSize = Me.cboFontSize.Text
             Catch
                 ' Cancel keeps the focus in cboFontSize until it holds a number.
@@ -214,17 +216,13 @@ Namespace Infragistics.Win
             If Not cbo Is Nothing AndAlso cbo Is Me.cboFontSize Then
                 Try
                     Dim newSize As Single = Single.Parse(Me.cboFontSize.Text)
-                    ' Rejects sizes such as "0" or "-2". Setting Text back raises TextChanged
-                    ' again, so this handler runs once more with the restored value.
+                    ' Sizes such as "0" or "-2" are not reported while typing;
+                    ' cboFontSize_Validating rejects them when the box loses focus.
                     If newSize <= 0 Then
-                        MessageBox.Show(Me, SR.GetString("frmTextToolbar_InvalidFontSizeError_Message"), SR.GetString("frmTextToolbar_InvalidFontSizeError_Title"))
-                        Me.cboFontSize.Text = Me.lastFontSize
                         ' Returning skips the owner notification for the rejected text.
                         Return
                     End If
                 Catch
-                    MessageBox.Show(Me, SR.GetString("frmTextToolbar_InvalidFontSizeError_Message"), SR.GetString("frmTextToolbar_InvalidFontSizeError_Title"))
-                    Me.cboFontSize.Text = Me.lastFontSize
                     Return
                 End Try
             End If
@@ -243,7 +241,7 @@ Namespace Infragistics.Win
             Get
                 ' This getter can change state: when the chosen combination is unavailable it
                 ' replaces currentFontStyle and may show a button as pressed.
-                Dim fontFamily As New FontFamily(Me.currentFontName)
+                Using fontFamily As New FontFamily(Me.currentFontName)
                 ' Falls back to Regular when the face allows it; otherwise to the first single
                 ' style it supports, in the order Bold, Italic, Underline, Strikeout. If none is
                 ' available, the style is returned unchanged.
@@ -253,6 +251,16 @@ Namespace Infragistics.Win
                     Dim allowsItalic As Boolean = fontFamily.IsStyleAvailable(FontStyle.Italic)
                     Dim allowsUnderline As Boolean = fontFamily.IsStyleAvailable(FontStyle.Underline)
                     Dim allowsStrikeout As Boolean = fontFamily.IsStyleAvailable(FontStyle.Strikeout)
+
+                    ' Every button is released, and the style fallen back to is pressed again below.
+                    Me.cmdBold.BackColor = SystemColors.Control
+                    Me.cmdBold.Tag = False
+                    Me.cmdItalic.BackColor = SystemColors.Control
+                    Me.cmdItalic.Tag = False
+                    Me.cmdUnderline.BackColor = SystemColors.Control
+                    Me.cmdUnderline.Tag = False
+                    Me.cmdStrikeout.BackColor = SystemColors.Control
+                    Me.cmdStrikeout.Tag = False
 
                     If Not allowsRegular Then
                         If allowsBold Then
@@ -276,6 +284,7 @@ Namespace Infragistics.Win
                         Me.currentFontStyle = FontStyle.Regular
                     End If
                 End If
+                End Using
 
                 Return Me.currentFontStyle
             End Get
@@ -402,6 +411,7 @@ Namespace Infragistics.Win
             Me.cmdItalic.Enabled = fontFamily.IsStyleAvailable(FontStyle.Italic)
             Me.cmdUnderline.Enabled = fontFamily.IsStyleAvailable(FontStyle.Underline)
             Me.cmdStrikeout.Enabled = fontFamily.IsStyleAvailable(FontStyle.Strikeout)
+            fontFamily.Dispose()
 
             'Based on the Enabled property, we can strip out any FontStyles that aren't allowed by the currently selected font.
             For i As Integer = 0 To Me.Controls.Count - 1
