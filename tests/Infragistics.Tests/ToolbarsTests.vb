@@ -474,6 +474,33 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub TextToolbar_SizeClearedAndTypedAgain_ReachesTheEditorWithoutAnError()
+            Using editor As New frmImageEditor()
+                editor.ImageEditor.EditMode = UltraImageEditor.ImageEditMode.DrawText
+                Dim toolbar As Form = editor.TextToolbar
+                Dim errors As Integer = 0
+                Using closer As New System.Windows.Forms.Timer() With {.Interval = 50}
+                    ' An error box, if one opens, is counted and closed so that the test goes on.
+                    AddHandler closer.Tick, Sub(s, e)
+                                                For Each f As Form In Application.OpenForms
+                                                    If f IsNot editor AndAlso f IsNot toolbar AndAlso f.Visible Then
+                                                        errors += 1
+                                                        f.Close()
+                                                        Return
+                                                    End If
+                                                Next
+                                            End Sub
+                    closer.Start()
+                    ' Keystroke by keystroke: the size is cleared, then 9 is typed.
+                    toolbar.Controls("cboFontSize").Text = ""
+                    toolbar.Controls("cboFontSize").Text = "9"
+                End Using
+                Assert.Equal(0, errors)
+                Assert.Equal(9.0F, editor.ImageEditor.DrawingFont.Size)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub SaveAndLoad_TheLayoutComesBack()
             Dim path As String = System.IO.Path.GetTempFileName()
             Try
