@@ -448,8 +448,8 @@ namespace Garviria.Ink
 
 		protected virtual void PaintStrokes(PaintEventArgs e)
 		{
-			fRenderer.SetObjectTransform((Matrix)Overlay.ObjectTransform);
-			fRenderer.SetViewTransform((Matrix)Overlay.ViewTransform);
+			fRenderer.SetObjectTransform(Overlay.ObjectTransform);
+			fRenderer.SetViewTransform(Overlay.ViewTransform);
 			Microsoft.Ink.Strokes selectedStrokes = this.GetSelectionStrokes(this.Selection);
 			bool rendered = false;
 			// Selected strokes are highlighted only when the selection is not hidden for lost
@@ -3848,9 +3848,9 @@ namespace Garviria.Ink
 								// the minimum-size check below is what keeps a collapsed box from
 								// being accepted.
 								int offset1 = (fTrackingRectangle.Bottom) - (int)(fTrackingRectangle.Right * slope);
-								int offset2 = (int)inkPoint.Y - (int)(inkPoint.X * slope);
+								int offset2 = inkPoint.Y - (int)(inkPoint.X * slope);
 								int offset3 = (fTrackingRectangle.Top) - (int)(fTrackingRectangle.Right * -slope);
-								int offset4 = (int)inkPoint.Y - (int)(inkPoint.X * -slope);
+								int offset4 = inkPoint.Y - (int)(inkPoint.X * -slope);
 								switch (fTrackingHit)
 								{
 									// Below the diagonal through the bottom-right corner, the

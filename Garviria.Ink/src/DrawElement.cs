@@ -273,7 +273,7 @@ namespace Garviria.Ink
 			{
 				for (int index = 0; index < fFlags.Count; index++ ) 
 				{
-					Flag flag = (Flag) fFlags[index];
+					Flag flag = fFlags[index];
 					if (flag.IconIndex == 80 ) 
 					{
 						Brush brush = new SolidBrush(flag.BackColor);
@@ -306,7 +306,7 @@ namespace Garviria.Ink
 			{
 				foreach (Page page in (PageSelection) selection)
 				{
-					if ((object) page == (object) Page)
+					if (page == Page)
 					{
 						DrawSelection(graphics, clipRectangle, color);
 						return;
@@ -319,7 +319,7 @@ namespace Garviria.Ink
 				{
 					foreach (ElementSelectionElement element in page)
 					{
-						if ((object) element.Element == (object) this)
+						if (element.Element == this)
 						{
 							DrawSelection(graphics, clipRectangle, color);
 							return;
@@ -329,7 +329,7 @@ namespace Garviria.Ink
 			}
 			else
 			{
-				if ((object) (selection as ScribbleSelection).CursorElement == (object) this)
+				if ((selection as ScribbleSelection).CursorElement == this)
 				{
 					DrawSelection(graphics, clipRectangle, color);
 					return;

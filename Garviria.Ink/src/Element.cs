@@ -65,8 +65,8 @@ namespace Garviria.Ink
 					{
 						// Scale factors come from the new box against the old one, so a zero-width
 						// or zero-height old box divides by zero here.
-						double xScale = (double) value.Width / (double)BoundingBox.Width;
-						double yScale = (double) value.Height / (double)BoundingBox.Height;
+						double xScale = value.Width / (double)BoundingBox.Width;
+						double yScale = value.Height / (double)BoundingBox.Height;
 
 						int xOffset = value.X - BoundingBox.X;
 						int yOffset = value.Y - BoundingBox.Y;

@@ -17,9 +17,9 @@ namespace Garviria.Ink
 		private ReconstituteHandler fReconstitute;
 		private Alternates fAlternates;
 
-		public InkDrawingElement(object root, Rectangle boundingBox, StrokeIds strokeIds): this(root, boundingBox, strokeIds, (string) null, (ReconstituteHandler) null, (Alternates) null) {}
+		public InkDrawingElement(object root, Rectangle boundingBox, StrokeIds strokeIds): this(root, boundingBox, strokeIds, null, null, null) {}
 
-		public InkDrawingElement(object root, Rectangle boundingBox, StrokeIds strokeIds, Alternates alternates): this(root, boundingBox, strokeIds, (string) null, (ReconstituteHandler) null, alternates) {}
+		public InkDrawingElement(object root, Rectangle boundingBox, StrokeIds strokeIds, Alternates alternates): this(root, boundingBox, strokeIds, null, null, alternates) {}
 
 		internal InkDrawingElement(object root, Rectangle boundingBox, StrokeIds strokeIds, string base64, ReconstituteHandler reconstitute, Alternates alternates): base(root, boundingBox, new Elements(root, null))
 		{

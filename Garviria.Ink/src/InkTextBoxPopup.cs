@@ -2231,13 +2231,13 @@ namespace Garviria.Ink
             // between the two rectangles.
             d = i / (double)numSteps;
             int left;
-            left = from.Left + (int)( (double)( to.Left - from.Left ) * d );
+            left = from.Left + (int)((to.Left - from.Left) * d );
             int right;
-            right = from.Right + (int)( (double)( to.Right - from.Right ) * d );
+            right = from.Right + (int)((to.Right - from.Right) * d );
             int top;
-            top = from.Top + (int)( (double)( to.Top - from.Top ) * d );
+            top = from.Top + (int)((to.Top - from.Top) * d );
             int bottom;
-            bottom = from.Bottom + (int)( (double)( to.Bottom - from.Bottom ) * d );
+            bottom = from.Bottom + (int)((to.Bottom - from.Bottom) * d );
 
             Win32.POINT[] p = {
                 new Win32.POINT(left, top ),new Win32.POINT(right, top ),new Win32.POINT(right , bottom ),new Win32.POINT(left , bottom ), new Win32.POINT(left, top )};

@@ -279,7 +279,7 @@ namespace Garviria.Ink
 				else if (c == '\t') {
 					// Advances to the next tab stop measured from the line start. Example: at 100
 					// px with 48 px tabs, the width is 144 - 100 = 44.
-					width = ((int) (widthB + widthC + widthA + wordWidth + tabWidth) / tabWidth) * tabWidth - ((int) widthB + widthC + widthA + wordWidth);
+					width = ((widthB + widthC + widthA + wordWidth + tabWidth) / tabWidth) * tabWidth - (widthB + widthC + widthA + wordWidth);
 					isSpace = true;
 				}
 				else if (fHotkeyPrefix != HotkeyPrefix.None && i < j-1 && c == '&' && fText[i+1] != InkChar && fText[i+1] > ' ') {
@@ -376,7 +376,7 @@ namespace Garviria.Ink
 			// set default drawing modes
 
 			int editBkMode = Win32.SetBkMode(hdc, Win32.TRANSPARENT);
-			uint editTextAlign = Win32.SetTextAlign(hdc, (uint) 24);	// TA_BASELINE
+			uint editTextAlign = Win32.SetTextAlign(hdc, 24);	// TA_BASELINE
 			uint editTextColor = Win32.SetTextColor(hdc, (uint) ColorTranslator.ToWin32(fColor));
 
 			Rectangle updateRectangle = clipRectangle;
@@ -450,7 +450,7 @@ namespace Garviria.Ink
 								renderer.Scale(inkScale, inkScale);
 								// The renderer works in HIMETRIC, so pixel positions are converted
 								// back through the DPI.
-								renderer.Move((float) (int) Math.Round((tx + inkSpacing) * 2540 / DpiX(hdc)), (float) (ty * 2540 / DpiY(hdc)));
+								renderer.Move((int)Math.Round((tx + inkSpacing) * 2540 / DpiX(hdc)), ty * 2540 / DpiY(hdc));
 
 								renderer.Draw(hdc, word.Ink.Strokes);
 
@@ -490,7 +490,7 @@ namespace Garviria.Ink
 								// draw character
 
 								Win32.RECT lpRect = new Win32.RECT();
-								Win32.ExtTextOut(hdc, tx, ty, (uint) (0), ref lpRect, new char[]{c}, (uint) 1, lpDx);
+								Win32.ExtTextOut(hdc, tx, ty, 0, ref lpRect, new char[]{c}, 1, lpDx);
 
 								// get text color
 
@@ -508,7 +508,7 @@ namespace Garviria.Ink
 								// draw character
 
 								Win32.RECT lpRect = new Win32.RECT();
-								Win32.ExtTextOut(hdc, tx, ty, (uint) (0), ref lpRect, new char[]{c}, (uint) 1, lpDx);
+								Win32.ExtTextOut(hdc, tx, ty, 0, ref lpRect, new char[]{c}, 1, lpDx);
 							}
 
 							i++;
@@ -553,7 +553,7 @@ namespace Garviria.Ink
 								// draw characters
 
 								Win32.RECT lpRect = new Win32.RECT();
-								Win32.ExtTextOut(hdc, tx, ty, (uint) (0), ref lpRect,
+								Win32.ExtTextOut(hdc, tx, ty, 0, ref lpRect,
 									sb.ToString().ToCharArray(0, sb.Length), (uint) (sb[sb.Length-1] < ' ' ? sb.Length-1 : sb.Length), lpDx); // clip \r, \n
 
 								if (highlight)
@@ -713,7 +713,7 @@ namespace Garviria.Ink
 				sum += line.Length;
 			}
 
-			return new TextIndex(i, (int) (index - sum));
+			return new TextIndex(i, index - sum);
 		}
 
 		/// <summary>
@@ -973,7 +973,7 @@ namespace Garviria.Ink
 				if (index < sum + c.Length || i == fCharacters.Count-1) break;
 				sum += c.Length;
 			}
-			return new TextIndex(i, (int) (index - sum));
+			return new TextIndex(i, index - sum);
 		}
 
 		private int GetLineOffset(InkTextLine line, StringAlignment alignment, int width)
@@ -983,9 +983,9 @@ namespace Garviria.Ink
 					case StringAlignment.Center:
 						// Centers the word span B, discounting leading white space A. Example:
 						// width 200, B 100, A 10 gives 40; it never goes negative.
-						return (int) Math.Max((width - line.WidthB)/2 - line.WidthA, 0);
+						return Math.Max((width - line.WidthB) / 2 - line.WidthA, 0);
 					case StringAlignment.Far:
-						return (int) Math.Max(width - line.WidthB - line.WidthA, 0);
+						return Math.Max(width - line.WidthB - line.WidthA, 0);
 					default:
 						return 0;
 				}

@@ -127,7 +127,7 @@ namespace Garviria.Ink
 					{
 						for (int index = 0; index < flags.Count; index++ ) 
 						{
-							Flag flag = (Flag) flags[index];
+							Flag flag = flags[index];
 							// An icon-index-80 flag draws a 2-pixel border in its back colour;
 							// only the first one found is used.
 							if (flag.IconIndex == 80 ) 

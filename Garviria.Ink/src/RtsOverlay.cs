@@ -195,10 +195,10 @@ namespace Garviria.Ink
             this.fRealTimeStylus = new RealTimeStylus(handle);
             DynamicRenderer dynamicRenderer1 = new DynamicRenderer(handle);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(handle);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = handle;
             this.Initialize();
         }
@@ -208,10 +208,10 @@ namespace Garviria.Ink
             this.fRealTimeStylus = new RealTimeStylus(handle, useMouseForInput);
             DynamicRenderer dynamicRenderer1 = new DynamicRenderer(handle);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(handle);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = handle;
             this.Initialize();
         }
@@ -221,49 +221,49 @@ namespace Garviria.Ink
             this.fRealTimeStylus = new RealTimeStylus(handle, tablet);
             DynamicRenderer dynamicRenderer1 = new DynamicRenderer(handle);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(handle);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = handle;
             this.Initialize();
         }
 
         public RtsOverlay(Control attachedControl) {
             this.fAttachedControl = attachedControl;
-            this.fRealTimeStylus = new RealTimeStylus((Control) attachedControl);
-            DynamicRenderer dynamicRenderer1 = new DynamicRenderer((Control) attachedControl);
+            this.fRealTimeStylus = new RealTimeStylus(attachedControl);
+            DynamicRenderer dynamicRenderer1 = new DynamicRenderer(attachedControl);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(attachedControl);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = attachedControl.Handle;
             this.Initialize();
         }
 
         public RtsOverlay(Control attachedControl, bool useMouseForInput) {
             this.fAttachedControl = attachedControl;
-            this.fRealTimeStylus = new RealTimeStylus((Control) attachedControl, useMouseForInput);
-            DynamicRenderer dynamicRenderer1 = new DynamicRenderer((Control) attachedControl);
+            this.fRealTimeStylus = new RealTimeStylus(attachedControl, useMouseForInput);
+            DynamicRenderer dynamicRenderer1 = new DynamicRenderer(attachedControl);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(attachedControl);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = attachedControl.Handle;
             this.Initialize();
         }
 
         public RtsOverlay(Control attachedControl, Tablet tablet) {
             this.fAttachedControl = attachedControl;
-            this.fRealTimeStylus = new RealTimeStylus((Control) attachedControl, tablet);
-            DynamicRenderer dynamicRenderer1 = new DynamicRenderer((Control) attachedControl);
+            this.fRealTimeStylus = new RealTimeStylus(attachedControl, tablet);
+            DynamicRenderer dynamicRenderer1 = new DynamicRenderer(attachedControl);
             dynamicRenderer1.Enabled = true;
-            this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+            this.fInkRenderer = dynamicRenderer1;
             LassoRenderer lassoRenderer1 = new LassoRenderer(attachedControl);
             lassoRenderer1.Enabled = false;
-            this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+            this.fLassoRenderer = lassoRenderer1;
             this.fHandle = attachedControl.Handle;
             this.Initialize();
         }
@@ -293,10 +293,10 @@ namespace Garviria.Ink
                 this.fRealTimeStylus = new RealTimeStylus(value);
                 DynamicRenderer dynamicRenderer1 = new DynamicRenderer(value);
                 dynamicRenderer1.Enabled = true;
-                this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+                this.fInkRenderer = dynamicRenderer1;
                 LassoRenderer lassoRenderer1 = new LassoRenderer(value);
                 lassoRenderer1.Enabled = false;
-                this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+                this.fLassoRenderer = lassoRenderer1;
                 this.fHandle = value;
                 this.Initialize();
 			}
@@ -312,13 +312,13 @@ namespace Garviria.Ink
                 Dispose(true);
                 fEnableStylus = 0;
                 this.fAttachedControl = value;
-                this.fRealTimeStylus = new RealTimeStylus((Control) value);
-                DynamicRenderer dynamicRenderer1 = new DynamicRenderer((Control) value);
+                this.fRealTimeStylus = new RealTimeStylus(value);
+                DynamicRenderer dynamicRenderer1 = new DynamicRenderer(value);
                 dynamicRenderer1.Enabled = true;
-                this.fInkRenderer = (IStylusSyncPlugin) dynamicRenderer1;
+                this.fInkRenderer = dynamicRenderer1;
                 LassoRenderer lassoRenderer1 = new LassoRenderer(value);
                 lassoRenderer1.Enabled = false;
-                this.fLassoRenderer = (IStylusSyncPlugin) lassoRenderer1;
+                this.fLassoRenderer = lassoRenderer1;
                 this.fHandle = value.Handle;
                 this.Initialize();
 			}
@@ -1785,9 +1785,9 @@ namespace Garviria.Ink
                         
                         TransformVectors(checkEraserPoints);
                         // HIMETRIC to pixel conversion
-            			checkEraserPoint.X = Math.Max(2, (int)Math.Round((float)checkEraserPoints[0].X *
+            			checkEraserPoint.X = Math.Max(2, (int)Math.Round(checkEraserPoints[0].X *
                                 (float)mapX.Dpi / 2540.0F));
-			            checkEraserPoint.Y = Math.Max(2, (int)Math.Round((float)checkEraserPoints[0].Y *
+			            checkEraserPoint.Y = Math.Max(2, (int)Math.Round(checkEraserPoints[0].Y *
                                 (float)mapY.Dpi / 2540.0F));
 
                         Rectangle cursorRectangle = new Rectangle(0, 0, checkEraserPoint.X,
@@ -1884,13 +1884,13 @@ namespace Garviria.Ink
 					// width. Example: width 100, dx 300, dy 0 gives length 300, so there are three
 					// hit tests, each 100 further along. A fast move therefore leaves no untested
 					// gaps.
-					int length = (int)(Math.Sqrt((double)(dx * dx) + (double)(dy * dy)));
+					int length = (int)(Math.Sqrt(dx * dx + (double)(dy * dy)));
 					// When the pen moved less than one width, nothing is tested and the tracking
 					// point stays put, so short moves add up until they reach a full step.
 					if (length >= width)
 					{
-						int moveX = (int)((float)width * (float)dx / (float)length);
-						int moveY = (int)((float)width * (float)dy / (float)length);
+						int moveX = (int)(width * (float)dx / length);
+						int moveY = (int)(width * (float)dy / length);
 
 						while (length >= width)
 						{
@@ -1942,11 +1942,11 @@ namespace Garviria.Ink
 					int wid = rect.Width / 2;
 					// Example: width 212 gives a step of 106. A move of 318 then yields three
 					// rectangles spaced 106 apart, and they overlap by half.
-					int length = (int)(Math.Sqrt((double)dx * (double) dx + (double) dy * (double) dy));
+					int length = (int)(Math.Sqrt(dx * (double) dx + dy * (double) dy));
 					if (length >= wid)
 					{
-						int moveX = (int)((float)wid * (float)dx / (float)length);
-						int moveY = (int)((float)wid * (float)dy / (float)length);
+						int moveX = (int)(wid * (float)dx / length);
+						int moveY = (int)(wid * (float)dy / length);
 						while (length >= wid)
 						{
 							rects.Add(new Rectangle(fTrackingPoint + new System.Drawing.Size(moveX,

@@ -114,8 +114,8 @@ namespace Garviria.Ink
 				{
 					// Example: box width 1000 and widened width 1100 give scaleX about 0.91,
 					// pulling the stroke back inside the box.
-					float scaleX = ((float)BoundingBox.Width) / ((float)pathBoundsInt.Width);
-					float scaleY = ((float)BoundingBox.Height) / ((float)pathBoundsInt.Height);
+					float scaleX = BoundingBox.Width / ((float)pathBoundsInt.Width);
+					float scaleY = BoundingBox.Height / ((float)pathBoundsInt.Height);
 
 					// Order matters: move the path to the origin, scale, then move it to the box's
 					// top-left corner.
@@ -173,7 +173,7 @@ namespace Garviria.Ink
 			// make it a square
 			if ((BoundingBox.Width > 0) && (BoundingBox.Height > 0))
 			{
-				double ratio = ((double)BoundingBox.Width) / ((double)BoundingBox.Height);
+				double ratio = BoundingBox.Width / ((double)BoundingBox.Height);
 				// Ratios between 0.80 and 1.25 count as nearly square.
 				if ((1.25 > ratio) && (ratio > 0.80))
 				{
@@ -203,14 +203,14 @@ namespace Garviria.Ink
 						Rectangle thisbb = BoundingBox;
 
 						// Calculate width difference
-						double w_diff = ((double)otherbb.Width) / ((double)thisbb.Width);
+						double w_diff = otherbb.Width / ((double)thisbb.Width);
 						if ((1.25 > w_diff) && (w_diff > 0.80))
 						{
 							thisbb.Width = otherbb.Width;
 						}
 
 						// Calculate height difference
-						double h_diff = ((double)otherbb.Height) / ((double)thisbb.Height);
+						double h_diff = otherbb.Height / ((double)thisbb.Height);
 						if ((1.25 > h_diff) && (h_diff > 0.80))
 						{
 							thisbb.Height = otherbb.Height;
@@ -330,7 +330,7 @@ namespace Garviria.Ink
 				// Rounds to the nearest vertical line. Example: before 500, between 250, x 830
 				// gives 500 + round(1.32)*250 = 750.
 				nearest.X = (int)(Page.Stationery.VerticalLineSpaceBefore +
-					Math.Round((double)(point.X - Page.Stationery.VerticalLineSpaceBefore) / (double)Page.Stationery.VerticalLineSpaceBetween) *
+					Math.Round((point.X - Page.Stationery.VerticalLineSpaceBefore) / (double)Page.Stationery.VerticalLineSpaceBetween) *
 					Page.Stationery.VerticalLineSpaceBetween);
 			}
 
@@ -341,7 +341,7 @@ namespace Garviria.Ink
 			else if (Page.Stationery.HorizontalLineSpaceBetween > 0)
 			{
 				nearest.Y = (int)(Page.Stationery.HorizontalLineSpaceBefore +
-					Math.Round((double)(point.Y - Page.Stationery.HorizontalLineSpaceBefore) / (double)Page.Stationery.HorizontalLineSpaceBetween) *
+					Math.Round((point.Y - Page.Stationery.HorizontalLineSpaceBefore) / (double)Page.Stationery.HorizontalLineSpaceBetween) *
 					Page.Stationery.HorizontalLineSpaceBetween);
 			}
 			return nearest;

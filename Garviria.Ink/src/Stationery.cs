@@ -772,7 +772,7 @@ namespace Garviria.Ink
     /// </summary>
     public static bool operator ==(Stationery stationery1, Stationery stationery2)
     {
-      if ((object) stationery1 == (object) stationery2)
+      if (stationery1 == (object) stationery2)
         return true;
 
       if ((object) stationery1 != null && (object) stationery2 != null)

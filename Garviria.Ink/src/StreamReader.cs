@@ -32,11 +32,11 @@ namespace Garviria.Ink
 			using (System.IO.MemoryStream ms = new System.IO.MemoryStream())
 			{
 				int intValue = fStream.ReadByte();
-				while (intValue != -1 && intValue != (int)'\n')
+				while (intValue != -1 && intValue != '\n')
 				{
 					// Every CR byte is dropped, not only one before LF, so "a\r\n" and "a\n" both
 					// read as "a".
-					if (intValue != (int)'\r')
+					if (intValue != '\r')
 						ms.WriteByte((byte)intValue);
 					intValue = fStream.ReadByte();
 				}

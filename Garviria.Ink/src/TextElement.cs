@@ -2904,7 +2904,7 @@ namespace Garviria.Ink
                         {
                             foreach (Element element in Page.DrawElements)
                             {
-                                if ((object)element != (object)this)
+                                if (element != this)
                                 {
                                     Rectangle eb = element.BoundingBox;
 
@@ -2922,7 +2922,7 @@ namespace Garviria.Ink
                         {
                             foreach (Element element in Page.DrawElements)
                             {
-                                if ((object)element != (object)this)
+                                if (element != this)
                                 {
                                     Rectangle eb = element.BoundingBox;
 

@@ -277,7 +277,7 @@ namespace Garviria.Ink.Converters
                                                         // Fade runs from 0 to 255 and is inverted into a
                                                         // 0..1 transparency. For example, 0 gives 1.0, 255
                                                         // gives 0.0 and 128 gives about 0.498.
-                                                        stationery.BackgroundImageTransparency = 1.0f - ((float)value/255.0f);
+                                                        stationery.BackgroundImageTransparency = 1.0f - (value / 255.0f);
                                                         break;
                                                 }
                                             }
@@ -717,7 +717,7 @@ namespace Garviria.Ink.Converters
                                             // rectangle edges. For example, Left 10 and Right 21
                                             // give 15, not 15.5. Several Baselines compose their
                                             // rotations in order.
-                                            matrix.RotateAt((float)angle, new PointF((float)((rectangleParagraph.Left+rectangleParagraph.Right)/2), (float)((rectangleParagraph.Top+rectangleParagraph.Bottom)/2)));
+                                            matrix.RotateAt((float)angle, new PointF((rectangleParagraph.Left + rectangleParagraph.Right) / 2, (rectangleParagraph.Top + rectangleParagraph.Bottom) / 2));
                                             xml.MoveToElement();// Assumes no Attributes
                                             xml.Skip();
                                         }
@@ -1315,7 +1315,7 @@ namespace Garviria.Ink.Converters
                                             // For example, (0,0)→(200,-200) gives -45 degrees, and
                                             // a vertical baseline gives 90 downward or 270 upward.
                                             double angle = (0.0d == xDiff ? (yDiff>=0.0d ? 90.0d : 270.0d) : Math.Atan(yDiff / xDiff) * 180.0d / Math.PI);
-                                            matrix.RotateAt((float)angle, new PointF((float)((rectangleParagraph.Left+rectangleParagraph.Right)/2), (float)((rectangleParagraph.Top+rectangleParagraph.Bottom)/2)));
+                                            matrix.RotateAt((float)angle, new PointF((rectangleParagraph.Left + rectangleParagraph.Right) / 2, (rectangleParagraph.Top + rectangleParagraph.Bottom) / 2));
                                             xml.MoveToElement();// Assumes no Attributes
                                             xml.Skip();
                                         }

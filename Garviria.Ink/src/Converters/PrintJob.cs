@@ -97,7 +97,7 @@ namespace Garviria.Ink.Converters
 
 					//	binder tag + byte_count + data
 					bsw.Write(HugeBinderTag);
-					bsw.Write((int)buf.Length);
+					bsw.Write(buf.Length);
 					bsw.Write(buf, 0, buf.Length);
 					bsw.Flush();
 
@@ -133,7 +133,7 @@ namespace Garviria.Ink.Converters
 
 				// Each font entry is a length-prefixed UTF-8 name, an int byte count and the raw
 				// font bytes.
-				bsw.Write( (int) fonts.Count );
+				bsw.Write(fonts.Count);
 
 				foreach( System.Collections.DictionaryEntry de in fonts )
 				{
@@ -150,8 +150,8 @@ namespace Garviria.Ink.Converters
 				binderStoreWriter.Position = 0;
 
 				bsw.Write( BinderDirectoryTag );
-				bsw.Write( (int) 1			);
-				bsw.Write( (uint) OffsetForFonts );
+				bsw.Write(1);
+				bsw.Write(OffsetForFonts);
 
 				bsw.Flush();
 			}

@@ -810,8 +810,8 @@ namespace Garviria.Ink.Dialogs
 				Point offset = new Point(1, 1);
 				renderer.PixelToInkSpace(e.Graphics, ref size);
 				renderer.PixelToInkSpace(e.Graphics, ref offset);
-				float scaleX = (float)size.X / (float)wordRect.Width;
-				float scaleY = (float)size.Y / (float)wordRect.Height;
+				float scaleX = size.X / (float)wordRect.Width;
+				float scaleY = size.Y / (float)wordRect.Height;
 				Point origin = wordRect.Location;
 				// The word is shrunk to fit the panel inside a 1-pixel margin, never enlarged, and
 				// centred. If ink space is 2000 wide and the word 4000, the scale is 0.5 and the

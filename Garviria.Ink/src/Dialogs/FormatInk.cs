@@ -280,8 +280,8 @@ namespace Garviria.Ink.Dialogs
                 WritingInstrumentMode mode;
                 // The combo lists Pens or Highlighters depending on UsePens, so its index points
                 // into the same collection that Load used to fill it.
-                if (this.fUsePens) mode = (WritingInstrumentMode)fPens.Pens[fPenCombo.SelectedIndex];
-                else mode = (WritingInstrumentMode)fPens.Highlighters[fPenCombo.SelectedIndex];
+                if (this.fUsePens) mode = fPens.Pens[fPenCombo.SelectedIndex];
+                else mode = fPens.Highlighters[fPenCombo.SelectedIndex];
                 fFormat.Color = mode.Attributes.Color;
                 fFormat.PenTip = mode.Attributes.PenTip;
                 fFormat.Size = mode.Size;

@@ -205,7 +205,7 @@ namespace Garviria.Ink.EditOperations
 
 				// The first operation is going to shift the elements down, or apart.                
 				MoveElements move = new MoveElements( fScribble );
-				move.Do( ElementSelection.CreateSelection( page, (Strokes)null, (DrawElement[])textElements.ToArray(typeof(DrawElement))),
+				move.Do( ElementSelection.CreateSelection( page, null, (DrawElement[])textElements.ToArray(typeof(DrawElement))),
 					new Rectangle[] { bb }, new Rectangle[] { bb2 } );
 				fBatch.PushBack( move );
 			}

@@ -192,7 +192,7 @@ namespace Garviria.Ink.EditOperations
 					{
 						//	Add text element for end line
 						EditElements addElements = new EditElements(fScribble);
-						addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, (DrawElement)text);
+						addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, text);
 						fBatch.PushBack(addElements);
 						selectionElements.Add(new ElementSelectionElement(text));
 					}
@@ -253,7 +253,7 @@ namespace Garviria.Ink.EditOperations
 					// advanced after the change.
 					foreach (ElementSelectionElement drawElement in selectionElements)
 					{
-						if (drawElement.Element == (Element)automatic)
+						if (drawElement.Element == automatic)
 						{
 							selectionElements.Remove(drawElement);
 							break;
@@ -268,7 +268,7 @@ namespace Garviria.Ink.EditOperations
 					IDataObject dataObject = page.Ink.ClipboardCopy(automaticStrokes, InkClipboardFormats.InkSerializedFormat, InkClipboardModes.ExtractOnly);
 					//	Delete the ink stroke group.
 					EditElements elements1 = new EditElements(fScribble);
-					elements1.Delete(fScribble.CreateSelection(elementSelection, null, (DrawElement)automatic));
+					elements1.Delete(fScribble.CreateSelection(elementSelection, null, automatic));
 					fBatch.PushBack(elements1);
 					// A new group is made only if some non-text elements remain; otherwise the
 					// group simply goes away.
@@ -309,7 +309,7 @@ namespace Garviria.Ink.EditOperations
 			{
 				// Add text element to this position
 				EditElements addElements = new EditElements(fScribble);
-				addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, (DrawElement)text);
+				addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, text);
 				fBatch.PushBack(addElements);
 				elementSelections.Add(new ElementSelectionElement(text));
 			}
@@ -324,7 +324,7 @@ namespace Garviria.Ink.EditOperations
 			{
 				// Add text element to this position
 				EditElements addElements = new EditElements(fScribble);
-				addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, (DrawElement)text);
+				addElements.Insert(fScribble.CreateSelection(page), page.DrawElements.Count, text);
 				fBatch.PushBack(addElements);
 				elementSelections.Add(new ElementSelectionElement(text));
 			}

@@ -239,8 +239,8 @@ namespace Garviria.Ink.EditOperations
 					da.Color = fFormat.Color;
 				if (fFormat.SizeValid)
 				{
-					da.Width = (float)fFormat.Size.Width;
-					da.Height = (float)fFormat.Size.Height;
+					da.Width = fFormat.Size.Width;
+					da.Height = fFormat.Size.Height;
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;
@@ -277,8 +277,8 @@ namespace Garviria.Ink.EditOperations
 					da.Color = fFormat.Color;
 				if (fFormat.SizeValid)
 				{
-					da.Width = (float)fFormat.Size.Width;
-					da.Height = (float)fFormat.Size.Height;
+					da.Width = fFormat.Size.Width;
+					da.Height = fFormat.Size.Height;
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;
@@ -389,8 +389,8 @@ namespace Garviria.Ink.EditOperations
 					da.Color = fFormat.Color;
 				if (fFormat.SizeValid)
 				{
-					da.Width = (float)fFormat.Size.Width;
-					da.Height = (float)fFormat.Size.Height;
+					da.Width = fFormat.Size.Width;
+					da.Height = fFormat.Size.Height;
 				}
 				if (fFormat.PenTipValid)
 					da.PenTip = fFormat.PenTip;

@@ -397,7 +397,7 @@ namespace Garviria.Ink.EditOperations
 			fNewSelection = ElementSelection.CreateSelection(
 				page.Page,
 				iPoint,
-				(Strokes)null,
+				null,
 				elements);
 			fNewEmptySelection = ScribbleSelection.CreateSelection(
 				page.Page,
@@ -3357,7 +3357,7 @@ namespace Garviria.Ink.EditOperations
 						vectorElements.Add(eInfo.Element);
 					}
 
-					fNewSelection = ElementSelection.CreateSelection(pInfo.Page, (Strokes)null, vectorElements.ToArray(typeof(DrawElement)) as DrawElement[]);
+					fNewSelection = ElementSelection.CreateSelection(pInfo.Page, null, vectorElements.ToArray(typeof(DrawElement)) as DrawElement[]);
 				}
 				else
 				{

@@ -122,13 +122,13 @@ namespace Garviria.Ink.EditOperations
       float sx = 1.0f;
       if( oldBounds.Width > rectangle.Width )
       {
-        sx = (float)rectangle.Width / (float)oldBounds.Width;
+        sx = rectangle.Width / (float)oldBounds.Width;
       }
 
       float sy = 1.0f;
       if( oldBounds.Height > rectangle.Height )
       {
-        sy = (float)rectangle.Height / (float)oldBounds.Height;
+        sy = rectangle.Height / (float)oldBounds.Height;
       }
 
       // One factor scales both axes so the shape keeps its proportions; a 200×100 drawing into a

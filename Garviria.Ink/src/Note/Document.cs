@@ -516,7 +516,7 @@ namespace Garviria.Ink.Note {
 				bool added = false;
 				if(element.BoundingBox.IntersectsWith(rectangle)) {
 					Rectangle intersection = Rectangle.Intersect(element.BoundingBox, rectangle);
-					if((float)(intersection.Width * intersection.Height) / (float)(element.BoundingBox.Width * element.BoundingBox.Height) * 100f >= percent) {
+					if(intersection.Width * intersection.Height / (float)(element.BoundingBox.Width * element.BoundingBox.Height) * 100f >= percent) {
 						list.Add(element);
 						added = true;
 					}

@@ -127,7 +127,7 @@ namespace Garviria.Ink.Note
             // match exactly.
             for (int i = 0; i < this.ContextMenu.MenuItems.Count; i++)
             {
-                MenuItem mnuItem = this.ContextMenu.MenuItems[i] as MenuItem;
+                MenuItem mnuItem = this.ContextMenu.MenuItems[i];
                 if (mnuItem.Text == "Copy")
                 {
                     // insert after copy

@@ -162,7 +162,7 @@ namespace Garviria.Ink.Note
 		/// Gets or sets the background image for the note.
 		/// </summary>
 		[Category("Appearance")]
-		[DefaultValue((string) null)]
+		[DefaultValue(null)]
 		[Description("The background image for the note")]
 		public override Image BackgroundImage
 		{

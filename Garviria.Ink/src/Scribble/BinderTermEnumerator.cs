@@ -56,12 +56,12 @@ namespace Garviria.Ink.Scribble
 						fBinderFonts = new SortedList();
 
 						{
-							fFontOffset = (UInt32) reader.ReadUInt32();
+							fFontOffset = reader.ReadUInt32();
 							// The offset must leave room for the 8 bytes of tag and count;
 							// otherwise no fonts are loaded but image records are still read.
-							if ((Int64) fFontOffset <= binderStoreReader.Length - 8)
+							if (fFontOffset <= binderStoreReader.Length - 8)
 							{
-								binderStoreReader.Position = (Int64) fFontOffset;
+								binderStoreReader.Position = fFontOffset;
 
 								tag = reader.ReadUInt32();
 								if (tag == 0xB9DA0212)
@@ -115,7 +115,7 @@ namespace Garviria.Ink.Scribble
 
 		private static bool IsSizeAvailable(Stream stream, int size)
 		{
-			return size >= 0 && (Int64) size <= stream.Length - stream.Position;
+			return size >= 0 && size <= stream.Length - stream.Position;
 		}
 
 		#endregion

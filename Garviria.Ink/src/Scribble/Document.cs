@@ -1018,7 +1018,7 @@ namespace Garviria.Ink.Scribble
 							{
 								if (unit.Transform.IsInvertible)
 								{
-									Matrix M = (Matrix)unit.Transform.Clone();
+									Matrix M = unit.Transform.Clone();
 									M.Invert();
 									unit.Strokes.Transform(M);
 								}
@@ -1095,7 +1095,7 @@ namespace Garviria.Ink.Scribble
 									{
 										if (unit.Transform.IsInvertible)
 										{
-											Matrix M = (Matrix)unit.Transform.Clone();
+											Matrix M = unit.Transform.Clone();
 											M.Invert();
 											unit.Strokes.Transform(M);
 										}
@@ -1535,7 +1535,7 @@ namespace Garviria.Ink.Scribble
 					
 					InkParagraphElement paragraphel = new InkParagraphElement(this,
 						pbbox, analysis.InkIds,
-						(Matrix)pnode.Unit.Transform, plines);
+						pnode.Unit.Transform, plines);
 					elements.Add(paragraphel);
 				}
 				

@@ -454,7 +454,7 @@ namespace Garviria.Ink.Scribble
 		{
 			fId = stroke.Id;
 			fStrokeId = inkIds.GetStrokeId(fId);
-			fPoints = (Point[]) stroke.GetPoints();
+			fPoints = stroke.GetPoints();
 			fDrawingAttributes = stroke.DrawingAttributes.Clone();
 			// A stroke counts as a highlighter exactly when it draws with the MaskPen raster
 			// operation.

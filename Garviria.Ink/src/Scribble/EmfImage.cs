@@ -748,16 +748,16 @@ namespace Garviria.Ink.Scribble
 							Marshal.Copy((IntPtr)((int)data + offset), text, 0, xto.nChars);
 							encodedText = MapPdfChars(text, 0);
 						}
-						Point upperLeft = new Point((int)xto.x, (int)xto.y);
+						Point upperLeft = new Point(xto.x, xto.y);
 						if (xto.x == 0 && xto.y == 0)
 						{
 							Win32.MoveToEx(metaHdc, 0, 0, ref upperLeft);
 							Point moveBackZero = new Point(0, 0);
 							Win32.MoveToEx(metaHdc, upperLeft.X, upperLeft.Y, ref moveBackZero);
-							upperLeft.X += (int)metaWindowOrg.X;
-							upperLeft.Y += (int)metaWindowOrg.Y;
-							upperLeft.X += (int)metaViewportOrg.X;
-							upperLeft.Y += (int)metaViewportOrg.Y;
+							upperLeft.X += metaWindowOrg.X;
+							upperLeft.Y += metaWindowOrg.Y;
+							upperLeft.X += metaViewportOrg.X;
+							upperLeft.Y += metaViewportOrg.Y;
 						}
 						double hundredth = 2540 / (double)metaDpiX;
 						if (xto.exScale == 0)

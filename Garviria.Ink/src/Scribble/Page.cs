@@ -725,7 +725,7 @@ namespace Garviria.Ink.Scribble
 
                // An element is chosen when at least percent of its own area lies inside the
                // rectangle. For example 50x40 of a 100x40 box is 50 percent.
-               if ((float) (r.Width * r.Height) / (float) (drawElement.BoundingBox.Width * drawElement.BoundingBox.Height) * 100 >= percent) arrayList.Add(drawElement);
+               if (r.Width * r.Height / (float) (drawElement.BoundingBox.Width * drawElement.BoundingBox.Height) * 100 >= percent) arrayList.Add(drawElement);
             }
          }
 
@@ -770,7 +770,7 @@ namespace Garviria.Ink.Scribble
                Rectangle r = Rectangle.Intersect(inkElement.BoundingBox, rectangle);
 
                // The same area rule applies as for draw elements.
-               if ((float) (r.Width * r.Height) / (float) (inkElement.BoundingBox.Width * inkElement.BoundingBox.Height) * 100 >= percent)
+               if (r.Width * r.Height / (float) (inkElement.BoundingBox.Width * inkElement.BoundingBox.Height) * 100 >= percent)
                {
                   arrayList.Add(inkElement);
                   found = true;

@@ -92,7 +92,7 @@ namespace Garviria.Ink.Scribble
 							TextAttributes atts = fCurrentAttributes;
 
 							EditElements borderingInsert = new EditElements(this);
-							this.SetSelection(borderingInsert.Insert((Selection)ScribbleSelection.CreateSelection(this.Page, element, element.Length),
+							this.SetSelection(borderingInsert.Insert(ScribbleSelection.CreateSelection(this.Page, element, element.Length),
 								TextElement.CreateTextRangeFromRawText(new String('\r', 1), atts, 0, 0)), true, true);
 							PushEdit(borderingInsert);
 
@@ -221,7 +221,7 @@ namespace Garviria.Ink.Scribble
 							PushEdit(changeSelection);
 							TextAttributes atts = fCurrentAttributes;
 							EditElements borderingInsert = new EditElements(this);
-							this.SetSelection(borderingInsert.Insert((Selection)this.Selection,
+							this.SetSelection(borderingInsert.Insert(Selection,
 								TextElement.CreateTextRangeFromRawText(new String('\r', 1), atts, 0, 0)), true, true);
 							PushEdit(borderingInsert);
 							fCurrentAttributes = atts;
@@ -241,11 +241,11 @@ namespace Garviria.Ink.Scribble
 						foreach (TextElement entry in others)
 						{
 							EditElements add = new EditElements(this);
-							this.SetSelection(add.Insert((Selection)this.Selection, entry.GetTextRange(0, entry.Length)), true, true);
+							this.SetSelection(add.Insert(Selection, entry.GetTextRange(0, entry.Length)), true, true);
 							PushEdit(add);
 							TextAttributes atts = fCurrentAttributes;
 							EditElements borderingInsert = new EditElements(this);
-							this.SetSelection(borderingInsert.Insert((Selection)this.Selection,
+							this.SetSelection(borderingInsert.Insert(Selection,
 								TextElement.CreateTextRangeFromRawText(new String('\r', 1), atts, 0, 0)), true, true);
 							PushEdit(borderingInsert);
 							fCurrentAttributes = atts;
@@ -559,7 +559,7 @@ namespace Garviria.Ink.Scribble
 								this.Selection,
 								ElementSelection.CreateSelection(this.Page,
 																	null,
-																	(bubble.Element as DrawElement))
+																	bubble.Element)
 															);
 							this.PushEdit(changeSelection);
 						}
@@ -567,7 +567,7 @@ namespace Garviria.Ink.Scribble
 						{
 							this.Selection = ElementSelection.CreateSelection(this.Page,
 																				null,
-																				(bubble.Element as DrawElement));
+																				bubble.Element);
 						}
 					}
 
@@ -655,7 +655,7 @@ namespace Garviria.Ink.Scribble
 					{
 						this.Selection = this.CreateSelection(this.Selection);
 						Point mousePos = this.PointToClient(System.Windows.Forms.Cursor.Position);
-						this.UpdateCursor((int)mousePos.X, (int)mousePos.Y);
+						this.UpdateCursor(mousePos.X, mousePos.Y);
 					}
 				}
 				else if (result == 0)

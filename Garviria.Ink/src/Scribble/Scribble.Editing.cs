@@ -879,7 +879,7 @@ namespace Garviria.Ink.Scribble
                         // example, 1000x500 cut to width 600 gives height 500 + (600-1000)*0.5 =
                         // 300.
                         int newWidth = Math.Max( new PixelMapX( CreateGraphics() ).P2H( 10 ), penSpace.Right - bounds.Left );
-                        double ratio = (double) bounds.Height / (double) bounds.Width;
+                        double ratio = bounds.Height / (double) bounds.Width;
                         bounds = new Rectangle( bounds.Left, bounds.Top, newWidth, (int) ( bounds.Height + ( newWidth - bounds.Width ) * ratio ) );
                     }
 

@@ -51,21 +51,21 @@ namespace Garviria.Ink.Scribble {
             int clientHeightInDoodlePixel = ymap.P2H(ClientSize.Height + (fHScrollVisible ? (SystemInformation.HorizontalScrollBarHeight - 2) : 0) - 2);
 
             // Preliminary ratios
-            float pwr = (float)clientWidthInDoodlePixel / (float)pageWidth;
-            float phr = (float)clientHeightInDoodlePixel / (float)pageHeight;
+            float pwr = clientWidthInDoodlePixel / (float)pageWidth;
+            float phr = clientHeightInDoodlePixel / (float)pageHeight;
 
             // Reduce x scale if the y needs to scroll
             if (!noHWidth || clientHeightInDoodlePixel < pwr * pageHeight) {
                 // Remove size of vertical scrollbar and redo.
                 clientWidthInDoodlePixel -= sbSize.Width;
-                pwr = (float)clientWidthInDoodlePixel / (float)pageWidth;
+                pwr = clientWidthInDoodlePixel / (float)pageWidth;
             }
 
             // Reduce y scale if the x needs to scroll
             if (!noVHeight || clientWidthInDoodlePixel < phr * pageWidth) {
                 // Remove size of horizontal scrollbar and redo.
                 clientHeightInDoodlePixel -= sbSize.Height;
-                phr = (float)clientHeightInDoodlePixel / (float)pageHeight;
+                phr = clientHeightInDoodlePixel / (float)pageHeight;
             }
 
             // Check zeros

@@ -489,7 +489,7 @@ namespace Garviria.Ink.Scribble
 						// The temporary stroke is the only stroke in selectionInk while this test
 						// runs, so any non-empty result means this element's outline was hit. The
 						// 80 is the percentage of the stroke that must lie inside the lasso.
-						Strokes boundStrokes = selectionInk.HitTest((Point[])points, 80);
+						Strokes boundStrokes = selectionInk.HitTest(points, 80);
 						if (boundStrokes != null && boundStrokes.Count > 0)
 						{
 							elementList.Add(elem);
@@ -503,7 +503,7 @@ namespace Garviria.Ink.Scribble
 				}
 
 				// Free ink is hit-tested separately from elements, using the same 80 percent rule.
-				strokes = this.Ink.HitTest((Point[])points, 80);
+				strokes = this.Ink.HitTest(points, 80);
 				Strokes groupStrokes = this.Ink.CreateStrokes();
 				foreach (DrawElement elem in this.Page.DrawElements)
 				{

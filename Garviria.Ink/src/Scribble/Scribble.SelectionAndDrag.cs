@@ -195,7 +195,7 @@ namespace Garviria.Ink.Scribble
 								&& selection.CursorElement.Length == Math.Max(range.Anchor, range.Cursor))
 							{
 								this.Selection = ElementSelection.CreateSelection(selection.CursorPage,
-									(Strokes)null,
+									null,
 									new DrawElement[] {selection.CursorElement} );
 							}
 							else
@@ -214,13 +214,13 @@ namespace Garviria.Ink.Scribble
 					else
 					{
 						this.Selection = ElementSelection.CreateSelection(
-							selection.CursorPage, (Strokes)null, new DrawElement[] {selection.CursorElement});
+							selection.CursorPage, null, new DrawElement[] {selection.CursorElement});
 					}
 				}
 				else
 				{
 					this.Selection = ElementSelection.CreateSelection(
-						selection.CursorPage, (Strokes)null, new DrawElement[] {selection.CursorElement});
+						selection.CursorPage, null, new DrawElement[] {selection.CursorElement});
 				}
 			}
 			else

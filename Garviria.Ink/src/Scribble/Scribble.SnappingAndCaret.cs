@@ -502,7 +502,7 @@ namespace Garviria.Ink.Scribble
 				
 				if (caretHeight == 0)
 				{
-					y += (int) Scribble.DEFAULT_SNAP;
+					y += DEFAULT_SNAP;
 				}
 				else
 				{
@@ -902,7 +902,7 @@ namespace Garviria.Ink.Scribble
 			{
 				Scale2d scale = GetScale();
 
-				TextElement e = ss.CursorElement as TextElement;
+				TextElement e = ss.CursorElement;
 
 				fCaretPlacement = e.GetCursorCaret(ss.Cursor, scale.X, scale.Y);
 				fCurrentAttributes = e.GetCursorAttributes(ss.Cursor);

@@ -337,7 +337,7 @@ public partial class Scribble : Doodle
 						int cursor = mode.CursorElement.GetPointCursor(point, scale.X, scale.Y);
 						if (cursor != mode.Cursor)
 						{
-							SetSelection(ElementSelection.CreateSelection(fPage, mode.CursorElement, (int)mode.Cursor, (int)cursor), true, true);
+							SetSelection(ElementSelection.CreateSelection(fPage, mode.CursorElement, mode.Cursor, cursor), true, true);
 						}
 						else
 						{
@@ -763,12 +763,12 @@ public partial class Scribble : Doodle
 		{
 			if (Overlay.StylusMode is LassoMode)
 			{
-				InkElement wordElement = HitTestWord(point, this.fPage.InkElements) as InkElement;
+				InkElement wordElement = HitTestWord(point, this.fPage.InkElements);
 				// A double click on the ink word clicked last time widens the selection to its
 				// whole line.
 				if (doubleClick && wordElement == fLastClickInfo.Element)
 				{
-					InkElement line = HitTestLine(point, this.fPage.InkElements) as InkElement;
+					InkElement line = HitTestLine(point, this.fPage.InkElements);
 					if (line != null)
 					{
 						SetSelection(ElementSelection.CreateSelection(this.fPage, point, line.GetStrokes(), null), true, true);
@@ -784,12 +784,12 @@ public partial class Scribble : Doodle
 			}
 			else
 			{
-				InkElement wordElement = HitTestWord(point, this.fPage.InkElements) as InkElement;
+				InkElement wordElement = HitTestWord(point, this.fPage.InkElements);
 				info.Element = wordElement;
 
 				if (doubleClick)
 				{
-					InkElement line = HitTestLine(point, this.fPage.InkElements) as InkElement;
+					InkElement line = HitTestLine(point, this.fPage.InkElements);
 					if (wordElement == fLastClickInfo.Element)
 					{
 						if (wordElement != null)

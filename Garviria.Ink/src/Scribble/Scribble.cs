@@ -147,7 +147,7 @@ namespace Garviria.Ink.Scribble {
 			// Add a default note page.
 			fDocument.Pages.Add(new Page(fDocument));
 			fPageIndex = 0;
-			fPage = fDocument.Pages[(int)fPageIndex];
+			fPage = fDocument.Pages[fPageIndex];
 
 			InkIds = fPage.InkIds;
 			fLastPageSize = fPage.Size;
@@ -335,10 +335,10 @@ namespace Garviria.Ink.Scribble {
 				}
 				// The second test makes setting the same index do a full refresh when the page at
 				// that index has been replaced in the collection and fPage is stale.
-				if (value != fPageIndex || fDocument.Pages[(int)fPageIndex] != fPage) {
+				if (value != fPageIndex || fDocument.Pages[fPageIndex] != fPage) {
 					OnPageChanging(new EventArgs());
 					fPageIndex = value;
-					fPage = fDocument.Pages[(int)fPageIndex];
+					fPage = fDocument.Pages[fPageIndex];
 					InkIds = fPage.InkIds;
 					fLastPageSize = fPage.Size;
 
@@ -798,7 +798,7 @@ namespace Garviria.Ink.Scribble {
 			}
 
 			// Otherwise search for a page that has the object.
-			for (int pageIndex = (int)this.PageIndex + 1; pageIndex < fDocument.Pages.Count; pageIndex++) {
+			for (int pageIndex = PageIndex + 1; pageIndex < fDocument.Pages.Count; pageIndex++) {
 				Page page = fDocument.Pages[pageIndex];
 				ArrayList rectangles = GetHighlightRectangles(page);
 				if (rectangles.Count > 0) {
@@ -845,7 +845,7 @@ namespace Garviria.Ink.Scribble {
 			}
 
 			// Otherwise search for a page that has the object.
-			for (int pageIndex = (int)this.PageIndex - 1; pageIndex >= 0; pageIndex--) {
+			for (int pageIndex = PageIndex - 1; pageIndex >= 0; pageIndex--) {
 				Page page = fDocument.Pages[pageIndex];
 				ArrayList rectangles = GetHighlightRectangles(page);
 				if (rectangles.Count > 0) {

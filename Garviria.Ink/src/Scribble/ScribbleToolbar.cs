@@ -1586,7 +1586,7 @@ namespace Garviria.Ink.Scribble
 		{
 			// The collection index maps to the palette button by offset. For example, index 3 maps
 			// to 15 + 3 = 18, which is Color3.
-			int ActionIndex = (int)Action.Color0 + (int)e.Index;
+			int ActionIndex = (int)Action.Color0 + e.Index;
             
 			Image image = fCommands[ActionIndex].Image;
 			using(Graphics g = Graphics.FromImage(image))

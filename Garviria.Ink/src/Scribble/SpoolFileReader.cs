@@ -177,7 +177,7 @@ namespace Garviria.Ink.Scribble
 						}
 
 						// Position must always fall on an 4-byte boundary
-						long next = position + (long) size - sizeof(Int32);
+						long next = position + size - sizeof(Int32);
 						if(size < sizeof(Int32) || next > fSpoolStream.BaseStream.Length)
 							return 0;
 						fSpoolStream.BaseStream.Position = next;

@@ -35,10 +35,10 @@ namespace Garviria.Ink.Scribble
 			uint b3 = (value >> 24) & 0xFF;
 
 			uint value32 = 0;
-			value32 += (uint)(b0 << 24);
-			value32 += (uint)(b1 << 16);
-			value32 += (uint)(b2 <<  8);
-			value32 += (uint)(b3      );
+			value32 += b0 << 24;
+			value32 += b1 << 16;
+			value32 += b2 << 8;
+			value32 += b3;
 
 			return value32;
 		}
@@ -52,7 +52,7 @@ namespace Garviria.Ink.Scribble
 
 			ushort value16 = 0;
 			value16 += (ushort)(b0 << 8);
-			value16 += (ushort)(b1     );
+			value16 += b1;
 
 			return value16;
 		}

@@ -1064,10 +1064,10 @@ namespace Garviria.Common
 		{
 			string key = hwnd.ToString() + "/" + fnBar;
 			SCROLLINFO info = sScrollInfos.ContainsKey(key) ? (SCROLLINFO)sScrollInfos[key] : new SCROLLINFO();
-			if ((lpsi.fMask & (uint)SIF_RANGE) != 0) { info.nMin = lpsi.nMin; info.nMax = lpsi.nMax; }
-			if ((lpsi.fMask & (uint)SIF_PAGE) != 0) info.nPage = lpsi.nPage;
-			if ((lpsi.fMask & (uint)SIF_POS) != 0) info.nPos = lpsi.nPos;
-			if ((lpsi.fMask & (uint)SIF_TRACKPOS) != 0) info.nTrackPos = lpsi.nTrackPos;
+			if ((lpsi.fMask & SIF_RANGE) != 0) { info.nMin = lpsi.nMin; info.nMax = lpsi.nMax; }
+			if ((lpsi.fMask & SIF_PAGE) != 0) info.nPage = lpsi.nPage;
+			if ((lpsi.fMask & SIF_POS) != 0) info.nPos = lpsi.nPos;
+			if ((lpsi.fMask & SIF_TRACKPOS) != 0) info.nTrackPos = lpsi.nTrackPos;
 			int maxPos = Math.Max(info.nMin, info.nMax - Math.Max((int)info.nPage - 1, 0));
 			info.nPos = Math.Max(info.nMin, Math.Min(info.nPos, maxPos));
 			sScrollInfos[key] = info;
@@ -1090,10 +1090,10 @@ namespace Garviria.Common
 			if (!sScrollInfos.ContainsKey(key))
 				return false;
 			SCROLLINFO info = (SCROLLINFO)sScrollInfos[key];
-			if ((lpsi.fMask & (uint)SIF_RANGE) != 0) { lpsi.nMin = info.nMin; lpsi.nMax = info.nMax; }
-			if ((lpsi.fMask & (uint)SIF_PAGE) != 0) lpsi.nPage = info.nPage;
-			if ((lpsi.fMask & (uint)SIF_POS) != 0) lpsi.nPos = info.nPos;
-			if ((lpsi.fMask & (uint)SIF_TRACKPOS) != 0) lpsi.nTrackPos = info.nTrackPos;
+			if ((lpsi.fMask & SIF_RANGE) != 0) { lpsi.nMin = info.nMin; lpsi.nMax = info.nMax; }
+			if ((lpsi.fMask & SIF_PAGE) != 0) lpsi.nPage = info.nPage;
+			if ((lpsi.fMask & SIF_POS) != 0) lpsi.nPos = info.nPos;
+			if ((lpsi.fMask & SIF_TRACKPOS) != 0) lpsi.nTrackPos = info.nTrackPos;
 			return true;
 		}
 
@@ -1110,7 +1110,7 @@ namespace Garviria.Common
 			Control control = Control.FromHandle(hWnd);
 			if (bar == null && bShow != 0 && control != null)
 			{
-				bar = wBar == 0 ? (ScrollBar)new HScrollBar() : new VScrollBar();
+				bar = wBar == 0 ? new HScrollBar() : new VScrollBar();
 				bar.Dock = wBar == 0 ? DockStyle.Bottom : DockStyle.Right;
 				bar.Scroll += delegate(object sender, ScrollEventArgs e)
 				{

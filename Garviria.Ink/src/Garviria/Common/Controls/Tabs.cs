@@ -2749,9 +2749,9 @@ namespace Garviria.Common.Controls
 			float blue;
 
 			// get the floating point for the color values
-			red = (float)clr.R/255.0F;
-			green = (float)clr.G/255.0F;
-			blue = (float)clr.B/255.0F;
+			red = clr.R / 255.0F;
+			green = clr.G / 255.0F;
+			blue = clr.B / 255.0F;
 
 			// create some floating point values
 			float h;
