@@ -28,7 +28,7 @@ internal static partial class Module
 				// A link is dropped only if all three match: link type Parent, target is its
 				// database's root item, and the tag is the automatic root link tag. Root links
 				// with any other tag are kept.
-				if (links[num].LinkType != LinkType.Parent || (object)links[num].ItemId != (object)links[num].ItemId.Database.RootItem || (object)links[num].Tag != (object)Internal.AutomaticRootLinkTag)
+				if (links[num].LinkType != LinkType.Parent || links[num].ItemId != links[num].ItemId.Database.RootItem || links[num].Tag != Internal.AutomaticRootLinkTag)
 				{
 					arrayList.Add(links[num]);
 				}
@@ -196,7 +196,7 @@ internal static partial class Module
 			Row row = (Row)pChangeData[i];
 			// Compares by reference, so only the identical ItemId instance matches. Returns null
 			// when no queued row matches.
-			if ((object)(ItemId)GetRowValue(row, Item.FieldItemId, ValueInstance.Self) == (object)pItemId)
+			if ((ItemId)GetRowValue(row, Item.FieldItemId, ValueInstance.Self) == pItemId)
 			{
 				return Item.Load(row);
 			}
@@ -477,7 +477,7 @@ internal static partial class Module
 		for (int i = 0; i < links.Length; ++i)
 		{
 			if (links[i].IsActiveStrong && links[i].IsSuperior
-				&& ((object)links[i].ItemId != (object)links[i].ItemId.Database.RootItem || links[i].Tag != Internal.AutomaticRootLinkTag))
+				&& (links[i].ItemId != links[i].ItemId.Database.RootItem || links[i].Tag != Internal.AutomaticRootLinkTag))
 				return true;
 		}
 		return false;

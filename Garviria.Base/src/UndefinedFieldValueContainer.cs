@@ -12,7 +12,7 @@ sealed internal class UndefinedFieldValueContainer
 	public static bool IsSupported(CWxVariant rvtValue)
 	{
 		// A variant that maps to DBNull cannot be wrapped.
-		return Module.VariantType((tagVARIANT)rvtValue) != typeof(System.DBNull);
+		return Module.VariantType(rvtValue) != typeof(System.DBNull);
 	}
 	public UndefinedFieldValueContainer(Garviria.Base.SpitfireDataStore pDataStore, CWxVariant rvtValue)
 	{
@@ -20,8 +20,8 @@ sealed internal class UndefinedFieldValueContainer
 
 		Type	vt;
 
-		vt  = Module.VariantType((tagVARIANT)rvtValue);
-		m_pValue = Module.VariantAsPropertyValue(pDataStore,vt,(tagVARIANT)rvtValue);
+		vt  = Module.VariantType(rvtValue);
+		m_pValue = Module.VariantAsPropertyValue(pDataStore,vt, rvtValue);
 	}
 	public object GetValue()
 	{

@@ -269,7 +269,7 @@ namespace Garviria.Data
 		{
 			if (itemId == null)
 				throw new ArgumentNullException("itemId");
-			if ((object)itemId.Database != (object)this)
+			if (itemId.Database != this)
 				throw new ArgumentException("The item id belongs to another database.", "itemId");
 		}
 

@@ -336,7 +336,7 @@ namespace Garviria.Data
 
 		public bool IsMatchAll { get { return fRoot == null; } }
 
-		public bool IsMatchNone { get { return (object)this == (object)MatchNone; } }
+		public bool IsMatchNone { get { return this == MatchNone; } }
 
 		/// <summary>
 		/// Whether the row meets the condition.

@@ -72,7 +72,7 @@ namespace Sdk.Tests
 					Assert.Equal("'Item.Note'", operands[1].ToString());
 					Assert.Equal(typeof(bool), nodeType);
 				}
-				return oper == SqlOperator.And ? (object)(operands[0] + " & " + operands[1]) : "x";
+				return oper == SqlOperator.And ? operands[0] + " & " + operands[1] : "x";
 			};
 			object result = Internal.SqlWhere_Evaluate(SqlWhere.Parse("DottedType = 'Item.Note' AND SqlSize > ?"), callback, new object[] { 4 });
 			Assert.Equal("x & x", result);

@@ -539,7 +539,7 @@ internal class CSpitfireSharedStream
 		Module.CheckOpenState(pThis);
 		if (nPosition >= pThis.m_abyData.LongLength)
 			return 0;
-		int nRead = (int)Math.Min((long)count, pThis.m_abyData.LongLength - nPosition);
+		int nRead = (int)Math.Min(count, pThis.m_abyData.LongLength - nPosition);
 		Buffer.BlockCopy(pThis.m_abyData, (int)nPosition, buffer, offset, nRead);
 		return nRead;
 	}

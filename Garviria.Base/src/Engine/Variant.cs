@@ -176,13 +176,13 @@ internal class CWxVariant : tagVARIANT
 		{
 			Type pType = Type.GetType(pReader.ReadString());
 			long nValue = pReader.ReadInt64();
-			return pType == null ? (object)nValue : Enum.ToObject(pType, nValue);
+			return pType == null ? nValue : Enum.ToObject(pType, nValue);
 		}
 		case VT_PERSISTED:
 		{
 			Type pType = Type.GetType(pReader.ReadString());
 			byte[] aby = pReader.ReadBytes(pReader.ReadInt32());
-			return pType == null ? (object)aby : Module.BytesToObject(pType, aby);
+			return pType == null ? aby : Module.BytesToObject(pType, aby);
 		}
 		}
 		throw new InvalidDataException(string.Format("Unknown value type {0} in the Spitfire file.", unType));

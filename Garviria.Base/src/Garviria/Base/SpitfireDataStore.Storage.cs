@@ -189,7 +189,7 @@ namespace Garviria.Base
 				throw new ArgumentException("The item has no item id.");
 			if (m_bDisposed != 0)
 				throw new ObjectDisposedException(m_pId, "The Spitfire database is closed.");
-			if ((object)pItemId.Database != (object)this)
+			if (pItemId.Database != this)
 				pItemId = GetItemId(pItemId.GlobalItemId);
 
 			ArrayList pChangeData = new ArrayList();
@@ -361,7 +361,7 @@ namespace Garviria.Base
 		/// </summary>
 		internal Row _LoadRow(ItemId pItemId)
 		{
-			if ((object)pItemId.Database != (object)this)
+			if (pItemId.Database != this)
 				pItemId = GetItemId(pItemId.GlobalItemId);
 			Row pRow = new Row();
 			lock (PageFile().m_pLock)
@@ -384,7 +384,7 @@ namespace Garviria.Base
 		/// </summary>
 		internal void _DeleteItem(ItemId pItemId, bool bToTrash)
 		{
-			if ((object)pItemId.Database != (object)this)
+			if (pItemId.Database != this)
 				pItemId = GetItemId(pItemId.GlobalItemId);
 			if (!pItemId.ExistsInDatabase)
 				return;
@@ -488,9 +488,9 @@ namespace Garviria.Base
 			ArrayList pResult = new ArrayList();
 			foreach (Link pLink in links)
 			{
-				if ((object)pLink.Tag == Internal.AutomaticRootLinkTag)
+				if (pLink.Tag == Internal.AutomaticRootLinkTag)
 					continue;
-				ItemId pItemId = (object)pLink.ItemId == (object)pLink.ItemId.Database.RootItem
+				ItemId pItemId = pLink.ItemId == pLink.ItemId.Database.RootItem
 					? pDestination.RootItem : pDestination.GetItemId(pLink.ItemId.GlobalItemId);
 				pResult.Add(new Link(pLink.LinkType, pLink.Tag, pLink.SortKey, pItemId));
 			}

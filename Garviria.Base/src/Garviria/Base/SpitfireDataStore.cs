@@ -325,18 +325,18 @@ namespace Garviria.Base
 			
 		public uint _ItemIdToInternal(Data.ItemId pItemId)
 		{
-			if ((object)pItemId == (object)RootItem)
+			if (pItemId == RootItem)
 			{
 				// remember root is a special case that we'd 
 				// prefer never to write out anywhere
 				// though can only ever see it over protocol
 				return UInt32.MaxValue;
 			}
-			else if ((object)pItemId.Database != (object)this)
+			else if (pItemId.Database != this)
 			{
 				// An id not yet bound to any database is rebound here by its global id; ids from
 				// another database map to 0.
-				if ((object)pItemId.Database == (object)Garviria.Data.Database.Null)
+				if (pItemId.Database == Null)
 				{
 					// unregistered item id, register it!
 					Guid guidItem = pItemId.GlobalItemId;
