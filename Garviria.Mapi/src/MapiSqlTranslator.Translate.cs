@@ -279,7 +279,7 @@ namespace Garviria.Mapi
 				case SqlOperator.Not:
 				{
 					MapiSqlRestriction inner = ToRestriction(operands[0]);
-					return inner == null ? (object)false : Not(inner);
+					return inner == null ? false : Not(inner);
 				}
 
 				case SqlOperator.EqualTo:

@@ -104,7 +104,7 @@ internal static unsafe class MapiPropMarshal
 	public static ushort NormalType(ushort type)
 	{
 		if (type == MapiTags.PT_STRING8) return MapiTags.PT_UNICODE;
-		if (type == (MapiTags.PT_STRING8 | MapiTags.MV_FLAG)) return (ushort)(MapiTags.PT_UNICODE | MapiTags.MV_FLAG);
+		if (type == (MapiTags.PT_STRING8 | MapiTags.MV_FLAG)) return MapiTags.PT_UNICODE | MapiTags.MV_FLAG;
 		return type;
 	}
 

@@ -174,14 +174,14 @@ namespace Garviria.Mapi {
 					c1 = hexString[(int)index * 2];
 					c2 = hexString[(int)index * 2 + 1];
 					if (c1 < 65) {
-						b1 = (byte) (c1 & (ushort) 0x0f);
+						b1 = (byte) (c1 & 0x0f);
 					} else {
-						b1 = (byte) ((c1 - 55) & (ushort) 0x0f);
+						b1 = (byte) ((c1 - 55) & 0x0f);
 					}
 					if (c2 < 65) {
-						b2 = (byte) (c2 & (ushort) 0x0f);
+						b2 = (byte) (c2 & 0x0f);
 					} else {
-						b2 = (byte) ((c2 - 55) & (ushort) 0x0f);
+						b2 = (byte) ((c2 - 55) & 0x0f);
 					}
 					pb[index] = (byte) ((b1 << 4) | b2);
 				}
@@ -309,7 +309,7 @@ namespace Garviria.Mapi {
 			}
 		}
 
-		internal unsafe Message(IMessage pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, bool bAttachedMessage): base((IMAPIProp) pIMessage, ulUnicodeFlag, ulStoreSupportMask) {
+		internal unsafe Message(IMessage pIMessage, uint ulUnicodeFlag, uint ulStoreSupportMask, bool bAttachedMessage): base(pIMessage, ulUnicodeFlag, ulStoreSupportMask) {
 			m_bAttachedMessage = bAttachedMessage;
 		}
 

@@ -15,7 +15,7 @@ namespace Garviria.Mapi
 
         unsafe internal MapiContainer(IMAPIContainer pIMAPIContainer, uint ulUnicodeFlag, uint ulStoreSupportMask)
             :
-            base((IMAPIProp)pIMAPIContainer, ulUnicodeFlag, ulStoreSupportMask)
+            base(pIMAPIContainer, ulUnicodeFlag, ulStoreSupportMask)
         {
         }
 
@@ -34,7 +34,7 @@ namespace Garviria.Mapi
         /// </summary>
         unsafe public byte[] MakePermanentEntryId(byte[] entryId)
         {
-            if (entryId[0] == (byte)0)
+            if (entryId[0] == 0)
             {
                 return entryId;
             }

@@ -388,7 +388,7 @@ namespace Garviria.Mapi
 					return (float) 0.0;
 
 				case MapiConst.PT_R8:
-					return (double) 0.0;
+					return 0.0;
 
 				case MapiConst.PT_SYSTIME:
 					return DateTime.MinValue;
@@ -402,7 +402,7 @@ namespace Garviria.Mapi
 					return false;
 
 				case MapiConst.PT_OBJECT:
-					return (int) 0;
+					return 0;
 
 				case MapiConst.PT_CLSID:
 					return Guid.Empty;

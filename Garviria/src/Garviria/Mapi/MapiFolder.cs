@@ -22,7 +22,7 @@ namespace Garviria.Mapi
 
         unsafe internal MapiFolder(IMAPIFolder pIMAPIFolder, uint ulUnicodeFlag, uint ulStoreSupportMask)
             :
-            base((IMAPIContainer)pIMAPIFolder, ulUnicodeFlag, ulStoreSupportMask)
+            base(pIMAPIFolder, ulUnicodeFlag, ulStoreSupportMask)
         {
         }
 

@@ -85,7 +85,7 @@ namespace Garviria.Mapi
                     // once, and that form is stored back so later calls skip the conversion.
                     if (m_idIpmSubtree != null)
                     {
-                        if (m_idIpmSubtree[0] != (byte)0)
+                        if (m_idIpmSubtree[0] != 0)
                         {
                             m_idIpmSubtree = MakePermanentEntryId(m_idIpmSubtree);
                         }
@@ -98,7 +98,7 @@ namespace Garviria.Mapi
                 {
                     if (m_idInbox != null)
                     {
-                        if (m_idInbox[0] != (byte)0)
+                        if (m_idInbox[0] != 0)
                         {
                             m_idInbox = MakePermanentEntryId(m_idInbox);
                         }
@@ -111,7 +111,7 @@ namespace Garviria.Mapi
                 {
                     if (m_idOutbox != null)
                     {
-                        if (m_idOutbox[0] != (byte)0)
+                        if (m_idOutbox[0] != 0)
                         {
                             m_idOutbox = MakePermanentEntryId(m_idOutbox);
                         }
@@ -124,7 +124,7 @@ namespace Garviria.Mapi
                 {
                     if (m_idSent != null)
                     {
-                        if (m_idSent[0] != (byte)0)
+                        if (m_idSent[0] != 0)
                         {
                             m_idSent = MakePermanentEntryId(m_idSent);
                         }
@@ -137,7 +137,7 @@ namespace Garviria.Mapi
                 {
                     if (m_idWastebasket != null)
                     {
-                        if (m_idWastebasket[0] != (byte)0)
+                        if (m_idWastebasket[0] != 0)
                         {
                             m_idWastebasket = MakePermanentEntryId(m_idWastebasket);
                         }
@@ -154,7 +154,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idCalendar != null)
                         {
-                            if (m_idCalendar[0] != (byte)0)
+                            if (m_idCalendar[0] != 0)
                             {
                                 m_idCalendar = MakePermanentEntryId(m_idCalendar);
                             }
@@ -167,7 +167,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idContacts != null)
                         {
-                            if (m_idContacts[0] != (byte)0)
+                            if (m_idContacts[0] != 0)
                             {
                                 m_idContacts = MakePermanentEntryId(m_idContacts);
                             }
@@ -180,7 +180,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idJournal != null)
                         {
-                            if (m_idJournal[0] != (byte)0)
+                            if (m_idJournal[0] != 0)
                             {
                                 m_idJournal = MakePermanentEntryId(m_idJournal);
                             }
@@ -193,7 +193,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idNotes != null)
                         {
-                            if (m_idNotes[0] != (byte)0)
+                            if (m_idNotes[0] != 0)
                             {
                                 m_idNotes = MakePermanentEntryId(m_idNotes);
                             }
@@ -206,7 +206,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idTasks != null)
                         {
-                            if (m_idTasks[0] != (byte)0)
+                            if (m_idTasks[0] != 0)
                             {
                                 m_idTasks = MakePermanentEntryId(m_idTasks);
                             }
@@ -219,7 +219,7 @@ namespace Garviria.Mapi
                     {
                         if (m_idDrafts != null)
                         {
-                            if (m_idDrafts[0] != (byte)0)
+                            if (m_idDrafts[0] != 0)
                             {
                                 m_idDrafts = MakePermanentEntryId(m_idDrafts);
                             }
@@ -259,7 +259,7 @@ namespace Garviria.Mapi
         /// </summary>
         unsafe public byte[] MakePermanentEntryId(byte[] entryId)
         {
-            if (entryId[0] == (byte)0)
+            if (entryId[0] == 0)
             {
                 return entryId;
             }

@@ -15,7 +15,7 @@ namespace Garviria.Mapi
 
         unsafe internal ProfAdmin(IProfAdmin pIProfAdmin, uint ulUnicodeFlag)
             :
-            base((IUnknown)pIProfAdmin, ulUnicodeFlag)
+            base(pIProfAdmin, ulUnicodeFlag)
         {
         }
 
