@@ -67,7 +67,7 @@ namespace Garviria.Gadget {
 			// because the test is strictly greater.
 			foreach (string filename in outlookDatabase.Files)
 			{
-				IDictionary fileWrapper = (IDictionary)outlookDatabase[filename];
+				IDictionary fileWrapper = outlookDatabase[filename];
 				IDictionary databaseElement = (IDictionary)(fileWrapper[DatabaseElementKey]);
 				IDictionary attributes = (IDictionary)databaseElement["attributes"];
 				// A file whose record lacks the Database element, its attributes or a parsable
@@ -82,7 +82,7 @@ namespace Garviria.Gadget {
 
 			foreach (string filename in ppwDatabase.Files)
 			{
-				IDictionary fileWrapper = (IDictionary)ppwDatabase[filename];
+				IDictionary fileWrapper = ppwDatabase[filename];
 				IDictionary databaseElement = (IDictionary)(fileWrapper[DatabaseElementKey]);
 				IDictionary attributes = (IDictionary)databaseElement["attributes"];
 				DateTime UtcLastAccessTime = DateTime.Parse((string)attributes["UtcLastAccessTime"], CultureInfo.InvariantCulture);
@@ -109,7 +109,7 @@ namespace Garviria.Gadget {
 			fSpitfileDatabase.Updated += new DatabaseFileChangedEvent(OnItemUpdated);
 			foreach (string filename in fSpitfileDatabase.Files)
 			{
-				SyncItem item = new SyncItem((IDictionary)fSpitfileDatabase[filename]);
+				SyncItem item = new SyncItem(fSpitfileDatabase[filename]);
 				if (IncludeInDailyTasklist(item)) {
                     InsertIntoDatabase(item);
 				}
@@ -219,7 +219,7 @@ namespace Garviria.Gadget {
 
 			// The file name is the item Id plus ".xml"; OnItemDeleted relies on that suffix being
 			// exactly four characters.
-			fSpitfileDatabase[item.Id + ".xml"] = item as IDictionary;
+			fSpitfileDatabase[item.Id + ".xml"] = item;
 		}
 
         /// <summary>
@@ -320,7 +320,7 @@ namespace Garviria.Gadget {
 			if (args.InternalChange) {
 				return;
 			}
-			SyncItem item = new SyncItem((IDictionary)fSpitfileDatabase[args.Filename]);
+			SyncItem item = new SyncItem(fSpitfileDatabase[args.Filename]);
 			// A file announced as created but already known by Id is ignored to avoid a duplicate
 			// entry.
 			if(!fLookupTable.Contains(item.Id)) {
@@ -348,7 +348,7 @@ namespace Garviria.Gadget {
 			if (args.InternalChange) {
 				return;
 			}
-            SyncItem item = new SyncItem((IDictionary)fSpitfileDatabase[args.Filename]);
+            SyncItem item = new SyncItem(fSpitfileDatabase[args.Filename]);
 			fUpdatedQueue.Enqueue(item);
 		}
 

@@ -34,7 +34,7 @@ partial class WebBrowserWrapper : IWebBrowser
 
     public virtual void Navigate(string url, BrowserNavigateConstants flags, string targetFrameName)
     {
-        Navigate(url, flags, targetFrameName, (byte[]) null);
+        Navigate(url, flags, targetFrameName, null);
     }
 
     /// <summary>

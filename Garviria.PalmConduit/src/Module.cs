@@ -460,7 +460,7 @@ static partial class Module
 	{
 		*(int*)t = 0;
 		uint nLen;
-		nLen = (uint)strlen(pszString);
+		nLen = strlen(pszString);
 		StringA_Allocate(t, nLen);
 		strcpy((sbyte*)*(int*)t, pszString);
 		return t;
@@ -495,7 +495,7 @@ static partial class Module
 		// "C:\a b.gbd" is sent as "\"C:\a b.gbd\"". A path containing spaces then stays one
 		// argument.
 		text = string.Format("\"{0}\"", pDatabasePath);
-		ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, text));
+		ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService(PalmIpc.Value, text));
 	}
 
 	/// <summary>
@@ -533,7 +533,7 @@ static partial class Module
 		Trace.Assert((0 != ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null)? 1 : 0)));
 		if (!GoBinderWrapper_IsConnected(t))
 		{
-			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService((IIpcServiceInfo)PalmIpc.Value, StringRoot_GetValue((StringRoot*)t)));
+			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), IpcServiceManager.ConnectToRemoteService(PalmIpc.Value, StringRoot_GetValue((StringRoot*)t)));
 		}
 		if ((GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8)) == null))
 		{
@@ -555,12 +555,12 @@ static partial class Module
 		if ((GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8)) != null))
 		{
 			GoBinderRoot_Access((GoBinderRoot*)((byte*)t + 8)).Disconnect();
-			GoBinderRoot_Assign((GoBinderRoot*)((byte*)t + 8), ((IGoBinder)(null)));
+			GoBinderRoot_Assign((GoBinderRoot*)((byte*)t + 8), null);
 		}
 		if ((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null))
 		{
 			ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)).Dispose();
-			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), ((ClientSideServiceConnection)(null)));
+			ServiceConnectionRoot_Assign((ServiceConnectionRoot*)((byte*)t + 4), null);
 		}
 	}
 
@@ -574,7 +574,7 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		normal = GCHandle.Alloc(((string)(null)));
+		normal = GCHandle.Alloc(null);
 		hGlobal = GCHandle.ToIntPtr(normal);
 		*(int*)t = hGlobal.ToInt32();
 		return t;
@@ -626,7 +626,7 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		normal = GCHandle.Alloc(((ClientSideServiceConnection)(null)));
+		normal = GCHandle.Alloc(null);
 		hGlobal = GCHandle.ToIntPtr(normal);
 		*(int*)t = hGlobal.ToInt32();
 		return t;
@@ -678,7 +678,7 @@ static partial class Module
 	{
 		IntPtr hGlobal;
 		GCHandle normal;
-		normal = GCHandle.Alloc(((IGoBinder)(null)));
+		normal = GCHandle.Alloc(null);
 		hGlobal = GCHandle.ToIntPtr(normal);
 		*(int*)t = hGlobal.ToInt32();
 		return t;

@@ -123,12 +123,12 @@ internal unsafe partial class PalmDatabaseConnection
 
 	public int AddRecord(string humanReadableName, DatabaseRecord data)
 	{
-		return _WriteRecord(0, data, (byte)0);
+		return _WriteRecord(0, data, 0);
 	}
 
 	public void UpdateRecord(int idRecord, string humanReadableName, DatabaseRecord data)
 	{
-		_WriteRecord(idRecord, data, (byte)0);
+		_WriteRecord(idRecord, data, 0);
 	}
 
 	/// <summary>
@@ -137,7 +137,7 @@ internal unsafe partial class PalmDatabaseConnection
 	public void ArchiveRecord(int idRecord, string humanReadableName)
 	{
 		DatabaseRecord record = ReadRecord(idRecord);
-		_WriteRecord(idRecord, record, (byte)0x88);
+		_WriteRecord(idRecord, record, 0x88);
 	}
 
 	public void RemoveRecord(int idRecord, string humanReadableName)

@@ -53,7 +53,7 @@ internal unsafe partial class PalmDatabaseConnection
 					pInfo->m_pBytes = null;
 					pInfo->m_TotalBytes = 0;
 				}
-				Module.delete((void*)pInfo);
+				Module.delete(pInfo);
 				m_aRecords[i].pInfo = null;
 			}
 		}

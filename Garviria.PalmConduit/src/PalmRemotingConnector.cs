@@ -25,7 +25,7 @@ internal partial class PalmRemotingConnector : System.MarshalByRefObject, Garvir
     /// </summary>
     internal unsafe void Dispose(bool disposing) {
         if (null != this.m_pUnmanaged) {
-            Module.delete((void*)this.m_pUnmanaged);
+            Module.delete(m_pUnmanaged);
             this.m_pUnmanaged = null;
         }
         if (disposing) {

@@ -74,7 +74,7 @@ namespace Garviria.Html
 		/// <param name="targetFrameName">Frame name</param>
 		public virtual void Navigate(string url, BrowserNavigateConstants flags, string targetFrameName)
 		{
-			Navigate(url, flags, targetFrameName, (byte[]) null);
+			Navigate(url, flags, targetFrameName, null);
 		}
 
 		/// <summary>
