@@ -754,12 +754,12 @@ Namespace Infragistics.Win.Pager
 
             If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.TextHAlign) Then
                 appearance.TextHAlign = Infragistics.Win.HAlign.Center
-                requestedProps = requestedProps And Not CType(AppearancePropFlags.TextHAlign, AppearancePropFlags)
+                requestedProps = requestedProps And Not AppearancePropFlags.TextHAlign
             End If
 
             If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.TextVAlign) Then
                 appearance.TextVAlign = VAlign.Middle
-                requestedProps = requestedProps And Not CType(AppearancePropFlags.TextVAlign, AppearancePropFlags)
+                requestedProps = requestedProps And Not AppearancePropFlags.TextVAlign
             End If
         End Sub
 
@@ -786,12 +786,12 @@ Namespace Infragistics.Win.Pager
                 ' those two properties.
                 If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.BackColor) Then
                     appearance.BackColor = Me.HotTrackTaskPaneScrollButtonColor
-                    requestedProps = requestedProps And Not CType(AppearancePropFlags.BackColor, AppearancePropFlags)
+                    requestedProps = requestedProps And Not AppearancePropFlags.BackColor
                 End If
 
                 If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.BorderColor) Then
                     appearance.BorderColor = Me.HotTrackTaskPaneScrollButtonBorderColor
-                    requestedProps = requestedProps And Not CType(AppearancePropFlags.BorderColor, AppearancePropFlags)
+                    requestedProps = requestedProps And Not AppearancePropFlags.BorderColor
                 End If
 
             End If
@@ -806,19 +806,19 @@ Namespace Infragistics.Win.Pager
 
             If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.BackColor) Then
                 appearance.BackColor = Me.TaskPaneScrollButtonColor
-                requestedProps = requestedProps And Not CType(AppearancePropFlags.BackColor, AppearancePropFlags)
+                requestedProps = requestedProps And Not AppearancePropFlags.BackColor
             End If
 
             If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.BorderColor) Then
                 appearance.BorderColor = Me.TaskPaneScrollButtonBorderColor
-                requestedProps = requestedProps And Not CType(AppearancePropFlags.BorderColor, AppearancePropFlags)
+                requestedProps = requestedProps And Not AppearancePropFlags.BorderColor
             End If
 
             ' Defaults the themed element alpha to transparent unless a callback or appearance set
             ' it earlier.
             If Infragistics.Win.Pager.PagerInfo.ShouldSetAppearanceProperty(appearance, requestedProps, AppearancePropFlags.ThemedElementAlpha) Then
                 appearance.ThemedElementAlpha = Alpha.Transparent
-                requestedProps = requestedProps And Not CType(AppearancePropFlags.ThemedElementAlpha, AppearancePropFlags)
+                requestedProps = requestedProps And Not AppearancePropFlags.ThemedElementAlpha
             End If
 
         End Sub

@@ -148,7 +148,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
             Get
                 ' Covers all sides plus Middle. Only the Office2000 style actually draws a border
                 ' (RaisedSoft).
-                Return CType(Border3DSide.Bottom Or Border3DSide.Left Or Border3DSide.Right Or Border3DSide.Top Or Border3DSide.Middle, Border3DSide)
+                Return Border3DSide.Bottom Or Border3DSide.Left Or Border3DSide.Right Or Border3DSide.Top Or Border3DSide.Middle
             End Get
         End Property
 
