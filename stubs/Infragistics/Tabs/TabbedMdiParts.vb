@@ -1,4 +1,4 @@
-' Members of the tabbed MDI manager's classes (Infragistics.Win.UltraWinTabbedMdi) that their decompiled files call but
+' Members of the tabbed MDI manager's classes (Infragistics.Win.UltraWinTabbedMdi) that their files call but
 ' no file holds: the drag helper's tab activation and delays, the splitter element's drag start, the manager's tab
 ' group extent allocation and ShouldSerialize methods, the event manager's CanFireEvent, the windows that watch the
 ' MDI client and parent, and the core helpers the family's own Utilities class is asked for. Written from the callers

@@ -1,4 +1,4 @@
-' Members of UltraTabControlBase (Infragistics.Win.UltraWinTabControl) that its decompiled files call but no file holds:
+' Members of UltraTabControlBase (Infragistics.Win.UltraWinTabControl) that its files call but no file holds:
 ' its constructor, the tab and layout properties whose fields the files declare, the tab manager and provider, the
 ' page layout, and the design-time helpers. Written from the callers in Infragistics (UltraWinTabControl); a partial part of
 ' the class beside the stand-ins of the Tabs family.
