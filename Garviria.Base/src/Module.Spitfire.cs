@@ -11,7 +11,7 @@ using Garviria.Data;
 using Garviria.PlugIn;
 
 // Functions of the native half (Garviria/src/Module.*.cs) that the managed Spitfire classes call,
-// moved here as they stand from Module.ManagedInterop.cs, Module.Links.cs and Module.2.cs, with their
+// moved here as they stand from Module.ManagedInterop.cs, Module.Links.cs and Module.ArraysAndStrings.cs, with their
 // pointers to native classes turned into managed references; then the functions they call that no file
 // holds.
 internal static partial class Module
