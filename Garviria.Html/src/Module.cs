@@ -555,7 +555,7 @@ internal partial class Module
 			// the result is S_OK (0), which tells the browser the event was handled. When it
 			// returns false the result is S_FALSE (1), which lets the browser run its default
 			// behaviour. ShowUI and TranslateAccelerator use the same mapping.
-			if (!GetHost((g*)((nint)site + 20))._ShowContextMenu(menuId, point, commandTarget, element))
+			if (!GetHost((BrowserHostRoot*)((nint)site + 20))._ShowContextMenu(menuId, point, commandTarget, element))
 			{
 				handled = 1;
 			}
@@ -577,7 +577,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._GetHostInfo(info);
+			GetHost((BrowserHostRoot*)((nint)site + 20))._GetHostInfo(info);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -593,7 +593,7 @@ internal partial class Module
 		try
 		{
 			int handled;
-			if (!GetHost((g*)((nint)site + 20))._ShowUI(id, activeObject, commandTarget, frame, document))
+			if (!GetHost((BrowserHostRoot*)((nint)site + 20))._ShowUI(id, activeObject, commandTarget, frame, document))
 			{
 				handled = 1;
 			}
@@ -615,7 +615,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._HideUI();
+			GetHost((BrowserHostRoot*)((nint)site + 20))._HideUI();
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -630,7 +630,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._UpdateUI();
+			GetHost((BrowserHostRoot*)((nint)site + 20))._UpdateUI();
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -645,7 +645,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._EnableModeless(enable);
+			GetHost((BrowserHostRoot*)((nint)site + 20))._EnableModeless(enable);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -660,7 +660,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._OnDocWindowActivate(activate);
+			GetHost((BrowserHostRoot*)((nint)site + 20))._OnDocWindowActivate(activate);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -675,7 +675,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._OnFrameWindowActivate(activate);
+			GetHost((BrowserHostRoot*)((nint)site + 20))._OnFrameWindowActivate(activate);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -690,7 +690,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			GetHost((g*)((nint)site + 20))._ResizeBorder(border, window, frameWindow);
+			GetHost((BrowserHostRoot*)((nint)site + 20))._ResizeBorder(border, window, frameWindow);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -706,7 +706,7 @@ internal partial class Module
 		try
 		{
 			int handled;
-			if (!GetHost((g*)((nint)site + 20))._TranslateAccelerator(message, group, commandId))
+			if (!GetHost((BrowserHostRoot*)((nint)site + 20))._TranslateAccelerator(message, group, commandId))
 			{
 				handled = 1;
 			}
@@ -728,7 +728,7 @@ internal partial class Module
 		int result;
 		try
 		{
-			string path = GetHost((g*)((nint)site + 20))._GetOptionKeyPath();
+			string path = GetHost((BrowserHostRoot*)((nint)site + 20))._GetOptionKeyPath();
 			if (path != null)
 			{
 				// The browser frees this string with CoTaskMemFree, so it must come from the COM
@@ -760,7 +760,7 @@ internal partial class Module
 			// The handler returns an interface pointer as a 32-bit value. Zero means no
 			// replacement, reported as S_FALSE. A non-zero value is written out and reported as
 			// S_OK, and any reference it carries is passed to the caller.
-			int target = GetHost((g*)((nint)site + 20))._GetDropTarget(dropTarget);
+			int target = GetHost((BrowserHostRoot*)((nint)site + 20))._GetDropTarget(dropTarget);
 			*(int*)replacement = target;
 			int status;
 			if (target == 0)
@@ -787,7 +787,7 @@ internal partial class Module
 		{
 			// Follows the same rule as GetDropTarget. A zero dispatch gives S_FALSE with a null
 			// external object.
-			int dispatch = GetHost((g*)((nint)site + 20))._GetExternal();
+			int dispatch = GetHost((BrowserHostRoot*)((nint)site + 20))._GetExternal();
 			*(int*)external = dispatch;
 			int status;
 			if (dispatch == 0)
@@ -815,7 +815,7 @@ internal partial class Module
 			// A null result means no translation. The browser then receives S_FALSE and a null
 			// pointer and keeps the original URL. A non-null result is allocated with the COM task
 			// allocator for the browser to free.
-			string translated = GetHost((g*)((nint)site + 20))._TranslateUrl(url);
+			string translated = GetHost((BrowserHostRoot*)((nint)site + 20))._TranslateUrl(url);
 			if (translated != null)
 			{
 				nint allocated = Marshal.StringToCoTaskMemAuto(translated);
@@ -842,7 +842,7 @@ internal partial class Module
 		try
 		{
 			// A zero result leaves the original data object in use, reported as S_FALSE.
-			int filtered = GetHost((g*)((nint)site + 20))._FilterDataObject(dataObject);
+			int filtered = GetHost((BrowserHostRoot*)((nint)site + 20))._FilterDataObject(dataObject);
 			*(int*)replacement = filtered;
 			int status;
 			if (filtered == 0)
@@ -933,7 +933,7 @@ internal partial class Module
 		return *(IWebBrowser2**)((nint)site + 64);
 	}
 
-	public unsafe static void FreeHost(g* root)
+	public unsafe static void FreeHost(BrowserHostRoot* root)
 	{
 		System.Runtime.InteropServices.GCHandle handle;
 		nint handleValue;
@@ -948,7 +948,7 @@ internal partial class Module
 		*(int*)root = 0;
 	}
 
-	public unsafe static IBrowserHost GetHost(g* root)
+	public unsafe static IBrowserHost GetHost(BrowserHostRoot* root)
 	{
 		nint handleValue;
 		handleValue = default(nint);
@@ -987,7 +987,7 @@ internal partial class Module
 		handle.Target = handler;
 	}
 
-	public unsafe static IBrowserEvents GetHandler(p* root)
+	public unsafe static IBrowserEvents GetHandler(BrowserEventsRoot* root)
 	{
 		nint handleValue;
 		handleValue = default(nint);
@@ -1008,7 +1008,7 @@ internal partial class Module
 		{
 			// The handler handle sits at offset 8 of the protocol. The abort reason is passed
 			// through unchanged.
-			GetHandler((y*)((nint)protocol + 8)).__n5feceb66ffc86f38d952786c(reason);
+			GetHandler((ProtocolHandlerRoot*)((nint)protocol + 8)).__n5feceb66ffc86f38d952786c(reason);
 			result = 0;
 		}
 		catch (System.Exception exception)
@@ -1065,7 +1065,7 @@ internal partial class Module
 	/// Sets the handler through the handle at offset 16, then resets the 32-bit field at offset 20
 	/// to zero.
 	/// </summary>
-	public unsafe static void SetHandler(CProtocol* protocol, IxdedorInf112 handler)
+	public unsafe static void SetHandler(CProtocol* protocol, IProtocolHandler handler)
 	{
 		nint handleValue;
 		handleValue = default(nint);
@@ -1075,13 +1075,13 @@ internal partial class Module
 		*(int*)((nint)protocol + 20) = 0;
 	}
 
-	public unsafe static IxdedorInf112 GetHandler(y* root)
+	public unsafe static IProtocolHandler GetHandler(ProtocolHandlerRoot* root)
 	{
 		nint handleValue;
 		handleValue = default(nint);
 		handleValue = new System.IntPtr(*(int*)root);
 		System.Runtime.InteropServices.GCHandle handle = (System.Runtime.InteropServices.GCHandle)handleValue;
-		return (IxdedorInf112)handle.Target;
+		return (IProtocolHandler)handle.Target;
 	}
 
 	public unsafe static int LockServer(z* factory, int lockServer)
