@@ -235,7 +235,7 @@ namespace Garviria.Ink.Converters
 									// The number is 1 plus the count of earlier numbered
 									// paragraphs at the same level. With two such paragraphs
 									// before this one, the prefix is "3.".
-									int num = 1;
+									int listNumber = 1;
 									for (int iPara = 0; iPara < paragraph; iPara++)
 									{
 										if (textElement.GetParagraphLevel(iPara) == level)
@@ -244,12 +244,12 @@ namespace Garviria.Ink.Converters
 
 											TextAttributes temp = textElement.GetCursorAttributes(paraOffset);
 											if (temp.ListFormat == ListFormat.Numbered)
-												num++;
+												listNumber++;
 										}
 									}
 
 									string next = attributes.ListFormat == ListFormat.Numbered ?
-										String.Format(CultureInfo.CurrentCulture, "{0}.", num) : "\u2022";
+										String.Format(CultureInfo.CurrentCulture, "{0}.", listNumber) : "\u2022";
 
 									richTextBox.AppendText(next + " ");
 								}
