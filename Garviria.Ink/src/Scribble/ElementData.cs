@@ -381,8 +381,7 @@ namespace Garviria.Ink.Scribble
             }
             else if (format == DataFormats.Bitmap.ToString())
             {
-                Bitmap bmp = GetBitmap();
-                return bmp;
+                return GetBitmap();
             }
             else if (format == Microsoft.Ink.Ink.InkSerializedFormat)
             {
