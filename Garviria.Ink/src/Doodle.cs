@@ -928,15 +928,14 @@ namespace Garviria.Ink
 				{
 					case BorderStyle.FixedSingle:
 	                {
-		                // 0x00800000 is WS_BORDER and 0x200 is WS_EX_CLIENTEDGE. The BorderStyle
-		                // setter calls UpdateStyles so these take effect.
-		                createParams.Style |= 0x00800000;
+		                // The BorderStyle setter calls UpdateStyles so these take effect.
+		                createParams.Style |= WindowStyles.WS_BORDER;
 			            break;
 					}
 
 					case BorderStyle.Fixed3D:
 	                {
-		                createParams.ExStyle |= 0x00000200;
+		                createParams.ExStyle |= WindowExStyles.WS_EX_CLIENTEDGE;
 			            break;
 					}
 				}
