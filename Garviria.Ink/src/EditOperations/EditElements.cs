@@ -2775,22 +2775,22 @@ namespace Garviria.Ink.EditOperations
 
 									if (tag["size"] != null)
 									{
-										String num = tag["size"].Value;
-										if (num.Length > 0)
+										String sizeText = tag["size"].Value;
+										if (sizeText.Length > 0)
 										{
-											if (num[0] == '-')
+											if (sizeText[0] == '-')
 											{
-												int baseSize = Int32.Parse(num.Substring(1), CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText.Substring(1), CultureInfo.InvariantCulture);
 												size = Math.Max(size - (baseSize * 2), 8);
 											}
-											else if (num[0] == '+')
+											else if (sizeText[0] == '+')
 											{
-												int baseSize = Int32.Parse(num.Substring(1), CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText.Substring(1), CultureInfo.InvariantCulture);
 												size = Math.Min(size + (baseSize * 2), 72);
 											}
 											else
 											{
-												int baseSize = Int32.Parse(num, CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText, CultureInfo.InvariantCulture);
 												if (1 <= baseSize && baseSize <= 7)
 												{
 													size = (baseSize - 1) * 2 + 8;
