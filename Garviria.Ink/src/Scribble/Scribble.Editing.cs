@@ -1002,14 +1002,14 @@ namespace Garviria.Ink.Scribble
                 localPage = start.Page;
             }
 
-            ArrayList array = new ArrayList();
+            ArrayList pageElements = new ArrayList();
             // Text, pictures and ink are searched together in the sorted order of elements on each
             // page.
-            array.AddRange( localPage.DrawElements.ToArray() );
-            array.AddRange( localPage.InkElements.ToArray() );
-            array.Sort();
+            pageElements.AddRange( localPage.DrawElements.ToArray() );
+            pageElements.AddRange( localPage.InkElements.ToArray() );
+            pageElements.Sort();
 
-            FindCursor findCursor = FindNext( localPage, array, searchText, start, options );
+            FindCursor findCursor = FindNext( localPage, pageElements, searchText, start, options );
 
             int pageIndex = Document.Pages.IndexOf( localPage );
 
@@ -1038,12 +1038,12 @@ namespace Garviria.Ink.Scribble
                     }
 
                     localPage = Document.Pages[ index ];
-                    array.Clear();
-                    array.AddRange( localPage.DrawElements.ToArray() );
-                    array.AddRange( localPage.InkElements.ToArray() );
-                    array.Sort();
+                    pageElements.Clear();
+                    pageElements.AddRange( localPage.DrawElements.ToArray() );
+                    pageElements.AddRange( localPage.InkElements.ToArray() );
+                    pageElements.Sort();
 
-                    findCursor = FindNext( localPage, array, searchText, null, options );
+                    findCursor = FindNext( localPage, pageElements, searchText, null, options );
                 }
                 while ( findCursor == null && index != pageIndex );
             }
@@ -1053,12 +1053,12 @@ namespace Garviria.Ink.Scribble
             if ( findCursor == null )
             {
                 localPage = Document.Pages[ pageIndex ];
-                array.Clear();
-                array.AddRange( localPage.DrawElements.ToArray() );
-                array.AddRange( localPage.InkElements.ToArray() );
-                array.Sort();
+                pageElements.Clear();
+                pageElements.AddRange( localPage.DrawElements.ToArray() );
+                pageElements.AddRange( localPage.InkElements.ToArray() );
+                pageElements.Sort();
 
-                findCursor = FindNext( localPage, array, searchText, null, options );
+                findCursor = FindNext( localPage, pageElements, searchText, null, options );
             }
 
             if ( findCursor == null )

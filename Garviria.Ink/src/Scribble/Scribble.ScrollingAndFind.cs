@@ -601,7 +601,7 @@ namespace Garviria.Ink.Scribble
 
 						if (list.Count > 0)
 						{
-							ArrayList list2 = new ArrayList ();
+							ArrayList nextMatches = new ArrayList ();
 							FindCursor cursor = (FindCursor)list[0];
 
 							int k;
@@ -615,17 +615,17 @@ namespace Garviria.Ink.Scribble
 								InkWordElement next = (InkWordElement)u.Elements[j+k];
 								tmp.Clear ();
 								tmp.Add (next);
-								list2.Clear ();
+								nextMatches.Clear ();
 
-								this.FindCursorsMatchingWords (list2, self, page, tmp, matchCase);
+								this.FindCursorsMatchingWords (nextMatches, self, page, tmp, matchCase);
 
-								if (list2.Count == 0)
+								if (nextMatches.Count == 0)
 								{
 									break;
 								}
 								else
 								{
-									FindCursor clone = (FindCursor)list2[0];
+									FindCursor clone = (FindCursor)nextMatches[0];
 
 									cursor.StrokeIds.Add (clone.StrokeIds);
 									cursor.Box = Rectangle.Union (cursor.Box, clone.Box);
