@@ -53,8 +53,8 @@ namespace Garviria.Ink
 					tempInk.Load(bytes);
 					// Going through a clipboard data object moves the loaded strokes into the
 					// caller's Ink, so they get ids there rather than in the temporary Ink.
-					System.Windows.Forms.IDataObject obj = tempInk.ClipboardCopy(InkClipboardFormats.InkSerializedFormat, InkClipboardModes.ExtractOnly);
-					Strokes strokes = ink.ClipboardPaste(box.Location, obj);
+					System.Windows.Forms.IDataObject clipboardData = tempInk.ClipboardCopy(InkClipboardFormats.InkSerializedFormat, InkClipboardModes.ExtractOnly);
+					Strokes strokes = ink.ClipboardPaste(box.Location, clipboardData);
 					// Pasting places strokes only at the box origin; this scales them to fill the
 					// saved box.
 					strokes.ScaleToRectangle(box);

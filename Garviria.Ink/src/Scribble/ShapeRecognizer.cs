@@ -61,16 +61,16 @@ namespace Garviria.Ink.Scribble
 						// We proceed in reverse order to get the first shape under the mouse click.
 						for (int i = fScribble.Page.DrawElements.Count - 1; i >= 0; --i)
 						{
-							DrawElement obj = (DrawElement)fScribble.Page.DrawElements[i];
-							if (obj is ShapeElement)
+							DrawElement drawElement = (DrawElement)fScribble.Page.DrawElements[i];
+							if (drawElement is ShapeElement)
 							{
-								ShapeElement shape = obj as ShapeElement;
+								ShapeElement shape = drawElement as ShapeElement;
 								// Only a shape whose box fully contains the fill stroke's box is
 								// filled; a stroke spilling past every shape changes nothing.
 								if (shape.BoundingBox.Contains(element.BoundingBox))
 								{
 									// Select the shape so we can apply a format command.
-									selected.Add(obj);
+									selected.Add(drawElement);
 									fScribble.InternalInvalidate(fScribble.Page, shape.BoundingBox);
 									break;
 								}
@@ -405,14 +405,14 @@ namespace Garviria.Ink.Scribble
 		/// <returns>Returns the modified sequence of points.</returns>
 		private Point[] SegmentPoints(Point[] points)
 		{
-			ArrayList array = new ArrayList();
+			ArrayList keptPoints = new ArrayList();
 			int lastValue = -1;
 			Rectangle dimension = GetBoundingBox(points);
 			// The cutoff computed here is overwritten right below, so every distinct point passes
 			// the distance test.
 			double cutoff = Math.Sqrt(Math.Pow(dimension.Width, 2) + Math.Pow(dimension.Height, 2))*0.05;
 			cutoff = 0; // no cut off, for now.
-			array.Add(points[0]);
+			keptPoints.Add(points[0]);
 			Point lastPoint = points[0];
 			int offset = 35; // Opened to variation.
 			for (int i=1; i<points.Length;i++)
@@ -422,11 +422,11 @@ namespace Garviria.Ink.Scribble
 					int val = Angle(lastPoint, points[i]);
 					if (lastValue != -1)
 					{
-						int val2 = Math.Abs(lastValue-val);
+						int angleChange = Math.Abs(lastValue-val);
 						// A direction change over 35 degrees counts as a corner; the upper bound
 						// catches wrap-around, so 350 against 5 (difference 345) is not a corner.
-						if (val2 > offset && val2 < 360-offset)
-							array.Add(points[i]);
+						if (angleChange > offset && angleChange < 360-offset)
+							keptPoints.Add(points[i]);
 					}
 					lastValue = val;
 					lastPoint = points[i];
@@ -434,10 +434,10 @@ namespace Garviria.Ink.Scribble
 			}
 			// The last point is always added, so a stroke returning to its start yields a closing
 			// point that the segment counts rely on.
-			array.Add(points[points.Length-1]);  // add this in to make good comparisons between shapes since we don't have
+			keptPoints.Add(points[points.Length-1]);  // add this in to make good comparisons between shapes since we don't have
 			// vertex chains after this point.
 
-			return (Point[])(array.ToArray(typeof(Point)));
+			return (Point[])(keptPoints.ToArray(typeof(Point)));
 		}
 
 		/// <summary>
@@ -447,11 +447,11 @@ namespace Garviria.Ink.Scribble
 		/// <returns>Returns the modified sequence of points.</returns>
 		private Point[] TrimSegments(Point[] segments, double threshold)
 		{
-			ArrayList array = new ArrayList();
+			ArrayList keptPoints = new ArrayList();
 			Rectangle dimension = GetBoundingBox(segments);
 			double pageLenth = Distance(dimension.Location, new Point(dimension.Right, dimension.Bottom));
 			int last = 0;
-			array.Add(segments[0]);
+			keptPoints.Add(segments[0]);
 			for (int i = 1; i < segments.Length; i++)
 			{
 				// Distance is measured from the last kept point, so short runs add up until
@@ -459,16 +459,16 @@ namespace Garviria.Ink.Scribble
 				double denom = Distance(segments[last], segments[i]);
 				if (denom/pageLenth >= threshold)
 				{
-					array.Add(segments[i]);
+					keptPoints.Add(segments[i]);
 					last = i;
 				}
 			}
 
 			// Guarantees at least two points, so callers always have one segment to measure.
-			if (array.Count < 2)
-				array.Add(segments[segments.Length - 1]);
+			if (keptPoints.Count < 2)
+				keptPoints.Add(segments[segments.Length - 1]);
 
-			return (Point[])(array.ToArray(typeof(Point)));
+			return (Point[])(keptPoints.ToArray(typeof(Point)));
 		}
 
 		/// <summary>
