@@ -1337,7 +1337,7 @@ namespace Garviria.Ink.Scribble
 				ArrayList nodes = new ArrayList();
 				foreach (DivisionUnit unit in paragraphs)
 				{
-					if (fExitAnalysis) goto L10;
+					if (fExitAnalysis) goto Finish;
 					if (unit.Strokes.Count > 0)
 					{
 						nodes.Add(new Node(unit));
@@ -1352,7 +1352,7 @@ namespace Garviria.Ink.Scribble
 						bool found = false;
 						foreach (Node pnode in nodes)
 						{
-							if (fExitAnalysis) goto L10;
+							if (fExitAnalysis) goto Finish;
 							if (pnode.Unit.Strokes.Contains(unit.Strokes[0]))
 							{
 								pnode.Nodes.Add(new Node(unit));
@@ -1383,16 +1383,16 @@ namespace Garviria.Ink.Scribble
 						{
 							foreach (Node lnode in pnode.Nodes)
 							{
-								if (fExitAnalysis) goto L10;
+								if (fExitAnalysis) goto Finish;
 								if (lnode.Unit.Strokes.Contains(unit.Strokes[0]))
 								{
 									lnode.Nodes.Add(new Node(unit));
 									found = true;
-									goto L1;
+									goto LinesSearched;
 								}
 							}
 						}
-					L1:
+					LinesSearched:
 						if (! found)
 						{
 							// This strange word isn't contained within
@@ -1425,7 +1425,7 @@ namespace Garviria.Ink.Scribble
 						Elements lwords = new Elements(this, typeof(InkWordElement));
 						foreach (Node wnode in lnode.Nodes)
 						{
-							if (fExitAnalysis) goto L10;
+							if (fExitAnalysis) goto Finish;
 							while (fAnalysisSuspended > 0)
 							{
 								Thread.Sleep(100);
@@ -1541,7 +1541,7 @@ namespace Garviria.Ink.Scribble
 				
 				foreach (DivisionUnit unit in units)
 				{
-					if (fExitAnalysis) goto L10;
+					if (fExitAnalysis) goto Finish;
 					if (unit.Strokes.Count > 0)
 					{
 						elements.Add(new InkDrawingElement(this,
@@ -1559,7 +1559,7 @@ namespace Garviria.Ink.Scribble
 
 			}
 			
-		L10:
+		Finish:
 			LogVerbose("Leave DivideAndRecognize.");
 			return elements;
 		}
