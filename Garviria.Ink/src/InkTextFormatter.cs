@@ -194,13 +194,13 @@ namespace Garviria.Ink
 			// Negative height asks GDI for character height, not cell height. Example: 12 pt at 96
 			// dpi gives -16. Only scaleX is applied; scaleY is not used.
 			logFont.lfHeight		= -((int) (font.SizeInPoints * DpiY(hdc) / 72 * scaleX));
-			logFont.lfWeight		= (font.Bold ? 700 : 400);
+			logFont.lfWeight		= (font.Bold ? Win32.FW_BOLD : Win32.FW_NORMAL);
 			logFont.lfItalic		= (byte) (font.Italic ? 1 : 0);
 			logFont.lfUnderline		= (byte) (font.Underline ? 1 : 0);
 			logFont.lfStrikeOut		= (byte) (font.Strikeout ? 1 : 0);
 			logFont.lfFaceName		= font.Name;
 			logFont.lfQuality		= 5;	// CLEARTYPE_QUALITY
-			logFont.lfCharSet		= 1;	// DEFAULT_CHARSET
+			logFont.lfCharSet		= Win32.DEFAULT_CHARSET;
 			return Win32.CreateFontIndirect(ref logFont);
 		}
 
@@ -376,7 +376,7 @@ namespace Garviria.Ink
 			// set default drawing modes
 
 			int editBkMode = Win32.SetBkMode(hdc, Win32.TRANSPARENT);
-			uint editTextAlign = Win32.SetTextAlign(hdc, 24);	// TA_BASELINE
+			uint editTextAlign = Win32.SetTextAlign(hdc, Win32.TA_BASELINE);
 			uint editTextColor = Win32.SetTextColor(hdc, (uint) ColorTranslator.ToWin32(fColor));
 
 			Rectangle updateRectangle = clipRectangle;

@@ -143,7 +143,7 @@ namespace Garviria.Ink.Scribble
 			Win32.EnumFontFamiliesExProc callback = new Win32.EnumFontFamiliesExProc(OnEnumFontFamilies);
 
 			Win32.LOGFONT lf = new Win32.LOGFONT();
-			lf.lfCharSet = 1;
+			lf.lfCharSet = Win32.DEFAULT_CHARSET;
 			GCHandle hGcHandle = GCHandle.Alloc(sSystemFonts);
 			IntPtr hGlobalDC = Win32.GetDC(IntPtr.Zero); // IntPtr.Zero gives us the global DC
 			try
