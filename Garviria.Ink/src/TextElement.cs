@@ -3492,8 +3492,7 @@ namespace Garviria.Ink
                 TextIndex ct1 = GetCursorCharacter(j);
                 int n1 = ct1.Index;
 
-                int s0 = cursor;
-                int n2 = GetCursorCharacter(s0).Index;
+                int n2 = GetCursorCharacter(cursor).Index;
 
                 Character character = (Character)this.fCharacters[n0];
 

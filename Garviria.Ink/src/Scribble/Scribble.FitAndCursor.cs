@@ -247,8 +247,7 @@ namespace Garviria.Ink.Scribble {
      /// </summary>
      protected override bool IsInputKey(Keys keyData)
      {
-         Keys key = keyData;
-         switch (key)
+         switch (keyData)
          {
 	         case Keys.Tab:
 	         case Keys.Return:
