@@ -242,8 +242,8 @@ namespace Garviria.Ink.Converters
 										{
 											int paraOffset = textElement.GetStartOfParagraphCursor(iPara);
 
-											TextAttributes temp = textElement.GetCursorAttributes(paraOffset);
-											if (temp.ListFormat == ListFormat.Numbered)
+											TextAttributes paraAttributes = textElement.GetCursorAttributes(paraOffset);
+											if (paraAttributes.ListFormat == ListFormat.Numbered)
 												listNumber++;
 										}
 									}

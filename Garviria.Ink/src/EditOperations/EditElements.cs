@@ -571,28 +571,28 @@ namespace Garviria.Ink.EditOperations
 
 								if (ri.ColumnShift != 0)
 								{
-									int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-									int par = text.GetCursorParagraph(temp).Index;
+									int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+									int par = text.GetCursorParagraph(rangeEnd).Index;
 									int column = text.GetParagraphColumn(par);
 									par++;
 									while (par < text.Paragraphs && text.GetParagraphColumn(par) >= column)
 									{
 										par++;
 									}
-									ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - temp;
+									ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 								}
 
 								if (ri.LevelShift != 0)
 								{
-									int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-									int par = text.GetCursorParagraph(temp).Index;
+									int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+									int par = text.GetCursorParagraph(rangeEnd).Index;
 									int level = text.GetParagraphLevel(par);
 									par++;
 									while (par < text.Paragraphs && text.GetParagraphLevel(par) >= level)
 									{
 										par++;
 									}
-									ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - temp;
+									ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 								}
 
 								ei.Ranges.Add(ri);
@@ -672,28 +672,28 @@ namespace Garviria.Ink.EditOperations
 
 				if (ri.ColumnShift != 0)
 				{
-					int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-					int par = text.GetCursorParagraph(temp).Index;
+					int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+					int par = text.GetCursorParagraph(rangeEnd).Index;
 					int column = text.GetParagraphColumn(par);
 					par++;
 					while (par < text.Paragraphs && text.GetParagraphColumn(par) >= column)
 					{
 						par++;
 					}
-					ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - temp;
+					ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 				}
 
 				if (ri.LevelShift != 0)
 				{
-					int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-					int par = text.GetCursorParagraph(temp).Index;
+					int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+					int par = text.GetCursorParagraph(rangeEnd).Index;
 					int level = text.GetParagraphLevel(par);
 					par++;
 					while (par < text.Paragraphs && text.GetParagraphLevel(par) >= level)
 					{
 						par++;
 					}
-					ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - temp;
+					ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 				}
 
 				ei.Ranges.Add(ri);
