@@ -157,16 +157,16 @@ namespace Garviria.Ink
 							sb.Append('|');
 						}
 
-						Microsoft.Ink.Ink i2 = word.Ink;
+						Microsoft.Ink.Ink wordInk = word.Ink;
 						// Ink is stored black; a colored formatter recolors a clone so the live
 						// strokes keep fColor.
 						if (fColor.ToArgb() != Color.Black.ToArgb()) {
-							i2 = i2.Clone();
-							foreach (Stroke s in i2.Strokes) {
+							wordInk = wordInk.Clone();
+							foreach (Stroke s in wordInk.Strokes) {
 								s.DrawingAttributes.Color = Color.Black;
 							}
 						}
-						byte[] b = i2.Save(PersistenceFormat.Base64InkSerializedFormat);
+						byte[] b = wordInk.Save(PersistenceFormat.Base64InkSerializedFormat);
 						// Strips the fixed "base64:" prefix (7 bytes) and one trailing byte, and
 						// Insert puts the same prefix back before loading.
 						string s1 = Encoding.UTF8.GetString(b, 7, b.Length-8); // some pilfering here. watch out for new ink save formats
