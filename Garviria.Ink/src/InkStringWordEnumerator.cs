@@ -16,8 +16,8 @@ namespace Garviria.Ink {
 			string text = formatter.ToString();
 			int start = 0;
 			for (int index = 0; index < text.Length; ++index) {
-				// In the formatter's text, 0xFFFF marks the position of an ink word.
-				if (text[index] == 0xFFFF) {
+				// In the formatter's text, InkChar marks the position of an ink word.
+				if (text[index] == InkTextFormatter.InkChar) {
 					if (index != start) {
 						this.fList.Add(new TextTermParser(text.Substring(start, index - start)));
 						start = index + 1;

@@ -1616,7 +1616,7 @@ namespace Garviria.Ink
             textMap = new int[ fFormatter.Length ];
             for ( int n = 0; n < fFormatter.Length - 1; n++ )
             {
-                if ( fFormatter[ n ] == '\uffff' )
+                if ( fFormatter[ n ] == InkTextFormatter.InkChar )
                 {
                     textMap[ n ] = builder.Length;
                 }
@@ -1821,7 +1821,7 @@ namespace Garviria.Ink
             // be sure there's at least one space around each embedded object
             for ( int n = 0; n < text.Length; n++ )
             {
-                if ( text[ n ] == '\uffff' )
+                if ( text[ n ] == InkTextFormatter.InkChar )
                 {
                     if ( n > 0 && text[ n - 1 ] != ' ' )
                     {
@@ -1945,7 +1945,7 @@ namespace Garviria.Ink
 
                 for ( int n = 0; n < fFormatter.Length; n++ )
                 {
-                    if ( fFormatter[ n ] == '\uffff' )
+                    if ( fFormatter[ n ] == InkTextFormatter.InkChar )
                     {
                         InkTextWord word;
                         word = fFormatter.GetInkTextWord( n );
