@@ -64,7 +64,7 @@ namespace Garviria.Ink.Scribble
 								binderStoreReader.Position = fFontOffset;
 
 								tag = reader.ReadUInt32();
-								if (tag == 0xB9DA0212)
+								if (tag == Document.FontSignature)
 								{
 									int		count = reader.ReadInt32();
 
