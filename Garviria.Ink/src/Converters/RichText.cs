@@ -235,21 +235,21 @@ namespace Garviria.Ink.Converters
 									// The number is 1 plus the count of earlier numbered
 									// paragraphs at the same level. With two such paragraphs
 									// before this one, the prefix is "3.".
-									int num = 1;
+									int listNumber = 1;
 									for (int iPara = 0; iPara < paragraph; iPara++)
 									{
 										if (textElement.GetParagraphLevel(iPara) == level)
 										{
 											int paraOffset = textElement.GetStartOfParagraphCursor(iPara);
 
-											TextAttributes temp = textElement.GetCursorAttributes(paraOffset);
-											if (temp.ListFormat == ListFormat.Numbered)
-												num++;
+											TextAttributes paraAttributes = textElement.GetCursorAttributes(paraOffset);
+											if (paraAttributes.ListFormat == ListFormat.Numbered)
+												listNumber++;
 										}
 									}
 
 									string next = attributes.ListFormat == ListFormat.Numbered ?
-										String.Format(CultureInfo.CurrentCulture, "{0}.", num) : "\u2022";
+										String.Format(CultureInfo.CurrentCulture, "{0}.", listNumber) : "\u2022";
 
 									richTextBox.AppendText(next + " ");
 								}

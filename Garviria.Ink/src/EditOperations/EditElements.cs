@@ -571,28 +571,28 @@ namespace Garviria.Ink.EditOperations
 
 								if (ri.ColumnShift != 0)
 								{
-									int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-									int par = text.GetCursorParagraph(temp).Index;
+									int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+									int par = text.GetCursorParagraph(rangeEnd).Index;
 									int column = text.GetParagraphColumn(par);
 									par++;
 									while (par < text.Paragraphs && text.GetParagraphColumn(par) >= column)
 									{
 										par++;
 									}
-									ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - temp;
+									ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 								}
 
 								if (ri.LevelShift != 0)
 								{
-									int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-									int par = text.GetCursorParagraph(temp).Index;
+									int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+									int par = text.GetCursorParagraph(rangeEnd).Index;
 									int level = text.GetParagraphLevel(par);
 									par++;
 									while (par < text.Paragraphs && text.GetParagraphLevel(par) >= level)
 									{
 										par++;
 									}
-									ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - temp;
+									ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 								}
 
 								ei.Ranges.Add(ri);
@@ -672,28 +672,28 @@ namespace Garviria.Ink.EditOperations
 
 				if (ri.ColumnShift != 0)
 				{
-					int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-					int par = text.GetCursorParagraph(temp).Index;
+					int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+					int par = text.GetCursorParagraph(rangeEnd).Index;
 					int column = text.GetParagraphColumn(par);
 					par++;
 					while (par < text.Paragraphs && text.GetParagraphColumn(par) >= column)
 					{
 						par++;
 					}
-					ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - temp;
+					ri.ColumnMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 				}
 
 				if (ri.LevelShift != 0)
 				{
-					int temp = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
-					int par = text.GetCursorParagraph(temp).Index;
+					int rangeEnd = Math.Min(ri.Cursor + ri.Range.Length, text.Length);
+					int par = text.GetCursorParagraph(rangeEnd).Index;
 					int level = text.GetParagraphLevel(par);
 					par++;
 					while (par < text.Paragraphs && text.GetParagraphLevel(par) >= level)
 					{
 						par++;
 					}
-					ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - temp;
+					ri.LevelMax = text.GetEndOfParagraphCursor(par-1) - rangeEnd;
 				}
 
 				ei.Ranges.Add(ri);
@@ -2775,22 +2775,22 @@ namespace Garviria.Ink.EditOperations
 
 									if (tag["size"] != null)
 									{
-										String num = tag["size"].Value;
-										if (num.Length > 0)
+										String sizeText = tag["size"].Value;
+										if (sizeText.Length > 0)
 										{
-											if (num[0] == '-')
+											if (sizeText[0] == '-')
 											{
-												int baseSize = Int32.Parse(num.Substring(1), CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText.Substring(1), CultureInfo.InvariantCulture);
 												size = Math.Max(size - (baseSize * 2), 8);
 											}
-											else if (num[0] == '+')
+											else if (sizeText[0] == '+')
 											{
-												int baseSize = Int32.Parse(num.Substring(1), CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText.Substring(1), CultureInfo.InvariantCulture);
 												size = Math.Min(size + (baseSize * 2), 72);
 											}
 											else
 											{
-												int baseSize = Int32.Parse(num, CultureInfo.InvariantCulture);
+												int baseSize = Int32.Parse(sizeText, CultureInfo.InvariantCulture);
 												if (1 <= baseSize && baseSize <= 7)
 												{
 													size = (baseSize - 1) * 2 + 8;
