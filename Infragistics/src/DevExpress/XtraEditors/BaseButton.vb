@@ -250,10 +250,10 @@ Namespace DevExpress.XtraEditors
             If e.KeyData = Keys.Space Then
                 ' Click is raised only if this button saw the matching Space key-down. A key-up
                 ' that arrives without it does nothing.
-                Dim flag As Boolean = ViewInfo.IsKeyPressed
+                Dim wasKeyPressed As Boolean = ViewInfo.IsKeyPressed
                 ViewInfo.IsKeyPressed = False
                 UpdateViewInfoState()
-                If flag Then
+                If wasKeyPressed Then
                     OnClick(EventArgs.Empty)
                 End If
             End If

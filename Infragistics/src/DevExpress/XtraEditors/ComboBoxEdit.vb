@@ -737,11 +737,11 @@ Namespace DevExpress.XtraEditors.Controls
 			End Get
 			Set(ByVal value As Object)
 				' ComboBoxItem wrappers are unwrapped, so the collection stores their Value.
-				Dim obj As Object = ExtractItem(value)
-				If Not CanAddItem(obj) Then
+				Dim unwrappedItem As Object = ExtractItem(value)
+				If Not CanAddItem(unwrappedItem) Then
 					Return
 				End If
-				Me.List(index) = obj
+				Me.List(index) = unwrappedItem
 			End Set
 		End Property
 

@@ -123,8 +123,8 @@ Namespace DevExpress.XtraEditors.Drawing
 		Protected Overridable Sub DrawButtons(ByVal info As ControlGraphicsInfoArgs, ByVal collection As EditorButtonObjectCollection, ByVal drawNormalDisabled As Boolean)
 			Dim vi As ButtonEditViewInfo = TryCast(info.ViewInfo, ButtonEditViewInfo)
 			For Each buttonInfo As EditorButtonObjectInfoArgs In collection
-				Dim flag As Boolean = buttonInfo.State = ObjectState.Normal OrElse buttonInfo.State = ObjectState.Disabled
-				If flag = drawNormalDisabled Then
+				Dim isNormalOrDisabled As Boolean = buttonInfo.State = ObjectState.Normal OrElse buttonInfo.State = ObjectState.Disabled
+				If isNormalOrDisabled = drawNormalDisabled Then
 					' The cache is attached only for this draw call and cleared afterwards.
 					buttonInfo.Cache = info.Cache
 					vi.GetButtonPainter(buttonInfo).DrawObject(buttonInfo)

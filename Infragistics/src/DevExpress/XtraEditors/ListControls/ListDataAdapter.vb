@@ -58,8 +58,8 @@ Namespace DevExpress.XtraEditors.ListControls
             Dim propertyDescriptor As PropertyDescriptor = GetPropertyDescriptor(propName)
             If propertyDescriptor IsNot Nothing Then
                 For i = indexFrom To ItemCount - 1
-                    Dim obj1 As Object = List(i)
-                    If ObjectsEqual(obj, propertyDescriptor.GetValue(obj1)) Then Return i
+                    Dim listItem As Object = List(i)
+                    If ObjectsEqual(obj, propertyDescriptor.GetValue(listItem)) Then Return i
                 Next i
             ElseIf Me.UnboundDataExists Then
                 For i = indexFrom To ItemCount - 1

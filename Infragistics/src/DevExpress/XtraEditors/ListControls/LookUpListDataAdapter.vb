@@ -17,14 +17,14 @@ Namespace DevExpress.XtraEditors.ListControls
         ''' example, 1234.5 with "N2" gives "1,234.50" under en-US. Everything else uses ToString.
         ''' </summary>
         Public Overridable Function GetCellString(ByVal column As Controls.LookUpColumnInfo, ByVal recordIndex As Integer) As String
-            Dim obj As Object = GetValueAtIndex(column.FieldName, recordIndex)
-            If Item.IsNullValue(obj) Then Return String.Empty
-            Dim fmt As IFormattable = TryCast(obj, IFormattable)
+            Dim cellValue As Object = GetValueAtIndex(column.FieldName, recordIndex)
+            If Item.IsNullValue(cellValue) Then Return String.Empty
+            Dim fmt As IFormattable = TryCast(cellValue, IFormattable)
             If fmt IsNot Nothing Then
                 If column.FormatType = FormatType.DateTime Then Return fmt.ToString(column.FormatString, CultureInfo.CurrentCulture.DateTimeFormat)
                 If column.FormatType = FormatType.Numeric Then Return fmt.ToString(column.FormatString, CultureInfo.CurrentCulture.NumberFormat)
             End If
-            Return obj.ToString
+            Return cellValue.ToString
         End Function
 
         Protected Overrides Function GetUnboundData(ByVal propName As String, ByVal index As Integer) As Object
