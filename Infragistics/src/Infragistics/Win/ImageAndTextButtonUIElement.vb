@@ -438,7 +438,7 @@ Namespace Infragistics.Win
             ' uses the mouse-down colour while hovered or pressed, and the state-pressed colour
             ' otherwise.
             If Me.ButtonStyle = UIElementButtonStyle.OfficeXPToolbarButton Then
-                Dim flag As Boolean = True
+                Dim highlightSet As Boolean = True
                 If Me.IsStateButtonDown Then
                     If Me.IsMouseOver OrElse Me.IsMouseDown Then
                         appearance.BackColor = XPItemColor.HighlightMouseDown
@@ -450,9 +450,9 @@ Namespace Infragistics.Win
                 ElseIf Me.IsMouseOver Then
                     appearance.BackColor = XPItemColor.HighlightMouseOver
                 Else
-                    flag = False
+                    highlightSet = False
                 End If
-                If flag Then
+                If highlightSet Then
                     appearance.BackGradientStyle = GradientStyle.None
                     ' BackColor and BackGradientStyle are removed from requestedProps so the base
                     ' resolution below cannot overwrite the highlight just set.
@@ -484,11 +484,11 @@ Namespace Infragistics.Win
         Protected Overrides Sub OnClick()
             ' leftButtonDown is read before MyBase.OnClick, so the decision uses the state as it
             ' was when the click arrived.
-            Dim flag As Boolean = Me.leftButtonDown
+            Dim wasLeftButtonDown As Boolean = Me.leftButtonDown
             MyBase.OnClick()
             ' Toggle buttons never fire the click event from here. Clicks with no left button down
             ' do not fire it either.
-            If flag AndAlso Me.ButtonType <> UIElementButtonType.Toggle Then
+            If wasLeftButtonDown AndAlso Me.ButtonType <> UIElementButtonType.Toggle Then
                 Me.FireClickEvent()
             End If
         End Sub

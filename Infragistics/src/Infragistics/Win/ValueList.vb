@@ -1549,16 +1549,16 @@ Namespace Infragistics.Win
 		''' <param name="index"></param>
 		''' <returns></returns>
 		Private Function IValueList_GetValue(text As String, ByRef index As Integer) As Object Implements IValueList.GetValue
-			Dim obj As Object = Me.FindByDisplayText(index, text)
+			Dim foundItem As Object = Me.FindByDisplayText(index, text)
 
-			If obj Is Nothing Then
-				Return obj
+			If foundItem Is Nothing Then
+				Return foundItem
 			End If
 			
-			If TypeOf obj Is ValueListItem Then
-				Return DirectCast(obj, ValueListItem).DataValue
+			If TypeOf foundItem Is ValueListItem Then
+				Return DirectCast(foundItem, ValueListItem).DataValue
 			Else
-				Return obj
+				Return foundItem
 			End If
 			
 		End Function
@@ -1572,22 +1572,22 @@ Namespace Infragistics.Win
 		''' <param name="index"></param>
 		''' <returns></returns>
 		Private Function IValueList_GetValue(text As String, ByRef index As Integer, beginAtIndex As Integer, [partial] As Boolean) As Object Implements IValueList.GetValue
-			Dim obj As Object = Nothing
+			Dim foundItem As Object = Nothing
 
 			If Not [partial] Then
-				obj = Me.FindByDisplayText(index, text)
+				foundItem = Me.FindByDisplayText(index, text)
 			Else
-				obj = Me.FindByTextPartial(text, index, beginAtIndex)
+				foundItem = Me.FindByTextPartial(text, index, beginAtIndex)
 			End If
 
-			If obj Is Nothing Then
-				Return obj
+			If foundItem Is Nothing Then
+				Return foundItem
 			End If
 
-			If TypeOf obj Is ValueListItem Then
-				Return DirectCast(obj, ValueListItem).DataValue
+			If TypeOf foundItem Is ValueListItem Then
+				Return DirectCast(foundItem, ValueListItem).DataValue
 			Else
-				Return obj
+				Return foundItem
 			End If
 
 		End Function
@@ -1614,16 +1614,16 @@ Namespace Infragistics.Win
 
 				Return Me.ValueListItems(index).DataValue
 			Else
-				Dim obj As Object = Nothing
+				Dim rowData As Object = Nothing
 				' Any failure reading the row is reported as ArgumentOutOfRangeException, whatever
 				' its cause.
 				Try
-					obj = Me.DropDown.GetItemData(index)
+					rowData = Me.DropDown.GetItemData(index)
 				Catch
 					Throw New ArgumentOutOfRangeException(SR.GetString("LE_ArgumentOutOfRangeException_119"))
 				End Try
 
-				Return obj
+				Return rowData
 			End If
 
 		End Function

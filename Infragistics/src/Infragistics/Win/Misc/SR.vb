@@ -222,10 +222,10 @@ Namespace Infragistics.Win.Misc
         Private Function [GetObject](ByVal name As String, ByVal culture As CultureInfo) As Object
             ' Get the object from one of the resource managers
             For Each resourceManager As ResourceManager In Me.resources
-                Dim obj As Object = resourceManager.GetObject(name, culture)
+                Dim resourceObject As Object = resourceManager.GetObject(name, culture)
 
-                If obj IsNot Nothing Then
-                    Return obj
+                If resourceObject IsNot Nothing Then
+                    Return resourceObject
                 End If
             Next
 

@@ -179,8 +179,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                 ' Every indexed read may re-sort first, so an index is a position in sorted order.
                 ' An item's index can change after a text edit or a sort-setting change.
                 Me.Sort()
-                Dim obj As Object = Me.GetItem(index)
-                Return TryCast(obj, UltraExplorerBarItem)
+                Return TryCast(Me.GetItem(index), UltraExplorerBarItem)
             End Get
         End Property
 #End Region ' Item(index)

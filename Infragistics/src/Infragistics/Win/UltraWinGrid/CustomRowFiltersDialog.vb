@@ -411,7 +411,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             If hasCellValues Then
-                Dim list1 As ValueListItemsCollection = valueList.ValueListItems
+                Dim listItems As ValueListItemsCollection = valueList.ValueListItems
                 Dim itemsToAdd() As Object
                 ' Holding Shift alone while the list drops down offers the cached all-values list
                 ' instead of the filtered-in values.
@@ -423,7 +423,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 If (itemsToAdd IsNot Nothing) Then
                     Dim m As Integer = 0
                     While m < itemsToAdd.Length
-                        list1.Add(itemsToAdd(m))
+                        listItems.Add(itemsToAdd(m))
                         m += 1
                     End While
                 End If

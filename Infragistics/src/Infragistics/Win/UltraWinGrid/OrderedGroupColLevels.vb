@@ -127,12 +127,12 @@ Namespace Infragistics.Win.UltraWinGrid
 			Dim level As Integer = lastLevel
 			Dim index As Integer
 			Dim retVal As Boolean = True
-			Dim list1 As New ArrayList()
+			Dim levelHeaders As New ArrayList()
 
 			' An empty input still yields one empty list per level, up to LevelCount.
 			If Not (colHeaderList Is Nothing) AndAlso colHeaderList.Count = 0 Then
 				Try
-					Me.Levels.Add(list1)
+					Me.Levels.Add(levelHeaders)
 				Catch
 					retVal = False
 				End Try
@@ -142,7 +142,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				End If
 			Else
 				Try
-					Me.Levels.Add(list1)
+					Me.Levels.Add(levelHeaders)
 
 					index = startCol
 					Do While index < colHeaderList.Count
@@ -153,7 +153,7 @@ Namespace Infragistics.Win.UltraWinGrid
 								Me.CreateLevel(colHeaderList, index, level + 1)
 								Return True
 							End If
-							list1.Add(header)
+							levelHeaders.Add(header)
 						End If
 
 						index += 1

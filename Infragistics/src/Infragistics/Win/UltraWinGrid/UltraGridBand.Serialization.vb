@@ -25,7 +25,7 @@ Namespace Infragistics.Win.UltraWinGrid
 
 			' When the streaming context carries no PropertyCategories, CType(-1) sets every flag
 			' bit, so all categories, including Groups and SortedColumns, are written.
-			Dim flag As PropertyCategories = If(TypeOf (context.Context) Is PropertyCategories, CType(context.Context, PropertyCategories), CType(-1, PropertyCategories))
+			Dim categories As PropertyCategories = If(TypeOf (context.Context) Is PropertyCategories, CType(context.Context, PropertyCategories), CType(-1, PropertyCategories))
 
 			If Me.ShouldSerializeAddButtonCaption Then
 				Utils.SerializeProperty(info, "AddButtonCaption", Me._addButtonCaption)
@@ -118,13 +118,13 @@ Namespace Infragistics.Win.UltraWinGrid
 
 			' Groups and sorted columns are written only when the context includes their category.
 			' The constructor applies the same filter on load.
-			If (flag And PropertyCategories.Groups) = PropertyCategories.Groups Then
+			If (categories And PropertyCategories.Groups) = PropertyCategories.Groups Then
 				If Me.ShouldSerializeGroups() Then
 					Utils.SerializeProperty(info, "Groups", Me._groups)
 				End If
 			End If
 
-			If (flag And PropertyCategories.SortedColumns) = PropertyCategories.SortedColumns Then
+			If (categories And PropertyCategories.SortedColumns) = PropertyCategories.SortedColumns Then
 				If Me.ShouldSerializeSortedColumns() Then
 					Utils.SerializeProperty(info, "SortedCols", Me._sortedColumns)
 				End If
@@ -198,7 +198,7 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' and parent links are cleared here and the layout is attached later through InitLayout.
 		''' </summary>
 		Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
-			Dim flag As PropertyCategories = If(TypeOf (context.Context) Is PropertyCategories, CType(context.Context, PropertyCategories), CType(-1, PropertyCategories))
+			Dim categories As PropertyCategories = If(TypeOf (context.Context) Is PropertyCategories, CType(context.Context, PropertyCategories), CType(-1, PropertyCategories))
 
 			Me.Reset()
 
@@ -285,14 +285,14 @@ Namespace Infragistics.Win.UltraWinGrid
 					Case "Groups"
 						' When the Groups category is excluded, the entry is skipped and _groups
 						' stays as Reset left it.
-						If (flag And PropertyCategories.Groups) = 0 Then
+						If (categories And PropertyCategories.Groups) = 0 Then
 							Continue While
 						End If
 
 						Me._groups = CType(Utils.DeserializeProperty(entry, GetType(GroupsCollection), Nothing), GroupsCollection)
 
 					Case "SortedCols"
-						If (flag And PropertyCategories.SortedColumns) = 0 Then
+						If (categories And PropertyCategories.SortedColumns) = 0 Then
 							Continue While
 						End If
 

@@ -1657,8 +1657,6 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
         ''' </summary>
         Friend Function GetValue() As Object
 
-            Dim oldData As Object = Me.origData
-
             Return origData
         End Function
 
@@ -1674,10 +1672,10 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 
                 If Me.origData.GetType IsNot dataType Then
                     Try
-                        Dim obj As Object = System.Convert.ChangeType(Me.origData, dataType)
+                        Dim convertedValue As Object = System.Convert.ChangeType(Me.origData, dataType)
 
-                        If Not obj Is Nothing Then
-                            Return obj
+                        If Not convertedValue Is Nothing Then
+                            Return convertedValue
                         End If
                     Catch
                         ' If the conversion fails, fall back to the original data.

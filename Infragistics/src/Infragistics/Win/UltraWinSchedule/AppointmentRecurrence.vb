@@ -1627,9 +1627,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                             If validMonths(i) Mod 12 = 0 Then
                                 validMonths(i) = 12
                             Else
-                                Dim num As Integer
-                                num = validMonths(i) \ 12
-                                validMonths(i) = validMonths(i) - (12 * num)
+                                Dim wholeYears As Integer
+                                wholeYears = validMonths(i) \ 12
+                                validMonths(i) = validMonths(i) - (12 * wholeYears)
                             End If
                         End If
                     Next i
@@ -2021,9 +2021,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                             If validMonths(i) Mod 12 = 0 Then
                                 validMonths(i) = 12
                             Else
-                                Dim num As Integer
-                                num = validMonths(i) \ 12
-                                validMonths(i) = validMonths(i) - (12 * num)
+                                Dim wholeYears As Integer
+                                wholeYears = validMonths(i) \ 12
+                                validMonths(i) = validMonths(i) - (12 * wholeYears)
                             End If
                         End If
                     Next i

@@ -412,13 +412,13 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' Restore each selected appointment to its
 			' original starting, ending, and owner values.
 			'
-			Dim array() As Object = Me.CalendarInfo.SelectedAppointments.All
+			Dim selectedItems() As Object = Me.CalendarInfo.SelectedAppointments.All
 			Dim appt As Appointment = Nothing
-			Dim obj As Object
+			Dim selectedObject As Object
 			Dim info As AppointmentInfo
 
-			For Each obj In array
-				appt = TryCast(obj, Appointment)
+			For Each selectedObject In selectedItems
+				appt = TryCast(selectedObject, Appointment)
 
 				If Not appt.LockedResolved Then
 					info = Me._appointmentDragData.GetAppointmentInfo(appt)

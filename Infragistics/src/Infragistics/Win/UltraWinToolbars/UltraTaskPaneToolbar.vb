@@ -3465,12 +3465,12 @@ Namespace Infragistics.Win.UltraWinToolbars
             Public Sub Remove(ByVal text As String, ByVal removeDuplicateConsecutiveItems As Boolean)
                 If _count = 0 Then Return
 
-                Dim num As Integer = 0
+                Dim keptCount As Integer = 0
                 For i As Integer = 0 To _count - 1 Step 1
                     Dim result As Boolean = String.Equals(items(i), text)
                     If Not result Then
-                        If removeDuplicateConsecutiveItems AndAlso num > 0 Then
-                            result = String.Equals(items(num - 1), items(i))
+                        If removeDuplicateConsecutiveItems AndAlso keptCount > 0 Then
+                            result = String.Equals(items(keptCount - 1), items(i))
                         End If
                     End If
                     If result Then
@@ -3479,19 +3479,19 @@ Namespace Infragistics.Win.UltraWinToolbars
                         ' take. The clamp after the loop handles the case where nothing follows
                         ' it.
                         If position = i Then
-                            position = num
+                            position = keptCount
                         End If
                     Else
-                        If i <> num Then
-                            items(num) = items(i)
+                        If i <> keptCount Then
+                            items(keptCount) = items(i)
                         End If
                         If position = i Then
-                            position = num
+                            position = keptCount
                         End If
-                        num += 1
+                        keptCount += 1
                     End If
                 Next
-                _count = num
+                _count = keptCount
                 ' When every entry is removed, position becomes -1, which matches the empty state.
                 If position > _count - 1 Then
                     position = _count - 1
@@ -3530,11 +3530,11 @@ Namespace Infragistics.Win.UltraWinToolbars
                 If Me.items.Length >= min Then Return
 
                 ' The capacity must not start at 0
-                Dim num As Integer = If(Me.items.Length = 0, DefaultCapacity, Me.items.Length * 2)
+                Dim newCapacity As Integer = If(Me.items.Length = 0, DefaultCapacity, Me.items.Length * 2)
 
-                If num < min Then num = min
+                If newCapacity < min Then newCapacity = min
 
-                Me.Capacity = num
+                Me.Capacity = newCapacity
             End Sub
 
 #End Region ' Methods

@@ -682,12 +682,12 @@ Namespace Infragistics.Win.UltraWinToolbars
             ''' Returns a copy of the rows. The array is empty when no tools were laid out.
             ''' </summary>
             Friend Function GetToolRows() As UltraToolbar.ToolbarToolRow()
-                Dim array As UltraToolbar.ToolbarToolRow() = New UltraToolbar.ToolbarToolRow(Me.toolRows.Count - 1) {}
+                Dim rowsCopy As UltraToolbar.ToolbarToolRow() = New UltraToolbar.ToolbarToolRow(Me.toolRows.Count - 1) {}
                 Dim i As Integer
                 For i = 0 To Me.toolRows.Count - 1
-                    array(i) = TryCast(Me.toolRows(i), UltraToolbar.ToolbarToolRow)
+                    rowsCopy(i) = TryCast(Me.toolRows(i), UltraToolbar.ToolbarToolRow)
                 Next i
-                Return array
+                Return rowsCopy
             End Function
 
             ''' <summary>

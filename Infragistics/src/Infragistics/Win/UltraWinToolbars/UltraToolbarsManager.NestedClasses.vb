@@ -981,10 +981,10 @@ Namespace Infragistics.Win.UltraWinToolbars
             ''' The manager's focused object takes precedence over the base result.
             ''' </summary>
             Public Overrides Function GetFocused() As System.Windows.Forms.AccessibleObject
-                Dim obj As System.Windows.Forms.AccessibleObject = Me.ownerDockArea.ToolbarsManager.GetFocusedAccessibleObject()
+                Dim focusedObject As System.Windows.Forms.AccessibleObject = Me.ownerDockArea.ToolbarsManager.GetFocusedAccessibleObject()
 
-                If Not obj Is Nothing Then
-                    Return obj
+                If Not focusedObject Is Nothing Then
+                    Return focusedObject
                 End If
 
                 Return MyBase.GetFocused()

@@ -817,26 +817,26 @@ Namespace Infragistics.Win.UltraWinToolbars
                             ' so even though the popup or floating window's bounds *may* be over the toolbar
                             ' you should actually check the hWnd
                             '
-                            Dim isMdiArea As Boolean = False
+                            Dim isOverPopup As Boolean = False
 
-                            Dim obj As Object
+                            Dim popupObject As Object
 
-                            For Each obj In Me.PopupControls
+                            For Each popupObject In Me.PopupControls
 
-                                Dim popupControl As PopupControlBase = TryCast(obj, PopupControlBase)
+                                Dim popupControl As PopupControlBase = TryCast(popupObject, PopupControlBase)
 
                                 ' The point is inside the dock area's rectangle, but an open popup
                                 ' owns the hWnd, so this dock area is skipped. The popups are then
                                 ' searched further down.
                                 If popupControl IsNot Nothing AndAlso popupControl.Handle = hWndUnderCursor Then
-                                    isMdiArea = True
+                                    isOverPopup = True
                                     Exit For
                                 End If
-                            Next obj
+                            Next popupObject
 
                             ' If we are over a popup, we aren't over a toolbar on the area.
                             '
-                            If isMdiArea Then
+                            If isOverPopup Then
                                 Exit For
                             End If
 
@@ -872,10 +872,10 @@ Namespace Infragistics.Win.UltraWinToolbars
                 '
                 If dockAreaUnderCursor Is Nothing Then
 
-                    Dim obj As Object
-                    For Each obj In Me.PopupControls
+                    Dim popupObject As Object
+                    For Each popupObject In Me.PopupControls
 
-                        Dim popup As PopupControlBase = TryCast(obj, PopupControlBase)
+                        Dim popup As PopupControlBase = TryCast(popupObject, PopupControlBase)
                         Dim checkHandle As IntPtr = IntPtr.Zero
 
                         If popup IsNot Nothing Then
@@ -915,7 +915,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                             ' yields no target.
                             Exit For
                         End If
-                    Next obj
+                    Next popupObject
                 End If
 
                 ' No DockArea or Popup with dockAreas, don't change the selection

@@ -1068,19 +1068,19 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			Public Overrides Function HitTest(x As Integer, y As Integer) As AccessibleObject
 				' Hit test the week row first, then its week number cell, then fall back to the
 				' base.
-				Dim obj As AccessibleObject = weekElement.HitTest(x, y)
-				If obj IsNot Nothing Then
-					Return obj
+				Dim hitObject As AccessibleObject = weekElement.HitTest(x, y)
+				If hitObject IsNot Nothing Then
+					Return hitObject
 				End If
 
 				Dim weekNumberElement As WeekNumberUIElement = weekElement.GetWeekNumberUIElement()
 
 				If weekNumberElement IsNot Nothing Then
-					obj = weekNumberElement.HitTest(x, y)
+					hitObject = weekNumberElement.HitTest(x, y)
 				End If
 
-				If obj IsNot Nothing Then
-					Return obj
+				If hitObject IsNot Nothing Then
+					Return hitObject
 				End If
 
 				Return MyBase.HitTest(x, y)
