@@ -809,10 +809,10 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			End If
 
 			Select Case m.Msg
-				Case &H100 ' WM_KEYDOWN
+				Case NativeWindowMethods.WmKeyDown
 					' The only keyboard message we look for is pressing the escape key, all
 					' other keyboard messages we eat.
-					If m.WParam.ToInt32() = 27 Then
+					If m.WParam.ToInt32() = NativeWindowMethods.VkEscape Then
 						' EndDrag cancels the drag and also releases the capture.
 						Me.EndDrag( True )
 					End If
@@ -821,7 +821,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 				' Key-up, character and system-key messages are swallowed too, so no keystroke
 				' reaches a control during the drag.
-				Case &H101 To &H108
+				Case &H101 To NativeWindowMethods.WmKeyLast
 					Return True
 			End Select
 
