@@ -464,7 +464,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' for the life of the layout. The Windows Forms Cursor reads the stream in its
                     ' constructor, which is why the stream can be closed right after.
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "AutoSize.cur")
-                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    ' When the cursor resource is not embedded, a standard cursor is returned instead.
                     If stream Is Nothing Then Return System.Windows.Forms.Cursors.SizeWE
                     Me._autoSizeCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
@@ -477,7 +477,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._rowAutoSizeCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "RowAutoSize.cur")
-                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    ' When the cursor resource is not embedded, a standard cursor is returned instead.
                     If stream Is Nothing Then Return System.Windows.Forms.Cursors.SizeNS
                     Me._rowAutoSizeCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
@@ -490,7 +490,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._lineDownCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "LineDown.cur")
-                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    ' When the cursor resource is not embedded, a standard cursor is returned instead.
                     If stream Is Nothing Then Return System.Windows.Forms.Cursors.Default
                     Me._lineDownCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
@@ -503,7 +503,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 If Me._lineUpCursor Is Nothing Then
                     Dim stream As System.IO.Stream = GetType(UltraGridLayout).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, "LineUp.cur")
-                    ' The grid's cursor resources are not in the code base: a standard cursor stands in.
+                    ' When the cursor resource is not embedded, a standard cursor is returned instead.
                     If stream Is Nothing Then Return System.Windows.Forms.Cursors.Default
                     Me._lineUpCursor = New System.Windows.Forms.Cursor(stream)
                     stream.Close()
