@@ -894,12 +894,12 @@ Namespace Infragistics.Win.UltraWinDock
 
             ' load the appropriate image if not already loaded
             If Me.paneButtonImages(index) Is Nothing Then
-                Dim str As Stream = GetType(UltraDockManager).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, fileName)
+                Dim buttonImageStream As Stream = GetType(UltraDockManager).Module.Assembly.GetManifestResourceStream(AssemblyRef.ResourcesType, fileName)
 
                 ' The stream is kept for the life of the image because an Image created with
                 ' FromStream needs its source stream to stay open.
-                Me.paneButtonImageStreams(index) = str
-                Me.paneButtonImages(index) = Image.FromStream(str)
+                Me.paneButtonImageStreams(index) = buttonImageStream
+                Me.paneButtonImages(index) = Image.FromStream(buttonImageStream)
 
                 ' The four VC expand images all load from one file. The rotation or flip is
                 ' applied once, on first load, and the cached image stays rotated. VCExpandUp is

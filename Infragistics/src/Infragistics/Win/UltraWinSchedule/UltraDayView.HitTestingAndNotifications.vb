@@ -1183,9 +1183,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 			Loop
 
 			' Then look in the all-day event areas.
-			Dim i1 As Integer = 0
-			Do While i1 < mainElementCount
-				Dim elem As UIElement = mainElementChildren(i1)
+			Dim k As Integer = 0
+			Do While k < mainElementCount
+				Dim elem As UIElement = mainElementChildren(k)
 
 				If TypeOf elem Is GroupUIElement Then
 					If Me._groupingStyle <> DayViewGroupingStyle.DateWithinOwner OrElse CType(elem, GroupUIElement).FirstColumn.Owner Is Me.ActiveOwner Then
@@ -1213,7 +1213,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					End If
 				End If
 
-				i1 += 1
+				k += 1
 			Loop
 
 			Return Nothing
