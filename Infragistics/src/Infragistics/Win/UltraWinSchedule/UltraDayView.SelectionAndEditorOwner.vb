@@ -726,7 +726,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 									' A 300-character description keeps its first 256 characters.
 									' One of exactly 256 characters also takes this branch and is
 									' kept whole.
-									txtBuf.Append(appointment.Description.Substring(0, 256))
+									txtBuf.Append(appointment.Description.Substring(0, MaxDescriptionLength))
 								Else
 									txtBuf.Append(appointment.Description)
 								End If

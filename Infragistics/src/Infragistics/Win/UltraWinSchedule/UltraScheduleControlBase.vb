@@ -958,9 +958,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' item(s) we are about to add.
                 '
                 sb.Append(ControlChars.Cr).Append(ControlChars.Lf)
-                ' Only the first 256 characters are kept, the same value as MaxDescriptionLength.
-                If appointment.Description.Length > 256 Then	'truncate if too long
-                    sb.Append(appointment.Description.Substring(0, 256))
+                ' Only the first MaxDescriptionLength (256) characters are kept.
+                If appointment.Description.Length > MaxDescriptionLength Then	'truncate if too long
+                    sb.Append(appointment.Description.Substring(0, MaxDescriptionLength))
                 Else
                     sb.Append(appointment.Description)
                 End If
