@@ -171,7 +171,7 @@ internal unsafe partial class PalmDatabaseConnection
 				return "An unknown error occurred. This error typically indicates the occurrence of an unexpected system error on the desktop, but it may indicate the desktop's failure to recognize a protocol error (the latter should not happen in practice).";
 			case 0x4002:
 				return "Returned by schema and extended Sync Manager functions. Indicates that the caller must allocate more memory to receive the complete response.";
-			case 0x4003:
+			case SYNCERR_NOT_FOUND:
 				return "The requested database, record, resource, etc. cannot be found.";
 			case 0x4004:
 				return "The attempt to open the database failed.";
@@ -199,7 +199,7 @@ internal unsafe partial class PalmDatabaseConnection
 				return "An internal Desktop Link error that indicates a protocol implementation error.";
 			case 0x4011:
 				return "An internal error that indicates a miscommunication between the desktop and handheld. This error should not occur in practice.";
-			case 0x4012:
+			case SYNCERR_LOCAL_BUFF_TOO_SMALL:
 				return "The passed buffer is too small for the reply data.";
 			case 0x4013:
 				return "There is insufficient memory on the handheld to receive or complete the request.";
@@ -227,11 +227,11 @@ internal unsafe partial class PalmDatabaseConnection
 				return "A write to the desktop disk failed because the disk is full.";
 			case 0x10004403:
 				return "Request failed because there are too many open classic databases (only one classic database can be open at a time).";
-			case 0x10004405:
+			case SYNCERR_REMOTE_CANCEL_SYNC:
 				return "The handheld detected a request to cancel the HotSync operation on the handheld.";
 			case 0x10004411:
 				return "The desktop Sync Manager detected a request to cancel the HotSync operation.";
-			case 0x10006410:
+			case SYNCERR_LOST_CONNECTION:
 				return "The connection with the handheld was lost—for example, because the handheld was removed from the cradle during a HotSync operation.";
 			default:
 				return "Unknown Palm Error.";
