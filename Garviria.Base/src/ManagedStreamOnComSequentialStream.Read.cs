@@ -2,7 +2,7 @@ using System;
 using System.Runtime.InteropServices;
 
 /// <summary>
-/// Reading and writing through the wrapped COM sequential stream, which the native half held.
+/// Reading and writing through the wrapped COM sequential stream.
 /// </summary>
 internal partial class ManagedStreamOnComSequentialStream
 {

@@ -4,7 +4,7 @@ using System.IO.Compression;
 using Garviria.Data;
 
 /// <summary>
-/// Reading a blob of the page file: the stream's constructor and Read, which the native half held.
+/// Reading a blob of the page file: the stream's constructor and Read.
 /// </summary>
 internal partial class SpitfireStream
 {

@@ -6,8 +6,7 @@ using System.Text;
 using Garviria.Base;
 
 // The Spitfire storage engine: the page file, its folders (entry tables and term index), the shared
-// streams of blobs and the connector. The native half of the mixed assembly held it and no file of
-// the suite does, so it is written here in managed code, behind the members the managed classes call.
+// streams of blobs and the connector, behind the members the managed classes call.
 //
 // One file per Spitfire file: a header (signature, format version, file id), then each database
 // (nucleus) with its entries, their fields and links, and its term index. The file is held open

@@ -10,8 +10,7 @@ namespace Garviria.Base
 {
 	/// <summary>
 	/// Storing, loading, deleting and finding items in the data store's folder of the page file, the
-	/// background term parsing queue and the full-text rebuild: what the native half of the data
-	/// store held, over the managed storage engine.
+	/// background term parsing queue and the full-text rebuild, over the managed storage engine.
 	/// </summary>
 	internal partial class SpitfireDataStore
 	{

@@ -7,8 +7,8 @@ using Garviria.Data;
 namespace Garviria.Base
 {
 	/// <summary>
-	/// Opening, creating, flushing and closing the file, its data stores, and the index rebuilds: the
-	/// members the native half held, over the managed storage engine.
+	/// Opening, creating, flushing and closing the file, its data stores, and the index rebuilds, over
+	/// the managed storage engine.
 	/// </summary>
 	public partial class SpitfireFile
 	{

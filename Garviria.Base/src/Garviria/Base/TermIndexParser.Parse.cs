@@ -9,7 +9,7 @@ using Garviria.PlugIn;
 namespace Garviria.Base
 {
 	/// <summary>
-	/// The parse itself, which the native half held: the terms of the document's term-indexed fields
+	/// The parse itself: the terms of the document's term-indexed fields
 	/// at the remove instance leave the term index and those at the add instance enter it. The parser
 	/// is disposed when it is done, which ends its transaction and closes its streams.
 	/// </summary>
