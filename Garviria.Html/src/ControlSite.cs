@@ -17,8 +17,7 @@ internal unsafe struct CControlSite
 }
 
 /// <summary>
-/// The site functions that the managed files call, in managed form. The native half that held them
-/// (Module.cs) is not built.
+/// The site functions that the control's managed files call.
 /// </summary>
 internal static partial class Module
 {

@@ -1,8 +1,7 @@
 using System.Runtime.InteropServices;
 
-// The native types that the control's managed files name. Their declarations were in the native half
-// (Module.cs, out of the build); they are given here as far as the managed files use them. Interface
-// pointers are opaque: a pointer only says which object is meant.
+// The native types that the control's managed files name, declared as far as those files use them.
+// Interface pointers are opaque: a pointer only says which object is meant.
 
 public struct IUnknown
 {
