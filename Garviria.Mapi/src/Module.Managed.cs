@@ -4,8 +4,7 @@ using System.Text;
 using Garviria.Data;
 using Garviria.Mapi;
 
-// The managed helpers of the native half (Module.cs) that the buildable classes call, moved here as
-// they stand.
+// Module's helper that turns a MAPI property problem array into a MapiException.
 internal static unsafe partial class Module
 {
     /// <summary>
