@@ -1,8 +1,6 @@
-// The managed helpers that the upgrade's converters call, moved as they stand out of the native
-// Module files (Module.cs, Module.HashMapAndGoal.cs, Upgrade.cpp.cs), which stay out of the
-// build. The Win32 and C runtime imports among them (Sleep, iswalpha, iswupper) are written here
-// in managed form, and AddContactLocator takes the managed string that the older database hands
-// over.
+// The helpers that the upgrade's converters call. Sleep, iswalpha and iswupper do what the Win32
+// and C runtime functions of those names do, and AddContactLocator takes the managed string that
+// the older database hands over.
 using System.Security;
 using System.Runtime.CompilerServices;
 using System.Threading;
