@@ -10,10 +10,8 @@ using Garviria.Base;
 using Garviria.Data;
 using Garviria.PlugIn;
 
-// Functions of the native half (Garviria/src/Module.*.cs) that the managed Spitfire classes call,
-// moved here as they stand from Module.ManagedInterop.cs, Module.Links.cs and Module.2.cs, with their
-// pointers to native classes turned into managed references; then the functions they call that no file
-// holds.
+// The link, row, value and page-file helpers that the managed Spitfire classes call, then the
+// functions those helpers call in turn.
 internal static partial class Module
 {
 	public static Link[] RemoveAutomaticRootLink(Link[] links, Database pDatabase)
@@ -421,7 +419,7 @@ internal static partial class Module
 		CloseBlobs(pPageFile);
 	}
 
-	// ---- What the moved functions and the managed classes call that no file holds ----
+	// ---- What the helpers above and the managed classes call ----
 
 	/// <summary>
 	/// The managed page file keeps no stream data that could be let go.
