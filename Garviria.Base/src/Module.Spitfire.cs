@@ -20,18 +20,18 @@ internal static partial class Module
 		// link dropped; otherwise the array is returned unchanged, the same instance.
 		if (NonAutomaticActiveStrongLinksToItemExist(links))
 		{
-			ArrayList arrayList = new ArrayList();
-			for (int num = 0; num < links.Length; num++)
+			ArrayList keptLinks = new ArrayList();
+			for (int i = 0; i < links.Length; i++)
 			{
 				// A link is dropped only if all three match: link type Parent, target is its
 				// database's root item, and the tag is the automatic root link tag. Root links
 				// with any other tag are kept.
-				if (links[num].LinkType != LinkType.Parent || links[num].ItemId != links[num].ItemId.Database.RootItem || links[num].Tag != Internal.AutomaticRootLinkTag)
+				if (links[i].LinkType != LinkType.Parent || links[i].ItemId != links[i].ItemId.Database.RootItem || links[i].Tag != Internal.AutomaticRootLinkTag)
 				{
-					arrayList.Add(links[num]);
+					keptLinks.Add(links[i]);
 				}
 			}
-			return (Link[])arrayList.ToArray(typeof(Link));
+			return (Link[])keptLinks.ToArray(typeof(Link));
 		}
 		return links;
 	}
@@ -43,16 +43,16 @@ internal static partial class Module
 		// input, with the new link last.
 		if (!ActiveStrongReverseLinksToItemExist(links))
 		{
-			Link[] array2 = new Link[links.Length + 1];
-			int num;
-			for (num = 0; num < links.Length; num++)
+			Link[] withRootLink = new Link[links.Length + 1];
+			int i;
+			for (i = 0; i < links.Length; i++)
 			{
-				array2[num] = links[num];
+				withRootLink[i] = links[i];
 			}
 			// Type Parent, the automatic root link tag and a null sort key mirror the three conditions
 			// RemoveAutomaticRootLink tests, so that it can later remove exactly this link.
-			array2[num] = new Link(LinkType.Parent, Internal.AutomaticRootLinkTag, null, pDatabase.RootItem);
-			return array2;
+			withRootLink[i] = new Link(LinkType.Parent, Internal.AutomaticRootLinkTag, null, pDatabase.RootItem);
+			return withRootLink;
 		}
 		return links;
 	}
@@ -77,37 +77,37 @@ internal static partial class Module
 
 	public unsafe static ItemId[] GetActiveLinkedItems(Link[] links, LinkType type)
 	{
-		ArrayList arrayList = new ArrayList();
+		ArrayList directItems = new ArrayList();
 		for (int i = 0; i < links.Length; i++)
 		{
 			if (links[i].IsActive && links[i].LinkType == type)
 			{
-				arrayList.Add(links[i].ItemId);
+				directItems.Add(links[i].ItemId);
 			}
 		}
 		// Walks a copy that grows while iterating; items appended by AddActiveLinkedItems are visited
 		// later in the same loop, giving the transitive closure over links of the given type.
 		// Contains keeps each item once, which also stops cycles from looping forever.
-		ArrayList arrayList2 = new ArrayList(arrayList);
-		for (int j = 0; j < arrayList2.Count; j++)
+		ArrayList allItems = new ArrayList(directItems);
+		for (int j = 0; j < allItems.Count; j++)
 		{
-			ItemId itemId = (ItemId)arrayList2[j];
+			ItemId itemId = (ItemId)allItems[j];
 			// Only items already stored in the database are expanded; new items contribute only
 			// themselves.
 			if (itemId.ExistsInDatabase)
 			{
-				ArrayList arrayList3 = new ArrayList();
-				AddActiveLinkedItems(arrayList3, itemId, type);
-				foreach (ItemId item in arrayList3)
+				ArrayList linkedItems = new ArrayList();
+				AddActiveLinkedItems(linkedItems, itemId, type);
+				foreach (ItemId item in linkedItems)
 				{
-					if (!arrayList2.Contains(item))
+					if (!allItems.Contains(item))
 					{
-						arrayList2.Add(item);
+						allItems.Add(item);
 					}
 				}
 			}
 		}
-		return (ItemId[])arrayList2.ToArray(typeof(ItemId));
+		return (ItemId[])allItems.ToArray(typeof(ItemId));
 	}
 
 	public static void SetDeferredLinkFields(Row pRow, Link[] links)
@@ -144,15 +144,15 @@ internal static partial class Module
 		{
 			i = pChangeData.Add(new Row());
 		}
-		Row row2 = (Row)pChangeData[i];
+		Row oldRow = (Row)pChangeData[i];
 		// Instances 1 and 2 of the links field are read from the old row before it is replaced,
 		// then copied into the new row so those link values survive the replacement.
-		object obj = GetRowValue(row2, Item.FieldLinks, ValueInstance.V1);
-		object obj2 = GetRowValue(row2, Item.FieldLinks, ValueInstance.V2);
+		object linksV1 = GetRowValue(oldRow, Item.FieldLinks, ValueInstance.V1);
+		object linksV2 = GetRowValue(oldRow, Item.FieldLinks, ValueInstance.V2);
 		pChangeData[i] = pRowData;
-		LocalItemId.TransferLocalItemId(row2, pRowData);
-		pRowData[Item.FieldLinks, ValueInstance.V1] = obj;
-		pRowData[Item.FieldLinks, ValueInstance.V2] = obj2;
+		LocalItemId.TransferLocalItemId(oldRow, pRowData);
+		pRowData[Item.FieldLinks, ValueInstance.V1] = linksV1;
+		pRowData[Item.FieldLinks, ValueInstance.V2] = linksV2;
 	}
 
 	public static void FillRequestedFields(Row pRow, Link[] links, ItemId pItemId, [MarshalAs(UnmanagedType.U1)] bool bIdRequested, [MarshalAs(UnmanagedType.U1)] bool bLinksRequested, ValueInstance instance)
@@ -177,12 +177,12 @@ internal static partial class Module
 		Link[] links = null;
 		if (bLinksRequested)
 		{
-			ArrayList arrayList = new ArrayList();
+			ArrayList itemLinks = new ArrayList();
 			CSpitfireConnector connector = ((SpitfireDataStore)itemId.Database).UnmanagedConnector();
 			// Offset 12 of the native connector is passed to GetItemLinks together with the item id to
 			// fill the link list.
-			GetItemLinks(connector.m_pFolder, arrayList, itemId);
-			links = (Link[])arrayList.ToArray(typeof(Link));
+			GetItemLinks(connector.m_pFolder, itemLinks, itemId);
+			links = (Link[])itemLinks.ToArray(typeof(Link));
 		}
 		FillRequestedFields(pRow, links, itemId, bIdRequested, bLinksRequested, ValueInstance.Self);
 	}

@@ -400,11 +400,11 @@ namespace Garviria.Base
 				pRow.HasAllFields = false;
 				pRow[Data.Item.FieldLinks, Data.ValueInstance.Current] = tLinks;
 
-				Data.ItemId[] tItemIds1 = new Data.ItemId[0];
-				pRow[Data.Item.FieldActiveAncestors, Data.ValueInstance.Current] = tItemIds1;
+				Data.ItemId[] tAncestors = new Data.ItemId[0];
+				pRow[Data.Item.FieldActiveAncestors, Data.ValueInstance.Current] = tAncestors;
 
-				Data.ItemId[] tItemIds2 = new Data.ItemId[0];
-				pRow[Data.Item.FieldActiveDescendants, Data.ValueInstance.Current] = tItemIds2;
+				Data.ItemId[] tDescendants = new Data.ItemId[0];
+				pRow[Data.Item.FieldActiveDescendants, Data.ValueInstance.Current] = tDescendants;
 			}
 			else
 			{
@@ -500,9 +500,9 @@ namespace Garviria.Base
 			// continues even if work remains.
 			if (_GetPendingBackgroundParsersCount() > 0)
 			{
-				DateTime now1 = DateTime.Now;
-				TimeSpan time2 = new TimeSpan(0, 0, 5, 0);
-				DateTime end = now1.Add(time2);
+				DateTime start = DateTime.Now;
+				TimeSpan timeout = new TimeSpan(0, 0, 5, 0);
+				DateTime end = start.Add(timeout);
 
 				do
 				{
