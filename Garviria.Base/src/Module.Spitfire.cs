@@ -250,7 +250,6 @@ internal static partial class Module
 		{
 			return null;
 		}
-		byte[] param = bytData;
 		// FlattenHierarchy lets a public static factory inherited from a base type be found as
 		// well.
 		MethodInfo method = pType.GetMethod("CreateFromPersistedBytes", BindingFlags.Static | BindingFlags.Public | BindingFlags.FlattenHierarchy, null, new Type[]
@@ -263,7 +262,7 @@ internal static partial class Module
 		}
 		return method.Invoke(null, new object[]
 		{
-			param
+			bytData
 		});
 	}
 
