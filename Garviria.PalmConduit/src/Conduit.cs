@@ -59,16 +59,15 @@ public static class Conduit
 		try
 		{
 			pSynchronizer = new Synchronizer(pProps, pfnProgress);
-			Synchronizer pSync = pSynchronizer;
-			Thread pWorker = new Thread(new ThreadStart(pSync.Run));
+			Thread pWorker = new Thread(new ThreadStart(pSynchronizer.Run));
 			pWorker.Start();
 			pThread.ThreadMain(delegate
 			{
 				int nYield = Module.SyncYieldCycles(1);
 				if (SYNCERR_REMOTE_CANCEL_SYNC == nYield)
-					pSync.SetCancelled();
+					pSynchronizer.SetCancelled();
 				else if (SYNCERR_LOST_CONNECTION == nYield)
-					pSync.SetInterrupted();
+					pSynchronizer.SetInterrupted();
 			});
 			pWorker.Join();
 		}

@@ -287,8 +287,7 @@ static partial class Module
 	/// </summary>
 	public static unsafe ushort* StringW_GetString(StringW* t)
 	{
-		ushort* __ret = WideCharBuffer_GetString((WideCharBuffer*)t);
-		return __ret;
+		return WideCharBuffer_GetString((WideCharBuffer*)t);
 	}
 
 	public static unsafe void StringW_Destroy(StringW* t)
@@ -325,9 +324,7 @@ static partial class Module
 
 	public static unsafe sbyte* StringA_GetString(StringA* t)
 	{
-		int __ret;
-		__ret = *(int*)t;
-		return (sbyte*)__ret;
+		return (sbyte*)*(int*)t;
 	}
 
 	public static unsafe void StringA_Destroy(StringA* t)
@@ -353,9 +350,7 @@ static partial class Module
 
 	public static unsafe ushort* WideCharBuffer_GetBuffer(WideCharBuffer* t)
 	{
-		int __ret;
-		__ret = *(int*)t;
-		return (ushort*)__ret;
+		return (ushort*)*(int*)t;
 	}
 
 	/// <summary>
@@ -370,9 +365,7 @@ static partial class Module
 
 	public static unsafe ushort* WideCharBuffer_GetString(WideCharBuffer* t)
 	{
-		int __ret;
-		__ret = *(int*)t;
-		return (ushort*)__ret;
+		return (ushort*)*(int*)t;
 	}
 
 	public static unsafe void WideCharBuffer_Destroy(WideCharBuffer* t)
@@ -409,9 +402,7 @@ static partial class Module
 
 	public static unsafe int _tcsicmp(sbyte* _s1, sbyte* _s2)
 	{
-		int __ret;
-		__ret = _mbsicmp(((byte*)_s1), ((byte*)_s2));
-		return __ret;
+		return _mbsicmp(((byte*)_s1), ((byte*)_s2));
 	}
 
 	#region Class CWxLibrary
@@ -506,17 +497,17 @@ static partial class Module
 	public static unsafe bool GoBinderWrapper_IsConnected(GoBinderWrapper* t)
 	{
 		ExportedFunctionInitialization.Initialize();
-		int __ret;
+		int connected;
 		if (((ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)) != null)
 		  && ServiceConnectionRoot_GetValue((ServiceConnectionRoot*)((byte*)t + 4)).Connected))
 		{
-			__ret = 1;
+			connected = 1;
 		}
 		else
 		{
-			__ret = 0;
+			connected = 0;
 		}
-		return (0 != __ret);
+		return (0 != connected);
 	}
 
 	/// <summary>
@@ -539,9 +530,7 @@ static partial class Module
 		{
 			GoBinderRoot_Assign((GoBinderRoot*)((byte*)t + 8), ((IGoBinder)(ServiceConnectionRoot_Access((ServiceConnectionRoot*)((byte*)t + 4)).ServiceInterface)));
 		}
-		IGoBinder __ret;
-		__ret = GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8));
-		return __ret;
+		return GoBinderRoot_GetValue((GoBinderRoot*)((byte*)t + 8));
 	}
 
 	/// <summary>
@@ -763,9 +752,7 @@ static partial class Module
 
 	public static unsafe byte* NativeBytePointer_Get(NativeBytePointer* t)
 	{
-		byte* __ret;
-		__ret = (byte*)*(int*)t;
-		return __ret;
+		return (byte*)*(int*)t;
 	}
 
 	public static unsafe void NativeBytePointer_Destroy(NativeBytePointer* t)
@@ -863,9 +850,7 @@ static partial class Module
 	/// </summary>
 	public static unsafe string ManageString(ushort* pwzString)
 	{
-		string __ret;
-		__ret = new string(((char*)pwzString));
-		return __ret;
+		return new string(((char*)pwzString));
 	}
 	/// <summary>
 	/// Strips the entries that describe the user, the conduit and the sync state from a settings
