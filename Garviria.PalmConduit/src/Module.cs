@@ -395,9 +395,7 @@ static partial class Module
 	/// </summary>
 	public static unsafe sbyte* _tcsstr(sbyte* _s1, sbyte* _s2)
 	{
-		byte* __gen_ptr;
-		__gen_ptr = _mbsstr(((byte*)_s1), ((byte*)_s2));
-		return ((sbyte*)__gen_ptr);
+		return ((sbyte*)_mbsstr(((byte*)_s1), ((byte*)_s2)));
 	}
 
 	public static unsafe int _tcsicmp(sbyte* _s1, sbyte* _s2)
@@ -744,10 +742,10 @@ static partial class Module
 	/// </summary>
 	public static unsafe byte* NativeBytePointer_Detach(NativeBytePointer* t)
 	{
-		byte* __gen_ptr;
-		__gen_ptr = (byte*)*(int*)t;
+		byte* buffer;
+		buffer = (byte*)*(int*)t;
 		*(int*)t = 0;
-		return __gen_ptr;
+		return buffer;
 	}
 
 	public static unsafe byte* NativeBytePointer_Get(NativeBytePointer* t)
