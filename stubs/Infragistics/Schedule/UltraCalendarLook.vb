@@ -140,7 +140,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         Public ReadOnly Property Appearances() As AppearancesCollection
             Get
-                If Me._appearances Is Nothing Then Me._appearances = New AppearancesCollection(CType(Nothing, IImageListProvider))
+                If Me._appearances Is Nothing Then Me._appearances = New AppearancesCollection(Nothing)
                 Return Me._appearances
             End Get
         End Property

@@ -54,11 +54,11 @@ Namespace DevExpress.XtraEditors.Controls
 		End Sub
 
 		Public Sub New(ByVal kind As ButtonPredefines, ByVal caption As String, ByVal width As Integer, ByVal enabled As Boolean, ByVal visible As Boolean, ByVal isLeft As Boolean, ByVal glyphAlignment As HorzAlignment, ByVal image As Image)
-			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, KeyShortcut.Empty, CType(Nothing, ViewStyle))
+			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, KeyShortcut.Empty, Nothing)
 		End Sub
 
 		Public Sub New(ByVal kind As ButtonPredefines, ByVal caption As String, ByVal width As Integer, ByVal enabled As Boolean, ByVal visible As Boolean, ByVal isLeft As Boolean, ByVal glyphAlignment As HorzAlignment, ByVal image As Image, ByVal shortcut As KeyShortcut)
-			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, shortcut, CType(Nothing, ViewStyle))
+			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, shortcut, Nothing)
 		End Sub
 
 		Public Sub New(ByVal kind As ButtonPredefines, ByVal caption As String, ByVal width As Integer, ByVal enabled As Boolean, ByVal visible As Boolean, ByVal isLeft As Boolean, ByVal glyphAlignment As HorzAlignment, ByVal image As Image, ByVal style As ViewStyle)
@@ -70,7 +70,7 @@ Namespace DevExpress.XtraEditors.Controls
 		End Sub
 
 		Public Sub New(ByVal kind As ButtonPredefines, ByVal caption As String, ByVal width As Integer, ByVal enabled As Boolean, ByVal visible As Boolean, ByVal isLeft As Boolean, ByVal glyphAlignment As HorzAlignment, ByVal image As Image, ByVal shortcut As KeyShortcut, ByVal style As ViewStyle, ByVal toolTip As String)
-			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, shortcut, style, toolTip, CType(Nothing, Object))
+			Me.New(kind, caption, width, enabled, visible, isLeft, glyphAlignment, image, shortcut, style, toolTip, Nothing)
 		End Sub
 
 		Public Sub New(ByVal kind As ButtonPredefines, ByVal caption As String, ByVal width As Integer, ByVal enabled As Boolean, ByVal visible As Boolean, ByVal isLeft As Boolean, ByVal glyphAlignment As HorzAlignment, ByVal image As Image, ByVal shortcut As KeyShortcut, ByVal style As ViewStyle, ByVal toolTip As String, ByVal tag As Object)

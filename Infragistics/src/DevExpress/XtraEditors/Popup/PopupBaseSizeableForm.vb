@@ -378,7 +378,7 @@ Namespace DevExpress.XtraEditors.Popup
 		End Sub
 		Protected Overridable Sub CalcClientRect(ByVal bounds As Rectangle)
 			Dim cache As New GraphicsCache(GInfo.Graphics)
-			fClientRect = BorderPainter.GetObjectClientRectangle(New BorderObjectInfoArgs(cache, bounds, CType(Nothing, ViewStyle)))
+			fClientRect = BorderPainter.GetObjectClientRectangle(New BorderObjectInfoArgs(cache, bounds, Nothing))
 			cache.Dispose()
 		End Sub
 		Protected Overridable Sub CalcContentRect(ByVal bounds As Rectangle)
@@ -394,7 +394,7 @@ Namespace DevExpress.XtraEditors.Popup
 			GInfo.AddGraphics(Nothing)
 			Try
 				Dim cache As New GraphicsCache(GInfo.Graphics)
-				resSize = BorderPainter.CalcBoundsByClientRectangle(New BorderObjectInfoArgs(cache, New Rectangle(Point.Empty, contentSize), CType(Nothing, ViewStyle))).Size
+				resSize = BorderPainter.CalcBoundsByClientRectangle(New BorderObjectInfoArgs(cache, New Rectangle(Point.Empty, contentSize), Nothing)).Size
 				cache.Dispose()
 			Finally
 				GInfo.ReleaseGraphics()

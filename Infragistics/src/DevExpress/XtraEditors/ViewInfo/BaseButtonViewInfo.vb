@@ -94,7 +94,7 @@ Namespace DevExpress.XtraEditors.ViewInfo
 		Public Overrides Function CalcBestFit(ByVal g As Graphics) As Size
 			' Uses a separate info object so that measuring never changes the ButtonInfo used for
 			' painting.
-			Dim tempInfo As New EditorButtonObjectInfoArgs(New EditorButton(), CType(Nothing, ViewStyle))
+			Dim tempInfo As New EditorButtonObjectInfoArgs(New EditorButton(), Nothing)
 			UpdateButton(tempInfo)
 			g = GInfo.AddGraphics(g)
 			Dim res As Size = New Size(16, 16)

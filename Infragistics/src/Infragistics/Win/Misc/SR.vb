@@ -84,7 +84,7 @@ Namespace Infragistics.Win.Misc
         ''' <param name="name">The resource to retrieve</param>
         ''' <returns>A string resource</returns>
         Public Shared Function [GetString](ByVal name As String) As String
-            Return [GetString](DirectCast(Nothing, CultureInfo), name)
+            Return [GetString](Nothing, name)
         End Function
 
         ''' <summary>
@@ -94,7 +94,7 @@ Namespace Infragistics.Win.Misc
         ''' <param name="args">An array of objects to format</param>
         ''' <returns>A string resource</returns>
         Public Shared Function [GetString](ByVal name As String, ByVal ParamArray args() As Object) As String
-            Return [GetString](DirectCast(Nothing, CultureInfo), name, args)
+            Return [GetString](Nothing, name, args)
         End Function
 
         ''' <summary>
@@ -104,7 +104,7 @@ Namespace Infragistics.Win.Misc
         ''' <param name="name">The resource to retrieve</param>
         ''' <returns>A string resource</returns>
         Public Shared Function [GetString](ByVal culture As CultureInfo, ByVal name As String) As String
-            Return [GetString](culture, name, DirectCast(Nothing, Object()))
+            Return [GetString](culture, name, Nothing)
         End Function
 
         ''' <summary>
@@ -147,7 +147,7 @@ Namespace Infragistics.Win.Misc
             If args IsNot Nothing AndAlso args.Length > 0 AndAlso resourceString.Length > 2 Then
                 Try
                     ' A Nothing provider makes String.Format use the current culture.
-                    resourceString = String.Format(CType(Nothing, IFormatProvider), resourceString, args)
+                    resourceString = String.Format(Nothing, resourceString, args)
                 Catch
                 End Try
             End If
@@ -170,7 +170,7 @@ Namespace Infragistics.Win.Misc
         End Function
 
         Public Shared Function GetUncustomizedString(ByVal name As String) As String
-            Return GetUncustomizedString(DirectCast(Nothing, CultureInfo), name)
+            Return GetUncustomizedString(Nothing, name)
         End Function
 
         ''' <summary>
@@ -180,7 +180,7 @@ Namespace Infragistics.Win.Misc
         ''' <param name="args">An array of objects to format</param>
         ''' <remarks>Returns an uncustomized string. The same as <see cref="Infragistics.Win.Misc.SR.GetString(String, Object[])"/> except that it ignores any string customizations.</remarks>
         Public Shared Function GetUncustomizedString(ByVal name As String, ByVal ParamArray args() As Object) As String
-            Return GetUncustomizedString(DirectCast(Nothing, CultureInfo), name, args)
+            Return GetUncustomizedString(Nothing, name, args)
         End Function
 
         ''' <summary>
@@ -190,7 +190,7 @@ Namespace Infragistics.Win.Misc
         ''' <param name="name">The resource to retrieve</param>
         ''' <returns>A string resource</returns>
         Public Shared Function GetUncustomizedString(ByVal culture As CultureInfo, ByVal name As String) As String
-            Return GetUncustomizedString(culture, name, DirectCast(Nothing, Object()))
+            Return GetUncustomizedString(culture, name, Nothing)
         End Function
 
         ''' <summary>
@@ -205,7 +205,7 @@ Namespace Infragistics.Win.Misc
         End Function
 
         Public Shared Function [GetObject](ByVal name As String) As Object
-            Return [GetObject](DirectCast(Nothing, CultureInfo), name)
+            Return [GetObject](Nothing, name)
         End Function
 
         Public Shared Function [GetObject](ByVal culture As CultureInfo, ByVal name As String) As Object

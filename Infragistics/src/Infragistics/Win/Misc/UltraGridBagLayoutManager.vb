@@ -20,7 +20,7 @@ Namespace Infragistics.Win.Misc
 		#Region "Constructors"
 
 		Public Sub New()
-			Me.New(CType(Nothing, IContainer))
+			Me.New(Nothing)
 		End Sub
 
 		Private license As UltraLicense = Nothing

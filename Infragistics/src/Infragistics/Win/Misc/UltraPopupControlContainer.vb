@@ -167,7 +167,7 @@ Namespace Infragistics.Win.Misc
 		''' </remarks>
 		Public Sub Show(ByVal location As Point)
 			' A Nothing owner makes Show(PopupInfo) create a hidden owner form.
-			Me.Show(CType(Nothing, Control), location)
+			Me.Show(Nothing, location)
 		End Sub
 
 		''' <summary>

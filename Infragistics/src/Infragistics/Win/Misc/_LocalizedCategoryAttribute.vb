@@ -28,7 +28,7 @@ Namespace Infragistics.Win.Misc
 		Protected Overrides Function GetLocalizedString( value As String ) As String
 			' Uses the uncustomized lookup, so property grid categories ignore ResourceCustomizer
 			' overrides. A Nothing culture leaves the choice of culture to ResourceManager.
-			Return SR.GetUncustomizedString(DirectCast(Nothing, Globalization.CultureInfo), value)
+			Return SR.GetUncustomizedString(Nothing, value)
 		End Function
 	End Class
 End Namespace

@@ -25,7 +25,7 @@ Namespace Infragistics.Win.UltraWinDock
 
 		Friend Sub Clear()
 			' No control equals Nothing, so this pops everything and unhooks every handler.
-			Pop(DirectCast(Nothing, Control))
+			Pop(Nothing)
 		End Sub
 
 		Friend Sub Initialize(ByVal rootControl As Control)

@@ -126,7 +126,7 @@ Namespace Infragistics.Win.UltraWinDock
         ''' Initializes a new instance of this component.
         ''' </summary>
         Protected Sub New()
-            Me.New(CType(Nothing, String))
+            Me.New(Nothing)
         End Sub
 
         ''' <summary>

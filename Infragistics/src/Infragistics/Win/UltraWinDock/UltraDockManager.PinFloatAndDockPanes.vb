@@ -178,7 +178,7 @@ Namespace Infragistics.Win.UltraWinDock
 
                 ' Each pane's key is taken from the control's Name. The CType picks the overload
                 ' whose first argument is a string.
-                newControls(resultIndex) = New DockableControlPane(CType(Nothing, String), currentControl.Name, currentControl)
+                newControls(resultIndex) = New DockableControlPane(Nothing, currentControl.Name, currentControl)
                 resultIndex += 1
             Next
 

@@ -113,7 +113,7 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                        drawParams.AppearanceData.ImageBackgroundStyle = groupContainerCriteria.ImageBackgroundStyle Then
                         ' Passing parentElement places the image relative to the outer element, so
                         ' the tiles or stretch continue across both areas.
-                        DrawUtility.DrawImageBackground(drawParams.Graphics, drawParams.AppearanceData, drawParams.AlphaBlendMode, drawParams.InvalidRect, parentElement, CType(Nothing, ImageAttributes))
+                        DrawUtility.DrawImageBackground(drawParams.Graphics, drawParams.AppearanceData, drawParams.AlphaBlendMode, drawParams.InvalidRect, parentElement, Nothing)
                         Return
                     End If
                 End If

@@ -523,7 +523,7 @@ Namespace Infragistics.Win.UltraWinGrid
             DrawUtility.AdjustHAlign(appData.ImageHAlign, bounds, elem.RectInsideBorders)
             DrawUtility.AdjustVAlign(appData.ImageVAlign, bounds, elem.RectInsideBorders)
 
-            drawParams.DrawImage(img, bounds, True, CType(Nothing, ImageAttributes))
+            drawParams.DrawImage(img, bounds, True, Nothing)
 
         End Sub
 

@@ -28,7 +28,7 @@ Namespace Infragistics.Win.UltraWinGrid
         ''' The typed Nothing fixes which constructor overload is called.
         ''' </summary>
         Public Sub New()
-            Me.New(CType(Nothing, IValueListOwner))
+            Me.New(Nothing)
         End Sub
 
         ''' <summary>

@@ -217,7 +217,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				If Me._hidden <> Value Then
 					Me._hidden = Value
 
-					Me.NotifyPropChange(PropertyIds.Hidden, CType(Nothing, PropChangeInfo))
+					Me.NotifyPropChange(PropertyIds.Hidden, Nothing)
 				End If
 			End Set
 		End Property

@@ -26,14 +26,14 @@ Namespace Infragistics.Win.UltraWinGrid
 		''' Creates an instance of the <see cref="UltraGridComboEditor"/>
 		''' </summary>
 		Public Sub New()
-			Me.New(CType(Nothing, UltraCombo), CType(Nothing, EmbeddableEditorOwnerBase))
+			Me.New(Nothing, CType(Nothing, EmbeddableEditorOwnerBase))
 		End Sub
 		''' <summary>
 		''' Creates an instance of the <see cref="UltraGridComboEditor"/>
 		''' </summary>
 		''' <param name="defaultOwner">Used to initialize the <see cref="EmbeddableEditorBase.Owner"/> property</param>
 		Public Sub New(ByVal defaultOwner As EmbeddableEditorOwnerBase)
-			Me.New(CType(Nothing, UltraCombo), defaultOwner)
+			Me.New(Nothing, defaultOwner)
 		End Sub
 
 		''' <summary>

@@ -658,7 +658,7 @@ CheckNextColumn:
                             ' With both spanBands and spanParents, an expanded row's first child
                             ' comes before its next sibling.
                             If spanParents AndAlso row.IsExpanded Then
-                                newrow = row.GetChild(ChildRow.First, DirectCast(Nothing, UltraGridBand), IncludeRowTypes.SpecialRows)
+                                newrow = row.GetChild(ChildRow.First, Nothing, IncludeRowTypes.SpecialRows)
                             End If
                         End If
 
@@ -872,8 +872,8 @@ CheckNextColumn:
                 Dim grid2 As UltraGrid = TryCast(Me.Grid, UltraGrid)
                 If Not grid2 Is Nothing Then
                     Dim msg As String = SR.GetString("LE_UltraGridLayout_MinRowsViolation", minRowsForBand)
-                    Dim errorInfo As New DataErrorInfo(DirectCast(Nothing, Exception), DirectCast(Nothing, Object), DirectCast(Nothing, UltraGridRow), _
-                        DirectCast(Nothing, UltraGridCell), DataErrorSource.RowDelete, msg)
+                    Dim errorInfo As New DataErrorInfo(Nothing, Nothing, Nothing, _
+                        Nothing, DataErrorSource.RowDelete, msg)
                     Dim args As ErrorEventArgs = New ErrorEventArgs(errorInfo)
                     grid2.FireEvent(GridEventIds.Error, args)
                     Return

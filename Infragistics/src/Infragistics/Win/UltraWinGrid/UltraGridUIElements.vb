@@ -1138,7 +1138,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Dim dataErrorImage As Image
             Dim dataErrorIconExtent As Integer
             If hasDataError Then
-                dataErrorImage = gridRow.GetDataErrorImage(CType(Nothing, UltraGridColumn), dataErrorAppData)
+                dataErrorImage = gridRow.GetDataErrorImage(Nothing, dataErrorAppData)
 
                 ' determine extent of element based on image height but limit
                 ' it to 1/3 the width of rowheader

@@ -59,12 +59,12 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 
 		Public Shared Function [GetString]([name] As String) As String
             ' A Nothing culture makes ResourceManager use the current UI culture.
-            Return SR.GetString(CType(Nothing, CultureInfo), [name])
+            Return SR.GetString(Nothing, [name])
         End Function
 
 
 		Public Shared Function [GetString]([name] As String, ParamArray args As Object()) As String
-            Return SR.GetString(CType(Nothing, CultureInfo), [name], args)
+            Return SR.GetString(Nothing, [name], args)
         End Function
 
 
@@ -137,12 +137,12 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 
 
 		Public Shared Function GetUncustomizedString([name] As String) As String
-            Return SR.GetUncustomizedString(CType(Nothing, CultureInfo), [name])
+            Return SR.GetUncustomizedString(Nothing, [name])
         End Function
 
 
 		Public Shared Function GetUncustomizedString([name] As String, ParamArray args As Object()) As String
-            Return SR.GetUncustomizedString(CType(Nothing, CultureInfo), [name], args)
+            Return SR.GetUncustomizedString(Nothing, [name], args)
         End Function
 
 
@@ -157,7 +157,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 
 
 		Public Shared Function GetObject([name] As String) As Object
-			Return SR.GetObject(CType(Nothing, CultureInfo), [name])
+			Return SR.GetObject(Nothing, [name])
 		End Function
 
 		Public Shared Function GetObject(culture As CultureInfo, [name] As String) As Object
@@ -208,7 +208,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 
 		Protected Overrides Function GetLocalizedString(value As String) As String
 			' Category names are localized without the customizer.
-			Return SR.GetUncustomizedString(CType(Nothing, CultureInfo), value)
+			Return SR.GetUncustomizedString(Nothing, value)
 		End Function
 	End Class 'LocalizedCategoryAttribute
 
@@ -230,7 +230,7 @@ Namespace Infragistics.Win.UltraWinMaskedEdit
 				If Not Me.loaded Then
 					Me.loaded = True
 
-					Me.DescriptionValue = SR.GetUncustomizedString(CType(Nothing, CultureInfo), MyBase.Description)
+					Me.DescriptionValue = SR.GetUncustomizedString(Nothing, MyBase.Description)
 				End If
 
 				Return MyBase.Description

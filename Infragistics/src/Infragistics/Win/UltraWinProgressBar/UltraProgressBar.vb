@@ -724,7 +724,7 @@ Namespace Infragistics.Win.UltraWinProgressBar
                 If _appearances Is Nothing Then
                     ' The typed Nothing selects the IImageListProvider constructor overload, so
                     ' the collection gets no image list provider.
-                    _appearances = New AppearancesCollection(CType(Nothing, IImageListProvider))
+                    _appearances = New AppearancesCollection(Nothing)
                     AddHandler _appearances.SubObjectPropChanged, SubObjectPropChangeHandler
                 End If
                 Return _appearances

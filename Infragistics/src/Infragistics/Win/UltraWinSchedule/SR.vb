@@ -58,15 +58,15 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Function
 
 		Public Shared Function [GetString](ByVal name As String) As String
-			Return SR.GetString(CType(Nothing, Globalization.CultureInfo), name)
+			Return SR.GetString(Nothing, name)
 		End Function
 
 		Public Shared Function [GetString](ByVal name As String, ByVal ParamArray args() As Object) As String
-			Return SR.GetString(CType(Nothing, Globalization.CultureInfo), name, args)
+			Return SR.GetString(Nothing, name, args)
 		End Function
 
 		Public Shared Function [GetString](ByVal culture As Globalization.CultureInfo, ByVal name As String) As String
-			Return SR.GetString(culture, name, CType(Nothing, Object()))
+			Return SR.GetString(culture, name, Nothing)
 		End Function
 
 		Public Shared Function [GetString](ByVal culture As Globalization.CultureInfo, ByVal name As String, ByVal ParamArray args() As Object) As String
@@ -128,15 +128,15 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Function
 
 		Public Shared Function GetUncustomizedString(ByVal name As String) As String
-			Return SR.GetUncustomizedString(CType(Nothing, Globalization.CultureInfo), name)
+			Return SR.GetUncustomizedString(Nothing, name)
 		End Function
 
 		Public Shared Function GetUncustomizedString(ByVal name As String, ByVal ParamArray args() As Object) As String
-			Return SR.GetUncustomizedString(CType(Nothing, Globalization.CultureInfo), name, args)
+			Return SR.GetUncustomizedString(Nothing, name, args)
 		End Function
 
 		Public Shared Function GetUncustomizedString(ByVal culture As Globalization.CultureInfo, ByVal name As String) As String
-			Return SR.GetUncustomizedString(culture, name, CType(Nothing, Object()))
+			Return SR.GetUncustomizedString(culture, name, Nothing)
 		End Function
 
 		Public Shared Function GetUncustomizedString(ByVal culture As Globalization.CultureInfo, ByVal name As String, ByVal ParamArray args() As Object) As String
@@ -144,7 +144,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		End Function
 
 		Public Shared Function GetObject(ByVal name As String) As Object
-			Return SR.GetObject(CType(Nothing, Globalization.CultureInfo), name)
+			Return SR.GetObject(Nothing, name)
 		End Function
 
 		Public Shared Function GetObject(ByVal culture As Globalization.CultureInfo, ByVal name As String) As Object
@@ -185,7 +185,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		''' string rather than Nothing, so the category shown is then empty.
 		''' </summary>
 		Protected Overloads Overrides Function [GetLocalizedString](ByVal value As String) As String
-			Return SR.GetUncustomizedString(CType(Nothing, Globalization.CultureInfo), value)
+			Return SR.GetUncustomizedString(Nothing, value)
 		End Function
 	End Class
 
@@ -206,7 +206,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				' are not consulted.
 				If Not Me.loaded Then
 					Me.loaded = True
-					MyBase.DescriptionValue = SR.GetUncustomizedString(CType(Nothing, Globalization.CultureInfo), MyBase.Description)
+					MyBase.DescriptionValue = SR.GetUncustomizedString(Nothing, MyBase.Description)
 				End If
 
 				Return MyBase.Description

@@ -497,7 +497,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Public ReadOnly Property Appearances() As AppearancesCollection
             Get
                 If Me._appearances Is Nothing Then
-                    Me._appearances = New AppearancesCollection(CType(Nothing, IImageListProvider))
+                    Me._appearances = New AppearancesCollection(Nothing)
                     AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
                 End If
                 Return Me._appearances

@@ -396,7 +396,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     ' UWG1209
                     ' Don't allow deserialization of the appearance collection to
                     ' make it browsable.
-                    m_appearances = New AppearancesCollection(CType(Nothing, IImageListProvider))
+                    m_appearances = New AppearancesCollection(Nothing)
 
                     ' Hook up in PropChangeNotification chain.
                     '
@@ -552,7 +552,7 @@ Namespace Infragistics.Win.UltraWinSchedule
             If sender Is Me.m_calendarLook Then
                 RemoveHandler m_calendarLook.Disposed, DisposedEventHandler
                 m_calendarLook = Nothing
-                OnCalendarLookAttach(CType(Nothing, UltraCalendarLook), TryCast(sender, UltraCalendarLook))
+                OnCalendarLookAttach(Nothing, TryCast(sender, UltraCalendarLook))
             ElseIf sender Is Me.m_calendarInfo Then
                 RemoveHandler m_calendarInfo.Disposed, DisposedEventHandler
 
@@ -573,7 +573,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     Dim oldLook As UltraCalendarLook = m_calendarLook
                     RemoveHandler m_calendarLook.Disposed, DisposedEventHandler
                     m_calendarLook = Nothing
-                    OnCalendarLookAttach(CType(Nothing, UltraCalendarLook), oldLook)
+                    OnCalendarLookAttach(Nothing, oldLook)
                 End If
 
                 If Not m_calendarInfo Is Nothing Then
@@ -583,7 +583,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                     RemoveHandler m_calendarInfo.BeforeDisplayAppointmentDialog, AddressOf Me.OnBeforeDisplayAppointmentDialog
 
                     m_calendarInfo = Nothing
-                    OnCalendarInfoAttach(CType(Nothing, UltraCalendarInfo), oldInfo)
+                    OnCalendarInfoAttach(Nothing, oldInfo)
                 End If
 
                 If Not m_componentContainer Is Nothing Then

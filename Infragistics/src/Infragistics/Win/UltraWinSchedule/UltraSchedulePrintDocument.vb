@@ -164,7 +164,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 		''' Constructs a new <b>UltraSchedulePrintDocument</b>.
 		''' </summary>
 		Public Sub New()
-			Me.New(CType(Nothing, IContainer))
+			Me.New(Nothing)
 		End Sub
 
 		Public Sub New(ByVal container As IContainer)

@@ -1618,7 +1618,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
         ''' </summary>
         ''' <returns>ScrollBarAccessibleObject</returns>
         Public Function CreateAccessibilityInstance() As System.Windows.Forms.AccessibleObject
-            Return CreateAccessibilityInstance(CType(Nothing, System.Windows.Forms.AccessibleObject))
+            Return CreateAccessibilityInstance(Nothing)
         End Function
 
         Public Function PerformAction(ByVal actionCode As ScrollBarAction) As Boolean

@@ -674,7 +674,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 		Public ReadOnly Property Appearances() As AppearancesCollection
 			Get
 				If Me._appearances Is Nothing Then
-					Me._appearances = New AppearancesCollection(DirectCast(Nothing, IImageListProvider))
+					Me._appearances = New AppearancesCollection(Nothing)
 					AddHandler Me._appearances.SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
 					' Runs only when ScrollBarInfo already exists. During ScrollBarInfo's own

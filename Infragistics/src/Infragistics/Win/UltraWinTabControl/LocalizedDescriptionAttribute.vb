@@ -19,7 +19,7 @@ Friend NotInheritable Class LocalizedCategoryAttribute
 
     Protected Overloads Overrides Function GetLocalizedString(value As String) As String
 
-        Return SR.GetUncustomizedString(CType(Nothing, CultureInfo), value)
+        Return SR.GetUncustomizedString(Nothing, value)
 
     End Function
 End Class
@@ -42,7 +42,7 @@ Friend NotInheritable Class LocalizedDescriptionAttribute
             ' leaves an empty description.
             If Not Me.loaded Then
                 Me.loaded = True
-                Me.DescriptionValue = SR.GetUncustomizedString(CType(Nothing, CultureInfo), MyBase.Description)
+                Me.DescriptionValue = SR.GetUncustomizedString(Nothing, MyBase.Description)
             End If
 
             Return MyBase.Description

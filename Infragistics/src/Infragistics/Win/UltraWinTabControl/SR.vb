@@ -52,15 +52,15 @@ Namespace Infragistics.Win.UltraWinTabControl
 #Region "Public methods"
         Public Shared Function GetString(name As String) As String
             ' A Nothing culture makes each ResourceManager use the current UI culture.
-            Return GetString(CType(Nothing, CultureInfo), name)
+            Return GetString(Nothing, name)
         End Function
 
         Public Shared Function GetString(name As String, ParamArray args As Object()) As String
-            Return GetString(CType(Nothing, CultureInfo), name, args)
+            Return GetString(Nothing, name, args)
         End Function
 
         Public Shared Function GetString(culture As System.Globalization.CultureInfo, name As String) As String
-            Return GetString(culture, name, CType(Nothing, Object()))
+            Return GetString(culture, name, Nothing)
         End Function
 
         Public Shared Function GetString(culture As System.Globalization.CultureInfo, name As String, ParamArray args As Object()) As String
@@ -115,15 +115,15 @@ Namespace Infragistics.Win.UltraWinTabControl
         ' Uncustomized string support
 
         Public Shared Function GetUncustomizedString(name As String) As String
-            Return GetUncustomizedString(CType(Nothing, CultureInfo), name)
+            Return GetUncustomizedString(Nothing, name)
         End Function
 
         Public Shared Function GetUncustomizedString(name As String, ParamArray args As Object()) As String
-            Return GetUncustomizedString(CType(Nothing, CultureInfo), name, args)
+            Return GetUncustomizedString(Nothing, name, args)
         End Function
 
         Public Shared Function GetUncustomizedString(culture As System.Globalization.CultureInfo, name As String) As String
-            Return GetUncustomizedString(culture, name, CType(Nothing, Object()))
+            Return GetUncustomizedString(culture, name, Nothing)
         End Function
 
         Public Shared Function GetUncustomizedString(culture As System.Globalization.CultureInfo, name As String, ParamArray args As Object()) As String
@@ -134,7 +134,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         ' Object Support
 
         Public Shared Function GetObject(name As String) As Object
-            Return GetObject(CType(Nothing, CultureInfo), name)
+            Return GetObject(Nothing, name)
         End Function
 
         Public Shared Function GetObject(culture As System.Globalization.CultureInfo, name As String) As Object

@@ -1098,7 +1098,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' Unlike the enum properties that throw a plain ArgumentException, this throws
 				' InvalidEnumArgumentException, carrying the invalid integer and the enum type.
 				If Not [Enum].IsDefined(GetType(DefaultableBoolean), CType(Value, [Enum])) Then
-					Throw New InvalidEnumArgumentException(SR.GetString(CType(Nothing, System.Globalization.CultureInfo), "LE_V2_Exception_8"), CType(Value, Integer), GetType(DefaultableBoolean))
+					Throw New InvalidEnumArgumentException(SR.GetString(Nothing, "LE_V2_Exception_8"), CType(Value, Integer), GetType(DefaultableBoolean))
 				End If
 
 				Me._showPartialTabs = Value
@@ -1162,7 +1162,7 @@ Namespace Infragistics.Win.UltraWinTabControl
 				' Values outside DefaultableBoolean throw InvalidEnumArgumentException with the
 				' rejected integer.
 				If Not [Enum].IsDefined(GetType(DefaultableBoolean), CType(value, [Enum])) Then
-					Throw New InvalidEnumArgumentException(SR.GetString(CType(Nothing, System.Globalization.CultureInfo), "LE_V2_Exception_8"), CType(value, Integer), GetType(DefaultableBoolean))
+					Throw New InvalidEnumArgumentException(SR.GetString(Nothing, "LE_V2_Exception_8"), CType(value, Integer), GetType(DefaultableBoolean))
 				End If
 
 				Me._showTabListButton = value

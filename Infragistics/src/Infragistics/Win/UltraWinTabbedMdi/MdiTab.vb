@@ -656,7 +656,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If mgr Is Nothing Then
 				' Moving needs a manager. A tab with no group and no manager as owner can't be
 				' moved.
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToGroup(Me, relativePosition)
@@ -668,7 +668,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToGroup(ByVal group As MdiTabGroup) As Boolean
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToGroup(Me, group)
@@ -680,7 +680,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToGroup(ByVal group As MdiTabGroup, ByVal tabIndex As Integer) As Boolean
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToGroup(Me, group, tabIndex)
@@ -692,7 +692,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToNewGroup() As MdiTabGroup
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToNewGroup(Me)
@@ -704,7 +704,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToNewGroup(ByVal relativePosition As MdiTabGroupPosition) As MdiTabGroup
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToNewGroup(Me, relativePosition)
@@ -716,7 +716,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToNewGroup(ByVal relativeTabGroup As MdiTabGroup, ByVal relativePosition As RelativePosition) As MdiTabGroup
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToNewGroup(Me, relativeTabGroup, relativePosition)
@@ -728,7 +728,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Function MoveToNewGroup(ByVal relativeTabGroup As MdiTabGroup, ByVal relativePosition As RelativePosition, ByVal orientation As Orientation) As MdiTabGroup
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			Return mgr.MoveToNewGroup(Me, relativeTabGroup, relativePosition, orientation)
@@ -742,7 +742,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Sub Reposition(ByVal relativeTab As MdiTab, ByVal relativePosition As MdiTabPosition)
 			Dim mgr As UltraTabbedMdiManager = Me.Manager
 			If mgr Is Nothing Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_5"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_5"))
 			End If
 
 			mgr.RepositionTab(Me, relativeTab, relativePosition)
@@ -755,7 +755,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Overridable Sub Show()
 			If Me.Form Is Nothing Then
 				' A tab without a form can't be shown.
-				Throw New NotSupportedException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_6"))
+				Throw New NotSupportedException(SR.GetString(Nothing, "LE_V2_Exception_6"))
 			End If
 
 			Me.Form.Show()
@@ -815,12 +815,12 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 			If containsKey Then
 				If containsText Then
-					Return String.Format(CType(Nothing, IFormatProvider), "MdiTab Key='{0}', Text='{1}'", Me.Key, Me.TextResolved)
+					Return String.Format(Nothing, "MdiTab Key='{0}', Text='{1}'", Me.Key, Me.TextResolved)
 				Else
-					Return String.Format(CType(Nothing, IFormatProvider), "MdiTab Key='{0}'", Me.Key)
+					Return String.Format(Nothing, "MdiTab Key='{0}'", Me.Key)
 				End If
 			ElseIf containsText Then
-				Return String.Format(CType(Nothing, IFormatProvider), "MdiTab Text='{0}'", Me.TextResolved)
+				Return String.Format(Nothing, "MdiTab Text='{0}'", Me.TextResolved)
 			Else
 				Return "MdiTab"
 			End If

@@ -70,15 +70,15 @@ Public Class MdiTabGroupsCollection
 
 		If tabGroups Is Nothing Then
 			Throw New ArgumentNullException( _
-				SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_15"), _
-				SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_16"))
+				SR.GetString(Nothing, "LE_V2_Exception_15"), _
+				SR.GetString(Nothing, "LE_V2_Exception_16"))
 		End If
 
 		' Every element is checked before any is added, so a Nothing element leaves the collection
 		' empty.
 		For Each tabGroup As MdiTabGroup In tabGroups
 			If tabGroup Is Nothing Then
-				Throw New ArgumentException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_17"))
+				Throw New ArgumentException(SR.GetString(Nothing, "LE_V2_Exception_17"))
 			End If
 		Next
 

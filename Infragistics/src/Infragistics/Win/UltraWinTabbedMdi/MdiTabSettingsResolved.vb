@@ -17,7 +17,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Public Sub New( ByVal tab As MdiTab )
 			If tab Is Nothing Then
 				' A resolver needs a tab, so Nothing is rejected up front.
-				Throw New ArgumentNullException( SR.GetString( CType(Nothing, CultureInfo), "LE_V2_Exception_28" ), SR.GetString( CType(Nothing, CultureInfo), "LE_V2_Exception_29" ) )
+				Throw New ArgumentNullException( SR.GetString( Nothing, "LE_V2_Exception_28" ), SR.GetString( Nothing, "LE_V2_Exception_29" ) )
 			End If
 			Me.tab = tab
 		End Sub

@@ -52,15 +52,15 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		End Function
 
 		Public Shared Function GetString( ByVal name As String ) As String
-			Return GetString( CType( Nothing, CultureInfo ), name )
+			Return GetString( Nothing, name )
 		End Function
 
 		Public Shared Function GetString( ByVal name As String, ByVal ParamArray args As Object() ) As String
-			Return GetString( CType( Nothing, CultureInfo ), name, args )
+			Return GetString( Nothing, name, args )
 		End Function
 
 		Public Shared Function GetString( ByVal culture As CultureInfo, ByVal name As String ) As String
-			Return GetString( culture, name, CType( Nothing, Object() ) )
+			Return GetString( culture, name, Nothing )
 		End Function
 
 		Public Shared Function GetString( ByVal culture As CultureInfo, ByVal name As String, ByVal ParamArray args As Object() ) As String
@@ -93,7 +93,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			' such as "{0}" needs three. A format error leaves the unformatted text.
 			If Not args Is Nothing AndAlso args.Length > 0 AndAlso value.Length > 2 Then
 				Try
-					value = String.Format( CType( Nothing, IFormatProvider ), value, args )
+					value = String.Format( Nothing, value, args )
 				Catch
 				End Try
 			End If
@@ -115,15 +115,15 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		End Function
 
 		Public Shared Function GetUncustomizedString( ByVal name As String ) As String
-			Return GetUncustomizedString( CType( Nothing, CultureInfo ), name )
+			Return GetUncustomizedString( Nothing, name )
 		End Function
 
 		Public Shared Function GetUncustomizedString( ByVal name As String, ByVal ParamArray args As Object() ) As String
-			Return GetUncustomizedString( CType( Nothing, CultureInfo ), name, args )
+			Return GetUncustomizedString( Nothing, name, args )
 		End Function
 
 		Public Shared Function GetUncustomizedString( ByVal culture As CultureInfo, ByVal name As String ) As String
-			Return GetUncustomizedString( culture, name, CType( Nothing, Object() ) )
+			Return GetUncustomizedString( culture, name, Nothing )
 		End Function
 
 		Public Shared Function GetUncustomizedString( ByVal culture As CultureInfo, ByVal name As String, ByVal ParamArray args As Object() ) As String
@@ -131,7 +131,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		End Function
 
 		Public Shared Function GetObject( ByVal name As String ) As Object
-			Return GetObject( CType( Nothing, CultureInfo ), name )
+			Return GetObject( Nothing, name )
 		End Function
 
 		Public Shared Function GetObject( ByVal culture As CultureInfo, ByVal name As String ) As Object

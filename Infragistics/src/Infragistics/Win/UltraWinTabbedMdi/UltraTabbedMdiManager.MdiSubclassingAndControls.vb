@@ -295,7 +295,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			Dim tabGroupControl As MdiTabGroupControl = Me.CreateMdiTabGroupControl(tabGroup)
 
 			If tabGroupControl Is Nothing Then
-				Throw New ArgumentNullException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_43"))
+				Throw New ArgumentNullException(SR.GetString(Nothing, "LE_V2_Exception_43"))
 			End If
 
 			' initialize the new tab group control
@@ -369,7 +369,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			Dim splitter As SplitterBarControl = Me.CreateSplitterBarControl()
 
 			If splitter Is Nothing Then
-				Throw New ArgumentNullException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_44"))
+				Throw New ArgumentNullException(SR.GetString(Nothing, "LE_V2_Exception_44"))
 			End If
 
 			' initialize the new tab group control, subscribing to the tab group's splitter events

@@ -697,7 +697,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' InvalidEnumArgumentException and leaves the field unchanged.
                 If Not [Enum].IsDefined(GetType(DefaultableBoolean), value) Then
                     Throw New InvalidEnumArgumentException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         CInt(value), _
                         GetType(DefaultableBoolean))
                 End If
@@ -814,7 +814,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' Orientation throw.
                 If Not [Enum].IsDefined(GetType(System.Windows.Forms.Orientation), value) Then
                     Throw New InvalidEnumArgumentException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         CInt(value), _
                         GetType(System.Windows.Forms.Orientation))
                 End If
@@ -853,7 +853,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' Rejects any integer that is not a member of UIElementBorderStyle.
                 If Not [Enum].IsDefined(GetType(UIElementBorderStyle), value) Then
                     Throw New InvalidEnumArgumentException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         CInt(value), _
                         GetType(UIElementBorderStyle))
                 End If
@@ -925,9 +925,9 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' value is left unchanged.
                 If value < 0 Then
                     Throw New ArgumentOutOfRangeException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         value, _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_33"))
+                        SR.GetString(Nothing, "LE_V2_Exception_33"))
                 End If
 
                 Me._maxTabGroups = value
@@ -960,9 +960,9 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
                 ' Zero is accepted; negative widths throw before anything is stored.
                 If value < 0 Then
                     Throw New ArgumentOutOfRangeException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         value, _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_34"))
+                        SR.GetString(Nothing, "LE_V2_Exception_34"))
                 End If
 
                 Me._splitterWidth = value
@@ -1010,7 +1010,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                 If value.Width < 0 OrElse value.Height < 0 Then
                     Throw New ArgumentOutOfRangeException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         value, _
                         "The 'ImageSize' must be at least (0,0).")
                 End If
@@ -1114,7 +1114,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
                 If Not [Enum].IsDefined(GetType(MaximizedMdiTabGroupDisplayStyle), value) Then
                     Throw New InvalidEnumArgumentException( _
-                        SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_8"), _
+                        SR.GetString(Nothing, "LE_V2_Exception_8"), _
                         CInt(value), _
                         GetType(MaximizedMdiTabGroupDisplayStyle))
                 End If

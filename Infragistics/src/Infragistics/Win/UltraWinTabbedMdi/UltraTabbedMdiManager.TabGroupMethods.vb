@@ -640,7 +640,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Friend Sub MoveAllTabs(ByVal tabGroup As MdiTabGroup, ByVal position As MdiTabGroupPosition)
 			If EventManager.InProgress(TabbedMdiEventIds.RestoreTab) Then
 				' Tabs may not be moved while a RestoreTab event is being handled.
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_64"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_64"))
 			End If
 
 			Dim destGroup As MdiTabGroup = Me.TabGroupFromPosition(tabGroup, position)
@@ -676,15 +676,15 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		''' in relative to <paramref name="relativeTab"/>.</param>
 		Friend Sub RepositionTab(ByVal tabToReposition As MdiTab, ByVal relativeTab As MdiTab, ByVal relativePosition As MdiTabPosition)
 			If EventManager.InProgress(TabbedMdiEventIds.RestoreTab) Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_64"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_64"))
 			End If
 
 			If Not tabToReposition.IsFormVisible Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_35"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_35"))
 			End If
 
 			If Not relativeTab.IsFormVisible Then
-				Throw New InvalidOperationException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_38"))
+				Throw New InvalidOperationException(SR.GetString(Nothing, "LE_V2_Exception_38"))
 			End If
 
 			' A tab with no group is added as new. Only a tab that already belongs to a group gets
@@ -1296,7 +1296,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 		Private Sub Save(ByVal stream As Stream, ByVal xml As Boolean)
 			' A null stream throws before any StoreTab event is raised.
 			If stream Is Nothing Then
-				Throw New ArgumentNullException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_39"), SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_40"))
+				Throw New ArgumentNullException(SR.GetString(Nothing, "LE_V2_Exception_39"), SR.GetString(Nothing, "LE_V2_Exception_40"))
 			End If
 
 			' StoreTab is raised for every tab before the streamer is written, so handlers can

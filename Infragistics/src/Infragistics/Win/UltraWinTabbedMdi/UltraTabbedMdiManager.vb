@@ -527,7 +527,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             If newExtents Is Nothing OrElse
                 tabGroups Is Nothing OrElse
                 tabGroups.Count <> newExtents.Length Then
-                Throw New ArgumentException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_0"))
+                Throw New ArgumentException(SR.GetString(Nothing, "LE_V2_Exception_0"))
             End If
 
             Me._tabGroups = tabGroups
@@ -555,7 +555,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
             ' Valid indices run from 0 to Count - 1. With 2 groups, -1 or 2 throws instead of
             ' reading past the extents.
             If index < 0 OrElse index > TabGroups.Count - 1 Then
-                Throw New ArgumentOutOfRangeException(SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_1"), index, SR.GetString(CType(Nothing, CultureInfo), "LE_V2_Exception_2"))
+                Throw New ArgumentOutOfRangeException(SR.GetString(Nothing, "LE_V2_Exception_1"), index, SR.GetString(Nothing, "LE_V2_Exception_2"))
             End If
 
             Return newExtents(index)

@@ -333,7 +333,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             ' Clearing the active tool and marking the menu items inactive leaves no menu item
             ' highlighted while the strip is.
             If Me.DrawAsActive Then
-                Me.ToolbarsManager.InternalSetActiveTool(CType(Nothing, ToolBase), False, False)
+                Me.ToolbarsManager.InternalSetActiveTool(Nothing, False, False)
 
                 Me.MenuAgent.MenuItemsActivated = False
 

@@ -435,7 +435,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 							Me.CloseAllOpenToolbarSubmenus()
 
 						Else
-							menuTool.OwningToolbarInternal.CloseOpenSubmenuTools(CType(Nothing, ToolBase))
+							menuTool.OwningToolbarInternal.CloseOpenSubmenuTools(Nothing)
 
 						End If
 					ElseIf menuTool.OwnerIsMenuInternal Then
@@ -487,7 +487,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
 
 						Else
-							Me.ToolDragPointInfo.VToolUnderDragPoint.OwningToolbar.CloseOpenSubmenuTools(CType(Nothing, ToolBase))
+							Me.ToolDragPointInfo.VToolUnderDragPoint.OwningToolbar.CloseOpenSubmenuTools(Nothing)
 
 						End If
 					ElseIf Me.ToolDragPointInfo.VToolUnderDragPoint.OwnerIsMenu Then
@@ -794,7 +794,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 			End If
 
 			' Make sure any open dropdown gets closed when toolbar drag begins.
-			Me.InternalSetActiveTool(CType(Nothing, ToolBase), True, True)
+			Me.InternalSetActiveTool(Nothing, True, True)
 
 			' Initialize variables
 			'

@@ -1101,11 +1101,11 @@ Namespace Infragistics.Win.UltraWinToolbars
         ' Pass in a point in screen coords
         '
         Public Sub ShowPopup(ByVal popupToolKey As String)
-            Me.ShowPopup(popupToolKey, Control.MousePosition, CType(Nothing, Control))
+            Me.ShowPopup(popupToolKey, Control.MousePosition, Nothing)
         End Sub 'ShowPopup Overload
 
         Public Sub ShowPopup(ByVal popupToolKey As String, ByVal screenPoint As Point)
-            Me.ShowPopup(popupToolKey, screenPoint, CType(Nothing, Control))
+            Me.ShowPopup(popupToolKey, screenPoint, Nothing)
         End Sub 'ShowPopup Overload
 
         Public Sub ShowPopup(ByVal popupToolKey As String, ByVal owner As Control)

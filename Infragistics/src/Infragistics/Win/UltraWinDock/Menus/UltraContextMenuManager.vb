@@ -154,7 +154,7 @@ Namespace Infragistics.Win.UltraWinDock.Menus
             Get
                 ' Created lazily and without an image list provider, so appearances here cannot
                 ' draw from an image list.
-                If _appearances Is Nothing Then _appearances = New AppearancesCollection(CType(Nothing, IImageListProvider))
+                If _appearances Is Nothing Then _appearances = New AppearancesCollection(Nothing)
                 Return _appearances
             End Get
         End Property

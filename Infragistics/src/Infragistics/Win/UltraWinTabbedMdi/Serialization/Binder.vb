@@ -27,7 +27,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi.Serialization
             args(1) = assemblyName
             ' Builds an assembly-qualified "type, assembly" name. If the type is not found, the
             ' base binder gets the rewritten assembly name, not the original.
-            boundType = Type.GetType(String.Format(CType(Nothing, IFormatProvider), format, args))
+            boundType = Type.GetType(String.Format(Nothing, format, args))
             If boundType Is Nothing Then
                 Return MyBase.BindToType(assemblyName, typeName)
             End If
