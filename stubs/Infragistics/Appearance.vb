@@ -404,7 +404,7 @@ Namespace Infragistics.Win
         Public Overrides Function Clone() As Object
             Dim copy As New Appearance()
             copy._data = Me._data
-            If Me._data.HasFontData Then copy._data.FontData = CType(Me._data.FontData.Clone(), FontData)
+            If Me._data.HasFontData Then copy._data.FontData = Me._data.FontData.Clone()
             Return copy
         End Function
 

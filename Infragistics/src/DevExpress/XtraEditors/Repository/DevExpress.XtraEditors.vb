@@ -197,7 +197,7 @@ Namespace DevExpress.XtraEditors.Repository
 			End If
 			' Modifier bits are stripped, so Shift+Home and Ctrl+End still match the navigation
 			' keys below.
-			Dim key As Keys = CType(keyData And Keys.KeyCode, Keys)
+			Dim key As Keys = keyData And Keys.KeyCode
 			If MyBase.IsNeededKey(keyData) Then
 				Return True
 			End If

@@ -832,7 +832,7 @@ Namespace Infragistics.Win.Misc
                 ' AccessibleNavigation.First and AccessibleNavigation.Last not
                 ' supported prior to v2005.
                 ' 
-                Dim cbnavdir As AccessibleNavigation = CType(navdir, AccessibleNavigation)
+                Dim cbnavdir As AccessibleNavigation = navdir
 
                 Select Case cbnavdir
 

@@ -330,7 +330,7 @@ Namespace Infragistics.Win.Misc
 				' During initialization the value is only recorded. Nothing is resized and no
 				' events fire until the control is both created and initialized.
 				If Me.IsInitializing Then
-					Me.isExpandedWhileInitializing = CType(If(value, DefaultableBoolean.True, DefaultableBoolean.False), DefaultableBoolean)
+					Me.isExpandedWhileInitializing = If(value, DefaultableBoolean.True, DefaultableBoolean.False)
 				Else
 
 					' Setting the current value is a no-op, so no events are raised.

@@ -306,9 +306,9 @@ Namespace Infragistics.Win.Pager
                 ' 300. This goes through the setter, which can raise PositionChanged and request
                 ' layout again.
                 If vert Then
-                    Me.Position = Math.Max(0, CInt(-childBounds.Y))
+                    Me.Position = Math.Max(0, -childBounds.Y)
                 Else
-                    Me.Position = Math.Max(0, CInt(-childBounds.X))
+                    Me.Position = Math.Max(0, -childBounds.X)
                 End If
 
                 child.Location = childBounds.Location

@@ -218,11 +218,11 @@ Namespace Infragistics.Win.UltraWinDock
         ''' This checks the field, so calling it never creates the Panes collection.
         ''' </summary>
         Public Function HasChildPanes() As Boolean
-            Return CBool(Me._panes IsNot Nothing AndAlso Me._panes.Count > 0)
+            Return Me._panes IsNot Nothing AndAlso Me._panes.Count > 0
         End Function
 
         Protected Function ShouldSerializePanes() As Boolean
-            Return CBool(Me._panes IsNot Nothing AndAlso Me._panes.Count > 0)
+            Return Me._panes IsNot Nothing AndAlso Me._panes.Count > 0
         End Function
 
         <EditorBrowsable(EditorBrowsableState.Never)> _

@@ -1145,7 +1145,7 @@ Partial Public Class UltraDockManager
 			For i = 0 To 3
 
 				' tabAreas must hold four UnpinnedTabArea entries; a Nothing entry throws here.
-				Dim tab As UnpinnedTabArea = CType(Me.tabAreas(i), UnpinnedTabArea)
+				Dim tab As UnpinnedTabArea = Me.tabAreas(i)
 
 				tab.UpdateSize()
 			Next i
@@ -1216,7 +1216,7 @@ Partial Public Class UltraDockManager
 			Dim i As Integer
 			For i = 0 To 3
 
-				area = CType(Me.tabAreas(i), UnpinnedTabArea)
+				area = Me.tabAreas(i)
 				' Enabled is pushed to unpinned tab areas, docking areas and floating windows
 				' alike, so all three follow the manager.
 				area.Enabled = isEnabled

@@ -1045,7 +1045,7 @@ Imports System.Drawing
 
 
 		Protected Overrides Sub InitAppearance(ByRef appearance As AppearanceData, ByRef requestedProps As AppearancePropFlags)
-			Dim control As EditorWithTextDropDownControlBase = CType(CType(Me.Control, EditorWithTextDropDownControlBase), EditorWithTextDropDownControlBase)
+			Dim control As EditorWithTextDropDownControlBase = CType(Me.Control, EditorWithTextDropDownControlBase)
 
 			control.ResolveAppearance(appearance, requestedProps)
 		End Sub

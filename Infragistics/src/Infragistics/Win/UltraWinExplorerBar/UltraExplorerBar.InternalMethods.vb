@@ -536,14 +536,14 @@ Namespace Infragistics.Win.UltraWinExplorerBar
                     ' header ara then don't need to allow for current groups.
                     '
                     If Me.Metrics.NavigationPane.NavigationGroupHeaderCount < Me.VisibleGroupsManager.VisibleGroups.Count Then
-                        Dim groupHeaderHeight As Integer = Me.Metrics.Header.GetHeight(CType(Me.VisibleGroupsManager.VisibleGroups.Item(Me.Metrics.NavigationPane.NavigationGroupHeaderCount), UltraExplorerBarGroup), rectInsideBorders.Width)
+                        Dim groupHeaderHeight As Integer = Me.Metrics.Header.GetHeight(Me.VisibleGroupsManager.VisibleGroups.Item(Me.Metrics.NavigationPane.NavigationGroupHeaderCount), rectInsideBorders.Width)
                         incrementPending = mousePos.Y < splitterScreenRect.Top - groupHeaderHeight
                     End If
                 ElseIf mousePos.Y > splitterScreenRect.Bottom Then
                     incrementingHeaderAreaCount = True
 
                     If Me.Metrics.NavigationPane.NavigationGroupHeaderCount > 0 Then
-                        Dim groupHeaderHeight As Integer = Me.Metrics.Header.GetHeight(CType(Me.VisibleGroupsManager.VisibleGroups.Item(Me.Metrics.NavigationPane.NavigationGroupHeaderCount - 1), UltraExplorerBarGroup), rectInsideBorders.Width)
+                        Dim groupHeaderHeight As Integer = Me.Metrics.Header.GetHeight(Me.VisibleGroupsManager.VisibleGroups.Item(Me.Metrics.NavigationPane.NavigationGroupHeaderCount - 1), rectInsideBorders.Width)
                         incrementPending = mousePos.Y > splitterScreenRect.Bottom + groupHeaderHeight
                     End If
                 End If

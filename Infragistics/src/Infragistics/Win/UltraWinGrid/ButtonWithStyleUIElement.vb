@@ -25,7 +25,7 @@ Namespace Infragistics.Win.UltraWinGrid
             Get
                 ' Both the mouse-down and the mouse-over bits must be set, so a button held down
                 ' while the pointer is dragged off it does not count as pressed.
-                Return CBool((Me.ButtonState And UIElementButtonState.MouseDownAndOver) = UIElementButtonState.MouseDownAndOver)
+                Return (Me.ButtonState And UIElementButtonState.MouseDownAndOver) = UIElementButtonState.MouseDownAndOver
             End Get
         End Property
 

@@ -774,7 +774,7 @@ Namespace Infragistics.Win.UltraWinGrid
             End If
 
             ' The logical operator is always written, even when no conditions were added.
-            columnFilter.LogicalOperator = CType(If(Me.andRadioButton.Checked, FilterLogicalOperator.And, FilterLogicalOperator.Or), FilterLogicalOperator)
+            columnFilter.LogicalOperator = If(Me.andRadioButton.Checked, FilterLogicalOperator.And, FilterLogicalOperator.Or)
         End Sub
 
         ''' <summary>

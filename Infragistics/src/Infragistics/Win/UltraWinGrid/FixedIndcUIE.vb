@@ -265,10 +265,10 @@ Namespace Infragistics.Win.UltraWinGrid
 				'
 				If header_.Band.IsHeaderFixed( rcrUIElem.ColScrollRegion, header_ ) Then
 					image = layout.FixedHeaderOnImage
-					setTransparencyKey = CBool(Not layout.ShouldSerializeFixedHeaderOnImage())
+					setTransparencyKey = Not layout.ShouldSerializeFixedHeaderOnImage()
 				Else
 					image = layout.FixedHeaderOffImage
-					setTransparencyKey = CBool(Not layout.ShouldSerializeFixedHeaderOffImage())
+					setTransparencyKey = Not layout.ShouldSerializeFixedHeaderOffImage()
 				End If
 			End If
 
@@ -312,10 +312,10 @@ Namespace Infragistics.Win.UltraWinGrid
 			If Not Nothing Is layout Then
 				If aRow.Fixed Then
 					image = layout.FixedRowOnImage
-					setTransparencyKey = CBool(Not layout.ShouldSerializeFixedRowOnImage())
+					setTransparencyKey = Not layout.ShouldSerializeFixedRowOnImage()
 				Else
 					image = layout.FixedRowOffImage
-					setTransparencyKey = CBool(Not layout.ShouldSerializeFixedRowOffImage())
+					setTransparencyKey = Not layout.ShouldSerializeFixedRowOffImage()
 				End If
 			End If
 

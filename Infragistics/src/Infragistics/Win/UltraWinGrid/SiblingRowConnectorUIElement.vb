@@ -276,9 +276,9 @@ Namespace Infragistics.Win.UltraWinGrid
 						' The parent row is the row above, so it gets the up cursor. Any other
 						' tooltip row is below and gets the down cursor.
 						If row Is Me.parentRow Then
-							Return CType( row.Layout.LineUpCursor, Cursor )
+							Return row.Layout.LineUpCursor
 						Else
-							Return CType( row.Layout.LineDownCursor, Cursor )
+							Return row.Layout.LineDownCursor
 						End If
 					End If
 				End If

@@ -384,7 +384,7 @@ Namespace Infragistics.Win.UltraWinGrid
                             ' width of 150 allow 50 of an 89 pixel adjustment. A header already
                             ' past max takes nothing. Only the band extent grows here; no header
                             ' width is set.
-                            If CInt(headerWidth + totalAdjustment) > max Then totalAdjustment = Math.Max(0, max - headerWidth)
+                            If (headerWidth + totalAdjustment) > max Then totalAdjustment = Math.Max(0, max - headerWidth)
                         End If
                     End If
 

@@ -1062,7 +1062,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     If (Me.XsdSuppliedConstraints And XsdConstraintFlags.Enumeration) <> 0 Then
                         ' An explicit assignment overrides an enumeration that came from an XSD
                         ' schema.
-                        Me.XsdSuppliedConstraints = CType(XsdSuppliedConstraints And Not XsdConstraintFlags.Enumeration, XsdConstraintFlags)
+                        Me.XsdSuppliedConstraints = XsdSuppliedConstraints And Not XsdConstraintFlags.Enumeration
                     End If
 
                     If sortedList IsNot Nothing Then
@@ -1294,7 +1294,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' If we are explicitly setting the MinValue then remove the xsd min constraint.
 				'
 				If (Me.XsdSuppliedConstraints And XsdConstraintFlags.MinInclusive) <> 0 Then
-					Me.XsdSuppliedConstraints = CType(XsdSuppliedConstraints And Not XsdConstraintFlags.MinInclusive, XsdConstraintFlags)
+					Me.XsdSuppliedConstraints = XsdSuppliedConstraints And Not XsdConstraintFlags.MinInclusive
 				End If
 			End Set
 		End Property
@@ -1346,7 +1346,7 @@ Namespace Infragistics.Win.UltraWinGrid
 				' If we are explicitly setting the MaxValue then remove the xsd max constraint.
 				'
 				If (Me.XsdSuppliedConstraints And XsdConstraintFlags.MaxInclusive) <> 0 Then
-					Me.XsdSuppliedConstraints = CType(XsdSuppliedConstraints And Not XsdConstraintFlags.MaxInclusive, XsdConstraintFlags)
+					Me.XsdSuppliedConstraints = XsdSuppliedConstraints And Not XsdConstraintFlags.MaxInclusive
 				End If
 			End Set
 		End Property

@@ -983,7 +983,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 ' that this column's origin is computed from settled positions.
                 For i As Integer = 0 To headers.Count - 1
 
-                    Dim header As HeaderBase = CType(headers(i), HeaderBase)
+                    Dim header As HeaderBase = headers(i)
 
                     ' Don't synch hidden headers.
                     '
@@ -1122,7 +1122,7 @@ Namespace Infragistics.Win.UltraWinGrid
                             rightMostCurrLock = True
                         End If
                     ElseIf synchroCol.MaxWidthActual <> 0 Then
-                        Dim colLeftMost As Integer = CType((orgn + synchroCol.MaxWidthActual), Integer)
+                        Dim colLeftMost As Integer = orgn + synchroCol.MaxWidthActual
                         '   The maximum possible coordinate is set to the min( "leftMostMax",
                         '   "colLeftMost" ) if a maximum has already been set. The variable
                         '   "rightMostCurrLock = True" indicates that there is a fixed maximum.
@@ -1137,8 +1137,8 @@ Namespace Infragistics.Win.UltraWinGrid
 
                     '   store the "rightMostMin" and "rightMostCurr" variables
                     '
-                    rightMostMin = CType(Math.Max(rightMostMin, colRightMostMin), Integer)
-                    rightMostCurr = CType(Math.Max(rightMostCurr, CType(colRightMostCurr, Integer)), Integer)
+                    rightMostMin = Math.Max(rightMostMin, colRightMostMin)
+                    rightMostCurr = Math.Max(rightMostCurr, colRightMostCurr)
 
                 End If
                 synchroCol = synchroCol.GetSynchronizedCol(NavigateType.Next)

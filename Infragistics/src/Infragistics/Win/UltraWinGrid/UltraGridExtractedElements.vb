@@ -64,7 +64,7 @@ Namespace Infragistics.Win.UltraWinGrid
                     ' When labels share the layout area with the cells, selecting the label
                     ' selects the cell of the same column in the containing row. If no row is
                     ' found, the base item is used.
-                    If Not CType(cardBand, UltraGridBand).AreColumnHeadersInSeparateLayoutArea Then
+                    If Not cardBand.AreColumnHeadersInSeparateLayoutArea Then
 
                         ' Since the label is merged with the cell return the
                         ' cell as the selectable item

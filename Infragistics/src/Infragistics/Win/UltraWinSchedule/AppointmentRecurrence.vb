@@ -3266,7 +3266,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         End Sub
 
         Public Function Save() As Byte()
-            Return Me.Save(CType(False, Boolean))
+            Return Me.Save(False)
         End Function
 
         Public Function Save(ByVal serializeDatesAsUniversalTime As Boolean) As Byte()

@@ -149,8 +149,8 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' Small faces shift the hand origin by one pixel.
 			If sizeMultiplier < 1.5 Then
 
-				centerX = CInt(centerX + 1)
-				centerY = CInt(centerY + 1)
+				centerX = centerX + 1
+				centerY = centerY + 1
 
 			End If
 			x = CInt(Fix(r * Math.Sin(angle * Math.PI)))

@@ -352,7 +352,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 				Else
 					Select Case entry.Name
 						Case serializeCount
-							Dim count As Integer = DirectCast(Utils.DeserializeProperty(entry, GetType(Integer), CType(0, Integer)), Integer)
+							Dim count As Integer = DirectCast(Utils.DeserializeProperty(entry, GetType(Integer), 0), Integer)
 							' For a count of 0 this makes New YearLook(-1) {}, which is an empty
 							' array. A count of 3 makes slots 0 to 2.
 							Me.deserializedYearLookArray = New YearLook(count - 1) {}

@@ -477,7 +477,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' become 25 hours and stay there; 90 minutes stay 90 minutes.
                 If myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Minutes OrElse myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MinutesBefore Then
                     If myInterval >= 60 AndAlso myInterval Mod 60 = 0 Then
-                        myUnit = CType(If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours), SnoozeIntervalUnits)
+                        myUnit = If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours)
                         myInterval = myInterval \ 60
                     End If
                 End If
@@ -485,7 +485,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Hours OrElse myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.HoursBefore Then
                     ' Strictly greater, so 24 hours stays "24 hours" while 48 hours become 2 days.
                     If myInterval > 24 AndAlso myInterval Mod 24 = 0 Then
-                        myUnit = CType(If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Days), SnoozeIntervalUnits)
+                        myUnit = If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Days)
                         myInterval = myInterval \ 24
                     End If
                 End If
@@ -493,7 +493,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 If myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Days OrElse myUnit = InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.DaysBefore Then
                     ' Months count as 30 days, so 45 days become 1 month.
                     If myInterval >= 30 Then
-                        myUnit = CType(If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MonthsBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Months), SnoozeIntervalUnits)
+                        myUnit = If(isBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.MonthsBefore, InfragisticsWin.UltraWinSchedule.SnoozeIntervalUnits.Months)
                         myInterval = myInterval \ 30
                     ElseIf myInterval >= 7 Then
                         ' VB / is floating division and Math.Round rounds half to even. So 7 to 10

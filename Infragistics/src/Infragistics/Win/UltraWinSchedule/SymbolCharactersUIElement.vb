@@ -316,7 +316,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 					Dim scheduleControl As UltraScheduleControlBase = TryCast(Me.Control, UltraScheduleControlBase)
 					' Requires an UltraScheduleControlBase; TryCast yields Nothing for any other
 					' control, and the next access throws.
-					Me._isMSOutlookFontAvailable = CType(If(scheduleControl.IsMSOutlookFontAvailable, DefaultableBoolean.[True], DefaultableBoolean.[False]), DefaultableBoolean)
+					Me._isMSOutlookFontAvailable = If(scheduleControl.IsMSOutlookFontAvailable, DefaultableBoolean.[True], DefaultableBoolean.[False])
 				End If
 
                 Return If(Me._isMSOutlookFontAvailable = DefaultableBoolean.[True], True, False)

@@ -764,7 +764,7 @@ Partial Public Class UltraDayView
 		' part of 0 this gives 48 slots of 30 minutes.
 		minutesInFirstSlot = interval - System.Math.Abs(minutes Mod interval)
 
-		Dim slots As Integer = CInt(logicalDayDuration \ interval)
+		Dim slots As Integer = logicalDayDuration \ interval
 		Dim minutesRemaining As Integer = logicalDayDuration - (slots * interval)
 
 		' Adjust mod the last slot by how much we adjusted the intitial mod

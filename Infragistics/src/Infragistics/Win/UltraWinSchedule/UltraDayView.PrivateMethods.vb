@@ -734,7 +734,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 			' nearestDate starts as the input, so if the lookup sets nothing, the input comes
 			' back. Callers read that as meaning there is no further selectable date.
 			Dim nearestDate As DateTime = [date]
-			Dim rtnType As ClosestDayToReturn = CType(If(directionForward, ClosestDayToReturn.ClosestDayInFuture, ClosestDayToReturn.ClosestDayInPast), ClosestDayToReturn)
+			Dim rtnType As ClosestDayToReturn = If(directionForward, ClosestDayToReturn.ClosestDayInFuture, ClosestDayToReturn.ClosestDayInPast)
 
 			Me.CalendarInfo.GetClosestSelectableDate([date], rtnType, nearestDate)
 

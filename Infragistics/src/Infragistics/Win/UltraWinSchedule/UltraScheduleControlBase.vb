@@ -560,7 +560,7 @@ Namespace Infragistics.Win.UltraWinSchedule
 
                 m_calendarInfo = Nothing
                 ' m_calendarInfo is already Nothing here, so the new info passed on is Nothing.
-                OnCalendarInfoAttach(CType(m_calendarInfo, UltraCalendarInfo), TryCast(sender, UltraCalendarInfo))
+                OnCalendarInfoAttach(m_calendarInfo, TryCast(sender, UltraCalendarInfo))
             End If
 
         End Sub

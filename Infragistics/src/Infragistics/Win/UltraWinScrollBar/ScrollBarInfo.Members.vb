@@ -1631,8 +1631,8 @@ Namespace Infragistics.Win.UltraWinScrollBar
             ' smallIncrementButton is the button toward Minimum (Up or Left) and
             ' largeIncrementButton the one toward Maximum. Each action below pairs one of them
             ' with a step size.
-            Dim smallIncrementButton As ScrollButton = CType(If(orientation = Windows.Forms.Orientation.Vertical, ScrollButton.Up, ScrollButton.Left), ScrollButton)
-            Dim largeIncrementButton As ScrollButton = CType(If(orientation = Windows.Forms.Orientation.Vertical, ScrollButton.Down, ScrollButton.Right), ScrollButton)
+            Dim smallIncrementButton As ScrollButton = If(orientation = Windows.Forms.Orientation.Vertical, ScrollButton.Up, ScrollButton.Left)
+            Dim largeIncrementButton As ScrollButton = If(orientation = Windows.Forms.Orientation.Vertical, ScrollButton.Down, ScrollButton.Right)
 
             ' Every handled action returns True, even when the value did not move.
             Select Case actionCode
@@ -2234,19 +2234,19 @@ Namespace Infragistics.Win.UltraWinScrollBar
                     ' Each action is followed by EndScroll, so one accessible action is one
                     ' complete scroll.
                     Case ItemType.Min, ItemType.Max
-                        btn = CType(If(type = ItemType.Min, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right))), ScrollButton)
+                        btn = If(type = ItemType.Min, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right)))
 
                         Me.scrollInfo.MinMaxButtonPressed(btn)
                         Me.scrollInfo.EndScroll()
 
                     Case ItemType.Previous, ItemType.[Next]
-                        btn = CType(If(type = ItemType.Previous, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right))), ScrollButton)
+                        btn = If(type = ItemType.Previous, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right)))
 
                         Me.scrollInfo.SmallIncrement(btn)
                         Me.scrollInfo.EndScroll()
 
                     Case ItemType.PreviousPage, ItemType.NextPage
-                        btn = CType(If(type = ItemType.PreviousPage, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right))), ScrollButton)
+                        btn = If(type = ItemType.PreviousPage, (If(vert, ScrollButton.Up, ScrollButton.Left)), (If(vert, ScrollButton.Down, ScrollButton.Right)))
 
                         Me.scrollInfo.LargeIncrement(btn)
                         Me.scrollInfo.EndScroll()
@@ -2343,7 +2343,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
                 Dim vert As Boolean = Me.scrollInfo.Orientation = System.Windows.Forms.Orientation.Vertical
                 ' Next, NextPage and Max point toward Maximum; the other items point toward
                 ' Minimum.
-                Dim btn As ScrollButton = CType(If(type = ItemType.NextPage OrElse type = ItemType.[Next] OrElse type = ItemType.Max, (If(vert, ScrollButton.Down, ScrollButton.Right)), (If(vert, ScrollButton.Up, ScrollButton.Left))), ScrollButton)
+                Dim btn As ScrollButton = If(type = ItemType.NextPage OrElse type = ItemType.[Next] OrElse type = ItemType.Max, (If(vert, ScrollButton.Down, ScrollButton.Right)), (If(vert, ScrollButton.Up, ScrollButton.Left)))
                 Dim pageElement As ScrollTrackUIElement
 
                 If type = ItemType.PreviousPage OrElse type = ItemType.NextPage Then

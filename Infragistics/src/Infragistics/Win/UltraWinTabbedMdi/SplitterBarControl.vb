@@ -292,7 +292,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If Utilities.ShouldSetAppearanceProperty(appData, requestedProps, AppearancePropFlags.BackColor) Then
 				appData.BackColor = System.Drawing.SystemColors.Control
 
-				requestedProps = CType(requestedProps And Not AppearancePropFlags.BackColor, AppearancePropFlags)
+				requestedProps = requestedProps And Not AppearancePropFlags.BackColor
 			End If
 
 			' BackColor is resolved before this point, so the 3D border base follows whatever back
@@ -300,7 +300,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If Utilities.ShouldSetAppearanceProperty(appData, requestedProps, AppearancePropFlags.BorderColor3DBase) Then
 				appData.BorderColor3DBase = appData.BackColor
 
-				requestedProps = CType(requestedProps And Not AppearancePropFlags.BorderColor3DBase, AppearancePropFlags)
+				requestedProps = requestedProps And Not AppearancePropFlags.BorderColor3DBase
 			End If
 
 			' Dark is applied to the resolved BackColor, so changing the back color alone also
@@ -308,7 +308,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			If Utilities.ShouldSetAppearanceProperty(appData, requestedProps, AppearancePropFlags.BorderColor) Then
 				appData.BorderColor = DrawUtility.Dark(appData.BackColor)
 
-				requestedProps = CType(requestedProps And Not AppearancePropFlags.BorderColor, AppearancePropFlags)
+				requestedProps = requestedProps And Not AppearancePropFlags.BorderColor
 			End If
 		End Sub
 

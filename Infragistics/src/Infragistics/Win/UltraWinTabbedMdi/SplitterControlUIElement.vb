@@ -167,7 +167,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 
 			If Utilities.ShouldSetAppearanceProperty( appearance, requestedProps, Infragistics.Win.AppearancePropFlags.Cursor ) Then
 				appearance.Cursor = SplitterControl.CurrentSplitterCursor
-				requestedProps = CType( requestedProps And Not Infragistics.Win.AppearancePropFlags.Cursor, Infragistics.Win.AppearancePropFlags )
+				requestedProps = requestedProps And Not Infragistics.Win.AppearancePropFlags.Cursor
 			End If
 
 			MyBase.InitAppearance( appearance, requestedProps )

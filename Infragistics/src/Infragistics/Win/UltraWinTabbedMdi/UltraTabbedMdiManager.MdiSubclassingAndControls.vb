@@ -464,7 +464,7 @@ Namespace Infragistics.Win.UltraWinTabbedMdi
 			' of 80 gives 220. This reads the sibling at Index + 1, so the group must not be last
 			' in its collection.
 			Me.maxDelta = System.Math.Max(0, _
-				(CType(tabGroup.ParentCollection, MdiTabGroupsCollection)(nextTabGroupIndex)).Extent - GetMinimumTabGroupExtent(CType(tabGroup.ParentCollection, MdiTabGroupsCollection)(nextTabGroupIndex)))
+				tabGroup.ParentCollection(nextTabGroupIndex).Extent - GetMinimumTabGroupExtent(tabGroup.ParentCollection(nextTabGroupIndex)))
 
 		End Sub
 

@@ -272,7 +272,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If cctrlSize.Height < workRect.Height Then
 					' Adding 1 before halving rounds the offset up. For example, a height of 18
 					' with a control height of 15 moves Y down by 2.
-					workRect.Y += CInt((1 + workRect.Height - cctrlSize.Height) \ 2)
+					workRect.Y += (1 + workRect.Height - cctrlSize.Height) \ 2
 				End If
 
 				' Only the Y offset changes, not the height; the container element syncs just the

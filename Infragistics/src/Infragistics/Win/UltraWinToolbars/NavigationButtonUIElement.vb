@@ -102,7 +102,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					' Please see the comments in ~.Resolve methods in UIElement classes
 					' (ResolveUIElementAppearance method, ResolveScrollbarUIElementAppearance
 					' methods and such for more info).
-					Me.buttonStateValue = CType(Me.buttonStateValue And Not (UIElementButtonState.MouseDown Or UIElementButtonState.MouseOver), UIElementButtonState)
+					Me.buttonStateValue = Me.buttonStateValue And Not (UIElementButtonState.MouseDown Or UIElementButtonState.MouseOver)
 					If Not Me.parentElement Is Nothing Then
 						Me.parentElement.DirtyChildElements(False)
 					End If

@@ -176,7 +176,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 Dim imageAndTextUIElementEx As UIElement = Nothing
                 ' The lookup passes False here, unlike the True used in PositionChildElements.
-                imageAndTextUIElementEx = CType(UIElement.ExtractExistingElement(Me.ChildElements, GetType(ImageAndTextUIElementEx), False), UIElement)
+                imageAndTextUIElementEx = UIElement.ExtractExistingElement(Me.ChildElements, GetType(ImageAndTextUIElementEx), False)
 
                 If Not imageAndTextUIElementEx Is Nothing Then
 
@@ -851,7 +851,7 @@ Namespace Infragistics.Win.UltraWinToolbars
             If Me.MenuAgent.ShowAddRemoveCheckColumn Then
 
                 checkAreaSize = Me.ToolbarsManager.CheckMarkElementSize
-                areaRect.Width += CInt(2 + checkAreaSize.Width)
+                areaRect.Width += 2 + checkAreaSize.Width
             End If
 
             Return areaRect
@@ -1045,7 +1045,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                                 DirectCast(imageElement, ImageAndTextUIElementEx).ScaledImageSize = imageSize
                                 ' Images are scaled to ImageBaseSize only when ShouldScaleImage
                                 ' asks for it, and otherwise are drawn at their own size.
-                                DirectCast(imageElement, ImageAndTextUIElementEx).ScaleImage = CType(If(Me.ToolbarsManager.ShouldScaleImage(img.Size, imageSize), ScaleImage.Always, ScaleImage.Never), ScaleImage)
+                                DirectCast(imageElement, ImageAndTextUIElementEx).ScaleImage = If(Me.ToolbarsManager.ShouldScaleImage(img.Size, imageSize), ScaleImage.Always, ScaleImage.Never)
 
                                 ' Make sure we resolve the colormapping table because that's what needs 
                                 ' to get resolved, not the image color makeup.
@@ -1063,7 +1063,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                                     DirectCast(imageElement, ImageAndTextUIElementEx).BorderStyle = UIElementBorderStyle.None
                                 End If
                             Else
-                                imageElement = CType(UIElement.ExtractExistingElement(elements, GetType(PopupMenuItemImageAreaUIElement), True), UIElement)
+                                imageElement = UIElement.ExtractExistingElement(elements, GetType(PopupMenuItemImageAreaUIElement), True)
 
                                 If imageElement Is Nothing Then
                                     imageElement = New PopupMenuItemImageAreaUIElement(Me)
@@ -1258,13 +1258,13 @@ Namespace Infragistics.Win.UltraWinToolbars
                 ' Divide MenuAgent.Metrics.MenuitemArrowAreaWidth by 2 so that the arrow get drawn with sufficient amount
                 ' of padding separating the arrow and the menu item's boundary.
                 '
-                arrowRect.X = satRect.Right - CType((Me.MenuAgent.Metrics.MenuitemArrowAreaWidth \ 2), Integer) - CType(arrowSizeTmp.Width, Integer)
+                arrowRect.X = satRect.Right - (Me.MenuAgent.Metrics.MenuitemArrowAreaWidth \ 2) - arrowSizeTmp.Width
                 arrowRect.Width = arrowSizeTmp.Width
 
                 ' button type elements are 1 pixel higher in the Y so adjust
                 ' the image size accordingly
                 '
-                arrowRect.Y += CType(((satRect.Height - arrowSizeTmp.Height) \ 2), Integer) + 1
+                arrowRect.Y += ((satRect.Height - arrowSizeTmp.Height) \ 2) + 1
                 arrowRect.Height = arrowSizeTmp.Height
 
                 ' Set the rect and add its element.

@@ -196,11 +196,11 @@ Namespace Infragistics.Win.UltraWinToolbars
             '
             If TypeOf menuItemTool Is SystemActionTool AndAlso CType(menuItemTool, SystemActionTool).IsChecked Then
                 If mii.hbmpChecked <> IntPtr.Zero Then
-                    image = CType(System.Drawing.Image.FromHbitmap(mii.hbmpChecked), Bitmap)
+                    image = System.Drawing.Image.FromHbitmap(mii.hbmpChecked)
                 End If
             Else
                 If mii.hbmpUnchecked <> IntPtr.Zero Then
-                    image = CType(System.Drawing.Image.FromHbitmap(mii.hbmpUnchecked), Bitmap)
+                    image = System.Drawing.Image.FromHbitmap(mii.hbmpUnchecked)
                 End If
             End If
 
@@ -212,7 +212,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                 If (mii.fType And 4UI) = 4UI Then
                     ' For bitmap-type items, dwTypeData holds a bitmap handle instead of a text
                     ' pointer.
-                    image = CType(System.Drawing.Image.FromHbitmap(mii.dwTypeData), Bitmap)
+                    image = System.Drawing.Image.FromHbitmap(mii.dwTypeData)
                 End If
             End If
 

@@ -207,7 +207,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 
                 ' Reset the Image bit so base resolution logic doesn't try to resolve it
                 '
-                requestedProps = CType(requestedProps And (Not AppearancePropFlags.Image), AppearancePropFlags)
+                requestedProps = requestedProps And (Not AppearancePropFlags.Image)
             End If
 
             MyBase.ResolveAppearancePhase( _

@@ -256,7 +256,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 					Dim flags As AppearancePropFlags = AppearancePropFlags.FontData
 					item.ResolveAppearance(appData, flags, item.DrawAsActive)
 
-					Dim element As UIElement = CType(UIElement.ExtractExistingElement(oldElements, item.GetMenuUIElementType(), True), UIElement)
+					Dim element As UIElement = UIElement.ExtractExistingElement(oldElements, item.GetMenuUIElementType(), True)
 					element = item.GetMenuUIElement(Me)
 
 					If element IsNot Nothing Then

@@ -613,7 +613,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 							End If
 							atLeastOneChangeMade = True
 
-							action = CType(If(isMoving AndAlso True, ToolDragAction.Move, ToolDragAction.Copy), ToolDragAction)
+							action = If(isMoving AndAlso True, ToolDragAction.Move, ToolDragAction.Copy)
 							tool = If(isMoving AndAlso True, Me.draggedTool, toColl(toIndex))
 
 							' If the tool is being dragged into the beginning of a group,
@@ -659,7 +659,7 @@ Namespace Infragistics.Win.UltraWinToolbars
 							If success Then
 								atLeastOneChangeMade = True
 
-								action = CType(If(isMoving AndAlso True, ToolDragAction.Move, ToolDragAction.Copy), ToolDragAction)
+								action = If(isMoving AndAlso True, ToolDragAction.Move, ToolDragAction.Copy)
 								tool = toColl(toIndex)
 
 								' If the tool is being dragged into the beginning of a group,

@@ -1087,7 +1087,7 @@ Namespace Infragistics.Win.UltraWinToolbars
                         ' In an MDI container, focus goes to the next control of the active child
                         ' form.
                         If dockWithinForm IsNot Nothing AndAlso dockWithinForm.IsMdiContainer AndAlso dockWithinForm.ActiveMdiChild IsNot Nothing Then
-                            CType(dockWithinForm.ActiveMdiChild, Form).SelectNextControl(Nothing, True, True, True, True)
+                            dockWithinForm.ActiveMdiChild.SelectNextControl(Nothing, True, True, True, True)
                         Else
                             Me.DockWithinContainer.SelectNextControl(Nothing, True, True, True, True)
                         End If

@@ -514,7 +514,7 @@ Namespace Infragistics.Win.UltraWinTree
                     Me.element = New UltraTreeUIElement(Me)
                 End If
 
-                Return CType(Me.element, UltraTreeUIElement)
+                Return Me.element
             End Get
         End Property
 

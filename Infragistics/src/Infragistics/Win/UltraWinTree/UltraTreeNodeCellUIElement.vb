@@ -350,7 +350,7 @@ Namespace Infragistics.Win.UltraWinTree
 						If displaysHeaderInfo Then
 							' if there is no top line and we are displaying headers that way, then remove the top border
 							If allHeadersLineUpVertically AndAlso Not cellInsetIsGtZero Then
-								sides = CType(sides And Not Border3DSide.Top, Border3DSide)
+								sides = sides And Not Border3DSide.Top
 							End If
 						End If
 
@@ -359,13 +359,13 @@ Namespace Infragistics.Win.UltraWinTree
 						' the Outlook Express view style keeps its bottom border.
 						If Me.m_node.NodeSpacingAfterResolvedRaw = 0 Then
 							If Me.Rect.Bottom = Me.Parent.Rect.Bottom AndAlso Not (Me.UltraTree.IsViewStyleOutlookExpress AndAlso Me.m_node.IsLastViewableSibling) Then
-								sides = CType(sides And Not Border3DSide.Bottom, Border3DSide)
+								sides = sides And Not Border3DSide.Bottom
 							End If
 						End If
 
 					ElseIf Not separateColumnIsEmpty AndAlso Infragistics.Win.UltraWinTree.NodeLayoutLabelPosition.Top = labelPos AndAlso _
 						Not cellInsetIsGtZero Then
-						sides = CType(sides And Not Border3DSide.Top, Border3DSide)
+						sides = sides And Not Border3DSide.Top
 					End If
 
 					Me.calculatedBorderSides = sides

@@ -333,9 +333,9 @@ Namespace Infragistics.Win.UltraWinTree
 			Dim supportsLeftRight As Boolean = Me.SupportsLeftRightAdjustmentsFromPoint(point)
 			Dim supportsUpDown As Boolean = Me.SupportsUpDownAdjustmentsFromPoint(point)
 			' When neither direction is supported this still resolves to VerticalOnly.
-			Dim resizeDirection As LayoutItemResizeDirection = CType(If(supportsLeftRight AndAlso supportsUpDown, _
+			Dim resizeDirection As LayoutItemResizeDirection = If(supportsLeftRight AndAlso supportsUpDown, _
 				LayoutItemResizeDirection.All, If(supportsLeftRight, _
-				LayoutItemResizeDirection.HorizontalOnly, LayoutItemResizeDirection.VerticalOnly)), LayoutItemResizeDirection)
+				LayoutItemResizeDirection.HorizontalOnly, LayoutItemResizeDirection.VerticalOnly))
 
 			' Replaced this functionality with calls to
 			' the new IAdjustableLayoutItem methods
@@ -415,9 +415,9 @@ Namespace Infragistics.Win.UltraWinTree
 		Public Overrides Function GetAdjustableCursor(ByVal point As Point) As Cursor
 			Dim supportsLeftRight As Boolean = Me.SupportsLeftRightAdjustmentsFromPoint(point)
 			Dim supportsUpDown As Boolean = Me.SupportsUpDownAdjustmentsFromPoint(point)
-			Dim resizeDirection As LayoutItemResizeDirection = CType(If(supportsLeftRight AndAlso supportsUpDown, _
+			Dim resizeDirection As LayoutItemResizeDirection = If(supportsLeftRight AndAlso supportsUpDown, _
 				LayoutItemResizeDirection.All, If(supportsLeftRight, _
-				LayoutItemResizeDirection.HorizontalOnly, LayoutItemResizeDirection.VerticalOnly)), LayoutItemResizeDirection)
+				LayoutItemResizeDirection.HorizontalOnly, LayoutItemResizeDirection.VerticalOnly))
 			Dim spanResizeAllowed As Boolean = Me.AllowSpanResize
 
 			Dim cursor As Cursor = Me.AdjustableLayoutItem.GetAdjustableCursor(point, spanResizeAllowed, resizeDirection)

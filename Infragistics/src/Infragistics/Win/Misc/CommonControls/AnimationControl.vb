@@ -255,7 +255,7 @@ Namespace Infragistics.Win.Misc.CommonControls
 			If (m.Msg = NativeWindowMethods.WM_NCHITTEST) Then
 				' lParam carries screen coordinates: the low 16 bits are x and the high 16 bits
 				' are y. For example, &H00C80064 gives x = 100 and y = 200.
-				Dim coordinates As Integer = (CType(m.LParam, IntPtr)).ToInt32
+				Dim coordinates As Integer = m.LParam.ToInt32
 				Dim x As Integer = (coordinates << 16) >> 16
 				Dim y As Integer = coordinates >> 16
 				Dim localPoint As Point = Me.PointToClient(New Point(x, y))

@@ -226,7 +226,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
                 Return Me.GetDockAreaImageIndex(areaPane.DockedLocation, areaPane.ChildPaneStyle, dithered)
             ElseIf TypeOf pane Is DockableGroupPane Then
                 Dim style As ChildPaneStyle = DirectCast(pane, DockableGroupPane).ChildPaneStyle
-                Dim imageIndex As Integer = CInt(If(dithered, DitheredPaneTypeImageStartIndex, PaneTypeImageStartIndex))
+                Dim imageIndex As Integer = If(dithered, DitheredPaneTypeImageStartIndex, PaneTypeImageStartIndex)
                 Select Case style
                     Case ChildPaneStyle.HorizontalSplit
                         imageIndex += PaneTypeImage.HorizontalSplit
@@ -240,7 +240,7 @@ Namespace Infragistics.Win.UltraWinDock.Design
                 End Select
                 Return imageIndex
             Else
-                Return CInt(If(dithered, DitheredPaneTypeImageStartIndex, PaneTypeImageStartIndex))
+                Return If(dithered, DitheredPaneTypeImageStartIndex, PaneTypeImageStartIndex)
             End If
         End Function
 
@@ -251,16 +251,16 @@ Namespace Infragistics.Win.UltraWinDock.Design
         ''' floating tab group is start + 3 * 5 + 4 = start + 19.
         ''' </summary>
         Private Function GetDockAreaImageIndex(ByVal location As DockedLocation, ByVal style As ChildPaneStyle, ByVal dithered As Boolean) As Integer
-            Dim imageIndex As Integer = CInt(If(dithered, DitheredWindowTypeImageStartIndex, WindowTypeImageStartIndex))
+            Dim imageIndex As Integer = If(dithered, DitheredWindowTypeImageStartIndex, WindowTypeImageStartIndex)
             Select Case style
                 Case ChildPaneStyle.HorizontalSplit
                     imageIndex += 0
                 Case ChildPaneStyle.VerticalSplit
-                    imageIndex += CInt((WindowTypeImageSegment.Vertical * Me.WindowTypeSegmentSize))
+                    imageIndex += WindowTypeImageSegment.Vertical * Me.WindowTypeSegmentSize
                 Case ChildPaneStyle.TabGroup
-                    imageIndex += CInt((WindowTypeImageSegment.TabGroup * Me.WindowTypeSegmentSize))
+                    imageIndex += WindowTypeImageSegment.TabGroup * Me.WindowTypeSegmentSize
                 Case ChildPaneStyle.SlidingGroup
-                    imageIndex += CInt((WindowTypeImageSegment.SlidingGroup * Me.WindowTypeSegmentSize))
+                    imageIndex += WindowTypeImageSegment.SlidingGroup * Me.WindowTypeSegmentSize
                 ' An unmatched style adds nothing, so it falls into the horizontal segment.
                 Case Else
             End Select

@@ -200,7 +200,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
 			''' that moment.
 			''' </summary>
 			Public Sub New(ByVal mappings As KeyActionMappings)
-				MyBase.New(CType(mappings, KeyActionMappings))
+				MyBase.New(mappings)
 			End Sub
 
 			''' <summary>

@@ -179,11 +179,11 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
                 Return Nothing
             End If
 
-            Dim firstMonth As Integer = CInt(visibleMonths(0).Month.MonthNumber)
-            Dim firstYear As Integer = CInt(visibleMonths(0).Month.Year.YearNumber)
+            Dim firstMonth As Integer = visibleMonths(0).Month.MonthNumber
+            Dim firstYear As Integer = visibleMonths(0).Month.Year.YearNumber
 
-            Dim lastMonth As Integer = CInt(visibleMonths(visibleMonths.Count - 1).Month.MonthNumber)
-            Dim lastYear As Integer = CInt(visibleMonths(visibleMonths.Count - 1).Month.Year.YearNumber)
+            Dim lastMonth As Integer = visibleMonths(visibleMonths.Count - 1).Month.MonthNumber
+            Dim lastYear As Integer = visibleMonths(visibleMonths.Count - 1).Month.Year.YearNumber
 
             For i As Integer = 0 To oldElements.Count - 1
                 Dim e As UIElement = oldElements(i)
@@ -191,8 +191,8 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
                 If e IsNot Nothing Then
                     Dim m As Month = CType(e.GetContext(GetType(Month)), Month)
                     If m IsNot Nothing AndAlso Not m.Disposed Then
-                        Dim currentMonth As Integer = CInt(m.MonthNumber)
-                        Dim currentYear As Integer = CInt(m.Year.YearNumber)
+                        Dim currentMonth As Integer = m.MonthNumber
+                        Dim currentYear As Integer = m.Year.YearNumber
 
                         If currentYear < firstYear OrElse currentYear > lastYear OrElse (currentYear = firstYear AndAlso currentMonth < firstMonth) OrElse (currentYear = lastYear AndAlso currentMonth > lastMonth) Then
                             oldElements(i) = Nothing
@@ -428,7 +428,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewMulti
                 ChildElements.Add(imageElement)
             End If
 
-            Dim monthCaption As String = Me.monthViewMulti.GetMonthCaption(Me.monthViewMulti.CalendarInfo.MonthsOfYear(CInt(currentMonth.Month.MonthNumber)), currentMonth.Month.Year.YearNumber)
+            Dim monthCaption As String = Me.monthViewMulti.GetMonthCaption(Me.monthViewMulti.CalendarInfo.MonthsOfYear(currentMonth.Month.MonthNumber), currentMonth.Month.Year.YearNumber)
             Dim textElement As TextUIElement = DirectCast(UIElement.ExtractExistingElement(oldElements, GetType(TextUIElement), True), TextUIElement)
             If textElement Is Nothing Then
                 textElement = New TextUIElement(Me, monthCaption)

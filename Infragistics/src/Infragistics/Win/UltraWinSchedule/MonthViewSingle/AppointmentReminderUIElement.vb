@@ -20,7 +20,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			' The font name is forced after the appointment appearance is resolved. Clearing
 			' FontName from requestedProps keeps later resolution from overriding it.
 			appearance.FontData.Name = "MS Outlook"
-			requestedProps = CType(requestedProps And (Not AppearancePropFlags.FontName), AppearancePropFlags)
+			requestedProps = requestedProps And (Not AppearancePropFlags.FontName)
 
 		End Sub
 

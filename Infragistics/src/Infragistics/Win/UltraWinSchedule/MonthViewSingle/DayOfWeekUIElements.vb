@@ -94,13 +94,13 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 						loopFirstVisible = 0
 						' With 7 headers, FirstHalf shows positions 0 to 2 and SecondHalf shows 7
 						' - 3 = 4 to 6. With an odd count, the middle position is in neither half.
-						loopLastVisible = (CInt((visibleHeaderCount \ 2))) - 1
+						loopLastVisible = (visibleHeaderCount \ 2) - 1
 						visibleHeaderCount = loopLastVisible - loopFirstVisible + 1
 					End If
 					Exit Select
 				Case WeekDisplayMode.SecondHalf
 					If visibleHeaderCount > 1 Then
-						loopFirstVisible = visibleHeaderCount - (CInt((visibleHeaderCount \ 2)))
+						loopFirstVisible = visibleHeaderCount - (visibleHeaderCount \ 2)
 						loopLastVisible = visibleHeaderCount - 1
 						visibleHeaderCount = loopLastVisible - loopFirstVisible + 1
 					End If

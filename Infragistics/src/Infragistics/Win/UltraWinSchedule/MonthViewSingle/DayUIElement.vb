@@ -708,17 +708,17 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             ' With merging, vertical lines come from each cell's left side only. The first column
             ' draws no left side, and no cell draws a right side.
             If Me._visiblePosition = 0 Then
-                sides = CType(sides And (Not Border3DSide.Left), Border3DSide)
+                sides = sides And (Not Border3DSide.Left)
             End If
 
             ' With merging, horizontal lines come from each cell's top side, and the first week
             ' drops it. A compressed Sunday is the exception: it sits below Saturday and needs its
             ' top side to separate the two.
             If currentWeek.VisiblePosition = 0 AndAlso Me.IsCompressedSunday() = False Then
-                sides = CType(sides And (Not Border3DSide.Top), Border3DSide)
+                sides = sides And (Not Border3DSide.Top)
             End If
 
-            sides = CType(sides And (Not Border3DSide.Right), Border3DSide)
+            sides = sides And (Not Border3DSide.Right)
 
             ' The bottom side is kept only in the last visible week when the control itself has no
             ' border. A compressed Saturday never keeps it, because the Sunday below it draws that
@@ -726,7 +726,7 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
             If currentWeek.VisiblePosition <> control.VisibleWeeks - 1 OrElse _
                 control.BorderStyle <> UIElementBorderStyle.None OrElse _
                 Me.IsCompressedSaturday() Then
-                sides = CType(sides And (Not Border3DSide.Bottom), Border3DSide)
+                sides = sides And (Not Border3DSide.Bottom)
             End If
 
             Return sides

@@ -82,21 +82,21 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
                 Dim result As Border3DSide = CType(0, Border3DSide)
 
                 ' draw all sides
-                result = CType(Border3DSide.Left _
+                result = Border3DSide.Left _
                     Or Border3DSide.Top _
                     Or Border3DSide.Bottom _
                     Or Border3DSide.Right _
-                    Or Border3DSide.Middle, Border3DSide)
+                    Or Border3DSide.Middle
 
                 ' Left and right borders appear only on the ends this element contains, so a
                 ' holiday continuing into another element stays open there.
                 If Not Me.HasStartDate Then
-                    result = CType(result And Not Border3DSide.Left, Border3DSide)
+                    result = result And Not Border3DSide.Left
                 End If
 
 
                 If Not Me.HasEndDate Then
-                    result = CType(result And Not Border3DSide.Right, Border3DSide)
+                    result = result And Not Border3DSide.Right
                 End If
 
                 Return result

@@ -145,7 +145,7 @@ Public Class SingleDayAppointmentTimeRangeUIElement
             Dim x As Integer = insideRect.Left + mv.AppointmentPadding \ 2
             ' Centres the clocks vertically, one pixel lower. Example: height 20 and 16-pixel
             ' clocks give top + 10 - 8 + 1 = top + 3.
-            Dim y As Integer = insideRect.Top + CInt(insideRect.Height \ 2 - clockImgSize \ 2) + 1
+            Dim y As Integer = insideRect.Top + (insideRect.Height \ 2 - clockImgSize \ 2) + 1
 
             startTimeClock.Rect = New Rectangle(x, y, clockImgSize, clockImgSize)
 

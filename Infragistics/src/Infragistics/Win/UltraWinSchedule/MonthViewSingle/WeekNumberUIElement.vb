@@ -202,18 +202,18 @@ Namespace Infragistics.Win.UltraWinSchedule.MonthViewSingle
 			'
 			If Me.visiblePosition = 0 Then ' we are the first element so remove the top border
 				' The first row drops its top border.
-				sides = CType((sides And Not Border3DSide.Top), Border3DSide)
+				sides = sides And Not Border3DSide.Top
 			End If
 
             ' When the control draws its own border, the cell's left edge would double it.
             If umvs.BorderStyle <> UIElementBorderStyle.None Then
                 ' remove the left border -- we merge it with the control's border
-                sides = CType((sides And Not Border3DSide.Left), Border3DSide)
+                sides = sides And Not Border3DSide.Left
             End If
 
             If Me.IsLastVisibleWeekNumber Then
 				' for last element dont paint the bottom border
-				sides = CType((sides And Not Border3DSide.Bottom), Border3DSide)
+				sides = sides And Not Border3DSide.Bottom
 			End If
 
 			Return sides

@@ -381,7 +381,7 @@ Namespace Infragistics.Win.UltraWinSchedule.WeekView
                     ultraControl.ResolveDayHeaderAppearance(parentDayElement.Date, appearance, existingPropsToBeResolved)
                     ' Requested flags are ByRef, so the caller sees these bits removed, and the
                     ' selected-header resolution below is not asked for them.
-                    requestedProps = CType(requestedProps And Not propsUsedInSelectedDayAppearance, AppearancePropFlags)
+                    requestedProps = requestedProps And Not propsUsedInSelectedDayAppearance
 
                     ultraControl.ResolveSelectedDayHeaderAppearance(parentDayElement.Date, appearance, requestedProps)
                 End If

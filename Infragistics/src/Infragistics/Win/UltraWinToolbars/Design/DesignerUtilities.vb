@@ -1394,7 +1394,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
                     End If
 
                     ' If the item is selected, draw a selection rectangle around the ComboBox
-                    If CType(e.State And DrawItemState.Selected, DrawItemState) = DrawItemState.Selected Then
+                    If (e.State And DrawItemState.Selected) = DrawItemState.Selected Then
                         If toolbarsManager.Style = ToolbarStyle.IDE2005 Then
 
                             pen = Utilities.CreatePen(Infragistics.Shared.XPItemColor.HighlightBorder)

@@ -72,7 +72,7 @@ Namespace Infragistics.Win.UltraWinToolbars.Design
 
                     ' The current key lets the form preselect the existing set. A value that isn't
                     ' an OptionSet passes an empty key, so nothing is preselected.
-                    Me.editorForm = New OptionSetTypeEditorForm(tool.ToolbarsManager, CStr(If(current Is Nothing, String.Empty, current.Key)))
+                    Me.editorForm = New OptionSetTypeEditorForm(tool.ToolbarsManager, If(current Is Nothing, String.Empty, current.Key))
                     ' A Form is top-level by default, and a top-level control cannot be hosted in
                     ' the drop-down.
                     Me.editorForm.TopLevel = False
