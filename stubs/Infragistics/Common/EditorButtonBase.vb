@@ -141,7 +141,7 @@ Namespace Infragistics.Win.UltraWinEditors
         Public ReadOnly Property UIElement() As UIElement
             Get
                 If Me._editor Is Nothing OrElse Me._editor.ElementBeingEdited Is Nothing Then Return Me._uiElement
-                Dim element As UIElement = Me._editor.ElementBeingEdited.GetDescendant(Me.UIElementType, CObj(Me))
+                Dim element As UIElement = Me._editor.ElementBeingEdited.GetDescendant(Me.UIElementType, Me)
                 If element IsNot Nothing Then Return element
                 Return Me._uiElement
             End Get

@@ -13,7 +13,7 @@ Namespace Infragistics.Shared
         Public Overridable Overloads Function IndexOf(ByVal key As String) As Integer
             Dim item As KeyedSubObjectBase = Me.GetItemByKey(key)
             If item Is Nothing Then Return -1
-            Return Me.IndexOf(CObj(item))
+            Return Me.IndexOf(item)
         End Function
         Public Overridable ReadOnly Property AllowEmptyKeys() As Boolean
             Get

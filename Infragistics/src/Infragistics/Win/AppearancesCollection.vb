@@ -116,7 +116,7 @@ Namespace Infragistics.Win
                     Dim sub1 As Appearance = DirectCast(Infragistics.Shared.Serialization.Utils.DeserializeProperty(entry, GetType(Appearance), Nothing), Appearance)
                     ' Add runs AddAppearanceHelper, so each restored item is hooked to this
                     ' collection like a newly added one.
-                    If sub1 IsNot Nothing Then Me.Add(CObj(sub1))
+                    If sub1 IsNot Nothing Then Me.Add(sub1)
                 Else
                     key = entry.Name
                     If key IsNot Nothing Then

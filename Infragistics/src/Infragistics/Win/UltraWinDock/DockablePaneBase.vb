@@ -2816,7 +2816,7 @@ Namespace Infragistics.Win.UltraWinDock
 
                     Dim tabInfo As TabManagerBase = Me.Manager.GetOwningTabInfo(Me)
                     If tabInfo IsNot Nothing Then
-                        Return tabInfo.Tabs.IndexOf(CObj(Me))
+                        Return tabInfo.Tabs.IndexOf(Me)
                     End If
                 End If
                 Return 0

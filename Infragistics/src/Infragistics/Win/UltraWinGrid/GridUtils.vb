@@ -365,7 +365,7 @@ Namespace Infragistics.Win.UltraWinGrid
                 For i As Integer = 0 To children.Count - 1
                     Dim child As UIElement = children(i)
 
-                    If GridUtils.IsObjectOfType(CObj(child), type) Then
+                    If GridUtils.IsObjectOfType(child, type) Then
 
                         Return child
                     End If

@@ -333,7 +333,7 @@ Namespace Infragistics.Win.UltraWinSchedule
                 ' is parsed again, so the date part is whatever Parse gives for a time-only
                 ' string.
                 If Not lb.SelectedItem Is Nothing AndAlso lb.WasItemClicked Then
-                    value = converter.ConvertFrom(CObj(lb.SelectedItem.ToString))
+                    value = converter.ConvertFrom(lb.SelectedItem.ToString)
                 End If
             End If
             Return value

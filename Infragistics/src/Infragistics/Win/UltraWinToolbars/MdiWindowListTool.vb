@@ -678,9 +678,9 @@ Namespace Infragistics.Win.UltraWinToolbars
 						If Me.MdiContainerForm.ActiveMdiChild Is child Then
 							' The selection is taken from the index Add returns for the active
 							' child's item.
-							Me.SelectedItemIndex = Me.ListToolItems.Add(CType(item, Object))
+							Me.SelectedItemIndex = Me.ListToolItems.Add(item)
 						Else
-							Me.ListToolItems.Add(CType(item, Object))
+							Me.ListToolItems.Add(item)
 						End If
 
 					End If
