@@ -75,7 +75,7 @@ unsafe class ManagedStreamOnComSequentialStream : Stream
    /// The interlocked flag makes Close run at most once, even if Dispose is called repeatedly or
    /// from the finalizer and a caller at once.
    /// </summary>
-   public void Dispose([MarshalAs(UnmanagedType.U1)]bool disposing)
+   protected override void Dispose([MarshalAs(UnmanagedType.U1)]bool disposing)
    {
       // The assert fires when this runs from the finalizer, that is, when disposing is false.
       SdkDiagnostics.Assert(disposing, String.Format("ManagedStreamOnComSequentialStream was not disposed, stack at construction was:\n{0}", m_pStackTrace.ToString()));

@@ -821,15 +821,16 @@ internal partial class Module {
 	}
 
 	/// <summary>
-	/// The buffer is read from other before str is emptied. The new reference is then taken.
+	/// The buffer is read from other and its new reference taken before str is emptied, so a
+	/// string assigned to itself keeps its buffer.
 	/// </summary>
 	public static unsafe CWxStrA* AssignStrA(CWxStrA* str, CWxStrA* other) {
-		EmptyStrA(str);
 		int buffer = *(int*)other;
-		*(int*)str = buffer;
 		if (buffer != 0) {
 			AddRefBuffer(buffer);
 		}
+		EmptyStrA(str);
+		*(int*)str = buffer;
 		return str;
 	}
 

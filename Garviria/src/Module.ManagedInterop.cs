@@ -381,7 +381,7 @@ internal partial class Module
 			// The 72-byte STATSTG is cleared first, so every field except the size at offset 8
 			// stays zero. The size comes from the wrapped managed stream's Length.
 			memset(pstatstg, 0, 72u);
-			*(long*)((byte*)pstatstg + 8) = isg((agk*)((byte*)pThis + 8)).Length;
+			*(long*)((byte*)pstatstg + 8) = isg((agk*)((byte*)pThis + 16)).Length;
 		}
 		catch (Exception e)
 		{

@@ -1220,16 +1220,16 @@ internal unsafe partial class Module
 
     public static SharedString* SetSharedString( SharedString* b, SharedString* str )
     {
-        // The old string is released before taking the new one, so assigning a string to itself
-        // releases it first.
-        ReleaseSharedString( b );
-
+        // The new string is taken before the old one is released, so assigning a string to itself
+        // keeps it.
         void* data = *(void**)str;
-        *(void**)b = data;
         if ( data != null )
         {
             SharedAddRef( data );
         }
+
+        ReleaseSharedString( b );
+        *(void**)b = data;
 
         return b;
     }
