@@ -194,6 +194,20 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub BoundTabStrip_ClearVisibleOrderSerializers_BeforeTheTabsAreCreated_DoesNotThrow()
+            Dim items As New ArrayList()
+            Using form As New Form()
+                Dim tabStrip As New UltraTabStripControl()
+                form.Controls.Add(tabStrip)
+                form.Show()
+                tabStrip.SetDataBinding(items, Nothing)
+                Application.DoEvents()
+                ' The bound list grows without telling the strip: the tabs' own list has no slots yet.
+                items.AddRange(New String() {"A", "B", "C"})
+                GetType(UltraTabsCollection).GetMethod("ClearVisibleOrderSerializers", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(tabStrip.Tabs, Nothing)
+            End Using
+        End Sub
     End Class
 
 End Namespace

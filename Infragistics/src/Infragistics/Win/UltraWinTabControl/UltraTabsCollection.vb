@@ -136,7 +136,7 @@ Namespace Infragistics.Win.UltraWinTabControl
         ''' Clears the VisibleOrderSerializer property on all tabs.
         ''' </summary>
         Friend Sub ClearVisibleOrderSerializers()
-            Dim tabCount As Integer = Me.Count
+            Dim tabCount As Integer = Me.CountInternal
             For i As Integer = 0 To tabCount - 1
                 If Me.List(i) IsNot Nothing Then
                     DirectCast(Me.List(i), UltraTab).VisibleOrderSerializer = Nothing
