@@ -456,6 +456,23 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraCalculator_EachDefaultButtonsShortcut_PushesThatButton()
+            Dim calculator As New UltraCalculator()
+            calculator.Bounds = New Rectangle(0, 0, 260, 240)
+            Using form As Form = ShowOnForm(calculator)
+                calculator.ShowCustomButtons = True
+                Dim pushed As CalculatorButton = Nothing
+                AddHandler calculator.BeforeButtonClicked, Sub(s, e) pushed = e.Button
+                Dim keyDown As Reflection.MethodInfo = GetType(UltraCalculator).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                For Each button As CalculatorButton In calculator.Buttons
+                    pushed = Nothing
+                    keyDown.Invoke(calculator, New Object() {New KeyEventArgs(button.KeyCode)})
+                    Assert.True(button Is pushed, button.Text & " by " & button.KeyCode.ToString() & " pushed " & If(pushed Is Nothing, "nothing", pushed.Text))
+                Next
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub UltraNumericEditor_SettingItsFont_RaisesFontChanged()
             Using numeric As New UltraNumericEditor()
                 Dim changes As Integer = 0

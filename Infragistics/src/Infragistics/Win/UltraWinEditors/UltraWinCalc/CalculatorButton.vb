@@ -538,8 +538,8 @@ Namespace Infragistics.Win.UltraWinEditors.UltraWinCalc
 				New CalculatorButtonInitializationInfo(Keys.Enter, Keys.Oemplus, "=", CalculatorButtonType.OperatorPerformPendingCalculations, Color.Red), _
 				New CalculatorButtonInitializationInfo(Keys.Shift Or Keys.F1, Keys.None, "C1", CalculatorButtonType.ActionButton, Color.Blue), _
 				New CalculatorButtonInitializationInfo(Keys.Shift Or Keys.F2, Keys.None, "C2", CalculatorButtonType.ActionButton, Color.Blue), _
-				New CalculatorButtonInitializationInfo(Keys.F15, Keys.None, "C3", CalculatorButtonType.ActionButton, Color.Blue), _
-				New CalculatorButtonInitializationInfo(Keys.F16, Keys.None, "C4", CalculatorButtonType.ActionButton, Color.Blue), _
+				New CalculatorButtonInitializationInfo(Keys.Shift Or Keys.F3, Keys.None, "C3", CalculatorButtonType.ActionButton, Color.Blue), _
+				New CalculatorButtonInitializationInfo(Keys.Shift Or Keys.F4, Keys.None, "C4", CalculatorButtonType.ActionButton, Color.Blue), _
 				New CalculatorButtonInitializationInfo(Keys.F13, Keys.None, "C5", CalculatorButtonType.ActionButton, Color.Blue), _
 				New CalculatorButtonInitializationInfo(Keys.F14, Keys.None, "C6", CalculatorButtonType.ActionButton, Color.Blue), _
 				New CalculatorButtonInitializationInfo(Keys.F15, Keys.None, "C7", CalculatorButtonType.ActionButton, Color.Blue), _
