@@ -165,6 +165,34 @@ Namespace InfragisticsTests
 
 #End Region
 
+#Region "Splitter"
+
+        Private Class TestSplitter
+            Inherits SplitterUIElement
+
+            Public Adjusted As New List(Of Point)()
+
+            Public Sub New(ByVal parent As UIElement)
+                MyBase.New(parent, True)
+            End Sub
+
+            Protected Overrides Sub OnElementAdjusted(ByVal delta As Point)
+                Me.Adjusted.Add(delta)
+            End Sub
+        End Class
+
+        <Fact>
+        Public Sub SplitterUIElement_DraggedAndApplied_MovesAndReportsTheAdjustment()
+            Dim splitter As New TestSplitter(New TestSplitter(Nothing))
+            splitter.Rect = New Rectangle(100, 0, 7, 400)
+            splitter.Adjusted.Clear()
+            splitter.ApplyAdjustment(New Point(30, 0))
+            Assert.Equal(New Rectangle(130, 0, 7, 400), splitter.Rect)
+            Assert.Equal(New Point() {New Point(30, 0)}, splitter.Adjusted.ToArray())
+        End Sub
+
+#End Region
+
 #Region "Printing"
 
         <Fact>

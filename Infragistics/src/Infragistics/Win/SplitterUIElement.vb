@@ -136,9 +136,8 @@ Namespace Infragistics.Win
 		Public Overrides Sub ApplyAdjustment(ByVal delta As System.Drawing.Point )
 			Dim newRect As  System.Drawing.Rectangle = Me.Rect
 			newRect.Offset( delta)
-			' Writing rectValue directly bypasses the Rect setter, so OnElementAdjusted is not
-			' raised here.
-			Me.rectValue = newRect
+			' Going through the Rect setter raises OnElementAdjusted with the delta.
+			Me.Rect = newRect
 			Me.Parent.Invalidate( False)
 		End Sub
 		#End Region ' ApplyAdjustment
