@@ -378,6 +378,22 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub PopupBaseForm_FillsItsContentInTheEditorsStyle_NotInItsBorderStyle()
+            Dim calc As New CalcEdit()
+            calc.Properties.Style.BackColor = Color.Red
+            calc.Properties.StyleBorder.BackColor = Color.Blue
+            Using popup As New DevExpress.XtraEditors.Popup.PopupBaseForm(calc), bmp As New Bitmap(60, 40), g As Graphics = Graphics.FromImage(bmp)
+                Dim viewInfo As New DevExpress.XtraEditors.Popup.PopupBaseFormViewInfo(popup)
+                Dim bounds As New Rectangle(0, 0, 60, 40)
+                viewInfo.CalcViewInfo(g, bounds)
+                Using cache As New DevExpress.Utils.Drawing.GraphicsCache(g)
+                    Call New DevExpress.XtraEditors.Popup.PopupBaseFormPainter().Draw(New DevExpress.XtraEditors.Popup.PopupFormGraphicsInfoArgs(viewInfo, cache, bounds))
+                End Using
+                Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(30, 20).ToArgb())
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub PopupContainerControl_ShowsOnlyInItsEditorsPopup()
             Dim container As New PopupContainerControl()
             container.Size = New Size(100, 50)

@@ -175,7 +175,7 @@ Namespace DevExpress.XtraEditors.Repository
             End Set
         End Property
 
-        ''' <summary>The style of the popup window's border and background.</summary>
+        ''' <summary>The style of the popup window's border (its background takes the editor's Style).</summary>
         Public ReadOnly Property StyleBorder() As ViewStyle
             Get
                 If _styleBorder.BackColor.IsEmpty Then _styleBorder.BackColor = SystemColors.Window

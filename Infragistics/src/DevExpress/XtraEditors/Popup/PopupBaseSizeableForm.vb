@@ -369,7 +369,7 @@ Namespace DevExpress.XtraEditors.Popup
 		End Property
 
 		Protected Overridable Sub UpdateFromForm()
-			fPaintStyle = Me.Form.Properties.StyleBorder
+			fPaintStyle = Me.Form.Properties.Style
 		End Sub
 
 		Protected Overridable Sub CalcRects()
