@@ -782,6 +782,19 @@ Namespace InfragisticsTests
             End Using
         End Sub
 
+        <Fact>
+        Public Sub Holiday_HiddenThenSavedAndLoaded_StaysHidden()
+            Dim info As New UltraCalendarInfo()
+            info.Holidays.Add(Monday, "Founders' day").Visible = False
+            Dim saved As New IO.MemoryStream()
+            info.Save(saved, CalendarInfoCategories.Holidays)
+            saved.Position = 0
+            Dim loaded As New UltraCalendarInfo()
+            loaded.Load(saved, CalendarInfoCategories.Holidays)
+            Assert.Equal("Founders' day", loaded.Holidays(0).Name)
+            Assert.False(loaded.Holidays(0).Visible)
+        End Sub
+
         Public Class OwnerRow
             Public Sub New(ByVal key As String)
                 Me.Key = key

@@ -76,15 +76,15 @@ Namespace Infragistics.Win.UltraWinSchedule
         ''' </summary>
         Public Function ShouldSerialize() As Boolean
             Return Me.ShouldSerializeAppearance() OrElse Me.ShouldSerializeName() _
-                OrElse Me.ShouldSerializeTag()
+                OrElse Me.ShouldSerializeTag() OrElse Me.ShouldSerializeVisible()
         End Function
 
 #Region "Serialization/Deserialization support methods and properties"
 
         Protected Sub New(ByVal info As SerializationInfo, ByVal context As StreamingContext)
             ' Reset runs first so that any entry missing from the stream keeps its reset value.
-            ' This matters for Name, which is written only when it differs from the default, and
-            ' for Visible, which GetObjectData never writes.
+            ' This matters for Name and Visible, which are written only when they differ from
+            ' their defaults.
             Me.Reset()
 
             For Each item As SerializationEntry In info
@@ -100,6 +100,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                         Exit Select
                     Case "Name"
                         Me.nameValue = CType(Utils.DeserializeProperty(item, GetType(String), Me.nameValue), String)
+                        Exit Select
+                    Case "Visible"
+                        Me.visibleValue = CType(Utils.DeserializeProperty(item, GetType(Boolean), Me.visibleValue), Boolean)
                         Exit Select
                     Case "NumberOfDays"
                         Me.numberOfDaysValue = CType(Utils.DeserializeProperty(item, GetType(Int32), Me.numberOfDaysValue), Integer)
@@ -125,11 +128,15 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Utils.SerializeProperty(info, "Name", Me.nameValue)
             End If
 
+            If Me.ShouldSerializeVisible() Then
+                Utils.SerializeProperty(info, "Visible", Me.visibleValue)
+            End If
+
             Me.SerializeTag(info)
 
 
-            ' StartDate, NumberOfDays and OriginalIndex are written unconditionally. Appearance
-            ' and Name are written only when they differ from their defaults.
+            ' StartDate, NumberOfDays and OriginalIndex are written unconditionally. Appearance,
+            ' Name and Visible are written only when they differ from their defaults.
             Utils.SerializeProperty(info, "StartDate", Me.startDateValue)
             Utils.SerializeProperty(info, "NumberOfDays", Me.numberOfDaysValue)
 
