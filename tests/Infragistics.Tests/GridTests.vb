@@ -589,6 +589,14 @@ Namespace InfragisticsTests
             Assert.Same(editor, column.Editor)
         End Sub
 
+        <Fact>
+        Public Sub Column_ASortComparerSetBeforeTheColumnIsInABandIsKept()
+            Dim column As New UltraGridColumn("Code")
+            Dim comparer As System.Collections.IComparer = StringComparer.Ordinal
+            column.SortComparer = comparer
+            Assert.Same(comparer, column.SortComparer)
+        End Sub
+
     End Class
 
 End Namespace

@@ -1313,8 +1313,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
 
                 ' Runs even when the same comparer is assigned again; any column present in
-                ' SortedColumns gets its sort version bumped.
-                If Me._band.SortedColumns.Exists(Me.Key) Then
+                ' SortedColumns gets its sort version bumped. A column not yet in a band has none.
+                If Me._band IsNot Nothing AndAlso Me._band.SortedColumns.Exists(Me.Key) Then
                     Me._band.SortedColumns.BumpSortVersion()
                 End If
             End Set
