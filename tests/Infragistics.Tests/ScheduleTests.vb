@@ -795,6 +795,32 @@ Namespace InfragisticsTests
             Assert.False(loaded.Holidays(0).Visible)
         End Sub
 
+        <Fact>
+        Public Sub CalendarComboEditor_InAGridCellRightOfTheFirst_DropsTheCalendarDownUnderTheCell()
+            Dim combo As New UltraCalendarCombo()
+            Dim table As New System.Data.DataTable()
+            table.Columns.Add("Name", GetType(String))
+            table.Columns.Add("Day", GetType(DateTime))
+            table.Rows.Add("Kari", Monday)
+            Dim grid As New Infragistics.Win.UltraWinGrid.UltraGrid()
+            grid.Size = New Size(400, 300)
+            grid.BindingContext = New BindingContext()
+            grid.SetDataBinding(table, Nothing)
+            Using form As Form = ShowOnForm(combo, grid)
+                grid.DisplayLayout.Bands(0).Columns("Day").Editor = New CalendarCombo.CalendarComboEditor(combo, False)
+                Application.DoEvents()
+                Dim cell As Infragistics.Win.UltraWinGrid.UltraGridCell = grid.Rows(0).Cells("Day")
+                ToolbarsTests.Focus(form)
+                Dim r As Rectangle = cell.GetUIElement().Rect
+                MiscControlsTests.SendMouse(grid, "OnMouseDown", r.X + 5, r.Y + r.Height \ 2)
+                MiscControlsTests.SendMouse(grid, "OnMouseUp", r.X + 5, r.Y + r.Height \ 2)
+                Application.DoEvents()
+                Assert.True(cell.EditorResolved.DropDown())
+                Dim cellOnScreen As Rectangle = grid.RectangleToScreen(r)
+                Assert.InRange(form.OwnedForms(0).Left, cellOnScreen.Left, cellOnScreen.Right)
+            End Using
+        End Sub
+
         Public Class OwnerRow
             Public Sub New(ByVal key As String)
                 Me.Key = key

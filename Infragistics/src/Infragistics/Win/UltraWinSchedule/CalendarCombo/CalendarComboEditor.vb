@@ -87,13 +87,12 @@ Namespace Infragistics.Win.UltraWinSchedule.CalendarCombo
 
             Dim dropDownScreenPoint As Point
 
-            ' Right alignment anchors at the element's bottom-right corner. Left alignment uses
-            ' the owner control's left edge at the element's bottom. A hidden owner control
-            ' anchors at its origin.
+            ' Right alignment anchors at the element's bottom-right corner, left alignment at its
+            ' bottom-left corner. A hidden owner control anchors at its origin.
             If Me.CalendarComboControl.DropDownAlignRight Then
                 dropDownScreenPoint = editorElement.OwnerControl.PointToScreen(If(editorElement.OwnerControl.Visible, New Point(dropDownControlLocation.Right, dropDownControlLocation.Bottom), New Point(0, 0)))
             Else
-                dropDownScreenPoint = editorElement.OwnerControl.PointToScreen(If(editorElement.OwnerControl.Visible, New Point(0, dropDownControlLocation.Bottom), New Point(0, 0)))
+                dropDownScreenPoint = editorElement.OwnerControl.PointToScreen(If(editorElement.OwnerControl.Visible, New Point(dropDownControlLocation.Left, dropDownControlLocation.Bottom), New Point(0, 0)))
             End If
 
             ' Also get the screen rect of the element for which the drop-down is being
