@@ -195,6 +195,19 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub BoundTabStrip_ToAFilledList_HasATabForEachItem()
+            Using form As New Form()
+                Dim tabStrip As New UltraTabStripControl()
+                form.Controls.Add(tabStrip)
+                form.Show()
+                tabStrip.SetDataBinding(New ArrayList(New String() {"A", "B", "C"}), Nothing)
+                Application.DoEvents()
+                Assert.Equal(3, tabStrip.VisibleTabs.Count)
+                Assert.Same(tabStrip.Tabs(1), tabStrip.VisibleTabs(1))
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub BoundTabStrip_ClearVisibleOrderSerializers_BeforeTheTabsAreCreated_DoesNotThrow()
             Dim items As New ArrayList()
             Using form As New Form()

@@ -106,7 +106,11 @@ Namespace Infragistics.Win.UltraWinTabControl
         ''' <summary>The tabs of the list that are visible, in order (hidden tabs keep their place in the list).</summary>
         Private Function Shown() As ArrayList
             Dim tabs As New ArrayList()
-            For Each tab As UltraTab In Me._list
+            For i As Integer = 0 To Me._list.Count - 1
+                ' A bound strip's slot that no tab fills yet holds Nothing, as does the same slot
+                ' of Tabs, whose indexer creates the tab.
+                If Me._list(i) Is Nothing Then Me._list(i) = Me._tabControl.Tabs(i)
+                Dim tab As UltraTab = CType(Me._list(i), UltraTab)
                 If tab.Visible Then tabs.Add(tab)
             Next
             Return tabs
