@@ -63,6 +63,20 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub Grid_DrawnEmptyThenBound_ShowsTheCellsOfItsRows()
+            Using form As New Form()
+                Dim grid As New UltraGrid()
+                grid.Size = New Size(400, 300)
+                form.Controls.Add(grid)
+                form.Show()
+                Application.DoEvents()
+                grid.SetDataBinding(InfragisticsExample.GridExample.CreatePeople(), Nothing)
+                Application.DoEvents()
+                Assert.NotNull(grid.Rows(0).Cells("Name").GetUIElement())
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub CellsHasCell_IsFalseForAKeyThatNoColumnHas()
             Using form As New Form()
                 Dim grid As UltraGrid = BoundGrid(form)

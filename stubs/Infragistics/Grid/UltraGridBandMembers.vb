@@ -176,6 +176,8 @@ Namespace Infragistics.Win.UltraWinGrid
                 End If
                 column.InitPropertyDescriptor(descriptor, oldBands)
             Next
+            ' Headers ordered while the band had fewer columns (a grid drawn before it was bound) are ordered again.
+            Me.DirtyOrderedHeaders()
 
             Me.WireDataSource()
         End Sub
