@@ -1074,20 +1074,20 @@ internal partial class Module
 
     public static unsafe an* dij(an* c, _WXSTRW* str)
     {
+        if (str != null)
+        {
+            jsz((void*)str);
+        }
         void* oldValue = *(void**)c;
         if (oldValue != null)
         {
-            // Releases the old string before taking a reference on the new one, and a null
-            // argument leaves the object empty.
+            // Takes a reference on the new string before releasing the old one, so assigning the
+            // string the object already holds keeps it; a null argument leaves the object empty.
             jta(oldValue);
             *(void**)c = null;
         }
 
         *(_WXSTRW**)c = str;
-        if (str != null)
-        {
-            jsz((void*)str);
-        }
         return c;
     }
 

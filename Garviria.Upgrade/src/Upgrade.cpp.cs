@@ -3,16 +3,18 @@ using System.Runtime.InteropServices;
 internal partial class Module
 {
 	/// <summary>
-	/// The old handle is released before the new one is stored, and the new one gets its own
-	/// reference, so the slot always owns exactly one reference. Assigning the handle the slot
-	/// already holds would release it first, and a count reaching zero there deletes it before the
-	/// add-ref.
+	/// The new handle gets its own reference before the old one is released and the new one
+	/// stored, so the slot always owns exactly one reference, and assigning the handle the slot
+	/// already holds keeps it alive.
 	/// </summary>
 	public static unsafe TextBoxPtr* TextBoxPtrAssign(TextBoxPtr* c, Scribble.CTextBox* handle)
 	{
+		if (handle != null)
+		{
+			TextBoxAddRef(handle);
+		}
 		TextBoxPtrRelease(c);
 		*(Scribble.CTextBox**)c = handle;
-		TextBoxPtrAddRef(c);
 		return c;
 	}
 

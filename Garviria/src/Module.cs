@@ -1236,8 +1236,12 @@ internal unsafe partial class Module
 
     public static VariantList* AssignVariantList( VariantList* b, VariantList* rVector )
     {
-        // The target is emptied before copying, so assigning a list to itself would copy from
-        // freed storage.
+        // The target is emptied before copying, so a list assigned to itself is left as it is:
+        // its copy would read freed storage.
+        if ( b == rVector )
+        {
+            return b;
+        }
         ClearVariantVector( (VariantVector*)b );
         *( (byte*)b + 12 ) = 1;
 

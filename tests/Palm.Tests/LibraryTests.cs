@@ -109,6 +109,10 @@ public class LibraryTests
 			Assert.True(Installer.IsEnabled(9, "Garv"));
 			Assert.False(Installer.IsEnabled(9, "memo"));
 			Assert.Contains("install Bob " + database, state.Lines);
+
+			installer.UninstallSystem("Garv", null);
+			installer.Rollback();
+			Assert.True(Conduits.IsSystemConduitInstalled("Garv"));
 		}
 	}
 

@@ -451,7 +451,7 @@ namespace Garviria.Palm {
 			}
 
 			if (Conduits.IsSystemConduitInstalled(creatorId)) {
-				Conduits.UninstallSystemConduit(creatorId);
+				UninstallSystemConduit(creatorId);
 			}
 
 			if (progress != null) {
