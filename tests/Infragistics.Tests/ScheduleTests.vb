@@ -796,6 +796,22 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub Holiday_WhenLengthenedOrMovedByDay_ShowsInItsNewDays()
+            Dim info As New UltraCalendarInfo()
+            Dim holiday As Holiday = info.Holidays.Add(Monday, "Founders' day")
+            Dim wednesday As HolidaysSubsetCollection = info.GetHolidaysInRange(Monday.AddDays(2), Monday.AddDays(2))
+            Assert.Equal(0, wednesday.Count)
+
+            holiday.NumberOfDays = 3
+            Assert.Equal(1, wednesday.Count)
+
+            holiday.NumberOfDays = 1
+            Assert.Equal(0, wednesday.Count)
+            holiday.Day = info.GetDay(Monday.AddDays(2), True)
+            Assert.Equal(1, wednesday.Count)
+        End Sub
+
+        <Fact>
         Public Sub CalendarComboEditor_InAGridCellRightOfTheFirst_DropsTheCalendarDownUnderTheCell()
             Dim combo As New UltraCalendarCombo()
             Dim table As New System.Data.DataTable()

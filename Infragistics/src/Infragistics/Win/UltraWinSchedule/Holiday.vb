@@ -746,7 +746,7 @@ Namespace Infragistics.Win.UltraWinSchedule
         Default Public Shadows ReadOnly Property Item(ByVal index As Integer) As Holiday
             Get
                 ' Indexes refer to sorted order, so a holiday's index can change after any add or
-                ' remove, and after any change to its StartDate.
+                ' remove, and after any change to its StartDate or NumberOfDays.
                 Me.Sort()
                 Return CType(MyBase.GetItem(index), Holiday)
             End Get
@@ -921,9 +921,9 @@ Namespace Infragistics.Win.UltraWinSchedule
                 Dim id As PropertyIds = CType(propId, PropertyIds)
 
                 Select Case id
-                    ' Only a StartDate change invalidates the sort order and the date subsets.
-                    ' Every change is still relayed upward as a Holiday change.
-                    Case PropertyIds.StartDate
+                    ' A change of StartDate, Day or NumberOfDays invalidates the sort order and the
+                    ' date subsets. Every change is still relayed upward as a Holiday change.
+                    Case PropertyIds.StartDate, PropertyIds.Day, PropertyIds.NumberOfDays
                         Me.CollectionChanged()
                         Exit Select
                     Case Else
