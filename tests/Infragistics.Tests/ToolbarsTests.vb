@@ -622,12 +622,14 @@ Namespace InfragisticsTests
             Implements System.Windows.Forms.Design.IWindowsFormsEditorService, System.ComponentModel.ITypeDescriptorContext
 
             Public Instance As Object
+            Public Dialog As Form
 
             Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
             End Sub
             Public Sub DropDownControl(ByVal control As Control) Implements System.Windows.Forms.Design.IWindowsFormsEditorService.DropDownControl
             End Sub
             Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
+                Me.Dialog = dialog
                 Return DialogResult.Cancel
             End Function
             Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
@@ -669,6 +671,33 @@ Namespace InfragisticsTests
                 Assert.Same(current, editor.EditValue(grid, grid, current))
             End Using
         End Sub
+
+        <Fact>
+        Public Sub OptionSetsEditor_AfterItIsClosed_IsNoLongerHeldByTheSelectedSet()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.OptionSets.Add(False, "Align")
+                Dim grid As New PropertyGridStandIn()
+                grid.Instance = manager
+                ' The dialog opens with the set selected and is disposed; the set lives on in the manager.
+                Dim dialog As WeakReference = OpenOptionSetsEditor(grid, manager.OptionSets)
+                GC.Collect()
+                GC.WaitForPendingFinalizers()
+                GC.Collect()
+                Assert.False(dialog.IsAlive)
+                GC.KeepAlive(manager.OptionSets("Align"))
+            End Using
+        End Sub
+
+        ''' <summary>Shows and closes the option sets editor in a frame of its own, so no local keeps its dialog.</summary>
+        <System.Runtime.CompilerServices.MethodImpl(System.Runtime.CompilerServices.MethodImplOptions.NoInlining)>
+        Private Shared Function OpenOptionSetsEditor(ByVal grid As PropertyGridStandIn, ByVal optionSets As OptionSetsCollection) As WeakReference
+            Dim editor As New Infragistics.Win.UltraWinToolbars.Design.OptionSetsCollectionTypeEditor()
+            editor.EditValue(grid, grid, optionSets)
+            Dim dialog As New WeakReference(grid.Dialog)
+            grid.Dialog = Nothing
+            Return dialog
+        End Function
 
     End Class
 

@@ -21,6 +21,10 @@ Namespace Infragistics.Win.UltraWinToolbars
 				If Not (components Is Nothing) Then
 					components.Dispose()
 				End If
+				' The selected set outlives the dialog, so its handler is removed with the dialog.
+				If Not Me.currentOptionSet Is Nothing Then
+					RemoveHandler Me.currentOptionSet.SubObjectPropChanged, AddressOf Me.OnOptionSetPropChanged
+				End If
 			End If
 
 			MyBase.Dispose(disposing)
