@@ -234,7 +234,7 @@ Namespace Infragistics.Shared
                     End If
                 End If
                 Me._key = value
-                Me.NotifyPropChange("Key")
+                Me.NotifyPropChange(SubObjectBase.NotifyId.Key)
             End Set
         End Property
 

@@ -623,6 +623,7 @@ Namespace InfragisticsTests
 
             Public Instance As Object
             Public Dialog As Form
+            Public WhileShown As Action(Of Form)
 
             Public Sub CloseDropDown() Implements System.Windows.Forms.Design.IWindowsFormsEditorService.CloseDropDown
             End Sub
@@ -630,6 +631,7 @@ Namespace InfragisticsTests
             End Sub
             Public Function ShowDialog(ByVal dialog As Form) As DialogResult Implements System.Windows.Forms.Design.IWindowsFormsEditorService.ShowDialog
                 Me.Dialog = dialog
+                If Me.WhileShown IsNot Nothing Then Me.WhileShown(dialog)
                 Return DialogResult.Cancel
             End Function
             Public Function GetService(ByVal serviceType As Type) As Object Implements IServiceProvider.GetService
@@ -686,6 +688,25 @@ Namespace InfragisticsTests
                 GC.Collect()
                 Assert.False(dialog.IsAlive)
                 GC.KeepAlive(manager.OptionSets("Align"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub OptionSetsEditor_WhenTheSelectedSetIsRenamed_SortsItUnderItsNewKey()
+            Using form As New Form()
+                Dim manager As UltraToolbarsManager = NewManagerOnForm(form)
+                manager.OptionSets.Add(False, "Align")
+                manager.OptionSets.Add(False, "Bold")
+                Dim grid As New PropertyGridStandIn()
+                grid.Instance = manager
+                Dim listed As String = Nothing
+                grid.WhileShown = Sub(dialog)
+                                      manager.OptionSets("Align").Key = "Weight"
+                                      Dim list As ListBox = dialog.Controls.Find("liOptionSets", True).OfType(Of ListBox)().Single()
+                                      listed = String.Join(",", list.Items.Cast(Of Object)().Select(Function(entry) entry.ToString()))
+                                  End Sub
+                OpenOptionSetsEditor(grid, manager.OptionSets)
+                Assert.Equal("Bold,Weight", listed)
             End Using
         End Sub
 
