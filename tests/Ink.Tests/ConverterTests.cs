@@ -215,6 +215,15 @@ namespace Ink.Tests
         }
 
         [Fact]
+        public void IsfNoteImportAnalysesTheInk()
+        {
+            Microsoft.Ink.Ink ink = new Microsoft.Ink.Ink();
+            ink.CreateStroke(new Point[] { new Point(100, 100), new Point(2000, 1500) });
+            Garviria.Ink.Note.Document note = Isf.ImportNote(new MemoryStream(ink.Save()), null);
+            Assert.NotEqual(0, note.Elements.Count);
+        }
+
+        [Fact]
         public void EmfImportMakesABinderOfTheMetafilesSize()
         {
             IBinder binder = Garviria.Ink.Converters.Image.ImportEmf(Emf("Hello"), null);

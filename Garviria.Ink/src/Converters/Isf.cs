@@ -33,10 +33,11 @@ namespace Garviria.Ink.Converters {
 
       if(progressCallback != null && progressCallback(90)) return null;
 
-      // Background analysis is paused around the ink swap so analysis does not run against a
-      // half-replaced ink object. The pair must stay in this order.
+      // With background analysis running, the ink swap queues the new ink for a full analysis;
+      // the wait lets it finish, since stopping drops a result still being worked out.
       note.StartBackgroundAnalysis();
       note.Ink = ink;
+      note.WaitForBackgroundAnalysis();
       note.StopBackgroundAnalysis();
 
       if(progressCallback != null && progressCallback(100)) return null;
