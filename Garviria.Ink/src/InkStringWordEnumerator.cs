@@ -20,8 +20,8 @@ namespace Garviria.Ink {
 				if (text[index] == InkTextFormatter.InkChar) {
 					if (index != start) {
 						this.fList.Add(new TextTermParser(text.Substring(start, index - start)));
-						start = index + 1;
 					}
+					start = index + 1;
 					this.fList.Add(formatter.GetInkTextWord(index).Ink);
 				}
 			}
