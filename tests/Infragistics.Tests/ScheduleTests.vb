@@ -796,6 +796,14 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub Holiday_MadeFromItsStartDateAsTheDesignerDoes_HasTheDefaultsItDoesNotWrite()
+            Dim holiday As New Holiday(Monday)
+            Assert.True(holiday.Visible)
+            Assert.Equal(1, holiday.NumberOfDays)
+            Assert.Equal("New Holiday", holiday.Name)
+        End Sub
+
+        <Fact>
         Public Sub Holiday_WhenLengthenedOrMovedByDay_ShowsInItsNewDays()
             Dim info As New UltraCalendarInfo()
             Dim holiday As Holiday = info.Holidays.Add(Monday, "Founders' day")

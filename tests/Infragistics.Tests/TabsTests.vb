@@ -200,10 +200,17 @@ Namespace InfragisticsTests
                 Dim tabStrip As New UltraTabStripControl()
                 form.Controls.Add(tabStrip)
                 form.Show()
-                tabStrip.SetDataBinding(New ArrayList(New String() {"A", "B", "C"}), Nothing)
+                Dim items As New System.ComponentModel.BindingList(Of String)(New List(Of String)(New String() {"A", "B", "C"}))
+                tabStrip.SetDataBinding(items, Nothing)
                 Application.DoEvents()
                 Assert.Equal(3, tabStrip.VisibleTabs.Count)
                 Assert.Same(tabStrip.Tabs(1), tabStrip.VisibleTabs(1))
+                ' A tab made for an item inserted later is followed like the others: hiding it leaves three visible.
+                items.Insert(0, "Z")
+                Application.DoEvents()
+                Assert.Equal(4, tabStrip.Tabs.VisibleTabsCount)
+                tabStrip.Tabs(0).Visible = False
+                Assert.Equal(3, tabStrip.Tabs.VisibleTabsCount)
             End Using
         End Sub
 

@@ -180,6 +180,29 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraScrollBar_Orientation_TurnsTheBarAndIsReported()
+            Dim bar As New UltraScrollBar()
+            bar.Bounds = New Rectangle(0, 0, 80, 17)
+            Dim changes As New List(Of Infragistics.Shared.PropChangeInfo)()
+            AddHandler bar.PropertyChanged, Sub(s, e) changes.Add(e.ChangeInfo)
+            bar.Orientation = Orientation.Vertical
+            Assert.Equal(New Size(17, 80), bar.Size)
+            Assert.Contains(changes, Function(c) c.FindPropId(ScrollBarPropertyIds.Orientation) IsNot Nothing)
+        End Sub
+
+        <Fact>
+        Public Sub TreeOverride_WithOnlyTheImageBackgroundOrTheLabelEditAppearanceSet_IsPersisted()
+            Dim imageBackground As New Infragistics.Win.UltraWinTree.Override()
+            imageBackground.Reset()
+            imageBackground.DrawImageBackground = DefaultableBoolean.True
+            Assert.True(imageBackground.ShouldSerialize())
+            Dim labelEdit As New Infragistics.Win.UltraWinTree.Override()
+            labelEdit.Reset()
+            labelEdit.LabelEditAppearance.BackColor = Color.Yellow
+            Assert.True(labelEdit.ShouldSerialize())
+        End Sub
+
+        <Fact>
         Public Sub ScrollBarInfo_Steps_StayWithinTheLastPage()
             Dim bar As New UltraScrollBar()
             bar.Minimum = 10

@@ -254,7 +254,7 @@ Namespace Infragistics.Win.UltraWinTree
 
     Partial Public Class Override
         Friend Sub ResetImageSize()
-            Me.ImageSize = Size.Empty
+            Me.ImageSize = New Size(-1, -1)
         End Sub
     End Class
 

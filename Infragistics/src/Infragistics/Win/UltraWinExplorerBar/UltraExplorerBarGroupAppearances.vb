@@ -1614,6 +1614,14 @@ Public Property [NavigationOverflowButtonSelectedAppearance]() As AppearanceBase
 					Me.NavigationPaneHeaderAppearance = CType(source.NavigationPaneHeaderAppearance.Clone(), AppearanceBase)
 
 				End If
+				If (source.HasScrollButtonAppearance) Then
+					Me.ScrollButtonAppearance = CType(source.ScrollButtonAppearance.Clone(), AppearanceBase)
+
+				End If
+				If (source.HasScrollButtonHotTrackAppearance) Then
+					Me.ScrollButtonHotTrackAppearance = CType(source.ScrollButtonHotTrackAppearance.Clone(), AppearanceBase)
+
+				End If
 				If (source.HasSelectedAppearance) Then
 					Me.SelectedAppearance = CType(source.SelectedAppearance.Clone(), AppearanceBase)
 

@@ -37,10 +37,13 @@ Namespace Infragistics.Win.UltraWinSchedule
 #End Region
 
         Public Sub New(ByVal startDate As DateTime)
-            ' Only the start date is set here; the remaining fields keep their field-initialiser
-            ' values. The designer uses this constructor through an InstanceDescriptor marked
-            ' incomplete, and then assigns the other serializable properties itself.
+            ' The start date is set here, and the length, name and visibility start at their
+            ' defaults. The designer uses this constructor through an InstanceDescriptor marked
+            ' incomplete, and then assigns only the serializable properties that differ from them.
             Me.startDateValue = startDate.Date
+            Me.numberOfDaysValue = numberOfDaysDefault
+            Me.nameValue = nameDefault
+            Me.visibleValue = visibleDefault
         End Sub 'New
 
         Friend Sub New(ByVal owningCalendarInfo As UltraCalendarInfo, ByVal startDate As DateTime, ByVal numberOfDays As Integer, ByVal name As String)

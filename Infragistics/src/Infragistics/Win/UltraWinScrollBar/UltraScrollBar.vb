@@ -1228,9 +1228,10 @@ Namespace Infragistics.Win.UltraWinScrollBar
 			'
 			If propChangeInfo.FindPropId(ScrollBarPropertyIds.Orientation) IsNot Nothing Then
 				' Width and height are swapped so the bar keeps its length along the new axis. For
-				' example, an 80x17 horizontal bar becomes a 17x80 vertical one. The method then
-				' returns, so no PropertyChanged is forwarded for the orientation change itself.
+				' example, an 80x17 horizontal bar becomes a 17x80 vertical one. The change is then
+				' raised under the control's own Orientation id, as Value is above.
 				Me.Size = New Size(Me.Height, Me.Width)
+				Me.NotifyPropChange(ScrollBarPropertyIds.Orientation)
 
 				Exit Sub
 			End If

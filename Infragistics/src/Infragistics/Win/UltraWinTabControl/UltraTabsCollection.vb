@@ -864,6 +864,7 @@ Namespace Infragistics.Win.UltraWinTabControl
                     newTabsArray(currentIndex) = New UltraTab(Me.TabStripControl, currentIndex)
                     newTabsArray(currentIndex).InternalSetListIndex(currentIndex)
                     newTabsArray(currentIndex).InternalSetListObject(boundList(currentIndex))
+                    AddHandler newTabsArray(currentIndex).SubObjectPropChanged, Me.SubObjectPropChangeHandler
 
                     newTabs.Add(newTabsArray(currentIndex))
                     reInitTabs = True

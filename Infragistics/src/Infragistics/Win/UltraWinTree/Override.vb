@@ -169,6 +169,8 @@ Namespace Infragistics.Win.UltraWinTree
          OrElse Me.ShouldSerializeImageSize() _
          OrElse Me.ShouldSerializeItemHeight() _
          OrElse Me.ShouldSerializeLabelEdit() _
+         OrElse Me.ShouldSerializeLabelEditAppearance() _
+         OrElse Me.ShouldSerializeDrawImageBackground() _
          OrElse Me.ShouldSerializeNodeAppearance() _
          OrElse Me.ShouldSerializeNodeDoubleClickAction() _
          OrElse Me.ShouldSerializeNodeSpacingAfter() _
@@ -795,6 +797,8 @@ Namespace Infragistics.Win.UltraWinTree
       <EditorBrowsable(EditorBrowsableState.Never)> _
       Public Sub ResetSelectionType()
          Me.m_selectType = Infragistics.Win.UltraWinTree.SelectType.Default
+         ' As in the setter, the cached strategy is dropped so it is built again for the new type.
+         Me.m_selectionStrategy = Nothing
       End Sub
 
       '<exclude />
