@@ -45,6 +45,8 @@ namespace Garviria.Ink
 		{
 			fRoot = root;
 			fElements.SetSyncRoot(root);
+			foreach (Element element in fElements)
+				element.SetSyncRoot(root);
 		}
 
 		public virtual Rectangle BoundingBox

@@ -210,7 +210,13 @@ namespace Ink.Tests
 
             stream.Position = 0;
             Document copy = WithPage();
+            // An open document's running analysis goes on after the import.
+            copy.StartBackgroundAnalysis();
+            bool stopped = false;
+            copy.BackgroundAnalysisStopped += delegate { stopped = true; };
             Isf.ImportPage(copy.Pages[0], stream, null);
+            Assert.False(stopped);
+            copy.StopBackgroundAnalysis();
             Assert.Equal(document.Pages[0].Ink.Strokes.GetBoundingBox(), copy.Pages[0].Ink.Strokes.GetBoundingBox());
         }
 

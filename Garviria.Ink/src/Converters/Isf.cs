@@ -53,8 +53,9 @@ namespace Garviria.Ink.Converters {
     }
 
     /// <summary>
-    /// Same steps as ImportNote with different progress points; cancelling leaves the page
-    /// untouched, and the final 100% report cannot cancel.
+    /// Same steps as ImportNote with different progress points, except that the document keeps
+    /// its analysis running or stopped as it was; cancelling leaves the page untouched, and the
+    /// final 100% report cannot cancel.
     /// </summary>
     public static void ImportPage(Scribble.Page page, Stream stream, ProgressCallback progressCallback)
     {
@@ -71,9 +72,10 @@ namespace Garviria.Ink.Converters {
 
       if(progressCallback != null && progressCallback(70)) return;
 
-      page.Document.StartBackgroundAnalysis();
+      // The wait analyses the new ink; it starts the document's analysis only when it was not
+      // running and stops it again, so a running analysis is left running.
       page.Ink = ink;
-      page.Document.StopBackgroundAnalysis();
+      page.Document.WaitForBackgroundAnalysis();
 
       if(progressCallback != null) progressCallback(100);
     }
