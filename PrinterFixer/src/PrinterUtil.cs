@@ -359,9 +359,9 @@ namespace PrinterFixer
         }
 
         /// <summary>
-        /// Stops and restarts the service with net.exe, pausing about a second after each command
-        /// rather than waiting for it to exit, so the service may still be changing state on
-        /// return. Always returns true.
+        /// Stops and restarts the service with net.exe. STOP is waited on until it exits, which is
+        /// when the service has stopped; after START it pauses about a second rather than waiting,
+        /// so the service may still be starting on return. Always returns true.
         /// </summary>
         public bool RestartPrintSpooler()
         {
@@ -369,10 +369,9 @@ namespace PrinterFixer
             if ( !p.HasExited )
             {
                 p.Refresh();
-                System.Threading.Thread.Sleep(1000);
+                p.WaitForExit();
             }
-            // Gives the service extra time to stop before START is sent, since the STOP process is
-            // not waited on.
+            // A further second's pause before START is sent.
             System.Threading.Thread.Sleep(1000);
 
             p = Process.Start("net.exe", " START \"Print Spooler\"");
@@ -414,13 +413,14 @@ namespace PrinterFixer
         public bool CopyAgilPrt()
         {
             // The spooler is stopped first because it holds the print processor DLL open, and
-            // overwriting the file while loaded would fail.
+            // overwriting the file while loaded would fail. net.exe exits once it has stopped.
             Process p = Process.Start("net.exe", " STOP \"Print Spooler\"");
             if ( !p.HasExited )
             {
                 p.Refresh();
-                System.Threading.Thread.Sleep(1000);
+                p.WaitForExit();
             }
+            bool copied = false;
 
             //copy the file
             String srcFile = Environment.GetFolderPath(Environment.SpecialFolder.CommonProgramFiles) + fAgilPrtDriverPath;
@@ -430,6 +430,7 @@ namespace PrinterFixer
                 try
                 {
                     File.Copy(srcFile, destFile, true);
+                    copied = true;
                 }
                 catch ( Exception ex )
                 {
@@ -449,8 +450,9 @@ namespace PrinterFixer
                 System.Threading.Thread.Sleep(1000);
             }
 
-            // Logged even when the copy failed or the source was missing, and the method still
-            // returns true.
+            // A failed copy or a missing source was logged above, and returns false.
+            if ( !copied )
+                return false;
             logText += "Fixed the Garviria Printer Port (AgilPrt.dll)" + Environment.NewLine;
 
             return true;

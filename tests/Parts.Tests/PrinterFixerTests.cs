@@ -62,6 +62,8 @@ public class PrinterFixerTests
 		Assert.Contains("Re-installed the Blackboard Backpack Printer.", log.Text);
 		Assert.Contains("Set the registry value for the Garviria Capture Port", log.Text);
 		Assert.Contains("Set the registry value for Garviria GoBinder \"Printer Driver\".", log.Text);
+		// No driver folder holds AgilPrt.dll here, so its copy is not reported as fixed.
+		Assert.DoesNotContain("Fixed the Garviria Printer Port", log.Text);
 		Assert.Equal("Fixed", Get<Label>(form, "labelCapturePort").Text);
 		Assert.False(Get<Button>(form, "buttonFix").Enabled);
 		using (var ports = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Microsoft\Windows NT\CurrentVersion\Ports"))
