@@ -681,10 +681,14 @@ internal partial class Module {
     }
 
     /// <summary>
-    /// The previous string is released before the new one is taken, and the new one gets its own
-    /// reference.
+    /// The new string gets its own reference before the previous one is released, so assigning
+    /// the string the holder already holds keeps it.
     /// </summary>
     public static unsafe am* AssignWideString(am* n, _WXSTRW* str) {
+        if (str != null) {
+            xp((void*)str);
+        }
+
         uint num = (uint)(*(int*)n);
 
         if (num != 0u) {
@@ -693,10 +697,6 @@ internal partial class Module {
         }
 
         *(int*)n = (int)str;
-
-        if (str != null) {
-            xp((void*)str);
-        }
 
         return n;
     }

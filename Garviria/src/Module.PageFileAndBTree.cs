@@ -972,8 +972,8 @@ internal partial class Module
     /// </summary>
     internal static unsafe uint esf(CWxBTreePage* b)
     {
-        // A page with n entries has n+1 child slots.
-        return (uint)(*(int*)((int)(void*)b + 16) + 1);
+        // A non-leaf page's entries are its children, one more than its separators.
+        return (uint)*(int*)((int)(void*)b + 16);
     }
 
     /// <summary>
