@@ -820,6 +820,24 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub HolidaysInRange_RemoveAt_TakesTheHolidayNowAtTheIndexAndKeepsOneWhoseRemovalIsCancelled()
+            Dim info As New UltraCalendarInfo()
+            info.Holidays.Add(Monday, "A")
+            info.Holidays.Add(Monday.AddDays(2), "B")
+            Dim week As HolidaysSubsetCollection = info.GetHolidaysInRange(Monday, Monday.AddDays(6))
+            Assert.Equal(2, week.Count)
+            ' A holiday added since the subset was read moves B to index 2.
+            info.Holidays.Add(Monday.AddDays(1), "C")
+            week.RemoveAt(1)
+            Assert.Equal(New String() {"A", "B"}, info.Holidays.Cast(Of Holiday)().Select(Function(h) h.Name).ToArray())
+
+            AddHandler info.BeforeHolidayRemoved, Sub(s, e) e.Cancel = True
+            week.RemoveAt(0)
+            Assert.Equal(2, info.Holidays.Count)
+            Assert.Equal(2, week.Count)
+        End Sub
+
+        <Fact>
         Public Sub CalendarComboEditor_InAGridCellRightOfTheFirst_DropsTheCalendarDownUnderTheCell()
             Dim combo As New UltraCalendarCombo()
             Dim table As New System.Data.DataTable()

@@ -211,6 +211,14 @@ Namespace InfragisticsTests
                 Assert.Equal(4, tabStrip.Tabs.VisibleTabsCount)
                 tabStrip.Tabs(0).Visible = False
                 Assert.Equal(3, tabStrip.Tabs.VisibleTabsCount)
+                ' A replaced item's old tab is let go: hiding it no longer changes the count.
+                Dim oldTab As UltraTab = tabStrip.Tabs(3)
+                items(3) = "Y"
+                items.ResetBindings()
+                Application.DoEvents()
+                Assert.NotSame(oldTab, tabStrip.Tabs(3))
+                oldTab.Visible = False
+                Assert.Equal(3, tabStrip.Tabs.VisibleTabsCount)
             End Using
         End Sub
 

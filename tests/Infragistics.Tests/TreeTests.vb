@@ -191,6 +191,23 @@ Namespace InfragisticsTests
         End Sub
 
         <Fact>
+        Public Sub UltraScrollBar_EndAndHomeKeys_GoToTheEndsAndEndTheScrollWhenReleased()
+            Dim bar As New UltraScrollBar()
+            bar.Bounds = New Rectangle(0, 0, 200, 17)
+            Using form As Form = ShowOnForm(bar)
+                Dim ends As New List(Of Integer)()
+                AddHandler bar.Scroll, Sub(s, e)
+                                           If e.Type = ScrollEventType.EndScroll Then ends.Add(e.NewValue)
+                                       End Sub
+                For Each key As Keys In New Keys() {Keys.End, Keys.Home}
+                    GridTests.SendKey(bar, key)
+                    GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(bar, New Object() {New KeyEventArgs(key)})
+                Next
+                Assert.Equal(New Integer() {bar.Maximum + 1 - bar.LargeChange, bar.Minimum}, ends.ToArray())
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub TreeOverride_WithOnlyTheImageBackgroundOrTheLabelEditAppearanceSet_IsPersisted()
             Dim imageBackground As New Infragistics.Win.UltraWinTree.Override()
             imageBackground.Reset()

@@ -1132,13 +1132,19 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         ' Removes the holiday specified by the index parameter from the collection. 
         Public Sub RemoveAt(ByVal index As Integer)
-            ' The item is read from the subset as it stood at its last rebuild; no refresh happens
-            ' first.
+            ' The subset is brought up to date first, so the index counts the holidays it holds
+            ' now.
+            Me.VerifyCollectionIsUpToDate()
+
             Dim item As Holiday = CType(MyBase.GetItem(index), Holiday)
 
             Me.owningCalendarInfo.Holidays.Remove(item)
 
-            Me.InternalRemove(index)
+            ' A removal cancelled in BeforeHolidayRemoved leaves the holiday undisposed, and in
+            ' the subset as in the calendar info.
+            If item.Disposed Then
+                Me.InternalRemove(index)
+            End If
         End Sub
 
         ' Removes the specified holiday from the collection and from the owning UltraCalendarInfo.
@@ -1148,7 +1154,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 
             Me.owningCalendarInfo.Holidays.Remove(value)
 
-            Me.InternalRemove(value)
+            If value.Disposed Then
+                Me.InternalRemove(value)
+            End If
         End Sub
 
 

@@ -1965,6 +1965,7 @@ Namespace Infragistics.Win.UltraWinScrollBar
 			If Not mappings Is Nothing AndAlso mappings.Length > 0 Then
 				Select Case CType(mappings(0).ActionCode, ScrollBarAction)
 					Case ScrollBarAction.First, _
+						ScrollBarAction.Last, _
 						ScrollBarAction.SmallIncrement, _
 						ScrollBarAction.SmallDecrement, _
 						ScrollBarAction.LargeIncrement, _

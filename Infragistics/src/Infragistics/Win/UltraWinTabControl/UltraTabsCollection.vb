@@ -532,22 +532,25 @@ Namespace Infragistics.Win.UltraWinTabControl
         ''' </summary>
         ''' <param name="index">Index of the tab to be deleted.</param>
         Friend Sub BoundTabDeleted(ByVal index As Integer)
-            ' Only a created tab is removed. A Nothing placeholder leaves List unchanged.
+            ' A Nothing placeholder's slot is removed too, from both lists, which hold their
+            ' placeholders at the same index.
             Dim tab As UltraTab = TryCast(Me.List(index), UltraTab)
 
+            Me.List.RemoveAt(index)
+
             If tab IsNot Nothing Then
-                Me.List.RemoveAt(index)
-
                 Me.owningControl.VisibleTabs.RemoveInternal(tab)
-
-                ' Update the list index of the remaining tabs after the one being deleted.
-                For i As Integer = index To Me.List.Count - 1
-                    tab = TryCast(Me.List(i), UltraTab)
-                    If tab IsNot Nothing Then
-                        tab.InternalSetListIndex(i)
-                    End If
-                Next
+            Else
+                Me.owningControl.VisibleTabs.List.RemoveAt(index)
             End If
+
+            ' Update the list index of the remaining tabs after the one being deleted.
+            For i As Integer = index To Me.List.Count - 1
+                tab = TryCast(Me.List(i), UltraTab)
+                If tab IsNot Nothing Then
+                    tab.InternalSetListIndex(i)
+                End If
+            Next
         End Sub
 
         ''' <summary>
@@ -900,6 +903,13 @@ Namespace Infragistics.Win.UltraWinTabControl
                     Me.TabControl.SelectedTab = Me.TabControl.VisibleTabs.FirstSelectableTab
                 End If
             End If
+
+            ' The tabs set aside are unhooked and released as ClearData releases its tabs.
+            For Each tab As UltraTab In tabsToBeDestroyed
+                RemoveHandler tab.SubObjectPropChanged, Me.SubObjectPropChangeHandler
+                tab.DestroyTabPage()
+                tab.InternalOnRemovedFromCollection(Me)
+            Next
 
 
         End Sub
