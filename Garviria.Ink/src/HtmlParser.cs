@@ -182,20 +182,23 @@ namespace Garviria.Ink
                         break;
 
 				string ent = Source.Substring( Index, posSemi - Index );
-				// "&#65;" gives ent "&#65", skips the optional ';' and parses "65". "&#x41" parses
-				// "41" as hex. Digits that do not parse, such as "&#12ab", make UInt32.Parse
-				// throw.
+				// "&#65;" gives ent "&#65", parses "65" and skips the optional ';'. "&#x41" parses
+				// "41" as hex. Digits that do not parse, such as "&#12ab" or "&#", pass through as
+				// an unrecognized name does.
 				if ( ent.Length > 1 && ent[1] == '#' )
 				{
+					string digits = ent.Substring( 2 );
+					UInt32 val;
+					bool parsed;
+					if ( digits.Length > 0 && ( digits[0] == 'x' || digits[0] == 'X' ) )
+						parsed = UInt32.TryParse( digits.Substring( 1 ), System.Globalization.NumberStyles.AllowHexSpecifier, System.Globalization.CultureInfo.InvariantCulture, out val );
+					else
+						parsed = UInt32.TryParse( digits, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, out val );
+					if ( !parsed )
+						return AdvanceCurrentChar();
 					Advance( ent.Length );
 					if ( GetCurrentChar() == ';' )
 						Advance();
-					ent = ent.Substring( 2 );
-					UInt32 val;
-					if ( ent[0] == 'x' || ent[0] == 'X' )
-						val = UInt32.Parse( ent.Substring( 1 ), System.Globalization.NumberStyles.AllowHexSpecifier, System.Globalization.CultureInfo.InvariantCulture );
-					else
-						val = UInt32.Parse( ent, System.Globalization.CultureInfo.InvariantCulture );
 
 					// Values below 256 are decoded through code page 1252, so 128 to 159 become
 					// that code page's characters.

@@ -43,6 +43,7 @@ namespace Ink.Tests
 
         [Theory]
         [InlineData("a &lt; b &amp; &#65;&#x42; &copy;", "a < b & AB \u00a9\r\n", "")]
+        [InlineData("5 &# 7 &#12ab; &#99999999999", "5 &# 7 &#12ab; &#99999999999\r\n", "")]
         [InlineData("caf&eacute; &Eacute;t&eacute;", "caf\u00e9 \u00c9t\u00e9\r\n", "")]
         [InlineData("<b>Bold</b> plain", "Bold plain\r\n", "")]
         [InlineData("<p>one</p><p>two</p>", "one\r\ntwo\r\n", "")]
