@@ -267,8 +267,11 @@ namespace Garviria.Spitfile
 			ValidateFilename(filename);
 			try
 			{
-				// When the move fails with IOException, the SendFile constructor below still tries
-				// to open the .send name and throws if that file does not exist.
+				// A send copy left by an earlier send is older than the datafile, which takes its
+				// place. When the move fails with IOException, the SendFile constructor below still
+				// tries to open the .send name and throws if that file does not exist.
+				if (File.Exists(filename))
+					File.Delete(filename + SendOKExtension);
 				File.Move(filename, filename + SendOKExtension);
 			}
 			catch(IOException)

@@ -113,6 +113,22 @@ public class StoreTests
 		Assert.IsType<FileNotFoundException>(error.InnerException);
 	}
 
+	[Fact]
+	public void ASendTakesTheDatafileOverAnEarlierSendCopy()
+	{
+		string folder = Path.Combine(Isolation.Work, "send-" + Guid.NewGuid().ToString("N"));
+		Directory.CreateDirectory(folder);
+		string file = Path.Combine(folder, "Plan.xml");
+		// An earlier send stopped before it finished, and the datafile was written again since.
+		File.WriteAllText(file + ".send", "<Old/>");
+		File.WriteAllText(file, "<New/>");
+		MethodInfo openForSend = typeof(Database).Assembly.GetType("Garviria.Spitfile.DataFile", true).GetMethod("OpenForSend");
+
+		using (var send = new StreamReader((Stream)openForSend.Invoke(null, new object[] { file })))
+			Assert.Equal("<New/>", send.ReadToEnd());
+		Assert.False(File.Exists(file));
+	}
+
 	static ISyncItem Task(string text, string priority, DateTime due, string status = null, DateTime? completed = null)
 	{
 		ISyncItem task = new SyncItem();
