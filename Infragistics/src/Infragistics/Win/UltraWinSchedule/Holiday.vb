@@ -1132,11 +1132,9 @@ Namespace Infragistics.Win.UltraWinSchedule
 
         ' Removes the holiday specified by the index parameter from the collection. 
         Public Sub RemoveAt(ByVal index As Integer)
-            ' The subset is brought up to date first, so the index counts the holidays it holds
-            ' now.
-            Me.VerifyCollectionIsUpToDate()
-
-            Dim item As Holiday = CType(MyBase.GetItem(index), Holiday)
+            ' The indexer brings the subset up to date first, so the index counts the holidays it
+            ' holds now.
+            Dim item As Holiday = Me(index)
 
             Me.owningCalendarInfo.Holidays.Remove(item)
 
